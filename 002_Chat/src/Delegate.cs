@@ -1,0 +1,18 @@
+using System;
+using System.Web;
+using System.Web.UI;
+using System.Web.UI.WebControls;
+using System.Web.UI.HtmlControls;
+
+using System.Data.SqlClient;
+
+using ZaltaTro;
+using ZaltaTro.ClTo;
+
+using ZaltaTro.ClToMod ;
+using ZaltaTro.ClTo_U;
+
+/// <summary>
+/// Returns an int result for uploaded files linked to the given DayBookID.
+/// </summary>
+public delegate int UploadImgDelegate(HttpFileCollection FilesList, PictureMessage.Imgfile[] imgfiles, Int64 DayBookID);

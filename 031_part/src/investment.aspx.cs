@@ -1,0 +1,72 @@
+using System;
+using System.Data;
+using System.Data.SqlClient;
+using GARRAVEX.Web.UI;
+using GARRAVEX.Web;
+using System.Web.UI;
+using System.Web.UI.HtmlControls;
+using ZaltaTro.ClTo_D;
+using ZaltaTro.ClTo_C;
+using ZaltaTro.ClrCCommp;
+using ZaltaTro.ClTo_G;
+
+public partial class TWInfoManagement_investment : System.Web.UI.Page
+{
+    GARRAVEX.UserConn.UserConn uc = new GARRAVEX.UserConn.UserConn();
+    SqlConnection cnn;
+
+    protected void Page_Load(object sender, EventArgs e)
+    {
+        Ajax.Utility.RegisterTypeForAjax(typeof(TWInfoManagement_investment));
+        if (!AddRight())
+        {
+            span_opr.Style.Add("display", "none");
+        }
+    }
+
+    [Ajax.AjaxMethod()]
+    public DataTable DTTzInfo(long CID)
+    {
+        cnn = uc.GetSqlDBconn();
+        Cls_DwtzInfo dt = new Cls_DwtzInfo();
+        dt.CID = CID;
+        dt.TzDate = DateTime.Now;
+        dt.OperationUid = uc.UserUID;
+        dt.Password = uc.UserPsw;
+        dt.Operation = "GetCID";
+        DataTable DT1= dt.DwtzInfo(ref cnn);
+        cnn.Close();
+        return DT1;
+    }
+
+    public bool AddRight()
+    {
+        cnn = uc.GetSqlDBconn();
+        Cls_GetRight cgr = new Cls_GetRight();
+        cgr.ID = Convert.ToInt32(Request.QueryString["CID"]);
+        cgr.GetRight(ref cnn);
+        cnn.Close();
+        
+        return cgr.CanNewFile;
+    }
+    public bool DelRight()
+    {
+        cnn = uc.GetSqlDBconn();
+        Cls_GetRight cgr = new Cls_GetRight();
+        cgr.ID = Convert.ToInt32(Request.QueryString["CID"]);
+        cgr.GetRight(ref cnn);
+        cnn.Close();
+
+        return cgr.CanDelFile;
+    }
+    public bool UpdRight()
+    {
+        cnn = uc.GetSqlDBconn();
+        Cls_GetRight cgr = new Cls_GetRight();
+        cgr.ID = Convert.ToInt32(Request.QueryString["CID"]);
+        cgr.GetRight(ref cnn);
+        cnn.Close();
+
+        return cgr.CanWrite;
+    }
+}

@@ -1,0 +1,67 @@
+Imports System.Web.UI
+Imports System.Web.UI.HtmlControls
+Public Class MisFrame_LPEtotalControl
+    Inherits System.Web.UI.UserControl
+
+    Protected WithEvents StartTime As HtmlInputText
+    Protected WithEvents EndTime As HtmlInputText
+
+    Protected ReadOnly Property Profile() As System.Web.Profile.DefaultProfile
+        Get
+            Return CType(Context.Profile, System.Web.Profile.DefaultProfile)
+        End Get
+    End Property
+
+    Protected ReadOnly Property ApplicationInstance() As ASP.global_asax
+        Get
+            Return CType(Context.ApplicationInstance, ASP.global_asax)
+        End Get
+    End Property
+
+    Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        Ajax.Utility.RegisterTypeForAjax(GetType(MisFrame_LPEtotalControl))
+        If Page.IsPostBack Then
+        Else
+            ' Defaults are set only on first load, so a postback keeps the user's dates.
+            StartTime.Value = Now().AddYears(-1).ToShortDateString
+            EndTime.Value = Now().ToShortDateString
+
+        End If
+    End Sub
+    <Ajax.AjaxMethod(Ajax.HttpSessionStateRequirement.ReadWrite)> _
+    Public Function GetLPEData(ByVal mStartTime As String, ByVal mEndTime As String) As String
+        Dim pageManager As New ViewManager(Of MisFrame_LPEtotal_All)()
+        Dim mctrl As MisFrame_LPEtotal_All = pageManager.LoadViewControl("~/MisFrame/LPEtotal_All.ascx")
+
+        mctrl.StarTime = CDate(mStartTime & " 0:00")
+        ' Appending 23:59 keeps the end day in range up to its last minute.
+        mctrl.EndTime = CDate(mEndTime & " 23:59")
+        Dim html As String = pageManager.RenderView(mctrl)
+        Return html
+    End Function
+
+End Class
+
+Public Class ViewManager(Of T As UserControl)
+    Private m_pageHolder As Page
+    Public Sub New()
+    End Sub
+    Public Function LoadViewControl(ByVal path As String) As T
+        m_pageHolder = New Page()
+        Dim control As T = CType(m_pageHolder.LoadControl(path), T)
+        Return control
+    End Function
+
+    ''' <summary>
+    ''' Call LoadViewControl first, because it creates the holder page that this adds the control
+    ''' to.
+    ''' </summary>
+    Public Function RenderView(ByVal control As T) As String
+        Dim writer = New System.IO.StringWriter()
+        m_pageHolder.Controls.Add(control)
+        ' Server.Execute runs the holder page's lifecycle so the control renders into the writer;
+        ' this works only inside a live request.
+        System.Web.HttpContext.Current.Server.Execute(m_pageHolder, writer, False)
+        Return writer.ToString()
+    End Function
+End Class

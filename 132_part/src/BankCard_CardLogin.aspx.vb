@@ -1,0 +1,42 @@
+Imports System.Web.Security
+Imports System.Data.SqlClient
+
+Partial Class BankCard_CardLogin
+    Inherits System.Web.UI.Page
+
+    Private Sub Button1_ServerClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button1.ServerClick
+        Dim aa As New GARRAVEX.UserConn.UserConn
+        Dim path = System.Web.HttpContext.Current.Request.PhysicalApplicationPath
+        Dim InItPath As String, SerDBName As String, SerRoleName As String, SerRolePsw As String
+        Dim SerSV As String
+        InItPath = path & "\SysInitVal.ini"
+        SerSV = ZaltaTro.ClToMod.sGetINI(InItPath, "login", "ServerName", "")
+        SerDBName = ZaltaTro.ClToMod.sGetINI(InItPath, "login", "DataBaseName", "")
+        SerRoleName = ZaltaTro.ClToMod.sGetINI(InItPath, "login", "RoleName", "")
+        SerRolePsw = ZaltaTro.ClToMod.sGetINI(InItPath, "login", "RolePassword", "")
+        aa.SerDBName = SerDBName
+        aa.SerRoleName = SerRoleName
+        aa.SerRolePsw = SerRolePsw
+        aa.SerSVName = SerSV
+        aa.curSV = SerSV
+        aa.curDB = SerDBName
+        If aa.Check_UID(Text1.Value, System.Web.Security.FormsAuthentication.HashPasswordForStoringInConfigFile(Text2.Value, "MD5")) > 0 Then
+            aa.UserName = Text1.Value
+            aa.UserPsw = System.Web.Security.FormsAuthentication.HashPasswordForStoringInConfigFile(Text2.Value, "MD5")
+            aa.ReSet(SerSV, SerDBName)
+            Dim vCC As New System.Web.HttpCookie("CardLogin")
+            vCC.Expires = Now.AddHours(24)
+            vCC.Values.Add("SerDBName", DES.EncryptDES(SerDBName, "CardLogin"))
+            vCC.Values.Add("SerRoleName", DES.EncryptDES(SerRoleName, "CardLogin"))
+            vCC.Values.Add("SerRolePsw", DES.EncryptDES(SerRolePsw, "CardLogin"))
+            vCC.Values.Add("SerSVName", DES.EncryptDES(SerSV, "CardLogin"))
+            vCC.Values.Add("UserName", DES.EncryptDES(Text1.Value, "CardLogin"))
+            vCC.Values.Add("UserPsw", DES.EncryptDES(Text2.Value, "CardLogin"))
+            Response.AppendCookie(vCC)
+            Response.Redirect("CardManagement.aspx")
+        Else
+            Response.Write("<script>alert('登录失败');</script>")
+        End If
+    End Sub
+
+End Class

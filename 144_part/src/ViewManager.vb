@@ -1,0 +1,44 @@
+Imports System.IO
+Imports System.Web
+Imports System.Web.UI
+
+''' <summary>
+''' Renders a user control to an HTML string outside the normal page lifecycle.
+''' </summary>
+Public Class ViewManager(Of T As UserControl)
+
+    'This page is never used to display any html, it is only used
+    'so we can dynamically add a usercontrol and render it.
+    Private m_pageHolder As Page
+
+    ''' <summary>
+    ''' Each call replaces the holder page, so load and render one control at a time per instance.
+    ''' </summary>
+    Public Function LoadViewControl(ByVal path As String) As T
+
+        'create our holder page
+        m_pageHolder = New Page
+
+        'load our control
+        Dim view As T = DirectCast(m_pageHolder.LoadControl(path), T)
+
+        Return view
+    End Function
+
+    ''' <summary>
+    ''' Must be called after LoadViewControl on the same instance. The holder page is created there,
+    ''' and without it the Add throws NullReferenceException.
+    ''' </summary>
+    Public Function RenderView(ByVal control As T) As String
+        'create the stringwriter that will hold our rendered view
+        Dim writer As New StringWriter
+        m_pageHolder.Controls.Add(DirectCast(control, UserControl))
+
+        'Render the control
+        HttpContext.Current.Server.Execute(DirectCast(m_pageHolder, IHttpHandler), writer, False)
+
+        'return the rendered view
+        Return writer.ToString
+    End Function
+
+End Class

@@ -1,0 +1,12 @@
+Partial Public Class Web_Control_NoControl
+
+    '''<summary>
+    '''Label1 控件。
+    '''</summary>
+    '''<remarks>
+    '''自动生成的字段。
+    '''若要进行修改，请将字段声明从设计器文件移到代码隐藏文件。
+    '''</remarks>
+    Protected WithEvents Label1 As Global.System.Web.UI.WebControls.Label
+
+End Class

@@ -1,0 +1,23 @@
+Partial Public Class TWInfoManagement_UserTree
+    Inherits System.Web.UI.UserControl
+
+    Protected Sub Page_Load( _
+            ByVal sender As Object, _
+            ByVal e As System.EventArgs) _
+            Handles Me.Load
+        Dim Eid, Cid As Long
+        ' This local hides the System namespace for the rest of this method.
+        Dim System As New GARRAVEX.System.GetQuatatix_Sys
+        ' Eid roots the first tree, Cid the second.
+        Eid = System.GetSysPara("mireMexTWInfoEid")
+        Cid = System.GetSysPara("mireMexTWInfoCid")
+        CatUserTree1._TopUid = Eid
+        CatUserTree1._ColName = ""
+        CatUserTree2._ColName = ""
+        CatUserTree2._TopUid = Cid
+        CatUserTree1._OneSelect = False
+        CatUserTree2._OneSelect = False
+        CatUserTree1._Onclick = ""
+        CatUserTree2._Onclick = ""
+    End Sub
+End Class

@@ -1,0 +1,28 @@
+Public Class GetPath
+    Public Function Get_Path(ByVal CID As Long) As String
+        Dim GetP As New ZaltaTro.ClTo_G.Cls_GetAllPath
+        Dim strPath As String = String.Empty
+        Dim Conn As New SqlClient.SqlConnection
+        GetP.CID = CID
+        GetP.OperationUid = DbConn.UserID
+        GetP.Password = DbConn.UserPsw
+        Conn = DbConn.GetConn()
+        strPath = GetP.GetAllPath(Conn)
+        Conn.Close()
+        Conn = Nothing
+        Return strPath
+    End Function
+    Public Function Get_Path(ByVal CID As Long, ByVal sv As String, ByVal db As String) As String
+        Dim GetP As New ZaltaTro.ClTo_G.Cls_GetAllPath
+        Dim strPath As String = String.Empty
+        Dim Conn As New SqlClient.SqlConnection
+        GetP.CID = CID
+        GetP.OperationUid = DbConn.UID(sv, db)
+        GetP.Password = DbConn.UserPsw
+        Conn = DbConn.GetConn(sv, db)
+        strPath = GetP.GetAllPath(Conn)
+        Conn.Close()
+        Conn = Nothing
+        Return strPath
+    End Function
+End Class

@@ -1,0 +1,14 @@
+Option Strict On
+Option Explicit On
+
+Partial Public Class MisFrame_info
+
+    '''<summary>
+    '''DataList1 控件。
+    '''</summary>
+    '''<remarks>
+    '''自动生成的字段。
+    '''若要进行修改，请将字段声明从设计器文件移到代码隐藏文件。
+    '''</remarks>
+    Protected WithEvents DataList1 As Global.System.Web.UI.WebControls.DataList
+End Class
