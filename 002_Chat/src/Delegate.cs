@@ -9,8 +9,8 @@ using System.Data.SqlClient;
 using ZaltaTro;
 using ZaltaTro.ClTo;
 
-using ZaltaTro.ClToMod ;
-using ZaltaTro.ClTo_U;
+using static ZaltaTro.ClToMod ;
+using static ZaltaTro.ClTo_U;
 
 /// <summary>
 /// Returns an int result for uploaded files linked to the given DayBookID.

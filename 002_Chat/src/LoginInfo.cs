@@ -3,7 +3,7 @@ using System.Web;
 using System.Data;
 using GARRAVEX.UserConn;
 using System.Data.SqlClient;
-using ZaltaTro.ClTo_L;
+using static ZaltaTro.ClTo_L;
 
 public class LoginInfo
 {

@@ -8,7 +8,7 @@ using System.Web.UI.WebControls;
 using System.Web.UI.WebControls.WebParts;
 using GARRAVEX.UserConn;
 using System.Data.SqlClient;
-using ZaltaTro.ClTo_G;
+using static ZaltaTro.ClTo_G;
 
 public class ChatNew_Def_top : System.Web.UI.Page
 {

@@ -5,10 +5,10 @@ using GARRAVEX.Web.UI;
 using GARRAVEX.Web;
 using System.Web.UI;
 using System.Web.UI.HtmlControls;
-using ZaltaTro.ClTo_D;
-using ZaltaTro.ClTo_C;
+using static ZaltaTro.ClTo_D;
+using static ZaltaTro.ClTo_C;
 using ZaltaTro.ClrCCommp;
-using ZaltaTro.ClTo_G;
+using static ZaltaTro.ClTo_G;
 
 public partial class TWInfoManagement_investment : System.Web.UI.Page
 {

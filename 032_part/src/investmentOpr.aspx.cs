@@ -9,9 +9,9 @@ using System.Web.UI.HtmlControls;
 
 using System.Data.SqlClient;
 using GARRAVEX.System;
-using ZaltaTro.ClTo_D;
+using static ZaltaTro.ClTo_D;
 using GARRAVEX.UserConn;
-using ZaltaTro.ClTo_G;
+using static ZaltaTro.ClTo_G;
 
 public partial class TWInfoManagement_investmentOpr : System.Web.UI.Page
 {

@@ -9,9 +9,9 @@ using System.Web;
 using System.Web.UI;
 using GARRAVEXLibrary;
 using ZaltaTro;
-using ZaltaTro.ClToMod;
-using ZaltaTro.ClTo_G;
-using ZaltaTro.ClTo_A;
+using static ZaltaTro.ClToMod;
+using static ZaltaTro.ClTo_G;
+using static ZaltaTro.ClTo_A;
 
 /// <summary>
 /// leadermailbox 的摘要说明

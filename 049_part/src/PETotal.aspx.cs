@@ -7,8 +7,8 @@ using System.Web.UI;
 using System.Web.UI.WebControls;
 using System.Data.SqlClient;
 using ZaltaTro;
-using ZaltaTro.ClToMod;
-using ZaltaTro.ClTo_G;
+using static ZaltaTro.ClToMod;
+using static ZaltaTro.ClTo_G;
 
 public class MisFrame_PETotal : System.Web.UI.Page
 {

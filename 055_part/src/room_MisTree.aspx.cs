@@ -14,7 +14,7 @@ using ZaltaTro;
 using GARRAVEX.Indexer;
 using System.Text;
 using GARRAVEX.DbFun;
-using ZaltaTro.ClTo_G;
+using static ZaltaTro.ClTo_G;
 
 public partial class ChatNew_room_MisTree : System.Web.UI.Page
 {

@@ -11,8 +11,8 @@ using System.Data.SqlClient;
 using Chat.ChatNew;
 using GARRAVEX.UserConn;
 using GARRAVEX;
-using ZaltaTro.ClToMod;
-using ZaltaTro.ClTo_G;
+using static ZaltaTro.ClToMod;
+using static ZaltaTro.ClTo_G;
 using GARRAVEX.Catalog;
 
 public partial class ChatNew_roominfo_view : System.Web.UI.Page

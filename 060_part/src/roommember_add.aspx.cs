@@ -9,8 +9,8 @@ using System.Web.UI.HtmlControls;
 using System.Text;
 using Chat.ChatNew;
 using ZaltaTro;
-using ZaltaTro.ClTo_G;
-using ZaltaTro.ClToMod;
+using static ZaltaTro.ClTo_G;
+using static ZaltaTro.ClToMod;
 
 /// <summary>
 /// Directions：添加聊天室邀请的成员

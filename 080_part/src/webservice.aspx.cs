@@ -7,7 +7,7 @@ using System.Web.UI;
 using System.Web.UI.WebControls;
 using System.Web.UI.HtmlControls;
 using System.Data.SqlClient;
-using ZaltaTro.ClTo_G;
+using static ZaltaTro.ClTo_G;
  public partial class ChatNew_WebServiceEntrance : System.Web.UI.Page
  {
      protected void Page_Load(object sender, EventArgs e)

@@ -8,7 +8,7 @@ using System.Web.UI.WebControls;
 using System.Web.UI.WebControls.WebParts;
 using System.Web.UI.HtmlControls;
 using ZaltaTro;
-using ZaltaTro.ClTo_A;
+using static ZaltaTro.ClTo_A;
 
 namespace GARRAVEXLibrary
 {

@@ -4,14 +4,14 @@ using System.Data;
 using System.Web;
 using System.Data.SqlClient;
 using System.Text;
-using ZaltaTro.ClTo_A;
-using ZaltaTro.ClTo_D;
-using ZaltaTro.ClTo_G;
-using ZaltaTro.ClTo_L;
-using ZaltaTro.ClTo_P;
-using ZaltaTro.ClTo_R;
-using ZaltaTro.ClTo_S;
-using ZaltaTro.ClTo_U;
+using static ZaltaTro.ClTo_A;
+using static ZaltaTro.ClTo_D;
+using static ZaltaTro.ClTo_G;
+using static ZaltaTro.ClTo_L;
+using static ZaltaTro.ClTo_P;
+using static ZaltaTro.ClTo_R;
+using static ZaltaTro.ClTo_S;
+using static ZaltaTro.ClTo_U;
 namespace GARRAVEXLibrary
 {
     /// <summary>

@@ -1,7 +1,7 @@
 using System;
 using ZaltaTro;
-using ZaltaTro.ClTo_A;
-using ZaltaTro.ClToMod;
+using static ZaltaTro.ClTo_A;
+using static ZaltaTro.ClToMod;
 using System.Data;
 using System.Data.SqlClient;
 namespace GARRAVEXLibrary

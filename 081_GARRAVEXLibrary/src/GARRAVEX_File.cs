@@ -4,11 +4,11 @@ using System.Data.SqlClient;
 using System.IO;
 using System.Web;
 using ZaltaTro;
-using ZaltaTro.ClTo_A;
-using ZaltaTro.ClTo_F;
-using ZaltaTro.ClTo_G;
-using ZaltaTro.ClTo_O;
-using ZaltaTro.ClToMod;
+using static ZaltaTro.ClTo_A;
+using static ZaltaTro.ClTo_F;
+using static ZaltaTro.ClTo_G;
+using static ZaltaTro.ClTo_O;
+using static ZaltaTro.ClToMod;
 namespace GARRAVEXLibrary
 {
     /// <summary>

@@ -7,9 +7,9 @@ using System.Web.UI;
 using System.Web.UI.WebControls;
 using System.Web.UI.WebControls.WebParts;
 using System.Web.UI.HtmlControls;
-using ZaltaTro.ClTo_G;
+using static ZaltaTro.ClTo_G;
 using ZaltaTro;
-using ZaltaTro.ClTo_R;
+using static ZaltaTro.ClTo_R;
 
 
 namespace GARRAVEXLibrary

@@ -5,10 +5,10 @@ using System.Data.OleDb;
 using System.Web.UI;
 using System.Web.UI.WebControls;
 
-using ZaltaTro.ClTo_G;
-using ZaltaTro.ClTo_C;
-using ZaltaTro.ClTo_U;
-using ZaltaTro.ClToMod;
+using static ZaltaTro.ClTo_G;
+using static ZaltaTro.ClTo_C;
+using static ZaltaTro.ClTo_U;
+using static ZaltaTro.ClToMod;
 
 namespace GARRAVEXLibrary
 {

@@ -2,8 +2,8 @@ using System;
 using System.Data;
 using System.Data.SqlClient;
 using System.Web;
-using ZaltaTro.ClTo_G;
-using ZaltaTro.ClTo_U;
+using static ZaltaTro.ClTo_G;
+using static ZaltaTro.ClTo_U;
 
 namespace GARRAVEXLibrary
 {

@@ -6,9 +6,9 @@ using System.Web.UI;
 using System.Web.UI.WebControls;
 using System.Web.UI.WebControls.WebParts;
 using System.Web.UI.HtmlControls;
-using ZaltaTro.ClTo_C;
-using ZaltaTro.ClTo_I;
-using ZaltaTro.ClTo_G;
+using static ZaltaTro.ClTo_C;
+using static ZaltaTro.ClTo_I;
+using static ZaltaTro.ClTo_G;
 
 
 

@@ -10,9 +10,9 @@ using GARRAVEX;
 using GARRAVEX.DBSql;
 using GARRAVEX.ProcessMail;
 using GARRAVEX.UserConn;
-using ZaltaTro.ClTo_G;
-using ZaltaTro.ClTo_A;
-using ZaltaTro.ClTo_P;
+using static ZaltaTro.ClTo_G;
+using static ZaltaTro.ClTo_A;
+using static ZaltaTro.ClTo_P;
 
     public partial class ProcessMail_ProcessTrace : System.Web.UI.Page, IRequiresSessionState 
     {

@@ -2,8 +2,8 @@ using System;
 using System.Web;
 using System.Data;
 using Microsoft.VisualBasic;
-using ZaltaTro.ClTo_G;
-using ZaltaTro.ClTo_R;
+using static ZaltaTro.ClTo_G;
+using static ZaltaTro.ClTo_R;
 
 
 

@@ -14,8 +14,8 @@ using Microsoft.VisualBasic.CompilerServices;
 using System.Data.SqlClient;
 using System.Data.Sql;
 
-using ZaltaTro.ClTo_G;
-using ZaltaTro.ClToMod;
+using static ZaltaTro.ClTo_G;
+using static ZaltaTro.ClToMod;
 using ZaltaTro.Db_Help;
 
 public class MailViewRpt2 : System.Web.UI.Page, IRequiresSessionState

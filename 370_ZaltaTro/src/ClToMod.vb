@@ -708,7 +708,7 @@ Public Module ClToMod
 
     '数据对象处理
     Public Function GetWorkerRequest() As System.Web.HttpWorkerRequest
-        Dim olderContext As System.Web.IServiceProvider
+        Dim olderContext As System.IServiceProvider
         olderContext = System.Web.HttpContext.Current
         ' Needs a live request. Outside one, HttpContext.Current is Nothing.
         Return DirectCast(olderContext.GetService(GetType(System.Web.HttpWorkerRequest)), System.Web.HttpWorkerRequest)

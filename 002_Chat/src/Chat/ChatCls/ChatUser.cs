@@ -4,7 +4,7 @@ using System.Web;
 using System.Data;
 using Chat.ChatCls;
 using ZaltaTro;
-using ZaltaTro.ClTo_G;
+using static ZaltaTro.ClTo_G;
 
 namespace Chat.ChatCls
 {

@@ -6,10 +6,10 @@ using System.Windows.Forms;
 using System.Web;
 using System.Text;
 using GARRAVEX.UserConn;
-using ZaltaTro.ClToMod;
-using ZaltaTro.ClTo_L;
-using ZaltaTro.ClTo_G;
-using ZaltaTro.ClTo_M;
+using static ZaltaTro.ClToMod;
+using static ZaltaTro.ClTo_L;
+using static ZaltaTro.ClTo_G;
+using static ZaltaTro.ClTo_M;
 
 
 namespace Chat.ChatCls

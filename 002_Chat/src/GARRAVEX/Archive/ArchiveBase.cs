@@ -2,8 +2,8 @@ using System;
 using System.Windows.Forms;
 using System.Data.SqlClient;
 using ZaltaTro;
-using ZaltaTro.ClTo_U;
-using ZaltaTro.ClToMod;
+using static ZaltaTro.ClTo_U;
+using static ZaltaTro.ClToMod;
 
 namespace GARRAVEX.Archive
 {

@@ -2,8 +2,8 @@ using System;
 using System.Data;
 using System.Data.SqlClient;
 using ZaltaTro;
-using ZaltaTro.ClTo_A;
-using ZaltaTro.ClTo_U;
+using static ZaltaTro.ClTo_A;
+using static ZaltaTro.ClTo_U;
 
 namespace GARRAVEX.Catalog
 {

@@ -6,7 +6,7 @@ namespace GARRAVEX.Catalog
 
 	using System.Data;
 	using System.Data.SqlClient;
-	using ZaltaTro.ClTo_A;
+	using static ZaltaTro.ClTo_A;
 
 	#endregion	
 	/// <summary>

@@ -6,8 +6,8 @@ namespace GARRAVEX.Catalog
 	using System.Data;
 	using System.Data.SqlClient;
 	using System.IO;
-	using ZaltaTro.ClTo_A;
-	using ZaltaTro.ClTo_U;
+	using static ZaltaTro.ClTo_A;
+	using static ZaltaTro.ClTo_U;
 
 	#endregion
 

@@ -1,11 +1,11 @@
 using GARRAVEX.UserConn;
 using System;
 using System.Web;
-using ZaltaTro.ClTo_G;
+using static ZaltaTro.ClTo_G;
 using System.Data;
 using System.Data.SqlClient;
-using ZaltaTro.ClTo_R;
-using ZaltaTro.ClTo_O;
+using static ZaltaTro.ClTo_R;
+using static ZaltaTro.ClTo_O;
 
 namespace GARRAVEX.Catalog
 {

@@ -1,7 +1,7 @@
 using GARRAVEX.UserConn;
 using System;
 using System.Web;
-using ZaltaTro.ClTo_G;
+using static ZaltaTro.ClTo_G;
 
 namespace GARRAVEX.Catalog
 {

@@ -1,5 +1,5 @@
 using System;
-using ZaltaTro.ClTo_F;
+using static ZaltaTro.ClTo_F;
 using System.Data;
 using System.Data.SqlClient;
 using System.Web;

@@ -2,16 +2,16 @@ using System;
 using System.Data;
 using System.Data.SqlClient;
 using ZaltaTroWeb;
-using ZaltaTro.ClTo_G;
-using ZaltaTro.ClTo_B;
-using ZaltaTro.ClTo_A;
+using static ZaltaTro.ClTo_G;
+using static ZaltaTro.ClTo_B;
+using static ZaltaTro.ClTo_A;
 using GARRAVEX.form;
 using ZaltaTro.ClTo_Sys;
 using ZaltaTro;
-using ZaltaTro.ClTo_M;
-using ZaltaTro.ClToMod;
+using static ZaltaTro.ClTo_M;
+using static ZaltaTro.ClToMod;
 using ZaltaTro.ClToModLS;
-using ZaltaTro.ClTo_D;
+using static ZaltaTro.ClTo_D;
 
 namespace GARRAVEX.Catalog 
 {

@@ -12,7 +12,7 @@ using System.Data.SqlClient;
 using ZaltaTro.ActiveClass;
 using GARRAVEX.Login;
 using GARRAVEX.UserConn;
-using ZaltaTro.ClTo_F;
+using static ZaltaTro.ClTo_F;
 
 
 namespace GARRAVEX.Catalog

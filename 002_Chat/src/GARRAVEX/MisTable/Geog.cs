@@ -13,9 +13,9 @@ using System.Data.SqlClient;
 using ZaltaTro.ActiveClass;
 using GARRAVEX.Login;
 using GARRAVEX.UserConn;
-using ZaltaTro.ClTo_G;
-using ZaltaTro.ClTo_C;
-using ZaltaTro.ClTo_U;
+using static ZaltaTro.ClTo_G;
+using static ZaltaTro.ClTo_C;
+using static ZaltaTro.ClTo_U;
 
 /// <summary>
 /// 地理信息处理

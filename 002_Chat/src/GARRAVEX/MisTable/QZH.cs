@@ -1,9 +1,9 @@
 using System.Data;
 using System.Data.SqlClient;
 using ZaltaTro;
-using ZaltaTro.ClTo_C;
-using ZaltaTro.ClTo_G;
-using ZaltaTro.ClTo_U;
+using static ZaltaTro.ClTo_C;
+using static ZaltaTro.ClTo_G;
+using static ZaltaTro.ClTo_U;
 
 namespace GARRAVEX.MisTable
 {

@@ -3,18 +3,18 @@ using System.Data.SqlClient;
 using System.Data;
 using System.Web;
 
-using ZaltaTro.ClToMod;
-using ZaltaTro.ClTo_E;
-using ZaltaTro.ClTo_M;
-using ZaltaTro.ClTo_G;
-using ZaltaTro.ClTo_I;
-using ZaltaTro.ClTo_D;
-using ZaltaTro.ClTo_H;
-using ZaltaTro.ClTo_R;
-using ZaltaTro.ClTo_A;
-using ZaltaTro.ClTo_O;
-using ZaltaTro.ClTo_C;
-using ZaltaTro.ClTo_U;
+using static ZaltaTro.ClToMod;
+using static ZaltaTro.ClTo_E;
+using static ZaltaTro.ClTo_M;
+using static ZaltaTro.ClTo_G;
+using static ZaltaTro.ClTo_I;
+using static ZaltaTro.ClTo_D;
+using static ZaltaTro.ClTo_H;
+using static ZaltaTro.ClTo_R;
+using static ZaltaTro.ClTo_A;
+using static ZaltaTro.ClTo_O;
+using static ZaltaTro.ClTo_C;
+using static ZaltaTro.ClTo_U;
 
 namespace GARRAVEX.UserConn
 {
