@@ -7,7 +7,6 @@ using System.Web.UI.HtmlControls;
 using System.Data.SqlClient;
 
 using ZaltaTro;
-using ZaltaTro.ClTo;
 
 using static ZaltaTro.ClToMod ;
 using static ZaltaTro.ClTo_U;

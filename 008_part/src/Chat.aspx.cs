@@ -7,7 +7,7 @@ using System.Web.UI.HtmlControls;
 using System.Web.UI.WebControls;
 using System.Web.UI.WebControls.WebParts;
 using Chat.ChatNew;
-using Chat.ChatNew.Global;
+using static Chat.ChatNew.Global;
 using System.Text;
 
 public partial class ChatNew_Chat: System.Web.UI.Page {

@@ -831,4 +831,20 @@ cycle:  Fhendle = FindWindowEx(mhwnd, Fx, Nothing, Nothing)
         Sub SetInterfaceSafetyOptions(ByVal riid As Int32, ByVal dwOptionsSetMask As Int32, ByVal dwEnabledOptions As Int32)
 
     End Interface
+    ''' <summary>
+    ''' The bits of a right code (Cls_GetRight): the owner's right, then the same right for anyone.
+    ''' </summary>
+    Public Enum bit
+        c = 1
+        r = 2
+        ac = 4
+        ar = 8
+        [new] = 16
+        anew = 32
+        w = 64
+        aw = 256
+        brow = 1024
+        ORead = 8192
+        OWrite = 16384
+    End Enum
 End Module

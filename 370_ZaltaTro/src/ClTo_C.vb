@@ -443,18 +443,25 @@ Public Module ClTo_C
 		''' </summary>
 		Public Property User_uid() As String
 			Get
+				' Outside a request with a session (the SMS scheduler's threads, a desktop program),
+				' the login set on this object is used.
+				If HttpContext.Current Is Nothing OrElse HttpContext.Current.Session Is Nothing Then Return m_sUser_uid
 				Return IIf(HttpContext.Current.Session("Role_Usr") Is Nothing, "", HttpContext.Current.Session("Role_Usr"))
 			End Get
 			Set(ByVal value As String)
-				HttpContext.Current.Session("Role_Usr") = value
+				m_sUser_uid = value
+				If HttpContext.Current IsNot Nothing AndAlso HttpContext.Current.Session IsNot Nothing Then HttpContext.Current.Session("Role_Usr") = value
 			End Set
 		End Property
+		Dim m_sUser_uid As String, m_sUser_Pwd As String
 		Public Property User_Pwd() As String
 			Get
+				If HttpContext.Current Is Nothing OrElse HttpContext.Current.Session Is Nothing Then Return m_sUser_Pwd
 				Return IIf(HttpContext.Current.Session("Role_Pwd") Is Nothing, "", HttpContext.Current.Session("Role_Pwd"))
 			End Get
 			Set(ByVal value As String)
-				HttpContext.Current.Session("Role_Pwd") = value
+				m_sUser_Pwd = value
+				If HttpContext.Current IsNot Nothing AndAlso HttpContext.Current.Session IsNot Nothing Then HttpContext.Current.Session("Role_Pwd") = value
 			End Set
 		End Property
 		''' <summary>
@@ -520,6 +527,9 @@ Public Module ClTo_C
 				' conStr is reused to hold the current time, which becomes the section name of the
 				' log entry.
 				conStr = Now
+				' Outside a request (the SMS scheduler, a desktop program) there is neither session nor
+				' log folder: Nothing is returned.
+				If HttpContext.Current Is Nothing OrElse HttpContext.Current.Session Is Nothing Then Return Nothing
 				' Read back through ProErrDes.
 				HttpContext.Current.Session("m_sErr") = errorstring
                 ' One log file per day under ErrLog in the application folder. The second entry

@@ -8,7 +8,7 @@ using System.Web.UI.WebControls.WebParts;
 using System.Data.SqlClient;
 using System.Net.Mail;
 using System.Web.Mail;
-using ValviTra;
+using ZaltaTro;
 using System.Text;
 namespace _mireMexSMS
 {
@@ -130,7 +130,7 @@ namespace _mireMexSMS
         public DataTable M_Mail_Attach_Append(int A_Uid, string A_Psw, int CID, short Batch, short OldBatch)
         {
             DataTable dt;
-            ValviTra.ClTo_M.Cls_Mail_Attach_Append mail_Attach = new ValviTra.ClTo_M.Cls_Mail_Attach_Append();
+            ZaltaTro.ClTo_M.Cls_Mail_Attach_Append mail_Attach = new ZaltaTro.ClTo_M.Cls_Mail_Attach_Append();
             mail_Attach.OperationUid = A_Uid;
             mail_Attach.Password = A_Psw;
             mail_Attach.CID = CID;
@@ -177,7 +177,7 @@ namespace _mireMexSMS
         /// <param name="Batch">收件人的批号</param>
         public void M_MailToFiles(int CID, short Batch)
         {
-            ValviTra.ClTo_M.Cls_MailToFiles MailToFiles = new ValviTra.ClTo_M.Cls_MailToFiles();
+            ZaltaTro.ClTo_M.Cls_MailToFiles MailToFiles = new ZaltaTro.ClTo_M.Cls_MailToFiles();
             MailToFiles.CID = CID;
             MailToFiles.Batch = Batch;
             MailToFiles.OperationUid = this.UID;

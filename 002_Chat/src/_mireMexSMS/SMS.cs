@@ -7,9 +7,9 @@ using System.IO.Ports;
 using System.Text.RegularExpressions;
 using System.Threading;
 using System.Web;
-using ValviTra.ClTo_C;
-using ValviTra.ClTo_P;
-using ValviTra.ClTo_S;
+using static ZaltaTro.ClTo_C;
+using static ZaltaTro.ClTo_P;
+using static ZaltaTro.ClTo_S;
 
 namespace _mireMexSMS
 {

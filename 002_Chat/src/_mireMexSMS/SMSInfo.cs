@@ -6,7 +6,7 @@ using System.Web.UI.WebControls;
 using System.Web.UI.WebControls.WebParts;
 using System.Data.SqlClient;
 using System.Web.Mail;
-using ValviTra;
+using ZaltaTro;
 using Chat.ChatCls;
 
 namespace _mireMexSMS

@@ -5,7 +5,7 @@ using System.Data;
 using System.Data.SqlClient;
 using System.Text;
 using System.Text.RegularExpressions;
-using ValviTra;
+using ZaltaTro;
 
 namespace _mireMexSMS
 {

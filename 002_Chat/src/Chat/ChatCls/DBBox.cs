@@ -336,7 +336,7 @@ namespace Chat.ChatCls
             {
                 // A property that queries the database on every read, so cache the result rather
                 // than reading it repeatedly.
-                return DB_GetMoreRoom();
+                return (DataView)DB_GetMoreRoom();
             }
         }
 
@@ -347,7 +347,7 @@ namespace Chat.ChatCls
         /// <returns></returns>
         public DataView dvRoomStyleList(int Rid)
         {
-            return DB_GetMoreRoomStyle(Rid);
+            return (DataView)DB_GetMoreRoomStyle(Rid);
         }
 
         /// <summary>

@@ -7,9 +7,7 @@ using System.Web.UI.HtmlControls;
 using System.Data.SqlClient;
 using System.Data;
 using Chat.ChatCls;
-using CHTMLRichTxt;
 using GARRAVEX.UserConn;
-using GARRAVEX.Medium;
 
 namespace Chat.ChatNew
 {

@@ -5,7 +5,6 @@ using System.Data.SqlClient;
 using System.Collections.Specialized;
 using System.Web;
 using ZaltaTro;
-using Chat.ZaltaTro.ChatNew.ChatRoom;
 using Chat.ChatNew;
 
 namespace Chat.ChatNew

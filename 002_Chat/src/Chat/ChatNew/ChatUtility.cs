@@ -8,12 +8,10 @@ using System.Web.UI.WebControls.WebParts;
 using System.Web.UI.HtmlControls;
 using System.Data.SqlClient;
 using System.Text;
-using COM;
 using ZaltaTro;
 using GARRAVEX.UserConn;
 using GARRAVEX.Html;
 using GARRAVEX.MisTable;
-using pb;
 
 namespace Chat.ChatNew
 {

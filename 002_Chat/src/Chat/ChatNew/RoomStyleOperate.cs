@@ -1,7 +1,6 @@
 using System.Data.SqlClient;
 using ZaltaTro;
 using Chat.ChatNew;
-using ZaltaTro.ChatNew.RoomStyle;
 
 namespace Chat.ChatNew
 {

@@ -1,16 +1,12 @@
 using System;
 using System.Data;
 using System.Data.SqlClient;
-using ZaltaTroWeb;
 using static ZaltaTro.ClTo_G;
 using static ZaltaTro.ClTo_B;
 using static ZaltaTro.ClTo_A;
-using GARRAVEX.form;
-using ZaltaTro.ClTo_Sys;
 using ZaltaTro;
 using static ZaltaTro.ClTo_M;
 using static ZaltaTro.ClToMod;
-using ZaltaTro.ClToModLS;
 using static ZaltaTro.ClTo_D;
 
 namespace GARRAVEX.Catalog 

@@ -9,8 +9,6 @@ using System.Web.UI.WebControls.WebParts;
 
 using System.Data.SqlClient;
 
-using ZaltaTro.ActiveClass;
-using GARRAVEX.Login;
 using GARRAVEX.UserConn;
 using static ZaltaTro.ClTo_F;
 

@@ -201,7 +201,7 @@ namespace GARRAVEX.Html
         /// <param name="imgfile">图片信息(文件名、后缀、标识)</param>
         /// <param name="DayBookID">日志编号</param>
         /// <returns></returns>
-        private int UploadImg(HttpFileCollection FilesList, GARRAVEX.Html.PictureMessage.Imgfile imgfile, long DayBookID)
+        private int UploadImg(HttpFileCollection FilesList, PictureMessage.Imgfile imgfile, long DayBookID)
         {
             //获取Suffix
             string Suffix = imgfile.Suffix;//图片后缀

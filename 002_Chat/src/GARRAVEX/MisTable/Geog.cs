@@ -10,8 +10,6 @@ using System.Linq;
 
 using System.Data.SqlClient;
 
-using ZaltaTro.ActiveClass;
-using GARRAVEX.Login;
 using GARRAVEX.UserConn;
 using static ZaltaTro.ClTo_G;
 using static ZaltaTro.ClTo_C;
@@ -25,7 +23,7 @@ namespace GARRAVEX.MisTable
     /// <summary>
     /// Geog 的摘要说明
     /// </summary>
-    public class Geog : UserConn
+    public class Geog : UserConn.UserConn
     {
         /// <summary>
         /// 构造函数

@@ -6,12 +6,8 @@ using GARRAVEX.UserConn;
 using ZaltaTro;
 using static ZaltaTro.ClTo_C;
 using static ZaltaTro.ClTo_G;
-using ZaltaTro.ClTo_G.Model;
 using static ZaltaTro.ClTo_U;
 using static ZaltaTro.ClToMod;
-using COM;
-using pb;
-using ZaltaTro.ClTo_C.Model;
 
 namespace GARRAVEX.MisTable
 {

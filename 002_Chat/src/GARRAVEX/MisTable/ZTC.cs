@@ -8,8 +8,6 @@ using System.Web.UI.WebControls.WebParts;
 
 using System.Data.SqlClient;
 
-using ZaltaTro.ActiveClass;
-using GARRAVEX.Login;
 using GARRAVEX.UserConn;
 using static ZaltaTro.ClTo_G;
 using static ZaltaTro.ClTo_C;
@@ -23,7 +21,7 @@ namespace GARRAVEX.MisTable
     /// <summary>
     /// ZTC 的摘要说明
     /// </summary>
-    public class ZTC : UserConn
+    public class ZTC : UserConn.UserConn
     {
         /// <summary>
         /// 构造函数

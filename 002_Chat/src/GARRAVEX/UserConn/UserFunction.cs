@@ -7,7 +7,6 @@ using ZaltaTro;
 using static ZaltaTro.ClTo_G;
 using static ZaltaTro.ClToMod;
 using GARRAVEX.Upload;
-using pb;
 using System.Xml.XPath;
 using System.Xml.Xsl;
 using Chat.ChatNew;

@@ -301,7 +301,7 @@ namespace Chat.ChatNew.ChatEngine
                 {
                     DateTime exitdt = DateTime.Now;
                     string datetime = exitdt.ToString("HH:mm:ss");
-                    chat.Add(string.Format(chatboxfmt, room, "server", "", string.Format(exitroomfmt, HtmlText(users[guid].ToString()), datetime), "")); //加入群聊退出通知
+                    chat.Add(string.Format(chatboxfmt, mid, "server", "", string.Format(exitroomfmt, HtmlText(users[guid].ToString()), datetime), "")); //加入群聊退出通知
                     pings.Remove(guid);
                 }
             }

@@ -1,0 +1,22 @@
+' Client proxy of the web service SerZaltatro (302_ASClass/src/SerZaltatro.asmx.vb), as a web
+' reference generates it, with the web method that BraneRa calls. The service address is read
+' from the registry value "linkUrl" (GetRegUrl), as BraneRa keeps its other settings.
+Namespace SerZaltatro
+
+    <System.Web.Services.WebServiceBindingAttribute(Name:="SerZaltatroSoap", [Namespace]:="http://www.archive-service.example/")> _
+    Partial Public Class SerZaltatro
+        Inherits System.Web.Services.Protocols.SoapHttpClientProtocol
+
+        Public Sub New()
+            MyBase.New()
+            Dim u As String = AToMod.GetRegUrl()
+            If u <> "" Then Me.Url = u
+        End Sub
+
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.archive-service.example/RequestCls", RequestNamespace:="http://www.archive-service.example/", ResponseNamespace:="http://www.archive-service.example/", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)> _
+        Public Function RequestCls(ByVal SV As String, ByVal DB As String, ByVal SPName As String, ByVal sValue() As String, ByVal sta As Short) As System.Data.DataSet
+            Dim results() As Object = Me.Invoke("RequestCls", New Object() {SV, DB, SPName, sValue, sta})
+            Return CType(results(0), System.Data.DataSet)
+        End Function
+    End Class
+End Namespace

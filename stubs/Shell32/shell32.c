@@ -1,0 +1,56 @@
+/* Stand-in for shell32.dll (Windows shell), only the function the program calls: SHGetFileInfoA,
+ * from BraneRa's AToMod.GetIcon (the icon of a file type, shown in DocTo3Hmisweb's list).
+ * Mono loads it as libshell32.so for the unchanged Declare. There is no Windows shell here, so
+ * every file type gets one plain document icon, 16x16 with SHGFI_SMALLICON, else 32x32.
+ * Under Mono an icon handle is a libgdiplus image (Icon.FromHandle clones it), and the caller
+ * keeps the handle in a 32-bit field, so the image is copied to memory below 2 GB. */
+#define _GNU_SOURCE
+#include <dlfcn.h>
+#include <malloc.h>
+#include <string.h>
+#include <sys/mman.h>
+
+typedef struct {
+    int hIcon;
+    int iIcon;
+    unsigned int dwAttributes;
+    char szDisplayName[260];
+    char szTypeName[80];
+} SHFILEINFOA;
+
+#define SHGFI_SMALLICON 0x1
+#define SHGFI_ICON 0x100
+#define PixelFormat32bppARGB 0x26200A
+
+typedef int (*CreateBitmapFn)(int, int, int, int, void *, void **);
+typedef int (*SetPixelFn)(void *, int, int, unsigned int);
+
+int SHGetFileInfoA(const char *path, unsigned int attributes, SHFILEINFOA *psfi, unsigned int cb, unsigned int flags)
+{
+    void *gdip, *bmp = NULL, *low;
+    CreateBitmapFn create;
+    SetPixelFn setPixel;
+    int s, m, x, y;
+    size_t n;
+
+    if (psfi == NULL) return 0;
+    memset(psfi, 0, sizeof *psfi);
+    if (!(flags & SHGFI_ICON)) return 1;
+    gdip = dlopen("libgdiplus.so.0", RTLD_NOW);
+    if (gdip == NULL) return 0;
+    create = (CreateBitmapFn)dlsym(gdip, "GdipCreateBitmapFromScan0");
+    setPixel = (SetPixelFn)dlsym(gdip, "GdipBitmapSetPixel");
+    s = (flags & SHGFI_SMALLICON) ? 16 : 32;
+    m = s / 8;
+    if (create == NULL || setPixel == NULL || create(s, s, 0, PixelFormat32bppARGB, NULL, &bmp) != 0) return 0;
+    /* A white page with a grey border, on a transparent ground. */
+    for (y = 0; y < s; y++)
+        for (x = m; x < s - m; x++)
+            setPixel(bmp, x, y, (x == m || x == s - m - 1 || y == 0 || y == s - 1) ? 0xFF606060u : 0xFFFFFFFFu);
+    n = malloc_usable_size(bmp);
+    low = mmap(NULL, n, PROT_READ | PROT_WRITE, MAP_PRIVATE | MAP_ANONYMOUS | MAP_32BIT, -1, 0);
+    if (low == MAP_FAILED) return 0;
+    memcpy(low, bmp, n);
+    psfi->hIcon = (int)(long)low;
+    return 1;
+}

@@ -1,0 +1,45 @@
+// Stands in for SQL Server, which can't be had here: listens on 127.0.0.1 for TDS clients and keeps
+// each database as a SQLite file. Usage: dotnet SqlServer.dll [settings.json]
+// (default: stubs/SqlServer/appsettings.json under the current folder, else beside the program).
+using System;
+using System.IO;
+using System.Net;
+using System.Net.Sockets;
+using System.Text;
+using System.Text.Json;
+using System.Threading;
+
+namespace SqlServerStandIn
+{
+    static class Program
+    {
+        static int Main(string[] args)
+        {
+            Encoding.RegisterProvider(CodePagesEncodingProvider.Instance);
+            string settings = args.Length > 0 ? args[0] : "stubs/SqlServer/appsettings.json";
+            if (!File.Exists(settings)) settings = Path.Combine(AppContext.BaseDirectory, "appsettings.json");
+            var json = JsonDocument.Parse(File.ReadAllText(settings)).RootElement;
+            int port = json.GetProperty("Port").GetInt32();
+            string folder = Path.GetFullPath(Path.Combine(Path.GetDirectoryName(Path.GetFullPath(settings)), json.GetProperty("DataFolder").GetString()));
+            var store = new Store(folder);
+            foreach (var db in json.GetProperty("Databases").EnumerateArray()) store.Prepare(db.GetString());
+
+            var listener = new TcpListener(IPAddress.Loopback, port);
+            listener.Start();
+            Console.WriteLine("SQL Server stand-in on 127.0.0.1," + port + ", data in " + folder);
+            while (true)
+            {
+                var client = listener.AcceptTcpClient();
+                client.NoDelay = true;
+                new Thread(() =>
+                {
+                    using (client)
+                    {
+                        try { new Session(client.GetStream(), store).Run(); }
+                        catch (Exception ex) { Console.Error.WriteLine(ex); }
+                    }
+                }) { IsBackground = true }.Start();
+            }
+        }
+    }
+}

@@ -1,0 +1,17 @@
+-- Stands in for SQL Server: the rows a database gets at its first start only.
+-- The administrator (login admin, password admin: MD5 hash below). User ids start at 1000, clear
+-- of the small numbers GetUsers takes as modes.
+INSERT INTO Users (UID, Name, CName, Pslwd, IsSysAdmin) VALUES (1000, 'admin', '系统管理员', '21232F297A57A5A743894A0E4A801FC3', 1);
+-- The version row that the login reads (MenuRight, RightCode 999).
+INSERT INTO Menu (No, Name, Kind, Sequence) VALUES (999, '版本', 'DB', 1);
+-- The main frame's own layout: the main frameset shown (MisAllCtrl), the optional home pages off.
+INSERT INTO SysPara (SysPara, SysValue, Description) VALUES
+    ('MisAllCtrl', '1', '主框架'),
+    ('MisInfoBox', '0', '信息通主页'),
+    ('MisMailBox', '0', '邮箱主页'),
+    ('MisForum', '0', '内部交流'),
+    ('MisCheckWork', '0', '签到'),
+    ('MisCommune', '0', '同事录'),
+    ('MisClientManage', '0', '客户管理'),
+    ('MisInfoSearch', '0', '信息检索'),
+    ('gLPETotal', '0', '登录评价');
