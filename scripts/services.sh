@@ -10,8 +10,40 @@ start_services() {
         for _ in $(seq 100); do [ -s "$dfile" ] && break; sleep 0.1; done
         export DISPLAY=:$(head -1 "$dfile"); rm -f "$dfile"
     fi
+    # SQL Server stand-in (stubs/SqlServer): TDS on 127.0.0.1, port and data folder (data/sqlserver) from its settings.
+    local root port; root=$(cd "$(dirname "${BASH_SOURCE[0]}")/.." && pwd)
+    port=$(sed -nE 's/.*"Port" *: *([0-9]+).*/\1/p' "$root/stubs/SqlServer/appsettings.json")
+    mkdir -p "$root/data"
+    dotnet "$root/stubs/SqlServer/bin/Debug/net10.0/SqlServer.dll" "$root/stubs/SqlServer/appsettings.json" >"$root/data/sqlserver.log" 2>&1 &
+    SERVICE_PIDS+=($!)
+    for _ in $(seq 100); do (exec 3<>"/dev/tcp/127.0.0.1/$port") 2>/dev/null && break; sleep 0.1; done
+    # The Windows login that integrated-security connections (QuatatixDbTo) start with (gss-ntlmssp).
+    export NTLM_USER_FILE=${NTLM_USER_FILE:-$root/stubs/SqlServer/ntlm-user}
+    # GSM modem stand-in (stubs/Modem) on /tmp/ttyGSM0, the SMS section's PortNum; its modem-control
+    # lines (libmodemlines.so) are preloaded into the Mono processes started from here on.
+    local modem_root; modem_root=$(cd "$(dirname "${BASH_SOURCE[0]}")/.." && pwd)
+    mkdir -p "$modem_root/data/modem"
+    python3 "$modem_root/stubs/Modem/modem.py" --port /tmp/ttyGSM0 --dir "$modem_root/data/modem" >"$modem_root/data/modem.log" 2>&1 &
+    SERVICE_PIDS+=($!)
+    if [ -f "$modem_root/stubs/Modem/bin/libmodemlines.so" ]; then
+        export LD_PRELOAD="$modem_root/stubs/Modem/bin/libmodemlines.so${LD_PRELOAD:+:$LD_PRELOAD}"
+    fi
     :
 }
 stop_services() {
     for pid in "${SERVICE_PIDS[@]}"; do kill "$pid" 2>/dev/null; done
+}
+# The web site (README, "Start"): scripts/site.sh assembles site/, and the xsp4 stand-in (stubs/WebHost)
+# serves it on 127.0.0.1:8080, with site/bin (the INI stand-in libkernel32.so) on Mono's library path.
+# Its id joins SERVICE_PIDS, so stop_services ends it. Returns when the site has answered a first request.
+start_site() {
+    local root; root=$(cd "$(dirname "${BASH_SOURCE[0]}")/.." && pwd)
+    "$root/scripts/site.sh" || return 1
+    mkdir -p "$root/data"
+    MONO_IOMAP=all LD_LIBRARY_PATH="$root/site/bin${LD_LIBRARY_PATH:+:$LD_LIBRARY_PATH}" \
+        mono "$root/site/bin/WebHost.exe" --address 127.0.0.1 --port 8080 --root "$root/site" >"$root/data/site.log" 2>&1 &
+    SERVICE_PIDS+=($!)
+    for _ in $(seq 100); do (exec 3<>/dev/tcp/127.0.0.1/8080) 2>/dev/null && break; sleep 0.1; done
+    (exec 3<>/dev/tcp/127.0.0.1/8080 && printf 'GET / HTTP/1.0\r\n\r\n' >&3 && read -r -t 120 _ <&3) 2>/dev/null \
+        || { echo "the site did not start: see data/site.log" >&2; return 1; }
 }

@@ -343,12 +343,12 @@ Public Class HttpUploadModule
     Dim XResult As String = "" '设置默认返回结果为空
     If System.IO.File.Exists(System.IO.Path.Combine(strFilePath, XConfig)) = False Then Return XResult
 
-    Dim xmlDoc As New Xml.XmlDocument
+    Dim xmlDoc As New System.Xml.XmlDocument
     Try
-      Dim nodelist As Xml.XmlNodeList = Nothing
-      Dim elem As Xml.XmlElement
-      Dim juedensNodelist As Xml.XmlNodeList = Nothing
-      Dim juedensElem As Xml.XmlElement
+      Dim nodelist As System.Xml.XmlNodeList = Nothing
+      Dim elem As System.Xml.XmlElement
+      Dim juedensNodelist As System.Xml.XmlNodeList = Nothing
+      Dim juedensElem As System.Xml.XmlElement
 
       xmlDoc.Load(System.IO.Path.Combine(strFilePath, XConfig))
       nodelist = xmlDoc.DocumentElement.ChildNodes

@@ -1,3 +1,4 @@
+Namespace ASClass
 Public Class GetPageData
     Dim _svName As String
     Dim _dbName As String
@@ -160,3 +161,4 @@ Public Class GetPageData
         Return Dt
     End Function
 End Class
+End Namespace

@@ -18,7 +18,7 @@ namespace SqlServerStandIn
             Encoding.RegisterProvider(CodePagesEncodingProvider.Instance);
             string settings = args.Length > 0 ? args[0] : "stubs/SqlServer/appsettings.json";
             if (!File.Exists(settings)) settings = Path.Combine(AppContext.BaseDirectory, "appsettings.json");
-            var json = JsonDocument.Parse(File.ReadAllText(settings)).RootElement;
+            var json = JsonDocument.Parse(File.ReadAllText(settings), new JsonDocumentOptions { CommentHandling = JsonCommentHandling.Skip }).RootElement;
             int port = json.GetProperty("Port").GetInt32();
             string folder = Path.GetFullPath(Path.Combine(Path.GetDirectoryName(Path.GetFullPath(settings)), json.GetProperty("DataFolder").GetString()));
             var store = new Store(folder);
@@ -27,6 +27,20 @@ namespace SqlServerStandIn
             var listener = new TcpListener(IPAddress.Loopback, port);
             listener.Start();
             Console.WriteLine("SQL Server stand-in on 127.0.0.1," + port + ", data in " + folder);
+            // The desktop tools reach the local server by this computer's name, which Mono resolves to
+            // the machine's own addresses: those are listened on too.
+            foreach (var address in QuatatixDbTo.MachineAddresses())
+            {
+                var other = new TcpListener(address, port);
+                other.Start();
+                new Thread(() => Serve(other, store)) { IsBackground = true }.Start();
+            }
+            Serve(listener, store);
+            return 0;
+        }
+
+        static void Serve(TcpListener listener, Store store)
+        {
             while (true)
             {
                 var client = listener.AcceptTcpClient();

@@ -1,7 +1,8 @@
 -- Stands in for SQL Server: the rows a database gets at its first start only.
--- The administrator (login admin, password admin: MD5 hash below). User ids start at 1000, clear
--- of the small numbers GetUsers takes as modes.
-INSERT INTO Users (UID, Name, CName, Pslwd, IsSysAdmin) VALUES (1000, 'admin', '系统管理员', '21232F297A57A5A743894A0E4A801FC3', 1);
+-- The administrator (login admin, password admin: MD5 hash below), user id 10001 as the desktop
+-- tools send it (QuatatixDbTo, the setup tool, SMS). User ids are clear of the small numbers GetUsers
+-- takes as modes.
+INSERT INTO Users (UID, Name, CName, Pslwd, IsSysAdmin) VALUES (10001, 'admin', '系统管理员', '21232F297A57A5A743894A0E4A801FC3', 1);
 -- The version row that the login reads (MenuRight, RightCode 999).
 INSERT INTO Menu (No, Name, Kind, Sequence) VALUES (999, '版本', 'DB', 1);
 -- The main frame's own layout: the main frameset shown (MisAllCtrl), the optional home pages off.

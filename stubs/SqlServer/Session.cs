@@ -47,7 +47,15 @@ namespace SqlServerStandIn
         void Reply(Action<TdsWriter> body)
         {
             var w = new TdsWriter();
-            body(w);
+            try { body(w); }
+            catch (Exception ex) when (!(ex is IOException))
+            {
+                // A request the stand-in can't serve fails as that request, not as the connection.
+                Console.Error.WriteLine(ex);
+                w = new TdsWriter();
+                w.Error(false, 50000, 16, ex.Message, "");
+                w.Done(Tds.TokDone, Tds.DoneError, 0, 0);
+            }
             _tds.Send(Tds.Reply, w.Finish());
         }
 
@@ -125,6 +133,7 @@ namespace SqlServerStandIn
                 if (trimmed.StartsWith("SET ", StringComparison.OrdinalIgnoreCase)) continue;
                 try
                 {
+                    if (QuatatixDbTo.Database(_store, trimmed, w, doneToken)) continue;
                     if (trimmed.IndexOf("sysdatabases", StringComparison.OrdinalIgnoreCase) >= 0) ListDatabases();
                     using var cmd = _db.CreateCommand();
                     cmd.Transaction = _tx;
@@ -154,14 +163,16 @@ namespace SqlServerStandIn
         {
             using var cmd = _db.CreateCommand();
             cmd.Transaction = _tx;
-            cmd.CommandText = "create temp table if not exists sysdatabases (name text, dbid int); delete from temp.sysdatabases;";
+            cmd.CommandText = "create temp table if not exists sysdatabases (name text, dbid int, status int); delete from temp.sysdatabases;";
             cmd.ExecuteNonQuery();
             int id = 1;
             foreach (var name in _store.Names())
             {
-                cmd.CommandText = "insert into temp.sysdatabases values ($n, $i)";
+                // status: master 24 (trunc. log on chkpt., torn page detection), the others 4194312
+                // (trunc. log on chkpt., autoshrink).
+                cmd.CommandText = "insert into temp.sysdatabases values ($n, $i, $s)";
                 cmd.Parameters.Clear();
-                cmd.Parameters.AddWithValue("$n", name); cmd.Parameters.AddWithValue("$i", id++);
+                cmd.Parameters.AddWithValue("$n", name); cmd.Parameters.AddWithValue("$i", id++); cmd.Parameters.AddWithValue("$s", Store.IsMaster(name) ? 24 : 4194312);
                 cmd.ExecuteNonQuery();
             }
         }
@@ -205,9 +216,10 @@ namespace SqlServerStandIn
                 proc(ctx);
                 own?.Commit();
             }
-            catch (Exception ex) when (ex is ProcError || ex is SqliteException)
+            catch (Exception ex)
             {
                 own?.Rollback();
+                if (!(ex is ProcError || ex is SqliteException)) Console.Error.WriteLine(ex);
                 w.Error(false, ex is ProcError pe ? pe.Number : 50000, 16, ex.Message, name);
                 w.Done(Tds.TokDoneProc, Tds.DoneError, Tds.CmdExec, 0);
                 return;

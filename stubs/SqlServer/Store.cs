@@ -14,7 +14,7 @@ namespace SqlServerStandIn
         public readonly string Folder;
         public Store(string folder) { Folder = folder; Directory.CreateDirectory(folder); }
 
-        string PathOf(string name) => System.IO.Path.Combine(Folder, name.ToLowerInvariant() + ".db");
+        public string PathOf(string name) => System.IO.Path.Combine(Folder, name.ToLowerInvariant() + ".db");
 
         public static bool IsMaster(string name) => string.Equals(name, "master", StringComparison.OrdinalIgnoreCase);
 
@@ -31,6 +31,7 @@ namespace SqlServerStandIn
             using var cn = Open(name);
             using (var wal = cn.CreateCommand()) { wal.CommandText = "PRAGMA journal_mode=WAL"; wal.ExecuteNonQuery(); }
             Run(cn, "Schema.sql");
+            QuatatixDbTo.RecordProcedures(cn);
             if (isNew) Run(cn, "Seed.sql");
         }
 

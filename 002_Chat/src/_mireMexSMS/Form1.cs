@@ -148,12 +148,12 @@ namespace _mireMexSMS
 			sms.startLoopRecv();
         }
 		/// <summary>
-		/// The connection is returned already open. If the server cannot be reached, Open throws
-		/// SqlException into the Send click handler.
+		/// The connection is returned already open, to the database of the SMS settings. If the
+		/// server cannot be reached, Open throws SqlException into the Send click handler.
 		/// </summary>
 		private System.Data.SqlClient.SqlConnection getDbcon()
 		{
-			string str = "Data Source=dbhost.example;uid=YOUR_DB_USER;pwd=YOUR_DB_PASSWORD;Initial Catalog=quatatix2008_1";
+			string str = "Data Source=" + SMSUtil.gCfgInfo("ServerName") + ";uid=" + SMSUtil.gCfgInfo("RoleName") + ";pwd=" + SMSUtil.gCfgInfo("RolePassword") + ";Initial Catalog=" + SMSUtil.gCfgInfo("DataBaseName");
             System.Data.SqlClient.SqlConnection cn2 = new System.Data.SqlClient.SqlConnection(str);
             cn2.Open();
             return cn2;

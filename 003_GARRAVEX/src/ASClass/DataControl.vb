@@ -55,10 +55,10 @@ Namespace ASClass
             _SvName = GetAttributesString("SvName")
             _DbName = GetAttributesString("DbName")
             If _SvName Is Nothing OrElse _SvName = String.Empty OrElse _SvName.ToLower = "def" Then
-                _SvName = GARRAVEX.PublicClass_File.DbConn.SvName
+                _SvName = DbConn.SvName
             End If
             If _DbName Is Nothing OrElse _DbName = String.Empty OrElse _DbName.ToLower = "def" Then
-                _DbName = GARRAVEX.PublicClass_File.DbConn.DbName
+                _DbName = DbConn.DbName
             End If
             '或者点击过来的时候是点击的 搜索的时候，传过来的是空的，就用session里面的值
             If _Datatype.ToUpper = "Search".ToUpper AndAlso GetAttributesString("SearchKey") Is Nothing Then
@@ -138,7 +138,7 @@ Namespace ASClass
                     End If
                 Case "DbList".ToLower
                     Dim s As New SvDb()
-                    Date_Table = s.GetDbList(GARRAVEX.PublicClass_File.DbConn.SvName)
+                    Date_Table = s.GetDbList(DbConn.SvName)
                     '添加分页
                     _PageDate = _GetPageData.Get_PageData_NoCatalog(Date_Table, _PageSize, _PageIndex)
 
@@ -284,8 +284,8 @@ Namespace ASClass
         Private _svName As String
         Private _dbName As String
         Public Sub New()
-            _svName = GARRAVEX.PublicClass_File.DbConn.SvName
-            _dbName = GARRAVEX.PublicClass_File.DbConn.DbName
+            _svName = DbConn.SvName
+            _dbName = DbConn.DbName
 
         End Sub
         Public Sub New(ByVal sv As String, ByVal db As String)
@@ -296,20 +296,20 @@ Namespace ASClass
             Dim Clstaf As New ZaltaTro.ClTo_G.Cls_GetCatalogList
             Clstaf.CID = CID
             Clstaf.TopNum = TopNum
-            Clstaf.OperationUid = GARRAVEX.PublicClass_File.DbConn.UserID
-            Clstaf.Password = GARRAVEX.PublicClass_File.DbConn.UserPsw
+            Clstaf.OperationUid = DbConn.UserID
+            Clstaf.Password = DbConn.UserPsw
 
-            Dim conn As SqlConnection = GARRAVEX.PublicClass_File.DbConn.GetConn(_svName, _dbName)
+            Dim conn As SqlConnection = DbConn.GetConn(_svName, _dbName)
             Dim dtable As DataTable = Clstaf.GetCatalogList(conn)
             conn.Close()
             Return dtable
         End Function
         Public Function GetCatalogOne(ByVal CID As Long) As DataTable
             Dim ClsAcNe As New ZaltaTro.ClTo_G.Cls_GetCatalog
-            ClsAcNe.OperationUid = GARRAVEX.PublicClass_File.DbConn.UserID
-            ClsAcNe.Password = GARRAVEX.PublicClass_File.DbConn.UserPsw
+            ClsAcNe.OperationUid = DbConn.UserID
+            ClsAcNe.Password = DbConn.UserPsw
             ClsAcNe.CID = CID
-            Dim conn As SqlConnection = GARRAVEX.PublicClass_File.DbConn.GetConn(_svName, _dbName)
+            Dim conn As SqlConnection = DbConn.GetConn(_svName, _dbName)
             Dim HelpReturn As DataTable = ClsAcNe.GetCatalog(conn)
             conn.Close()
             Return HelpReturn
@@ -321,11 +321,11 @@ Namespace ASClass
             Dim ClsOPenCat As New ZaltaTro.ClTo_O.Cls_OpenCategory
             Dim conn As New SqlConnection
             ClsOPenCat.CID = CID
-            ClsOPenCat.OperationUid = GARRAVEX.PublicClass_File.DbConn.UserID
-            ClsOPenCat.Password = GARRAVEX.PublicClass_File.DbConn.UserPsw
+            ClsOPenCat.OperationUid = DbConn.UserID
+            ClsOPenCat.Password = DbConn.UserPsw
             ClsOPenCat.XML = -888
             ClsOPenCat.StrOrder = StrOrder
-            conn = GARRAVEX.PublicClass_File.DbConn.GetConn(_svName, _dbName)
+            conn = DbConn.GetConn(_svName, _dbName)
             Dim HelpReturn As DataTable = ClsOPenCat.OpenCategory(conn)
             conn.Close()
             Return HelpReturn

@@ -29,7 +29,7 @@ Public Class AjaxProperty
     <Ajax.AjaxMethod(60)> _
     Public Function GetICO32(ByVal Suffix As String) As String
         Dim ge As New GARRAVEX.ICO.GetCreat
-        Dim ImgUrl As String = ge.GetSufImgPath(Suffix, Nothing, Nothing, Nothing, "", 21)
+        Dim ImgUrl As String = ge.GetSufImgPath(Suffix, Nothing, Nothing, Nothing, "", 21, False)
         Return ImgUrl
     End Function
     <Ajax.AjaxMethod()> _

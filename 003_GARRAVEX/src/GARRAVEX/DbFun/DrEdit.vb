@@ -36,8 +36,8 @@ Public Class DrEdit
                     ' FileDir is a path relative to FileSysDir. Rows with an empty FileDir have no
                     ' file on disk.
                     If dtr("FileDir").ToString <> "" Then
-                        If System.IO.File.Exists(dir + dtr("FileDir").ToString) Then
-                            System.IO.File.Delete(dir + dtr("FileDir").ToString)
+                        If Global.System.IO.File.Exists(dir + dtr("FileDir").ToString) Then
+                            Global.System.IO.File.Delete(dir + dtr("FileDir").ToString)
                         End If
                     End If
                 Next
@@ -86,8 +86,8 @@ Public Class DrEdit
 
             For Each dtr As DataRow In dt0.Rows
                 If dtr("FileDir").ToString <> "" Then
-                    If System.IO.File.Exists(dir + dtr("FileDir").ToString) Then
-                        System.IO.File.Delete(dir + dtr("FileDir").ToString)
+                    If Global.System.IO.File.Exists(dir + dtr("FileDir").ToString) Then
+                        Global.System.IO.File.Delete(dir + dtr("FileDir").ToString)
                     End If
                 End If
             Next
@@ -354,15 +354,15 @@ Public Class DrEdit
         Dim dtal As DataTable = ctlg.GetFile_List(Id)
         ' Content starts as DBNull and stays so when no directory entry or file exists, which
         ' makes WirteTo skip that row.
-        dtal.Columns.Add("Content", System.Type.GetType("System.Byte[]"))
+        dtal.Columns.Add("Content", Global.System.Type.GetType("Global.System.Byte[]"))
         Dim dr As New GARRAVEX.DbFun.DrFile
 
         For Each df As DataRow In dtal.Rows
             Dim dt As DataTable = dr.FilesDirInfo_GetCIDSeq(Id, df("Sequence"))
 
             If dt.Rows.Count > 0 Then
-                If (System.IO.File.Exists(dr.FileSysDir & dt.Rows(0).Item("FileDir"))) Then
-                    Dim rs As New System.IO.FileStream(dr.FileSysDir & dt.Rows(0).Item("FileDir"), IO.FileMode.Open, IO.FileAccess.Read)
+                If (Global.System.IO.File.Exists(dr.FileSysDir & dt.Rows(0).Item("FileDir"))) Then
+                    Dim rs As New Global.System.IO.FileStream(dr.FileSysDir & dt.Rows(0).Item("FileDir"), IO.FileMode.Open, IO.FileAccess.Read)
                     ' Upper bound Length - 1 gives Length bytes: a 1024-byte file yields rb(1023),
                     ' 1024 elements. An empty file gives a zero-length array.
                     Dim rb(rs.Length - 1) As Byte
@@ -371,7 +371,7 @@ Public Class DrEdit
                     df("Content") = rb
                     ' Dele True removes the file once its bytes are held in memory; moves and
                     ' copies pass False.
-                    If Dele Then System.IO.File.Delete(dr.FileSysDir & dt.Rows(0).Item("FileDir"))
+                    If Dele Then Global.System.IO.File.Delete(dr.FileSysDir & dt.Rows(0).Item("FileDir"))
                 End If
             End If
         Next
@@ -397,20 +397,20 @@ Public Class DrEdit
         Dim dtal As DataTable = gfile.GetFileContent(objconn)
         objconn.Close()
 
-        dtal.Columns.Add("Content", System.Type.GetType("System.Byte[]"))
+        dtal.Columns.Add("Content", Global.System.Type.GetType("Global.System.Byte[]"))
         Dim dr As New GARRAVEX.DbFun.DrFile
 
         For Each df As DataRow In dtal.Rows
             Dim dt As DataTable = dr.FilesDirInfo_GetCIDSeq(Id, df("Sequence"))
 
             If dt.Rows.Count > 0 Then
-                If (System.IO.File.Exists(dr.FileSysDir & dt.Rows(0).Item("FileDir"))) Then
-                    Dim rs As New System.IO.FileStream(dr.FileSysDir & dt.Rows(0).Item("FileDir"), IO.FileMode.Open, IO.FileAccess.Read)
+                If (Global.System.IO.File.Exists(dr.FileSysDir & dt.Rows(0).Item("FileDir"))) Then
+                    Dim rs As New Global.System.IO.FileStream(dr.FileSysDir & dt.Rows(0).Item("FileDir"), IO.FileMode.Open, IO.FileAccess.Read)
                     Dim rb(rs.Length - 1) As Byte
                     rs.Read(rb, 0, rs.Length)
                     rs.Close()
                     df("Content") = rb
-                    If Dele Then System.IO.File.Delete(dr.FileSysDir & dt.Rows(0).Item("FileDir"))
+                    If Dele Then Global.System.IO.File.Delete(dr.FileSysDir & dt.Rows(0).Item("FileDir"))
                 End If
             End If
         Next

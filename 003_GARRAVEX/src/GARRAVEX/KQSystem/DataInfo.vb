@@ -42,7 +42,7 @@ Public Class DataInfo : Inherits GARRAVEX.UserConn.UserConn
         Dim CheckTime As Date = Now
         ' The punch is recorded for the signed-in user, and the client IP is kept in the
         ' description.
-        Dim myBase_Table As DataTable = DataInfoAdd(InorOut, Mac, CheckTime, "IP:" & System.Web.HttpContext.Current.Request.UserHostAddress, UserUID)
+        Dim myBase_Table As DataTable = DataInfoAdd(InorOut, Mac, CheckTime, "IP:" & Global.System.Web.HttpContext.Current.Request.UserHostAddress, UserUID)
         If myBase_Table Is Nothing Then
             Return "打卡失败"
         End If

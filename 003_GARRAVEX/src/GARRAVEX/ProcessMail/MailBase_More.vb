@@ -21,7 +21,7 @@ Public Class MailBase_More
             For Each FileRow In FilesTB.Rows
                 Dim p As New Cls_AddMail_Attach
                 Dim D_File As DataTable = file.FilesDirInfo_GetCIDSeq(CID, CInt(FileRow("Sequence")))
-                Dim MStream As System.IO.Stream = System.IO.File.Open(file(UserConn.SerSVName, UserConn.SerDBName) & D_File.Rows(0)("FileDir"), System.IO.FileMode.Open)
+                Dim MStream As Global.System.IO.Stream = Global.System.IO.File.Open(file.FileSysDir(UserConn.SerSVName, UserConn.SerDBName) & D_File.Rows(0)("FileDir"), Global.System.IO.FileMode.Open)
                 Dim FileSuffix, Subject As String
                 Dim D_Mail_Attach As DataTable
                 FileSuffix = FileRow("Suffix")

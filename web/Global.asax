@@ -1,0 +1,1 @@
+<%@ Application Inherits="ASP.global_asax" ClassName="Global" Language="C#" %>
