@@ -19,6 +19,8 @@ fi
 . "$ROOT/scripts/services.sh"
 trap stop_services EXIT
 start_services
+# The web tests ask the running site (scripts/services.sh start_site).
+if [ -d tests/Web.Tests ]; then start_site || echo "the site did not start"; fi
 
 CONSOLE=${NUGET_PACKAGES:-$HOME/.nuget/packages}/nunit.consolerunner/3.16.3/tools/nunit3-console.exe
 passed=0; failed=0

@@ -33,17 +33,24 @@ start_services() {
 stop_services() {
     for pid in "${SERVICE_PIDS[@]}"; do kill "$pid" 2>/dev/null; done
 }
-# The web site (README, "Start"): scripts/site.sh assembles site/, and the xsp4 stand-in (stubs/WebHost)
-# serves it on 127.0.0.1:8080, with site/bin (the INI stand-in libkernel32.so) on Mono's library path.
-# Its id joins SERVICE_PIDS, so stop_services ends it. Returns when the site has answered a first request.
+# The web site (README, "Start"): scripts/site.sh assembles site/; Debian's mono-fastcgi-server4 runs it
+# behind nginx on 127.0.0.1:8080 (xsp4 4.2 does not start under Mono 6.8), with site/bin (the INI
+# stand-in libkernel32.so) on Mono's library path. Their ids join SERVICE_PIDS, so stop_services ends
+# them. Returns when the site has answered a first request.
 start_site() {
     local root; root=$(cd "$(dirname "${BASH_SOURCE[0]}")/.." && pwd)
     "$root/scripts/site.sh" || return 1
-    mkdir -p "$root/data"
+    mkdir -p "$root/data/nginx"
+    sed -e "s|@DATA@|$root/data/nginx|g" -e "s|@SITE@|$root/site|g" "$root/scripts/nginx.conf" >"$root/data/nginx/nginx.conf"
     MONO_IOMAP=all LD_LIBRARY_PATH="$root/site/bin${LD_LIBRARY_PATH:+:$LD_LIBRARY_PATH}" \
-        mono "$root/site/bin/WebHost.exe" --address 127.0.0.1 --port 8080 --root "$root/site" >"$root/data/site.log" 2>&1 &
+        fastcgi-mono-server4 /applications=/:"$root/site" /socket=tcp:127.0.0.1:9000 >"$root/data/site.log" 2>&1 &
+    SERVICE_PIDS+=($!)
+    nginx -c "$root/data/nginx/nginx.conf" >"$root/data/nginx.log" 2>&1 &
     SERVICE_PIDS+=($!)
     for _ in $(seq 100); do (exec 3<>/dev/tcp/127.0.0.1/8080) 2>/dev/null && break; sleep 0.1; done
-    (exec 3<>/dev/tcp/127.0.0.1/8080 && printf 'GET / HTTP/1.0\r\n\r\n' >&3 && read -r -t 120 _ <&3) 2>/dev/null \
-        || { echo "the site did not start: see data/site.log" >&2; return 1; }
+    for _ in $(seq 60); do
+        curl -s -o /dev/null -m 120 -w '%{http_code}' http://127.0.0.1:8080/MisFrame/err.aspx | grep -q '^[1-4]' && return 0
+        sleep 1
+    done
+    echo "the site did not start: see data/site.log" >&2; return 1
 }

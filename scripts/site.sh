@@ -1,9 +1,8 @@
 #!/bin/bash
-# Assembles the git-ignored site/ that xsp4 serves (ARCHITECTURE.md, "The web site"): web/'s own files
+# Assembles the git-ignored site/ that the site's server serves (ARCHITECTURE.md, "The web site"): web/'s own files
 # (Web.config, Global.asax, SysInitVal.ini, static files; not the projects), every part's markup
 # (NNN_part/src/<path> is published as site/<path>), and bin/ with the built assemblies of the web
-# projects, the native stand-ins beside them (start_site puts bin/ on LD_LIBRARY_PATH for Mono) and the
-# xsp4 stand-in WebHost.exe, which the application's domain loads from there.
+# projects and the native stand-ins beside them (start_site puts bin/ on LD_LIBRARY_PATH for Mono).
 set -eu
 ROOT=$(cd "$(dirname "$0")/.." && pwd)
 SITE=$ROOT/site
@@ -21,7 +20,7 @@ for src in "$ROOT"/[0-9][0-9][0-9]_*/src; do
         -o -iname '*.asmx' -o -iname '*.ashx' -o -iname '*.asax' -o -iname '*.master' \) -print) | publish "$src"
 done
 shopt -s nullglob
-for f in "$ROOT"/web/bin/*/Debug/net48/*.{dll,pdb,so} "$ROOT"/stubs/WebHost/bin/Debug/net48/WebHost.{exe,pdb}; do
+for f in "$ROOT"/web/bin/*/Debug/net48/*.{dll,pdb,so}; do
     cp "$f" "$SITE/bin/"
 done
-[ -f "$SITE/bin/Web.dll" ] && [ -f "$SITE/bin/WebHost.exe" ] || { echo "site.sh: build first (dotnet build Enterprise.sln)" >&2; exit 1; }
+[ -f "$SITE/bin/Web.dll" ] || { echo "site.sh: build first (dotnet build Enterprise.sln)" >&2; exit 1; }

@@ -255,6 +255,9 @@ Public Module ClToMod
                 Return (True)
             End If
         Catch ex As Exception
+            ' Outside a request (the SMS scheduler's threads) there is no Application state and no
+            ' log folder: the content goes to the database.
+            If System.Web.HttpContext.Current Is Nothing Then Return (True)
             WritePrivateProfileStringw(Now.ToString, "函数isFsDirOff错误", _
             Err.Description + Chr(13) + Chr(10), _
             System.Web.HttpContext.Current.Request.PhysicalApplicationPath + "\ErrLog\Err_" + Now.ToShortDateString + ".err")

@@ -154,7 +154,8 @@ def main():
     if os.path.lexists(a.port):
         os.remove(a.port)
     os.symlink(os.ttyname(slave), a.port)
-    signal.signal(signal.SIGTERM, lambda *_: sys.exit(0))
+    for sig in (signal.SIGTERM, signal.SIGHUP):
+        signal.signal(sig, lambda *_: sys.exit(0))
     print("modem ready on %s -> %s" % (a.port, os.ttyname(slave)), flush=True)
     try:
         while True:
@@ -163,7 +164,8 @@ def main():
                 modem.feed(os.read(master, 4096))
             modem.take_inbox()
     finally:
-        os.remove(a.port)
+        if os.path.islink(a.port) and os.readlink(a.port) == os.ttyname(slave):
+            os.remove(a.port)
 
 
 if __name__ == "__main__":

@@ -59,3 +59,14 @@ CREATE TABLE IF NOT EXISTS LoginLog (
     LPurpose TINYINT, LEffect TINYINT,
     LPOther VARCHAR(4000), LEOther VARCHAR(4000)
 );
+
+-- Short messages (SMSreceive, SMSsendGet, SMSsendOK): Status 0 waiting to be sent, 9 sent, 7 failed,
+-- 2 received; ReplyTo the message a received one answers; oUid the user who filed it.
+CREATE TABLE IF NOT EXISTS SMS (
+    ID INTEGER PRIMARY KEY AUTOINCREMENT,
+    Mphone VARCHAR(50), Subject VARCHAR(500), ToName VARCHAR(50),
+    Status SMALLINT NOT NULL DEFAULT 0,
+    ReplyTo INT NOT NULL DEFAULT 0,
+    oUid INT,
+    SendTime DATETIME NOT NULL DEFAULT (strftime('%Y-%m-%d %H:%M:%f', 'now', 'localtime'))
+);

@@ -1,20 +1,26 @@
 using System;
+using System.Data;
+using System.Data.SqlClient;
 using System.Diagnostics;
 using System.IO;
 using System.Threading;
 using _mireMexSMS;
 using NUnit.Framework;
+using static ZaltaTro.ClTo_S;
 
 namespace SMS.Tests
 {
     /// <summary>
     /// SMS against the modem stand-in (stubs/Modem), on the port that SysInitVal.ini names: the
-    /// test writes the SMS section beside the test assembly, where SMSUtil.gCfgInfo reads it.
+    /// test writes the SMS section beside the test assembly, where SMSUtil.gCfgInfo reads it. The
+    /// SMS table is the SQL Server stand-in's (started by test.sh), in a database of its own.
     /// </summary>
     [TestFixture, NonParallelizable]
     public class ModemTests
     {
         private const string Centre = "+8613800100500";
+        private const string Server = "127.0.0.1,1433";
+        private const string Database = "smstest";
         private string folder;
         private Process modem;
 
@@ -32,7 +38,57 @@ namespace SMS.Tests
             modem.StandardOutput.ReadLine();
             File.WriteAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "SysInitVal.ini"),
                 "[SMS]\r\nPortNum=" + port + "\r\nBaudRate=9600\r\nCenterNumber=" + Centre + "\r\nRetryTimeOut=100\r\nRetryCount=20\r\n" +
-                "ServerName=127.0.0.1,1433\r\nDataBaseName=quatatix\r\nRoleName=sa\r\nRolePassword=\r\nSMSswitch=on\r\n");
+                "ServerName=" + Server + "\r\nDataBaseName=" + Database + "\r\nRoleName=sa\r\nRolePassword=sa\r\nSMSswitch=on\r\n");
+            try
+            {
+                using (SqlConnection master = Open("master"))
+                {
+                    foreach (string sql in new[] { "drop database " + Database, "create database " + Database })
+                    {
+                        try { new SqlCommand(sql, master).ExecuteNonQuery(); }
+                        catch (SqlException) { }
+                    }
+                }
+            }
+            catch (SqlException) { } // no SQL Server stand-in: the tests of the SMS table fail alone
+        }
+
+        private static SqlConnection Open(string database)
+        {
+            SqlConnection cn = new SqlConnection("Data Source=" + Server + ";uid=sa;pwd=sa;Initial Catalog=" + database);
+            cn.Open();
+            return cn;
+        }
+
+        /// <summary>The SMS table's rows whose text is subject: status, number, addressee, answered message, filer.</summary>
+        private static DataTable Filed(string subject)
+        {
+            using (SqlConnection cn = Open(Database))
+            {
+                SqlDataAdapter da = new SqlDataAdapter("select Status, Mphone, ToName, ReplyTo, oUid from SMS where Subject = @Subject order by ID", cn);
+                da.SelectCommand.Parameters.AddWithValue("@Subject", subject);
+                DataTable dt = new DataTable();
+                da.Fill(dt);
+                return dt;
+            }
+        }
+
+        private static bool WaitFor(Func<bool> done)
+        {
+            for (int i = 0; i < 150; i++)
+            {
+                if (done()) return true;
+                Thread.Sleep(100);
+            }
+            return false;
+        }
+
+        /// <summary>Drops a message into the modem's inbox and waits until the modem has stored it.</summary>
+        private void HandIn(string name, string sender, string text)
+        {
+            string file = Path.Combine(folder, "inbox", name);
+            File.WriteAllText(file, sender + "\n" + text);
+            Assert.IsTrue(WaitFor(() => !File.Exists(file)));
         }
 
         [OneTimeTearDown]

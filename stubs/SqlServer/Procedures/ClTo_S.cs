@@ -1,0 +1,33 @@
+// Stands in for SQL Server: the stored procedures that ZaltaTro's module ClTo_S calls for the SMS
+// table (the SMS module of 002 and the site's SMS page, 255).
+namespace SqlServerStandIn
+{
+    static class ClTo_S
+    {
+        /// <summary>
+        /// Cls_SMSreceive (@ID, @Mphone, @Subject, @ToName): @ID -9999 files a message to send, which
+        /// waits with Status 0; any other @ID files a received message (Status 2) answering message
+        /// @ID (0: none) for @ToName. The filer is @OperationUid. Gives the new row.
+        /// </summary>
+        [Proc("SMSreceive")]
+        static void SMSreceive(ProcContext c)
+        {
+            bool toSend = c.Long("ID") == -9999;
+            c.Exec("insert into SMS (Mphone, Subject, ToName, Status, ReplyTo, oUid) values (@Mphone, @Subject, @ToName, @Status, @ReplyTo, @OperationUid)",
+                   ("Status", toSend ? 0 : 2), ("ReplyTo", toSend ? 0 : c.Long("ID")));
+            c.Select("select * from SMS where ID = @New", ("New", c.LastId()));
+        }
+
+        /// <summary>Cls_SMSsendGet (@Status): the messages of that status, oldest first.</summary>
+        [Proc("SMSsendGet")]
+        static void SMSsendGet(ProcContext c) => c.Select("select * from SMS where Status = @Status order by ID");
+
+        /// <summary>Cls_SMSsendOK (@ID, @Status): sets the status of message @ID (9 sent, 7 failed); gives the row.</summary>
+        [Proc("SMSsendOK")]
+        static void SMSsendOK(ProcContext c)
+        {
+            c.Exec("update SMS set Status = @Status, SendTime = getdate() where ID = @ID");
+            c.Select("select * from SMS where ID = @ID");
+        }
+    }
+}
