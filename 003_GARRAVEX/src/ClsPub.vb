@@ -322,6 +322,10 @@ Public Class ClsPub
         f.ID = id
         Return f.GetFileContent(cn)
     End Function
+    ''' <summary>The stored content (column ConTent) of a file itself (table Files, ID 0), as getFileInfo gives it.</summary>
+    Public Function getFileContent(ByVal cn As SqlConnection, ByVal uid As Integer, ByVal psw As String, ByVal cid As Long) As DataTable
+        Return getFileInfo(cn, uid, psw, "Files", cid, 0)
+    End Function
 #End Region
 
 #Region "Values"

@@ -9,7 +9,6 @@ using System.Web.UI.HtmlControls;
 using Ajax;
 using GARRAVEX.System;
 using GARRAVEX.Catalog;
-using GARRAVEX.UserAuthority;
 using System.Data.SqlClient;
 using System.Collections.Generic;
 

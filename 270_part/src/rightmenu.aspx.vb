@@ -130,7 +130,7 @@ Inherits System.Web.UI.Page
                 Dim RightMenuNodeItem As XmlNode = docMenuRight.GetElementById(NodeItemPId)
                 If RightMenuNodeItem Is Nothing Then
                     Dim elTempMenuItem As XmlNode = docMenuData.GetElementById(NodeItemPId)
-                    Dim NodeItemPPId As String = elTempMenuItem.ParentNode.Attributes.Item("mId").Value
+                    Dim NodeItemPPId As String = elTempMenuItem.ParentNode.Attributes("mId").Value
                     RightMenuNodeItem = docMenuRight.ImportNode(elTempMenuItem, False)
                     Dim elPMenuItem As XmlNode = docMenuRight.GetElementById(NodeItemPPId)
                     If Not elPMenuItem Is Nothing Then
@@ -141,14 +141,14 @@ Inherits System.Web.UI.Page
                     elMenuRightMenuItem = docMenuRight.ImportNode(elMenuDataMenuItem, False)
                     RightMenuNodeItem.AppendChild(elMenuRightMenuItem)
 
-                    elMenuRightMenuItem.Attributes.Item("mEnable").Value = mEnable
-                    elMenuRightMenuItem.Attributes.Item("mVisible").Value = mVisible
+                    elMenuRightMenuItem.Attributes("mEnable").Value = mEnable
+                    elMenuRightMenuItem.Attributes("mVisible").Value = mVisible
                 Else
                     elMenuDataMenuItem = docMenuData.GetElementById(strmid)
                     elMenuRightMenuItem = docMenuRight.ImportNode(elMenuDataMenuItem, False)
                     RightMenuNodeItem.AppendChild(elMenuRightMenuItem)
-                    elMenuRightMenuItem.Attributes.Item("mEnable").Value = mEnable
-                    elMenuRightMenuItem.Attributes.Item("mVisible").Value = mVisible
+                    elMenuRightMenuItem.Attributes("mEnable").Value = mEnable
+                    elMenuRightMenuItem.Attributes("mVisible").Value = mVisible
                 End If
             Next
             docMenuRight.Save(Response.OutputStream)
@@ -156,8 +156,8 @@ Inherits System.Web.UI.Page
         End If
     End Sub
     Public Sub gXMLHs(ByVal xmn As XmlNode, ByVal xmnp As XmlNode)
-        Dim xas As XmlAttribute = xmn.Attributes.Item("mId")
-        Dim xasp As XmlAttribute = xmnp.Attributes.Item("mId")
+        Dim xas As XmlAttribute = xmn.Attributes("mId")
+        Dim xasp As XmlAttribute = xmnp.Attributes("mId")
         Dim ss As String = trimnothing(xas)
         Dim ssp As String = trimnothing(xasp)
         xhs.Add(ss, ssp)

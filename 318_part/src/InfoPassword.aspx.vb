@@ -6,16 +6,19 @@ Partial Class MisFrame_InfoPassWord
         Dim cls_UP As New ZaltaTro.ClTo_U.Cls_UpdatePassword
         Dim Gcls As New ClsPub
         Dim cnQuatatix As SqlConnection = Gcls.cnQuatatix
+        ' The session and the user table hold the MD5 hash of a password (login.aspx): the typed ones are hashed alike.
+        Dim oldPsw As String = System.Web.Security.FormsAuthentication.HashPasswordForStoringInConfigFile(YPSW.Value, "MD5")
+        Dim newPsw As String = System.Web.Security.FormsAuthentication.HashPasswordForStoringInConfigFile(NPSW.Value, "MD5")
 
-        If YPSW.Value = Gcls.Gca.Password And NPSW.Value = QPSW.Value Then
+        If oldPsw = Gcls.Gca.Password And NPSW.Value = QPSW.Value Then
             cls_UP.OperationUid = Gcls.Gca.OperationUid
             cls_UP.NewPassword = Gcls.Gca.Password
-            cls_UP.NewPassword = NPSW.Value
+            cls_UP.NewPassword = newPsw
             cls_UP.UpdatePassword(cnQuatatix)
             cnQuatatix.Close()
             ' Keeps the session copy matching the database; otherwise a later change in this
             ' session would be checked against the old password.
-            Gcls.Gca.Password = NPSW.Value
+            ClsPub.Password = newPsw
             Response.Write("<script>alert('密码更新成功');</script>")
             Response.Write("<script>window.close();</script>")
             ' Stops the page from rendering after the scripts.

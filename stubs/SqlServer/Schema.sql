@@ -39,13 +39,15 @@ CREATE TABLE IF NOT EXISTS CatalogRight (
 );
 
 -- Menu rows (MenuRight): No is the menu item's number (mId "m<No>"), Kind the level the menu is
--- for (DB, SERVER, ALLNET), Sequence the version number (row 999 holds the users' version).
+-- for (DB, SERVER, ALLNET), Sequence the version number (row 999 holds the users' version),
+-- NeedRight the CatalogRight bits of which the user needs one on the node (@CID) to get the row (0: none).
 CREATE TABLE IF NOT EXISTS Menu (
     No INT NOT NULL PRIMARY KEY,
     Name VARCHAR(50),
     Kind VARCHAR(20) NOT NULL DEFAULT 'DB',
     Sequence INT NOT NULL DEFAULT 0,
-    AdminOnly BIT NOT NULL DEFAULT 0
+    AdminOnly BIT NOT NULL DEFAULT 0,
+    NeedRight INT NOT NULL DEFAULT 0
 );
 
 -- Login log (logininfo, LPEOtherInfo).
@@ -69,4 +71,78 @@ CREATE TABLE IF NOT EXISTS SMS (
     ReplyTo INT NOT NULL DEFAULT 0,
     oUid INT,
     SendTime DATETIME NOT NULL DEFAULT (strftime('%Y-%m-%d %H:%M:%f', 'now', 'localtime'))
+);
+
+-- The catalogue (getcatalog, opencategory, getorgcategory, addcategory, addfile, RegUser): folders
+-- (Suffix '#...': '#Category', '#OrgCategory' ...) and files (Suffix their extension), each under its
+-- parent PID (0: the top). GDBH marks a special folder (addcategory's tag): mireMexUser a user's info
+-- box (Owner that user), mireMexMyArt and mireMexMyComm its articles and exchange zone, mireMexOrg an
+-- organisation. Owner is the user who made the entry, Size a file's size in bytes.
+CREATE TABLE IF NOT EXISTS Catalog (
+    ID INTEGER PRIMARY KEY AUTOINCREMENT,
+    PID BIGINT NOT NULL DEFAULT 0,
+    Subject VARCHAR(255), Suffix VARCHAR(50), GDBH VARCHAR(50),
+    Owner INT NOT NULL DEFAULT 0, Author VARCHAR(50),
+    FileDate DATETIME, Size INT NOT NULL DEFAULT 0,
+    Mode SMALLINT NOT NULL DEFAULT 1, Kind SMALLINT NOT NULL DEFAULT 0, MjID SMALLINT NOT NULL DEFAULT 0,
+    Tier SMALLINT NOT NULL DEFAULT 1, Tier_Sequence INT NOT NULL DEFAULT 0, State SMALLINT NOT NULL DEFAULT 0,
+    BGQX SMALLINT NOT NULL DEFAULT 0, Quantity SMALLINT, Pages SMALLINT, Rela VARCHAR(255), Emergency VARCHAR(50),
+    QZH VARCHAR(50), ArchiveNo VARCHAR(100), GeogID VARCHAR(50), ZTC VARCHAR(255), FLH VARCHAR(100),
+    Description VARCHAR(2000),
+    CreateDate DATETIME NOT NULL DEFAULT (strftime('%Y-%m-%d %H:%M:%f', 'now', 'localtime'))
+);
+CREATE INDEX IF NOT EXISTS CatalogPID ON Catalog (PID);
+
+-- The stored content of a catalogue entry (GetFileContent): Files the entry's own (its description,
+-- a file's body), Files_Ext the numbered extras (Sequence 1: the picture of a user's box).
+CREATE TABLE IF NOT EXISTS Files (
+    ID BIGINT NOT NULL PRIMARY KEY,
+    ConTent BLOB
+);
+CREATE TABLE IF NOT EXISTS Files_Ext (
+    ID BIGINT NOT NULL,
+    Sequence INT NOT NULL,
+    ConTent BLOB,
+    PRIMARY KEY (ID, Sequence)
+);
+
+-- The steps of the process mails (addmailto, GetUserProcessing): the mail is catalogue entry CID, each
+-- step (Batch, Sequence; MailID its own number) goes to user UID, with its process name (提醒 a
+-- reminder), its sending time and its state (ProcessState 11: overdue).
+CREATE TABLE IF NOT EXISTS MailTo (
+    MailID INTEGER PRIMARY KEY AUTOINCREMENT,
+    CID BIGINT NOT NULL,
+    Batch SMALLINT NOT NULL DEFAULT 0,
+    Sequence SMALLINT NOT NULL DEFAULT 0,
+    UID INT NOT NULL,
+    MailType TINYINT NOT NULL DEFAULT 0, Receiver VARCHAR(100), IsAnswer TINYINT NOT NULL DEFAULT 0, Days SMALLINT NOT NULL DEFAULT 0,
+    Mode VARCHAR(50), Process VARCHAR(100), Officer VARCHAR(100), Address VARCHAR(200), Zip VARCHAR(20), Tel VARCHAR(500),
+    MailToTime DATETIME, Description VARCHAR(500), SMS SMALLINT NOT NULL DEFAULT 0, Mphone VARCHAR(50), ProcessDesc VARCHAR(500),
+    ProcessState SMALLINT NOT NULL DEFAULT 0
+);
+
+-- A file's content on its way in (ZaltaTro rsToBin): a SqlCommandBuilder adds the row (id the entry, Batch
+-- a random number), then WriteFile moves its content into the table that the call names.
+CREATE TABLE IF NOT EXISTS filetemp (
+    id BIGINT NOT NULL, uid INT, size INT, Suffix VARCHAR(50), Batch INT NOT NULL, Temp VARCHAR(255), content BLOB,
+    PRIMARY KEY (id, Batch)
+);
+
+-- The daybook of the process mails (adddaybook): one entry per step taken on mail CID, its text in DAYBOOKFILES.
+CREATE TABLE IF NOT EXISTS DayBook (
+    ID INTEGER PRIMARY KEY AUTOINCREMENT,
+    CID BIGINT NOT NULL, Batch SMALLINT, Sequence SMALLINT, MailID BIGINT, UID INT, Time DATETIME,
+    Process VARCHAR(100), Author VARCHAR(100), Address VARCHAR(200), Description VARCHAR(2000),
+    SendTo INT, SMS SMALLINT, Mphone VARCHAR(50), Subject VARCHAR(500)
+);
+CREATE TABLE IF NOT EXISTS DAYBOOKFILES (
+    ID BIGINT NOT NULL PRIMARY KEY,
+    ConTent BLOB
+);
+
+-- The attachments of a process mail's batch (Mail_Attach_Append carries them on to a new batch).
+CREATE TABLE IF NOT EXISTS Mail_Attach (
+    ID INTEGER PRIMARY KEY AUTOINCREMENT,
+    CID BIGINT NOT NULL, Batch SMALLINT NOT NULL, Sequence SMALLINT NOT NULL DEFAULT 0,
+    Subject VARCHAR(255), Suffix VARCHAR(50), Size INT, FileDate DATETIME, ConTent BLOB
 );

@@ -3,8 +3,14 @@
 -- tools send it (QuatatixDbTo, the setup tool, SMS). User ids are clear of the small numbers GetUsers
 -- takes as modes.
 INSERT INTO Users (UID, Name, CName, Pslwd, IsSysAdmin) VALUES (10001, 'admin', '系统管理员', '21232F297A57A5A743894A0E4A801FC3', 1);
+-- The guest account "anyone" (empty password), under which the SMS scheduler (002 SMS: SetUidPsw) and
+-- the guest logins (003 LoginAnyone, RegisterConn) work.
+INSERT INTO Users (UID, Name, CName, Pslwd) VALUES (10000, 'anyone', '匿名用户', '');
 -- The version row that the login reads (MenuRight, RightCode 999).
 INSERT INTO Menu (No, Name, Kind, Sequence) VALUES (999, '版本', 'DB', 1);
+-- The context menu of a node of the database tree (270 MisFrame/rightmenu.aspx, web/MisFrame/MenuData.xml):
+-- refresh for everyone; new folder (write, 256), new file and upload (new file, 32) by the rights on the node.
+INSERT INTO Menu (No, Name, Kind, NeedRight) VALUES (1, '刷新', 'DB', 0), (45, '新建目录', 'DB', 256), (46, '新建文件', 'DB', 32), (102, '上传文件', 'DB', 32);
 -- The main frame's own layout: the main frameset shown (MisAllCtrl), the optional home pages off.
 INSERT INTO SysPara (SysPara, SysValue, Description) VALUES
     ('MisAllCtrl', '1', '主框架'),

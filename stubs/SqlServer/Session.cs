@@ -16,6 +16,9 @@ namespace SqlServerStandIn
         string _database = "master";
         SqliteConnection _db;
         SqliteTransaction _tx;
+        // SET NO_BROWSETABLE ON (browse-mode metadata) and SET FMTONLY ON (metadata only), as
+        // SqlClient sends them around a command run with CommandBehavior.KeyInfo / SchemaOnly.
+        bool _browse, _fmtOnly;
 
         public Session(Stream s, Store store) { _tds = new TdsStream(s); _store = store; }
 
@@ -130,7 +133,14 @@ namespace SqlServerStandIn
             foreach (var statement in TSql.Split(text))
             {
                 var trimmed = statement.Trim();
-                if (trimmed.StartsWith("SET ", StringComparison.OrdinalIgnoreCase)) continue;
+                if (trimmed.StartsWith("SET ", StringComparison.OrdinalIgnoreCase))
+                {
+                    var set = trimmed.ToUpperInvariant().Split((char[])null, StringSplitOptions.RemoveEmptyEntries);
+                    if (set.Length == 3 && set[1] == "NO_BROWSETABLE") _browse = set[2] == "ON";
+                    if (set.Length == 3 && set[1] == "FMTONLY") _fmtOnly = set[2] == "ON";
+                    continue;
+                }
+                if (_fmtOnly && !trimmed.StartsWith("select", StringComparison.OrdinalIgnoreCase)) continue;
                 try
                 {
                     if (QuatatixDbTo.Database(_store, trimmed, w, doneToken)) continue;
@@ -140,7 +150,12 @@ namespace SqlServerStandIn
                     cmd.CommandText = TSql.Rewrite(statement, Version);
                     foreach (var p in ps) cmd.Parameters.AddWithValue(p.Name, TSql.Bindable(p.Value));
                     using var reader = cmd.ExecuteReader();
-                    if (reader.FieldCount > 0) ResultSet.Read(reader).Write(w, doneToken);
+                    if (reader.FieldCount > 0)
+                    {
+                        var rs = ResultSet.Read(reader, _browse);
+                        if (_fmtOnly) rs.Rows.Clear();
+                        rs.Write(w, doneToken);
+                    }
                     else
                     {
                         string verb = trimmed.Split(' ', '\t', '\r', '\n')[0].ToUpperInvariant();

@@ -15,11 +15,17 @@ namespace SqlServerStandIn
     {
         public List<Column> Columns = new List<Column>();
         public List<object[]> Rows = new List<object[]>();
+        /// <summary>Browse mode: the base tables that the columns come from (TABNAME); null otherwise.</summary>
+        public List<string> Tables;
 
-        /// <summary>Reads every row; a column's TDS type comes from its declared type, else from its values.</summary>
-        public static ResultSet Read(SqliteDataReader r)
+        /// <summary>
+        /// Reads every row; a column's TDS type comes from its declared type, else from its values. In
+        /// browse mode each column also gets its base table and column, key and identity flags.
+        /// </summary>
+        public static ResultSet Read(SqliteDataReader r, bool browse = false)
         {
             var rs = new ResultSet();
+            var schema = browse ? r.GetSchemaTable() : null;
             int n = r.FieldCount;
             var decl = new string[n];
             for (int i = 0; i < n; i++) { try { decl[i] = r.GetDataTypeName(i).ToUpperInvariant(); } catch (Exception) { decl[i] = ""; } }
@@ -30,8 +36,26 @@ namespace SqlServerStandIn
                 rs.Rows.Add(row);
             }
             for (int i = 0; i < n; i++) rs.Columns.Add(new Column { Name = r.GetName(i), Type = TypeFor(decl[i], rs.Rows.Select(x => x[i])) });
+            if (schema != null) rs.Browse(schema);
             rs.Normalize();
             return rs;
+        }
+
+        void Browse(System.Data.DataTable schema)
+        {
+            Tables = new List<string>();
+            for (int i = 0; i < Columns.Count; i++)
+            {
+                var row = schema.Rows[i];
+                var table = row["BaseTableName"] as string;
+                if (string.IsNullOrEmpty(table)) continue;
+                if (!Tables.Contains(table)) Tables.Add(table);
+                var c = Columns[i];
+                c.Table = (byte)(Tables.IndexOf(table) + 1);
+                c.Key = row["IsKey"] is bool key && key;
+                c.BaseColumn = row["BaseColumnName"] as string;
+                c.Flags = (ushort)((row["AllowDBNull"] is bool nullable && !nullable ? 0 : 0x01) | (row["IsAutoIncrement"] is bool identity && identity ? 0x10 : 0x08));
+            }
         }
 
         /// <summary>A result set of named columns whose types follow the values given.</summary>
@@ -55,6 +79,8 @@ namespace SqlServerStandIn
                 return TypeInfo.Of(Tds.DecimalN, 17, 38, (byte)(m.Success ? int.Parse(m.Groups[1].Value) : 0));
             }
             if (decl.StartsWith("FLOAT") || decl.StartsWith("REAL") || decl.StartsWith("DOUBLE")) return TypeInfo.Of(Tds.FltN, 8);
+            if (decl.Contains("BLOB") || decl.Contains("BINARY") || decl == "IMAGE")
+                return TypeInfo.Of(Tds.BigVarBinary, vals.All(v => v is byte[] b && b.Length <= 8000) ? 8000 : 0xFFFF);
             if (decl.StartsWith("BIGINT")) return TypeInfo.Of(Tds.IntN, 8);
             if (decl.StartsWith("SMALLINT")) return TypeInfo.Of(Tds.IntN, 2);
             if (decl.StartsWith("TINYINT")) return TypeInfo.Of(Tds.IntN, 1);
@@ -95,6 +121,7 @@ namespace SqlServerStandIn
         public void Write(TdsWriter w, byte doneToken)
         {
             w.ColMetadata(Columns);
+            if (Tables != null && Tables.Count > 0) w.BrowseInfo(Tables, Columns);
             foreach (var row in Rows) w.Row(Columns, row);
             w.Done(doneToken, Tds.DoneCount, Tds.CmdSelect, Rows.Count);
         }
@@ -133,6 +160,8 @@ namespace SqlServerStandIn
         /// <summary>Splits a batch at semicolons and GO lines outside string literals.</summary>
         public static List<string> Split(string batch)
         {
+            // SqlClient appends " SET FMTONLY OFF; SET NO_BROWSETABLE OFF;" straight after the command text.
+            batch = Regex.Replace(batch, @"\s+(SET\s+(?:FMTONLY|NO_BROWSETABLE)\s+(?:ON|OFF)\s*;)", ";$1", RegexOptions.IgnoreCase);
             var list = new List<string>();
             var sb = new StringBuilder();
             bool quoted = false;

@@ -373,7 +373,31 @@ namespace SqlServerStandIn
         public void ColMetadata(IList<Column> cols)
         {
             Byte(Tds.TokColMetadata); UShort((ushort)cols.Count);
-            foreach (var c in cols) { Int(0); UShort(0x0001); c.Type.Write(this); BVarChar(c.Name); }
+            foreach (var c in cols) { Int(0); UShort(c.Flags); c.Type.Write(this); BVarChar(c.Name); }
+        }
+
+        /// <summary>
+        /// Browse mode (SET NO_BROWSETABLE ON, as SqlCommandBuilder asks): TABNAME, the base tables
+        /// (one-part names), and COLINFO, each column's table (1-based; 0 for an expression), key flag
+        /// and base column name.
+        /// </summary>
+        public void BrowseInfo(IList<string> tables, IList<Column> cols)
+        {
+            var t = new TdsWriter();
+            foreach (var name in tables) { t.Byte(1); t.UsVarChar(name); }
+            var tb = t._ms.ToArray();
+            Byte(0xA4); UShort((ushort)tb.Length); Bytes(tb);
+            var ci = new TdsWriter();
+            for (int i = 0; i < cols.Count; i++)
+            {
+                var c = cols[i];
+                bool renamed = c.BaseColumn != null && c.BaseColumn != c.Name;
+                ci.Byte((byte)(i + 1)); ci.Byte(c.Table);
+                ci.Byte((byte)((c.Table == 0 ? 0x04 : 0) | (c.Key ? 0x08 : 0) | (renamed ? 0x20 : 0)));
+                if (renamed) ci.BVarChar(c.BaseColumn);
+            }
+            var cb = ci._ms.ToArray();
+            Byte(0xA5); UShort((ushort)cb.Length); Bytes(cb);
         }
 
         public void Row(IList<Column> cols, object[] values)
@@ -394,6 +418,12 @@ namespace SqlServerStandIn
     {
         public string Name;
         public TypeInfo Type;
+        /// <summary>COLMETADATA flags: 0x01 nullable, 0x08 updatable (unknown), 0x10 identity.</summary>
+        public ushort Flags = 0x0001;
+        /// <summary>Browse mode: the base table's number in TABNAME (0: an expression), key column, base column name.</summary>
+        public byte Table;
+        public bool Key;
+        public string BaseColumn;
     }
 
     /// <summary>Packets over one client socket.</summary>

@@ -3,9 +3,13 @@ using System.Data;
 using System.Data.SqlClient;
 using System.Diagnostics;
 using System.IO;
+using System.Linq;
 using System.Threading;
 using _mireMexSMS;
+using System.Web.Security;
 using NUnit.Framework;
+using static ZaltaTro.ClTo_A;
+using static ZaltaTro.ClTo_G;
 using static ZaltaTro.ClTo_S;
 
 namespace SMS.Tests
@@ -13,14 +17,14 @@ namespace SMS.Tests
     /// <summary>
     /// SMS against the modem stand-in (stubs/Modem), on the port that SysInitVal.ini names: the
     /// test writes the SMS section beside the test assembly, where SMSUtil.gCfgInfo reads it. The
-    /// SMS table is the SQL Server stand-in's (started by test.sh), in a database of its own.
+    /// SMS table is the SQL Server stand-in's (started by test.sh), in a database of the run's own.
     /// </summary>
     [TestFixture, NonParallelizable]
     public class ModemTests
     {
         private const string Centre = "+8613800100500";
         private const string Server = "127.0.0.1,1433";
-        private const string Database = "smstest";
+        private static readonly string Database = "smstest" + Guid.NewGuid().ToString("N").Substring(0, 8);
         private string folder;
         private Process modem;
 
@@ -37,17 +41,13 @@ namespace SMS.Tests
             modem = Process.Start(start);
             modem.StandardOutput.ReadLine();
             File.WriteAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "SysInitVal.ini"),
-                "[SMS]\r\nPortNum=" + port + "\r\nBaudRate=9600\r\nCenterNumber=" + Centre + "\r\nRetryTimeOut=100\r\nRetryCount=20\r\n" +
+                "[SMS]\r\nPortNum=" + port + "\r\nBaudRate=9600\r\nCenterNumber=" + Centre + "\r\nRetryTimeOut=100\r\nRetryCount=50\r\n" +
                 "ServerName=" + Server + "\r\nDataBaseName=" + Database + "\r\nRoleName=sa\r\nRolePassword=sa\r\nSMSswitch=on\r\n");
             try
             {
                 using (SqlConnection master = Open("master"))
                 {
-                    foreach (string sql in new[] { "drop database " + Database, "create database " + Database })
-                    {
-                        try { new SqlCommand(sql, master).ExecuteNonQuery(); }
-                        catch (SqlException) { }
-                    }
+                    new SqlCommand("create database " + Database, master).ExecuteNonQuery();
                 }
             }
             catch (SqlException) { } // no SQL Server stand-in: the tests of the SMS table fail alone
@@ -87,7 +87,8 @@ namespace SMS.Tests
         private void HandIn(string name, string sender, string text)
         {
             string file = Path.Combine(folder, "inbox", name);
-            File.WriteAllText(file, sender + "\n" + text);
+            File.WriteAllText(file + ".part", sender + "\n" + text);
+            File.Move(file + ".part", file);
             Assert.IsTrue(WaitFor(() => !File.Exists(file)));
         }
 
@@ -97,6 +98,14 @@ namespace SMS.Tests
             modem.Kill();
             modem.WaitForExit();
             Directory.Delete(folder, true);
+            try
+            {
+                using (SqlConnection master = Open("master"))
+                {
+                    new SqlCommand("drop database " + Database, master).ExecuteNonQuery();
+                }
+            }
+            catch (SqlException) { }
         }
 
         private string[] Sent()
@@ -117,7 +126,7 @@ namespace SMS.Tests
         }
 
         [Test]
-        public void Send_ReachesModemAsSubmitPdu_InvalidNumberIsNotSent()
+        public void Send_ReachesModemAsSubmitPdu_AndIsFiledWithItsResult()
         {
             _mireMexSMS.SMS sms = Connected();
             int before = Sent().Length;
@@ -125,37 +134,150 @@ namespace SMS.Tests
             info.CellNumber = "13912345678,12345";
             info.SmsContent = "你好";
             sms.SmsInfo = info;
+            sms.UID = 10001;
+            sms.PSW = "21232F297A57A5A743894A0E4A801FC3";
             sms.startInstantSend();
 
             string[] sent = Sent();
-            Assert.AreEqual(before + 1, sent.Length);
+            Assert.AreEqual(before + 1, sent.Length, "the number that is no mobile number is not sent");
             Assert.AreEqual("0891683108100005F011000B813119325476F80008AA044F60597D", sent[before]);
+            DataTable filed = Filed("你好");
+            Assert.AreEqual(2, filed.Rows.Count);
+            Assert.AreEqual(new object[] { (short)9, "13912345678", 10001 }, new[] { filed.Rows[0]["Status"], filed.Rows[0]["Mphone"], filed.Rows[0]["oUid"] });
+            Assert.AreEqual(new object[] { (short)7, "12345" }, new[] { filed.Rows[1]["Status"], filed.Rows[1]["Mphone"] });
         }
 
         [Test]
-        public void Scheduler_MessageHandedInAtModem_IsReadBackAndAnswered()
+        public void Scheduler_QueuedMessage_IsSentAndMarkedSent()
         {
-            // A "P#" message asks for a process mail; an unknown writer makes the module answer
-            // the sender that the mail could not be filed.
-            int before = Sent().Length;
-            File.WriteAllText(Path.Combine(folder, "inbox", "1.txt"), "+8613912345678\nP#nobody#secret#请审批#lisi#审批");
-            for (int i = 0; i < 50 && File.Exists(Path.Combine(folder, "inbox", "1.txt")); i++)
+            int id;
+            using (SqlConnection cn = Open(Database))
             {
-                Thread.Sleep(100);
+                // As the site's SMS page queues a message.
+                Cls_SMSreceive queue = new Cls_SMSreceive();
+                queue.OperationUid = 10001;
+                queue.Password = "21232F297A57A5A743894A0E4A801FC3";
+                queue.ID = -9999;
+                queue.Mphone = "13800138000";
+                queue.Subject = "会议通知";
+                queue.ToName = "13800138000";
+                SqlConnection conn = cn;
+                id = Convert.ToInt32(queue.SMSreceive(ref conn).Rows[0]["ID"]);
             }
             SchedulerAgent.startTask();
             try
             {
-                string expected = new PDUDeCoding().smsDecodedsms(Centre, "13912345678", "短信流程邮件提交信息有误,提交失败,请检查修正后重新发送!");
-                for (int i = 0; i < 150 && Sent().Length == before; i++)
-                {
-                    Thread.Sleep(100);
-                }
-                Assert.AreEqual(new[] { expected }, Sent().Length > before ? new[] { Sent()[before] } : new string[0]);
+                string expected = new PDUDeCoding().smsDecodedsms(Centre, "13800138000", "会议通知");
+                Assert.IsTrue(WaitFor(() => Array.IndexOf(Sent(), expected) >= 0), "sent through the modem");
+                Assert.IsTrue(WaitFor(() => Filed("会议通知").Rows[0]["Status"].Equals((short)9)), "marked sent");
             }
             finally
             {
                 SchedulerAgent.stopTask();
+            }
+        }
+
+        [Test]
+        public void Scheduler_MessagesHandedInAtModem_AreReadBackAndFiled()
+        {
+            HandIn("1.txt", "+8613912345678", "T#lisi#明天 开会");
+            HandIn("2.txt", "+8613912345678", "R#12#好的");
+            HandIn("3.txt", "+8613912345678", "随便说说");
+            SchedulerAgent.startTask();
+            try
+            {
+                // The three come from one AT+CMGL listing, filed in no set order.
+                Assert.IsTrue(WaitFor(() => Filed("明天开会").Rows.Count + Filed("好的").Rows.Count + Filed("随便说说").Rows.Count == 3), "filed");
+                DataTable toName = Filed("明天开会"), answer = Filed("好的"), other = Filed("随便说说");
+                Assert.AreEqual(new object[] { (short)2, "13912345678", "lisi", 0 }, toName.Rows[0].ItemArray.Take(4).ToArray());
+                Assert.AreEqual(new object[] { (short)2, "13912345678", "", 12 }, answer.Rows[0].ItemArray.Take(4).ToArray());
+                Assert.AreEqual(new object[] { (short)2, "13912345678", "", 0 }, other.Rows[0].ItemArray.Take(4).ToArray());
+            }
+            finally
+            {
+                SchedulerAgent.stopTask();
+            }
+        }
+
+        [Test]
+        public void Scheduler_ProcessMailRequestOfUnknownWriter_IsAnsweredWithFailure()
+        {
+            // A "P#" message asks for a process mail; an unknown writer makes the module answer
+            // the sender that the mail could not be filed.
+            int before = Sent().Length;
+            HandIn("4.txt", "+8613912345678", "P#nobody#secret#请审批#lisi#审批");
+            SchedulerAgent.startTask();
+            try
+            {
+                string expected = new PDUDeCoding().smsDecodedsms(Centre, "13912345678", "短信流程邮件提交信息有误,提交失败,请检查修正后重新发送!");
+                Assert.IsTrue(WaitFor(() => Array.IndexOf(Sent(), expected) >= before));
+            }
+            finally
+            {
+                SchedulerAgent.stopTask();
+            }
+        }
+
+        [Test]
+        public void Scheduler_ProcessMailRequest_IsFiledInTheAddresseesMail()
+        {
+            // "P#writer#password#subject#addressee#step": the administrator sends wangwu a mail to approve.
+            string wangwuPsw = FormsAuthentication.HashPasswordForStoringInConfigFile("ww", "MD5");
+            int wangwu;
+            using (SqlConnection cn = Open(Database))
+            {
+                Cls_AddUser add = new Cls_AddUser();
+                add.OperationUid = 10001;
+                add.Password = "21232F297A57A5A743894A0E4A801FC3";
+                add.UidMode = "0";
+                add.Name = "wangwu";
+                add.CName = "王五";
+                add.UserPassword = wangwuPsw;
+                SqlConnection conn = cn;
+                wangwu = Convert.ToInt32(add.AddUser(ref conn).Rows[0]["UID"]);
+            }
+            HandIn("5.txt", "+8613912345678", "P#admin#admin#请审批合同#wangwu#审批");
+            SchedulerAgent.startTask();
+            try
+            {
+                string answer = new PDUDeCoding().smsDecodedsms(Centre, "13912345678", "短信流程邮件提交成功!");
+                Assert.IsTrue(WaitFor(() => Array.IndexOf(Sent(), answer) >= 0), "the sender is told the mail was filed");
+            }
+            finally
+            {
+                SchedulerAgent.stopTask();
+            }
+            using (SqlConnection cn = Open(Database))
+            {
+                // wangwu's mails to do, as his desktop lists them.
+                Cls_GetUserProcessing todo = new Cls_GetUserProcessing();
+                todo.OperationUid = wangwu;
+                todo.Password = wangwuPsw;
+                todo.Para = 1;
+                todo.StartDate = DateTime.Now.AddDays(-1);
+                todo.EndDate = DateTime.Now.AddDays(1);
+                todo.ParaKeyWord = "";
+                SqlConnection conn = cn;
+                DataTable mails = todo.GetUserProcessing(conn);
+                Assert.AreEqual(1, mails.Rows.Count);
+                Assert.AreEqual(new object[] { "审批", "请审批合同" }, new[] { mails.Rows[0]["Process"], mails.Rows[0]["description"] });
+
+                // The mail's steps: the administrator's submission, done, then wangwu's, waiting; its body.
+                Cls_GetMailTo steps = new Cls_GetMailTo();
+                steps.OperationUid = wangwu;
+                steps.Password = wangwuPsw;
+                steps.CID = Convert.ToInt64(mails.Rows[0]["CID"]);
+                steps.Batch = (short)mails.Rows[0]["Batch"];
+                DataTable rows = steps.GetMailTo(ref conn);
+                Assert.AreEqual(new object[] { "提交", (short)1, "审批", (short)0 },
+                    new[] { rows.Rows[0]["Process"], rows.Rows[0]["ProcessState"], rows.Rows[1]["Process"], rows.Rows[1]["ProcessState"] });
+                Cls_GetFileContent body = new Cls_GetFileContent();
+                body.OperationUid = wangwu;
+                body.Password = wangwuPsw;
+                body.CID = steps.CID;
+                body.TableName = "Files";
+                byte[] content = (byte[])body.GetFileContent(cn).Rows[0]["ConTent"];
+                Assert.AreEqual("请审批合同", System.Text.Encoding.GetEncoding("gb2312").GetString(content));
             }
         }
     }

@@ -15,16 +15,65 @@ namespace Web.Tests
 
         public HttpWebResponse Get(string path) { return Send(path, null); }
 
+        /// <summary>Posts the fields given, as a page's client script does.</summary>
+        public HttpWebResponse Post(string path, NameValueCollection fields)
+        {
+            var body = new StringBuilder();
+            foreach (string k in fields) Add(body, k, fields[k]);
+            return Send(path, body.ToString());
+        }
+
         /// <summary>Posts the page's form back as its button does: its hidden fields, the fields given and the button.</summary>
         public HttpWebResponse PostBack(string path, string page, string button, string value, NameValueCollection fields = null)
         {
             var body = new StringBuilder();
             foreach (Match m in Regex.Matches(page, "<input type=\"hidden\" name=\"([^\"]+)\" id=\"[^\"]*\" value=\"([^\"]*)\""))
-                Add(body, m.Groups[1].Value, HttpUtility.HtmlDecode(m.Groups[2].Value));
+                if (m.Groups[1].Value != button && (fields == null || fields[m.Groups[1].Value] == null))
+                    Add(body, m.Groups[1].Value, HttpUtility.HtmlDecode(m.Groups[2].Value));
             if (fields != null) foreach (string k in fields) Add(body, k, fields[k]);
             Add(body, button, value);
             return Send(path, body.ToString());
         }
+
+        /// <summary>Logs in as the seeded administrator (admin/admin); throws when the login page refuses.</summary>
+        public void LoginAsAdmin()
+        {
+            string page = Login("admin", "admin");
+            if (!page.Contains("parent.closeWin();")) throw new System.InvalidOperationException("the login failed: " + page);
+        }
+
+        /// <summary>
+        /// Logs in as a browser does: /MisFrame/login.aspx sends it to the login page, whose check-code
+        /// image sets the cookie CheckCode; the form goes back with that code (or the one given) and the
+        /// login button's postback. Gives the page that answers (a script: its alert, or on to the main frame).
+        /// </summary>
+        public string Login(string user, string password, string checkCode = null)
+        {
+            string path = Follow("/MisFrame/login.aspx", Get("/MisFrame/login.aspx"));
+            string page = Text(Get(path));
+            string image = Regex.Match(page, "<img src=\"([^\"]*validate[^\"]*)\"").Groups[1].Value;
+            Get(Follow(path, image)).Close();
+            var fields = new NameValueCollection
+            {
+                { "User_Name", user }, { "User_Psw", password }, { "__EVENTARGUMENT", "Click" },
+                { "Numcode", checkCode ?? Cookie("CheckCode") },
+            };
+            return Text(PostBack(path, page, "__EVENTTARGET", "Button1", fields));
+        }
+
+        /// <summary>The path that a redirect (or a link) on the page at path leads to.</summary>
+        public static string Follow(string path, HttpWebResponse redirect)
+        {
+            using (redirect) return Follow(path, redirect.Headers["Location"]);
+        }
+
+        static string Follow(string path, string link) { return new System.Uri(new System.Uri(Root + path), link).PathAndQuery; }
+
+        /// <summary>The value of the site's cookie of that name, null when there is none.</summary>
+        public string Cookie(string name) { return cookies.GetCookies(new System.Uri(Root))[name]?.Value; }
+
+        /// <summary>Sets a cookie of the site, as an earlier visit would have left it.</summary>
+        public void SetCookie(string name, string value) { cookies.Add(new System.Uri(Root), new Cookie(name, value, "/")); }
 
         static void Add(StringBuilder body, string name, string value)
         {

@@ -49,7 +49,7 @@ namespace _mireMexSMS
 				SMSInfo sent = new SMSInfo();
 				sent.SmsNo = Convert.ToInt32(dt.Rows[0]["ID"]);
 				sent.Status = (short)(isSucc ? SMSStatus.SMSSuccess : SMSStatus.SMSFailure);
-				SetSMSStatus(sent);
+				SetSMSStatus(sent, UID, PSW);
 			}
 		}
 
@@ -64,9 +64,18 @@ namespace _mireMexSMS
 		/// <summary>Sets the status of the message numbered SmsNo in the SMS table.</summary>
 		private void SetSMSStatus(SMSInfo smsInfo)
 		{
+			SetSMSStatus(smsInfo, Init_Uid, Init_Psw);
+		}
+
+		/// <summary>
+		/// The same under the given account: a page's send sets it under its user, as ZaltaTro keeps the
+		/// operator set on its classes in the request's session.
+		/// </summary>
+		private void SetSMSStatus(SMSInfo smsInfo, int uid, string psw)
+		{
 			clsSMSsta = new Cls_SMSsendOK();
-			clsSMSsta.OperationUid = Init_Uid;
-			clsSMSsta.Password = Init_Psw;
+			clsSMSsta.OperationUid = uid;
+			clsSMSsta.Password = psw;
 			clsSMSsta.ID = smsInfo.SmsNo;
 			clsSMSsta.Status = smsInfo.Status;
 			clsSMSsta.SMSsendOK(ref _dbcon);

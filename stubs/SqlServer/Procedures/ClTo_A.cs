@@ -1,4 +1,5 @@
-// Stands in for SQL Server: the stored procedures that ZaltaTro's module ClTo_A calls (adding users).
+// Stands in for SQL Server: the stored procedures that ZaltaTro's module ClTo_A calls (adding users,
+// registering, adding folders, files, process-mail steps and their daybook).
 namespace SqlServerStandIn
 {
     static class ClTo_A
@@ -18,6 +19,112 @@ namespace SqlServerStandIn
                    "values (@Name, @CName, ifnull(@UserPslwd, ''), @Mode, @IsMember, @Address, @Zip, @Tel, @MailBox, @Email, @Description, @Pw)",
                    ("Mode", mode), ("IsMember", mode == 0 || mode == -2 ? 0 : 1), ("Pw", c.Long("Pw")));
             c.Select("select " + ClTo_G.UserColumns + " from Users where UID = @New", ("New", c.LastId()));
+        }
+
+        /// <summary>
+        /// Cls_AddRegUser (a registration, with no operator): adds user @UserName with his details; @Pslwd
+        /// is the password hash, then ",#$#" and a tag and ",###" and the version. The tag mireMexUser
+        /// also makes the user's info box (GDBH mireMexUser, Owner the user) under folder @CateGoryID (0:
+        /// the top). Gives the new user's row. A login name that is taken is an error. Of the details,
+        /// those the Users table keeps are stored.
+        /// </summary>
+        [Proc("RegUser")]
+        static void RegUser(ProcContext c)
+        {
+            if (c.Scalar("select count(*) from Users where Name = @UserName") is long n && n > 0) throw c.Raise("用户名已存在: " + c.Str("UserName"));
+            string pslwd = c.Str("Pslwd") ?? "";
+            int tagAt = pslwd.IndexOf(",#$#", System.StringComparison.Ordinal);
+            string hash = ProcContext.PasswordPart(tagAt < 0 ? pslwd : pslwd.Substring(0, tagAt));
+            string tag = tagAt < 0 ? "" : ProcContext.PasswordPart(pslwd.Substring(tagAt + 4));
+            c.Exec("insert into Users (Name, CName, Pslwd, Email, xingbie, GZDW, SZBM, DRZW, DWDZ, YDDH, Description) " +
+                   "values (@UserName, @UserCName, @Hash, @Email, @XingBie, @GZDW, @SZBM, @DRZW, @DWDZ, @YDDH, @Description)", ("Hash", hash));
+            long uid = c.LastId();
+            if (tag == "mireMexUser")
+                c.Exec("insert into Catalog (PID, Subject, Suffix, GDBH, Owner, Author, FileDate, Mode) values (@CateGoryID, ifnull(@UserCName, @UserName), '#Category', 'mireMexUser', @New, ifnull(@UserCName, @UserName), getdate(), " +
+                       "ifnull((select Mode from Catalog where ID = @CateGoryID), 1))", ("New", uid));
+            c.Select("select " + ClTo_G.UserColumns + " from Users where UID = @New", ("New", uid));
+        }
+
+        /// <summary>
+        /// Cls_AddCategory, @Operation 新建类型: a new folder @CategoryName (Suffix @Categorysuffix) under
+        /// @ToID (NULL: the top), made by the operator. @CategoryTag "mireMexUser,name" makes it that
+        /// user's info box (GDBH mireMexUser, Owner the user) when he has none yet, else a plain folder;
+        /// another tag becomes its GDBH. Gives the new entry's row (ID ...).
+        /// </summary>
+        [Proc("addcategory")]
+        static void AddCategory(ProcContext c)
+        {
+            c.CheckUser();
+            if (c.Str("Operation") != "新建类型") throw c.Raise("addcategory: unknown @Operation " + c.Str("Operation"));
+            string tag = c.Str("CategoryTag") ?? "";
+            object gdbh = tag == "" ? null : tag, owner = c.Long("OperationUid");
+            if (tag.StartsWith("mireMexUser,", System.StringComparison.Ordinal))
+            {
+                gdbh = null;
+                var user = c.Scalar("select UID from Users where Name = @Who and IsMember = 0 and not exists (select 1 from Catalog where GDBH = 'mireMexUser' and Owner = Users.UID)", ("Who", tag.Substring(12)));
+                if (user != null) { gdbh = "mireMexUser"; owner = user; }
+            }
+            c.Exec("insert into Catalog (PID, Subject, Suffix, GDBH, Owner, Author, FileDate, Mode, Kind, MjID, Tier, Tier_Sequence, State, BGQX, Rela, QZH, ArchiveNo, GeogID, Description) " +
+                   "values (ifnull(@ToID, 0), @CategoryName, ifnull(nullif(@Categorysuffix, ''), '#Category'), @Gdbh, @Owner, @Author, getdate(), @Mode, @Kind, @MjID, @Tier, @Tier_Sequence, @State, @BGQX, @Rela, @QZH, @ArchiveNo, @GeogID, @Description)",
+                   ("Gdbh", gdbh), ("Owner", owner));
+            c.Select("select * from Catalog where ID = @New", ("New", c.LastId()));
+        }
+
+        /// <summary>
+        /// Cls_AddFile, @Operation 新建: a new file @Subject (Suffix its extension, @Size bytes, dated
+        /// @FileDate) in folder @ToFolderID, made by the operator. Gives the new entry's row (ID ...).
+        /// </summary>
+        [Proc("addfile")]
+        static void AddFile(ProcContext c)
+        {
+            c.CheckUser();
+            if (c.Str("Operation") != "新建") throw c.Raise("addfile: unknown @Operation " + c.Str("Operation"));
+            c.Exec("insert into Catalog (PID, Subject, Suffix, GDBH, Owner, Author, FileDate, Size, Mode, Kind, MjID, Tier, Tier_Sequence, State, BGQX, Quantity, Pages, Rela, Emergency, QZH, ArchiveNo, GeogID, ZTC, FLH, Description) " +
+                   "values (@ToFolderID, @Subject, @Suffix, nullif(@Tag, ''), @OperationUid, @Author, @Date, ifnull(@Size, 0), @Mode, @Kind, @MjID, @Tier, @Tier_Sequence, @State, @BGQX, @Quantity, @Pages, @Rela, @Emergency, @QZH, @ArchiveNo, @GeogID, @ZTC, @FLH, @Description)",
+                   ("Date", DateOf(c.Str("FileDate"))));
+            c.Select("select * from Catalog where ID = @New", ("New", c.LastId()));
+        }
+
+        /// <summary>
+        /// Cls_AddMailTo: a step (@Batch, @Sequence) of process mail @CID to user @UID, sent at
+        /// @MailToTime, waiting (ProcessState 0). @Batch 0 starts the mail's next batch (as the
+        /// "提交" step of a new mail does), @Sequence 0 takes the step after the batch's last. Gives
+        /// the step's row (MailID, Batch, Sequence ...).
+        /// </summary>
+        [Proc("addmailto")]
+        static void AddMailTo(ProcContext c)
+        {
+            c.CheckUser();
+            long batch = c.Long("Batch"), sequence = c.Long("Sequence");
+            if (batch == 0) batch = 1 + (long)c.Scalar("select ifnull(max(Batch), 0) from MailTo where CID = @CID");
+            if (sequence == 0) sequence = 1 + (long)c.Scalar("select ifnull(max(Sequence), 0) from MailTo where CID = @CID and Batch = @B", ("B", batch));
+            c.Exec("insert into MailTo (CID, Batch, Sequence, UID, MailType, Receiver, IsAnswer, Days, Mode, Process, Officer, Address, Zip, Tel, MailToTime, Description, SMS, Mphone, ProcessDesc) " +
+                   "values (@CID, @B, @S, @UID, @MailType, @Receiver, @IsAnswer, @Days, @Mode, @Process, @Officer, @Address, @Zip, @Tel, @Time, @Description, @SMS, @Mphone, @ProcessDesc)",
+                   ("Time", DateOf(c.Str("MailToTime"))), ("B", batch), ("S", sequence));
+            c.Select("select * from MailTo where MailID = @New", ("New", c.LastId()));
+        }
+
+        /// <summary>
+        /// Cls_AddDayBook: an entry of the daybook of mail @CID (step @Batch/@Sequence, MailTo row
+        /// @MailID), by the operator at @Time. Gives the entry's row (ID ...).
+        /// </summary>
+        [Proc("adddaybook")]
+        static void AddDayBook(ProcContext c)
+        {
+            c.CheckUser();
+            c.Exec("insert into DayBook (CID, Batch, Sequence, MailID, UID, Time, Process, Author, Address, Description, SendTo, SMS, Mphone, Subject) " +
+                   "values (@CID, @Batch, @Sequence, @MailID, @OperationUid, @At, @Process, @Author, @Address, @Description, @SendTo, @SMS, @Mphone, @Subject)",
+                   ("At", DateOf(c.Str("Time"))));
+            c.Select("select * from DayBook where ID = @New", ("New", c.LastId()));
+        }
+
+        /// <summary>A date the client sent as text (in its own culture or the invariant one); now when there is none.</summary>
+        static string DateOf(string text)
+        {
+            System.DateTime d;
+            if (!System.DateTime.TryParse(text, System.Globalization.CultureInfo.InvariantCulture, System.Globalization.DateTimeStyles.None, out d)
+                && !System.DateTime.TryParse(text, out d)) d = System.DateTime.Now;
+            return d.ToString("yyyy-MM-dd HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture);
         }
     }
 }

@@ -1,5 +1,6 @@
 // Stands in for SQL Server: the stored procedures that ZaltaTro's module ClTo_G calls (user names,
-// user lists, registration details, system parameters, rights).
+// user lists, registration details, system parameters, rights, catalogue entries and their content,
+// the user's process mails).
 using System;
 
 namespace SqlServerStandIn
@@ -44,12 +45,104 @@ namespace SqlServerStandIn
             }
         }
 
-        /// <summary>Cls_GetRegUser: the registration details of user @UID.</summary>
+        /// <summary>
+        /// Cls_GetRegUser: the registration details of user @UID, with the user's info box (CID, 0 when
+        /// none) and what lies under it: CategoryCounts folders, filecount files of Size bytes in all.
+        /// AllowSize, the user's quota, is NULL (no limit): no quota is kept yet.
+        /// </summary>
         [Proc("GetRegUserInfo")]
         static void GetRegUserInfo(ProcContext c)
         {
             c.CheckUser();
-            c.Select("select UID, Name as UserName, CName as UserCName, xingbie, GZDW, SZBM, DRZW, DWDZ, YDDH, Tel, Email, Address, Zip, Description from Users where UID = @UID");
+            long box = Convert.ToInt64(c.Scalar("select ifnull(min(ID), 0) from Catalog where GDBH = 'mireMexUser' and Owner = @UID"));
+            var sums = c.Query(Tree + "select count(case when ifnull(Suffix, '') like '#%' then 1 end), count(case when ifnull(Suffix, '') not like '#%' then 1 end), " +
+                               "ifnull(sum(case when ifnull(Suffix, '') not like '#%' then Size end), 0) from Catalog where ID in (select ID from tree) and ID <> @Node", ("Node", box)).Rows[0];
+            c.Select("select UID, Name as UserName, CName as UserCName, xingbie, GZDW, SZBM, DRZW, DWDZ, YDDH, Tel, Email, Address, Zip, Description, " +
+                     "@Box as CID, @Folders as CategoryCounts, @Files as filecount, @Size as Size, null as AllowSize from Users where UID = @UID",
+                     ("Box", box), ("Folders", sums[0]), ("Files", sums[1]), ("Size", sums[2]));
+        }
+
+        /// <summary>The IDs of catalogue entry @Node and of everything under it (a WITH clause naming them tree).</summary>
+        public const string Tree = "with recursive tree(ID) as (select ID from Catalog where ID = @Node union all select Catalog.ID from Catalog join tree on Catalog.PID = tree.ID) ";
+
+        /// <summary>Cls_GetCatalog: catalogue entry @CID (Subject, Owner, Mode, GDBH, Suffix ...).</summary>
+        [Proc("getcatalog")]
+        static void GetCatalog(ProcContext c)
+        {
+            c.CheckUser();
+            c.Select("select * from Catalog where ID = @CID");
+        }
+
+        /// <summary>
+        /// Cls_GetOrgCategory: the organisation tree, the organisations (Suffix '#OrgCategory', GDBH
+        /// mireMexOrg) and the users' info boxes (GDBH mireMexUser, Owner the user), parents first;
+        /// @ID given, only what lies under entry @ID.
+        /// </summary>
+        [Proc("getorgcategory")]
+        static void GetOrgCategory(ProcContext c)
+        {
+            c.CheckUser();
+            c.Select((c.Has("ID") ? Tree : "with tree(ID) as (select ID from Catalog) ") +
+                     "select * from Catalog where (Suffix = '#OrgCategory' or GDBH in ('mireMexOrg', 'mireMexUser')) and ID in (select ID from tree) and (@ID is null or ID <> @ID) " +
+                     "order by PID, Tier_Sequence, ID", ("Node", c["ID"]));
+        }
+
+        /// <summary>
+        /// Cls_GetFileContent: the stored content (ConTent) of entry @CID: @TableName Files its own,
+        /// Files_Ext its extra number @ID (",###<image id>" after the name is not kept apart here).
+        /// </summary>
+        [Proc("GetFileContent")]
+        static void GetFileContent(ProcContext c)
+        {
+            c.CheckUser();
+            var table = ProcContext.PasswordPart(c.Str("TableName")).Trim();
+            if (table.Equals("Files", StringComparison.OrdinalIgnoreCase)) c.Select("select ID, ConTent from Files where ID = @CID");
+            else if (table.Equals("Files_Ext", StringComparison.OrdinalIgnoreCase)) c.Select("select ID, Sequence, ConTent from Files_Ext where ID = @CID and Sequence = @ID");
+            else throw c.Raise("GetFileContent: no table " + table);
+        }
+
+        /// <summary>Cls_GetAllPath: @Path, the subjects from the top down to entry @CID, each after a backslash.</summary>
+        [Proc("GetAllPath")]
+        static void GetAllPath(ProcContext c)
+        {
+            c.CheckUser();
+            var path = new System.Text.StringBuilder();
+            object id = c["CID"];
+            for (int depth = 0; depth < 100; depth++)
+            {
+                var rs = c.Query("select PID, Subject from Catalog where ID = @Node", ("Node", id));
+                if (rs.Rows.Count == 0) break;
+                path.Insert(0, "\\" + rs.Rows[0][1]);
+                id = rs.Rows[0][0];
+            }
+            c.Out("Path", path.ToString());
+        }
+
+        /// <summary>
+        /// Cls_GetUserProcessing, @Para 1: the operator's process-mail steps still to do (ProcessState 0,
+        /// 11 overdue) sent from @StartDate to @EndDate, newest first, with the mail's subject as
+        /// description; @ParaKeyWord given, only those whose subject holds it.
+        /// </summary>
+        [Proc("GetUserProcessing")]
+        static void GetUserProcessing(ProcContext c)
+        {
+            c.CheckUser();
+            if (c.Long("Para") != 1) throw c.Raise("GetUserProcessing: @Para " + c.Long("Para") + " is not written");
+            c.Select("select m.MailID, m.CID, m.Batch, m.Sequence, m.UID, m.Process, ifnull(k.Subject, m.Description) as description, m.Tel, m.MailToTime, m.ProcessState, m.IsAnswer, m.Officer " +
+                     "from MailTo m left join Catalog k on k.ID = m.CID where m.UID = @OperationUid and m.ProcessState in (0, 11) " +
+                     "and m.MailToTime >= @StartDate and m.MailToTime <= @EndDate and (ifnull(@ParaKeyWord, '') = '' or instr(k.Subject, @ParaKeyWord) > 0) order by m.MailToTime desc");
+        }
+
+        /// <summary>
+        /// Cls_GetMailTo: the steps (MailTo rows) of process mail @CID, of batch @Batch (NULL: every
+        /// batch) in step order; @Batch -9999 gives the one step whose MailID is @CID.
+        /// </summary>
+        [Proc("getmailto")]
+        static void GetMailTo(ProcContext c)
+        {
+            c.CheckUser();
+            if (c.Long("Batch") == -9999) c.Select("select * from MailTo where MailID = @CID");
+            else c.Select("select * from MailTo where CID = @CID and (@Batch is null or Batch = @Batch) order by Batch, Sequence, MailID");
         }
 
         /// <summary>Cls_GetSysPara: @sysPara gives @sysValue (NULL when it is not set).</summary>
@@ -64,15 +157,21 @@ namespace SqlServerStandIn
         static void GetRight(ProcContext c)
         {
             c.CheckUser();
-            long code = 0;
-            if (c.IsSysAdmin()) code = 0x7FFF;
-            else foreach (var row in c.Query("select RightCode from CatalogRight where CID = @ID and (UID = @OperationUid or UID in (select GroupUID from GroupMembers where MemberUID = @OperationUid))").Rows)
-                    code |= Convert.ToInt64(row[0]);
-            c.Out("RightCode", code);
+            c.Out("RightCode", Rights(c, c["ID"]));
             object owner = 0;
             try { owner = c.Scalar("select Owner from Catalog where ID = @ID") ?? 0; }
             catch (Microsoft.Data.Sqlite.SqliteException) { } // no catalog table in this database yet
             c.Out("Owner", owner);
+        }
+
+        /// <summary>The right bits of the user and of the groups the user is in on catalog entry <paramref name="cid"/> (all bits for a system administrator).</summary>
+        public static long Rights(ProcContext c, object cid)
+        {
+            if (c.IsSysAdmin()) return 0x7FFF;
+            long code = 0;
+            foreach (var row in c.Query("select RightCode from CatalogRight where CID = @Node and (UID = @OperationUid or UID in (select GroupUID from GroupMembers where MemberUID = @OperationUid))", ("Node", cid)).Rows)
+                code |= Convert.ToInt64(row[0]);
+            return code;
         }
     }
 }

@@ -1,4 +1,4 @@
-// Stands in for SQL Server: the stored procedures that ZaltaTro's module ClTo_M calls (menu rights).
+// Stands in for SQL Server: the stored procedures that ZaltaTro's module ClTo_M calls (menu rights, a mail's attachments).
 using System.Text.RegularExpressions;
 
 namespace SqlServerStandIn
@@ -6,18 +6,33 @@ namespace SqlServerStandIn
     static class ClTo_M
     {
         /// <summary>
+        /// Cls_Mail_Attach_Append: batch @Batch of process mail @CID takes on the attachments of its
+        /// earlier batch @OldBatch (0: none); gives the batch's attachments.
+        /// </summary>
+        [Proc("Mail_Attach_Append")]
+        static void Mail_Attach_Append(ProcContext c)
+        {
+            c.CheckUser();
+            if (c.Long("OldBatch") > 0)
+                c.Exec("insert into Mail_Attach (CID, Batch, Sequence, Subject, Suffix, Size, FileDate, ConTent) " +
+                       "select CID, @Batch, Sequence, Subject, Suffix, Size, FileDate, ConTent from Mail_Attach where CID = @CID and Batch = @OldBatch");
+            c.Select("select * from Mail_Attach where CID = @CID and Batch = @Batch order by ID");
+        }
+
+        /// <summary>
         /// Cls_MenuRight (@CID, @RightCode, @IsTreeView, @Para): the menu rows (No, Name, Enable, Visible,
         /// Sequence) of the level @Para names ("DB,1", "SERVER,1", "ALLNET,1" ...); @RightCode 0 gives
         /// every row, another value only that row (999: the version row the login reads). Items for
-        /// administrators only are disabled for other users; a user whose password fails gets no rows.
+        /// administrators only are disabled for other users; a row that needs rights (NeedRight) comes
+        /// only when the user has one of them on the node @CID; a user whose password fails gets no rows.
         /// </summary>
         [Proc("MenuRight")]
         static void MenuRight(ProcContext c)
         {
             var kind = Regex.Match(c.Str("Para") ?? "", @"([A-Za-z]+)\s*,\s*\d+\s*$");
-            string where = c.UserOk() ? "(@Kind is null or upper(Kind) = @Kind) and (@RightCode = 0 or No = @RightCode)" : "0";
+            string where = c.UserOk() ? "(@Kind is null or upper(Kind) = @Kind) and (@RightCode = 0 or No = @RightCode) and (NeedRight = 0 or (NeedRight & @Rights) <> 0)" : "0";
             c.Select("select No, Name, case when AdminOnly = 0 or @Admin = 1 then 1 else 0 end as Enable, 1 as Visible, Sequence from Menu where " + where + " order by No",
-                ("Kind", kind.Success ? kind.Groups[1].Value.ToUpperInvariant() : null), ("Admin", c.IsSysAdmin() ? 1 : 0));
+                ("Kind", kind.Success ? kind.Groups[1].Value.ToUpperInvariant() : null), ("Admin", c.IsSysAdmin() ? 1 : 0), ("Rights", ClTo_G.Rights(c, c["CID"])));
         }
     }
 }

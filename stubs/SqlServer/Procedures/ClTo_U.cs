@@ -1,4 +1,5 @@
-// Stands in for SQL Server: the stored procedures that ZaltaTro's module ClTo_U calls (password change).
+// Stands in for SQL Server: the stored procedures that ZaltaTro's module ClTo_U calls (password change,
+// system parameters, the state of a process mail's step).
 namespace SqlServerStandIn
 {
     static class ClTo_U
@@ -9,6 +10,25 @@ namespace SqlServerStandIn
         {
             c.CheckUser();
             c.Count(c.Exec("update Users set Pslwd = @NewPslwd where UID = @OperationUid"));
+        }
+
+        /// <summary>
+        /// Cls_UpdateProcessState: the step @Batch/@Sequence of process mail @CID (only MailTo row
+        /// @MailID when given) takes state @ProcessState (0 to do, 1 done, 11 overdue); gives the row count.
+        /// </summary>
+        [Proc("updateprocessstate")]
+        static void UpdateProcessState(ProcContext c)
+        {
+            c.CheckUser();
+            c.Count(c.Exec("update MailTo set ProcessState = @ProcessState where CID = @CID and Batch = @Batch and Sequence = @Sequence and (@MailID is null or MailID = @MailID)"));
+        }
+
+        /// <summary>Cls_UpdateQuatatix_Sys: system parameter @InfoName becomes @InfoValue (made when missing); a system administrator's job. Gives the row count.</summary>
+        [Proc("UpdateQuatatix_Sys")]
+        static void UpdateQuatatix_Sys(ProcContext c)
+        {
+            if (!c.IsSysAdmin()) throw c.Raise("只有系统管理员可以设置系统参数");
+            c.Count(c.Exec("insert into SysPara (SysPara, SysValue) values (@InfoName, @InfoValue) on conflict (SysPara) do update set SysValue = excluded.SysValue"));
         }
     }
 }

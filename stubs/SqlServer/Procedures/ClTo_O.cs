@@ -1,0 +1,31 @@
+// Stands in for SQL Server: the stored procedures that ZaltaTro's module ClTo_O calls (opening a folder
+// of the catalogue).
+namespace SqlServerStandIn
+{
+    static class ClTo_O
+    {
+        /// <summary>
+        /// Cls_OpenCategory: the entries directly under @CID, folders first, then in their order
+        /// (Tier_Sequence) and as they came; @ToSeq above 0, only the @FromSeq-th to the @ToSeq-th
+        /// (counted from 1). @FromSeq -999 gives their count (quantity), -888 their IDs.
+        /// </summary>
+        [Proc("opencategory")]
+        static void OpenCategory(ProcContext c)
+        {
+            c.CheckUser();
+            const string Under = " from Catalog where PID = @CID";
+            const string Order = " order by case when ifnull(Suffix, '') like '#%' then 0 else 1 end, Tier_Sequence, ID";
+            switch (c.Long("FromSeq"))
+            {
+                case -999: c.Select("select count(*) as quantity" + Under); break;
+                case -888: c.Select("select ID" + Under + Order); break;
+                default:
+                    if (c.Long("ToSeq") > 0)
+                        c.Select("select *" + Under + Order + " limit @Count offset @Skip",
+                                 ("Count", System.Math.Max(0, c.Long("ToSeq") - System.Math.Max(1, c.Long("FromSeq")) + 1)), ("Skip", System.Math.Max(1, c.Long("FromSeq")) - 1));
+                    else c.Select("select *" + Under + Order);
+                    break;
+            }
+        }
+    }
+}

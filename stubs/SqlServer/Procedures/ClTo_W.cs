@@ -1,0 +1,31 @@
+// Stands in for SQL Server: the stored procedure that ZaltaTro's module ClTo_W calls (a file's content
+// into its table, after rsToBin has put it into filetemp).
+using System;
+using System.Linq;
+
+namespace SqlServerStandIn
+{
+    static class ClTo_W
+    {
+        /// <summary>
+        /// Cls_WriteFile (@TableName, @ID, @Batch): the content of filetemp's row @ID/@Batch becomes the
+        /// ConTent of entry @ID in table @TableName ("name,n": its extra number n, in a table with a
+        /// Sequence column); a Files entry also takes its size. The filetemp row goes. Gives the row count.
+        /// </summary>
+        [Proc("WriteFile")]
+        static void WriteFile(ProcContext c)
+        {
+            var name = (c.Str("TableName") ?? "").Split(',');
+            var columns = c.Query("select name from pragma_table_info(@Table)", ("Table", name[0].Trim())).Rows.Select(r => (string)r[0]).ToList();
+            if (!columns.Contains("ConTent", StringComparer.OrdinalIgnoreCase)) throw c.Raise("WriteFile: no table " + name[0]);
+            string table = "\"" + name[0].Trim() + "\"", seq = columns.Contains("Sequence", StringComparer.OrdinalIgnoreCase) ? " and Sequence = @Seq" : "";
+            var content = ("Seq", (object)(name.Length > 1 ? long.Parse(name[1]) : 0L));
+            const string from = "(select content from filetemp where id = @ID and Batch = @Batch)";
+            if (c.Exec("update " + table + " set ConTent = " + from + " where ID = @ID" + seq, content) == 0)
+                c.Exec("insert into " + table + " (ID, " + (seq == "" ? "" : "Sequence, ") + "ConTent) values (@ID, " + (seq == "" ? "" : "@Seq, ") + from + ")", content);
+            if (name[0].Trim().Equals("Files", StringComparison.OrdinalIgnoreCase))
+                c.Exec("update Catalog set Size = (select size from filetemp where id = @ID and Batch = @Batch) where ID = @ID");
+            c.Count(c.Exec("delete from filetemp where id = @ID and Batch = @Batch"));
+        }
+    }
+}

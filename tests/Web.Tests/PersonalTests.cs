@@ -1,0 +1,160 @@
+using System;
+using System.Data;
+using System.Data.SqlClient;
+using System.Text.RegularExpressions;
+using System.Web;
+using System.Web.Security;
+using NUnit.Framework;
+using static ZaltaTro.ClTo_A;
+using static ZaltaTro.ClTo_G;
+using static ZaltaTro.ClTo_U;
+
+namespace Web.Tests
+{
+    /// <summary>
+    /// 258 MisFrame/personal_In.aspx, the user's desktop that the main frame opens in its right frame
+    /// (MisInfoBox on, version NETWEB), and 259 MisFrame/personal_Out.aspx, the page of a user's info box
+    /// (version MYINFOBOX): what they list is put in through the program's own data classes.
+    /// </summary>
+    [TestFixture]
+    public class PersonalTests
+    {
+        [Test]
+        public void TheMainFrameOpensTheDesktopWithThePendingMail()
+        {
+            int uid = Data.Register("pw", out string name);
+            long mail = Data.AddFile(0, "审批 " + name);
+            long mailId = Convert.ToInt64(Data.AddMailTo(mail, uid, "会签").Rows[0]["MailID"]);
+            using (Data.SysPara("MisAllCtrl", "0"))
+            using (Data.SysPara("MisInfoBox", "1"))
+            using (Data.SysPara("MisMailBox", "1"))
+            {
+                string page = Desktop(name, uid);
+                StringAssert.Contains("待办事宜", page);
+                StringAssert.Contains("会签:<a href='../ProcessMail/MailView_new.aspx?CID=" + mail + "&BatChID=1&MailID=" + mailId + "&Sequence=1' title='审批 " + name + "'", page);
+                StringAssert.Contains("共1件,0件过期未办", page);
+                StringAssert.Contains("<span id=\"Cat_Name\">用户" + name + "</span>", page);
+            }
+        }
+
+        [Test]
+        public void WithoutTheMailboxTheDesktopShowsTheLatestNotices()
+        {
+            int uid = Data.Register("pw", out string name);
+            long notices = Convert.ToInt64(Data.AddCategory(0, "公告栏", "").Rows[0]["ID"]);
+            long notice = Data.AddFile(notices, "通知" + name);
+            using (Data.SysPara("gAID", notices.ToString()))
+            using (Data.SysPara("MisAllCtrl", "0"))
+            using (Data.SysPara("MisInfoBox", "1"))
+            using (Data.SysPara("MisMailBox", "0"))
+            {
+                string page = Desktop(name, uid);
+                StringAssert.Contains("最新公告", page);
+                StringAssert.Contains("<a href='../File/readfile.aspx?CID=" + notice + "' target='_blank' title='通知" + name + "'>", page);
+                StringAssert.Contains("../FileList/Filelist.aspx?SV=127.0.0.1%2c1433&DB=quatatix&CID=" + notices, page);
+                StringAssert.Contains("共1件", page);
+            }
+        }
+
+        [Test]
+        public void TheBoxPageListsItsArticlesAndPostsButNoFolders()
+        {
+            int uid = Data.Register("pw", out string name);
+            long box = Data.BoxOf(uid, "pw");
+            long articles = Convert.ToInt64(Data.AddCategory(box, "我的文章", "mireMexMyArt", uid, "pw").Rows[0]["ID"]);
+            long posts = Convert.ToInt64(Data.AddCategory(box, "交流区", "mireMexMyComm", uid, "pw").Rows[0]["ID"]);
+            long article = Data.AddFile(articles, "文章" + name, uid, "pw");
+            long post = Data.AddFile(posts, "帖子" + name, uid, "pw");
+            Data.AddCategory(articles, "草稿" + name, "", uid, "pw");
+            var site = new Site();
+            StringAssert.Contains("parent.closeWin();", site.Login(name, "pw"));
+            string page = Site.Text(site.Get("/MisFrame/personal_Out.aspx?SV=127.0.0.1,1433&DB=quatatix&CID=" + box));
+            StringAssert.Contains("<span id=\"Cat_Name\">用户" + name + "</span>", page);
+            StringAssert.Contains("<b>我的文章</b>", page);
+            StringAssert.Contains("<a href='../Blog/MyArticle.aspx?CID=" + box + "' target='_self'>", page);
+            StringAssert.Contains("<a href='../file/readfile.aspx?CID=" + article + "' target='_blank'>文章" + name + "</a>", page);
+            StringAssert.Contains("<a href='../Blog/ExchangeZone.aspx?CID=" + box + "' target='_self'>", page);
+            StringAssert.Contains("<a href='../file/readfile.aspx?CID=" + post + "' target='_blank'>帖子" + name + "</a>", page);
+            StringAssert.DoesNotContain("草稿" + name, page);
+        }
+
+        /// <summary>Logs in as the user and opens the right frame that the main frame gives him.</summary>
+        static string Desktop(string name, int uid)
+        {
+            var site = new Site();
+            StringAssert.Contains("parent.closeWin();", site.Login(name, "pw"));
+            string frame = Regex.Match(Site.Text(site.Get("/MisFrame/manage.aspx")), "src=\"(personal_In\\.aspx\\?[^\"]*)\"").Groups[1].Value;
+            Assert.AreEqual("personal_In.aspx?SV=127.0.0.1,1433&DB=quatatix&CID=" + Data.BoxOf(uid, "pw"), HttpUtility.HtmlDecode(frame));
+            return Site.Text(site.Get("/MisFrame/" + HttpUtility.HtmlDecode(frame)));
+        }
+    }
+
+    /// <summary>The test data, put in as the program puts it in: through ZaltaTro's classes, on the site's database.</summary>
+    static class Data
+    {
+        public const int Admin = 10001;
+        public static string Hash(string password) { return FormsAuthentication.HashPasswordForStoringInConfigFile(password, "MD5"); }
+
+        static T With<T>(Func<SqlConnection, T> job)
+        {
+            var cn = new SqlConnection("Data Source=127.0.0.1,1433;uid=sa;pwd=sa;Initial Catalog=quatatix");
+            cn.Open();
+            try { return job(cn); } finally { cn.Dispose(); }
+        }
+
+        /// <summary>Registers a new user (login name <paramref name="name"/>, display name 用户 and that) with his info box, as the registration page does; gives his UID.</summary>
+        public static int Register(string password, out string name)
+        {
+            string login = name = "u" + Guid.NewGuid().ToString("N").Substring(0, 8);
+            var reg = new Cls_AddRegUser { UserName = login, UserCName = "用户" + login, Password = Hash(password) + ",#$#mireMexUser,###NETWEB" };
+            return Convert.ToInt32(With(cn => reg.AddRegUser(ref cn)).Rows[0]["UID"]);
+        }
+
+        public static long BoxOf(int uid, string password)
+        {
+            var reg = new Cls_GetRegUser { OperationUid = uid, Password = Hash(password), UID = uid };
+            return Convert.ToInt64(With(cn => reg.GetRegUser(ref cn)).Rows[0]["CID"]);
+        }
+
+        public static DataTable AddCategory(long under, string subject, string tag, int uid = Admin, string password = "admin")
+        {
+            var add = new Cls_AddCategory { OperationUid = uid, Password = Hash(password), Operation = "新建类型", CategoryName = subject, CategoryTag = tag, ToID = under, CategorySuffix = "#Category", Mode = 1, Tier = 1, Author = "test" };
+            return With(cn => add.AddCategory(ref cn));
+        }
+
+        public static long AddFile(long folder, string subject, int uid = Admin, string password = "admin")
+        {
+            var add = new Cls_AddFile { OperationUid = uid, Password = Hash(password), Operation = "新建", ToFolderID = folder, Subject = subject, Suffix = ".html", Author = "test", FileDate = DateTime.Now.ToString() };
+            return Convert.ToInt64(With(cn => add.AddFile(ref cn)).Rows[0]["ID"]);
+        }
+
+        /// <summary>Sends step 1 of batch 1 of process mail <paramref name="mail"/> to user <paramref name="uid"/>, from the administrator.</summary>
+        public static DataTable AddMailTo(long mail, int uid, string process)
+        {
+            var add = new Cls_AddMailTo { OperationUid = Admin, Password = Hash("admin"), CID = mail, Batch = 1, Sequence = 1, UID = uid, Process = process, MailToTime = DateTime.Now };
+            return With(cn => add.AddMailTo(ref cn));
+        }
+
+        /// <summary>Sets a system parameter as the administrator does; the value it had comes back when the result is disposed.</summary>
+        public static IDisposable SysPara(string name, string value)
+        {
+            var get = new Cls_GetSysPara { OperationUid = Admin, Password = Hash("admin"), SysPara = name };
+            string before = With(cn => get.GetSysPara(ref cn)) ?? "";
+            Set(name, value);
+            return new Restore(() => Set(name, before));
+        }
+
+        static void Set(string name, string value)
+        {
+            var set = new Cls_UpdateQuatatix_Sys { OperationUid = Admin, Password = Hash("admin"), InfoName = name, InfoValue = value };
+            Assert.AreEqual(1, With(cn => set.UpdateQuatatix_Sys(ref cn)), name);
+        }
+
+        sealed class Restore : IDisposable
+        {
+            readonly Action undo;
+            public Restore(Action undo) { this.undo = undo; }
+            public void Dispose() { undo(); }
+        }
+    }
+}
