@@ -26,14 +26,12 @@ CONSOLE=${NUGET_PACKAGES:-$HOME/.nuget/packages}/nunit.consolerunner/3.16.3/tool
 passed=0; failed=0
 for dll in tests/*/bin/Debug/net48/*.Tests.dll; do
     name=$(basename "$dll" .dll)
-    mono "$CONSOLE" "$dll" --noheader --workers=1 --result="$RESULTS/$name.xml" > "$RESULTS/$name.log" 2>&1
-    if [ -f "$RESULTS/$name.xml" ]; then
-        line=$(grep -m1 '<test-run' "$RESULTS/$name.xml")
-        p=$(sed -E 's/.* passed="([0-9]+)".*/\1/' <<<"$line")
-        f=$(sed -E 's/.* failed="([0-9]+)".*/\1/' <<<"$line")
-    else
-        p=0; f=1
-    fi
+    mono "$CONSOLE" "$dll" --noheader --inprocess --result="$RESULTS/$name.xml" > "$RESULTS/$name.log" 2>&1
+    # The totals of the run; a run that ended without them (a crash) counts as one failure.
+    line=$(grep -m1 -o '<test-run [^>]*>' "$RESULTS/$name.xml" 2>/dev/null)
+    p=$(grep -o ' passed="[0-9]*"' <<<"$line" | grep -o '[0-9][0-9]*')
+    f=$(grep -o ' failed="[0-9]*"' <<<"$line" | grep -o '[0-9][0-9]*')
+    if [ -z "$p" ] || [ -z "$f" ]; then p=${p:-0}; f=$(( ${f:-0} + 1 )); fi
     echo "$name: $p passed, $f failed"
     if [ "$f" != "0" ]; then sed -n '/Errors, Failures and Warnings/,/Test Run Summary/p' "$RESULTS/$name.log" | head -80; fi
     passed=$((passed + p)); failed=$((failed + f))

@@ -79,7 +79,7 @@ Public Class ServerCon
         End Try
     End Function
     Public Function GetSqlConn() As SqlConnection
-        Dim objConn As New ValviTra.ClTo_C.Cls_ConnectDb
+        Dim objConn As New ZaltaTro.ClTo_C.Cls_ConnectDb
         Dim cnttmp As New SqlConnection
         With objConn
             .ServerName = ServerName
@@ -94,7 +94,7 @@ Public Class ServerCon
     ''' The given server and database are used with the cached login credentials.
     ''' </summary>
     Public Function GetSqlConn(ByVal SvName As String, ByVal DbName As String) As SqlConnection
-        Dim objConn As New ValviTra.ClTo_C.Cls_ConnectDb
+        Dim objConn As New ZaltaTro.ClTo_C.Cls_ConnectDb
         Dim cnttmp As New SqlConnection
         With objConn
             .ServerName = SvName

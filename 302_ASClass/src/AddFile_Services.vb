@@ -1,14 +1,14 @@
 Imports System.Data.SqlClient
 Imports System.Web
 Imports System.Web.HttpContext
-Imports ValviTra.ClTo_A
-Imports ValviTra
+Imports ZaltaTro.ClTo_A
+Imports ZaltaTro
 Imports BraneRa
 
 Partial Public Class AddFile_Services
 
     Private _SerCon As New ServerCon
-    Private AddFile_Cat As New ValviTra.ClTo_A.Cls_AddFile
+    Private AddFile_Cat As New ZaltaTro.ClTo_A.Cls_AddFile
     Private _UserId As Integer
     Private _UserPsw As String
 

@@ -7,7 +7,7 @@ Imports System.Web.Hosting.HostingEnvironment
 Imports System.Data.SqlClient
 Imports System.IO
 Imports System.Web.Hosting
-Imports ValviTra.ClToMod
+Imports ZaltaTro.ClToMod
 
 <System.Web.Services.WebService(Namespace:="http://tempuri.org/")> _
 <System.Web.Services.WebServiceBinding(ConformsTo:=WsiProfiles.BasicProfile1_1)> _

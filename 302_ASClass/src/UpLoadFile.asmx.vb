@@ -166,7 +166,7 @@ Public Class ServerCon
     End Function
 
     Public Function GetSqlConn() As System.Data.SqlClient.SqlConnection
-        Dim curConn As New ValviTra.ClTo_C.Cls_ConnectDb
+        Dim curConn As New ZaltaTro.ClTo_C.Cls_ConnectDb
         Dim connetion As New System.Data.SqlClient.SqlConnection
         With curConn
             .ServerName = Me.ServerName
@@ -180,7 +180,7 @@ Public Class ServerCon
     End Function
 
     Public Function GetSqlConn(ByVal SvName As String, ByVal DbName As String) As System.Data.SqlClient.SqlConnection
-        Dim curConn As New ValviTra.ClTo_C.Cls_ConnectDb
+        Dim curConn As New ZaltaTro.ClTo_C.Cls_ConnectDb
         Dim connetion As New System.Data.SqlClient.SqlConnection
         With curConn
             .ServerName = SvName

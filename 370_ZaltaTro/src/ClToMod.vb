@@ -954,7 +954,9 @@ Public Module ClToMod
         End Sub
 
         Protected Shadows Sub cmmEnd(ByRef dbVal As DataTable, Optional ByVal S As Byte = 1, Optional ByVal E As Byte = 0, Optional ByVal Tn As Int16 = 999)
-            MyBase.cmmEnd(dbVal, S + 1, E + 1, Tn)
+            ' The four-argument form is ClsAcNex's, past ClsAcNew's shift of 2, so the two user
+            ' parameters are counted here with @CID: the caller's indices move by 3 in total.
+            MyBase.cmmEnd(dbVal, S + 3, E + 3, Tn)
         End Sub
         Protected Shadows Sub cmmEnd(ByRef dbVal As Integer, Optional ByVal S As Byte = 1, Optional ByVal E As Byte = 0)
             ' This goes through ClsAcNew's shift of 2, so the caller's indices move by 3 in total.
