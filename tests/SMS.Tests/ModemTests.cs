@@ -29,17 +29,11 @@ namespace SMS.Tests
         private Process modem;
 
         [OneTimeSetUp]
-        public void StartModem()
+        public void CreateDatabase()
         {
             folder = Path.Combine(Path.GetTempPath(), "smsmodem_" + Guid.NewGuid().ToString("N"));
             Directory.CreateDirectory(folder);
             string port = Path.Combine(folder, "ttyGSM0");
-            string script = Path.GetFullPath(Path.Combine(TestContext.CurrentContext.TestDirectory, "../../../../../stubs/Modem/modem.py"));
-            ProcessStartInfo start = new ProcessStartInfo("python3", "\"" + script + "\" --port \"" + port + "\" --dir \"" + folder + "\"");
-            start.UseShellExecute = false;
-            start.RedirectStandardOutput = true;
-            modem = Process.Start(start);
-            modem.StandardOutput.ReadLine();
             File.WriteAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "SysInitVal.ini"),
                 "[SMS]\r\nPortNum=" + port + "\r\nBaudRate=9600\r\nCenterNumber=" + Centre + "\r\nRetryTimeOut=100\r\nRetryCount=50\r\n" +
                 "ServerName=" + Server + "\r\nDataBaseName=" + Database + "\r\nRoleName=sa\r\nRolePassword=sa\r\nSMSswitch=on\r\n");
@@ -92,11 +86,33 @@ namespace SMS.Tests
             Assert.IsTrue(WaitFor(() => !File.Exists(file)));
         }
 
-        [OneTimeTearDown]
+        /// <summary>
+        /// A modem of each test's own, on the same port: a scheduler stopped by aborting its threads
+        /// can leave the modem halfway through a command.
+        /// </summary>
+        [SetUp]
+        public void StartModem()
+        {
+            string script = Path.GetFullPath(Path.Combine(TestContext.CurrentContext.TestDirectory, "../../../../../stubs/Modem/modem.py"));
+            ProcessStartInfo start = new ProcessStartInfo("python3", "\"" + script + "\" --port \"" + Path.Combine(folder, "ttyGSM0") + "\" --dir \"" + folder + "\"");
+            start.UseShellExecute = false;
+            start.RedirectStandardOutput = true;
+            modem = Process.Start(start);
+            modem.StandardOutput.ReadLine();
+        }
+
+        [TearDown]
         public void StopModem()
         {
+            _mireMexSMS.SMS.Instance.Close();
+            Thread.Sleep(200);
             modem.Kill();
             modem.WaitForExit();
+        }
+
+        [OneTimeTearDown]
+        public void DropDatabase()
+        {
             Directory.Delete(folder, true);
             try
             {
