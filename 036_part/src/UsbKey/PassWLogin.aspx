@@ -4,9 +4,12 @@
     <meta http-equiv="Content-Type" content="text/html; charset=utf-8" />
     <title>用户登录</title>
     <script type="text/javascript">
-        // Called by the script that the page writes after a login: this page is the top window
-        // (its parent), and closing the login goes on to the main frame.
+        // After a login the page writes, in two scripts, what its dialog frame's parent is to do:
+        // reload, then closeWin(). As the top window it stands in for that parent itself (a browser
+        // would carry out the reload, started first, and drop closeWin's navigation): closing the
+        // login goes on to the main frame.
         function closeWin() { location.href = "../MisFrame/manage.aspx"; }
+        if (window.parent === window) window.parent = { location: null, closeWin: closeWin };
     </script>
 </head>
 <body>
