@@ -280,6 +280,22 @@ Public Class ClsPub
         u.Password = psw
         Return u.IsUserName(cn)
     End Function
+    ''' <summary>1 when the user is a system administrator, else 0.</summary>
+    Public Function IsAdmin(ByVal cn As SqlConnection, ByVal uid As Integer, ByVal psw As String) As Integer
+        Dim a As New ClTo_I.Cls_IsSysAdmin
+        a.OperationUid = uid
+        a.Password = psw
+        Return a.IsSysAdmin(cn)
+    End Function
+    ''' <summary>The databases (ServerName, DataBaseName, Description) of a server; db empty gives them all.</summary>
+    Public Function getDatabases(ByVal cn As SqlConnection, ByVal uid As Integer, ByVal psw As String, ByVal sv As String, ByVal db As String) As DataTable
+        Dim d As New ClTo_G.Cls_GetDbName
+        d.OperationUid = uid
+        d.Password = psw
+        d.ServerName = sv
+        d.DatabaseName = db
+        Return d.GetDbName(cn)
+    End Function
     Public Function getRole(ByVal cn As SqlConnection, ByVal id As Integer) As DataTable
         Dim r As New ClTo_G.Cls_GetRole
         r.ID = id

@@ -11,7 +11,7 @@ namespace Web.Tests
     public class ManageTests
     {
         const string Page = "/MisFrame/manage.aspx";
-        const string Right = "src=\"RightPage.aspx?SV=127.0.0.1%2c1433&amp;DB=quatatix&amp;Id=0\"";
+        const string Right = "src=\"RightPage.aspx?SV=127.0.0.1%2c1433&amp;DB=quatatix&amp;Id=-1\"";
 
         static Site LoggedIn()
         {

@@ -32,7 +32,7 @@
     <frame id="htop" runat="server" name="htop" src="Top.aspx" scrolling="no" noresize="noresize" marginwidth="0" marginheight="0" frameborder="no" />
     <frameset id="main" runat="server" cols="220,*" frameborder="yes" border="2" framespacing="2">
         <frame id="left" name="left" marginwidth="0" marginheight="0" frameborder="no" />
-        <frame id="right" name="right" src="RightPage.aspx?SV=<%= Server.UrlEncode(ClsPub.curSV) %>&amp;DB=<%= Server.UrlEncode(ClsPub.curDB) %>&amp;Id=0" marginwidth="0" marginheight="0" frameborder="no" />
+        <frame id="right" name="right" src="RightPage.aspx?SV=<%= Server.UrlEncode(ClsPub.curSV) %>&amp;DB=<%= Server.UrlEncode(ClsPub.curDB) %>&amp;Id=-1" marginwidth="0" marginheight="0" frameborder="no" />
     </frameset>
 </frameset>
 </html>

@@ -2,6 +2,7 @@
 // user lists, registration details, system parameters, rights, catalogue entries and their content,
 // the user's process mails).
 using System;
+using System.Linq;
 
 namespace SqlServerStandIn
 {
@@ -162,6 +163,22 @@ namespace SqlServerStandIn
             try { owner = c.Scalar("select Owner from Catalog where ID = @ID") ?? 0; }
             catch (Microsoft.Data.Sqlite.SqliteException) { } // no catalog table in this database yet
             c.Out("Owner", owner);
+        }
+
+        /// <summary>
+        /// Cls_GetDbName: the databases of server @ServerName (this stand-in, under the name the caller
+        /// gives it), master aside; @DatabaseName, when given, only that one. No description is kept.
+        /// </summary>
+        [Proc("getdbname")]
+        static void GetDbName(ProcContext c)
+        {
+            c.CheckUser();
+            string db = c.Str("DatabaseName") ?? "";
+            var names = new Store(System.IO.Path.GetDirectoryName(c.Db.DataSource)).Names()
+                .Where(n => !Store.IsMaster(n) && (db == "" || string.Equals(n, db, StringComparison.OrdinalIgnoreCase))).ToList();
+            string sql = "select @ServerName as ServerName, '' as DataBaseName, '' as Description where 0";
+            for (int i = 0; i < names.Count; i++) sql += " union all select @ServerName, @n" + i + ", ''";
+            c.Select(sql, names.Select((n, i) => ("n" + i, (object)n)).ToArray());
         }
 
         /// <summary>The right bits of the user and of the groups the user is in on catalog entry <paramref name="cid"/> (all bits for a system administrator).</summary>

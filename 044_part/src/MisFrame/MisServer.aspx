@@ -1,0 +1,17 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="MisFrame_MisServer" %>
+<html>
+<head>
+    <meta http-equiv="Content-Type" content="text/html; charset=utf-8" />
+    <title><%= HttpUtility.HtmlEncode(sv_desc) %></title>
+</head>
+<body>
+    <form id="form1" runat="server">
+        <input type="hidden" id="AddFlag" runat="server" />
+        <asp:DataGrid id="database_info" runat="server" AutoGenerateColumns="false" ShowHeader="false">
+            <Columns>
+                <asp:BoundColumn DataField="DataBaseName" />
+            </Columns>
+        </asp:DataGrid>
+    </form>
+</body>
+</html>
