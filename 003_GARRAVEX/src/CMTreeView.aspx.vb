@@ -10,6 +10,11 @@ Imports GARRAVEXLibrary
 Imports System.Data
 Imports System.Data.SqlClient
 Public Class CMTreeView
+    ' What a click on a node does when the page gives no JavaScript of its own (MisTreeView.DefaultClick).
+    Public Enum CatClickArg
+        Normal = 0
+        OpenCardByNormal = 1
+    End Enum
 #Region "删除类目"
     <AjaxMethod(HttpSessionStateRequirement.ReadWrite)>
     Public Function DeleCat(ByVal Id As Long) As String
