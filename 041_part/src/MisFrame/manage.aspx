@@ -31,7 +31,7 @@
 <frameset id="parent" runat="server" rows="60,*" frameborder="no" border="0" framespacing="0">
     <frame id="htop" runat="server" name="htop" src="Top.aspx" scrolling="no" noresize="noresize" marginwidth="0" marginheight="0" frameborder="no" />
     <frameset id="main" runat="server" cols="220,*" frameborder="yes" border="2" framespacing="2">
-        <frame id="left" name="left" marginwidth="0" marginheight="0" frameborder="no" />
+        <frame id="left" name="left" src="left.aspx" marginwidth="0" marginheight="0" frameborder="no" />
         <frame id="right" name="right" src="RightPage.aspx?SV=<%= Server.UrlEncode(ClsPub.curSV) %>&amp;DB=<%= Server.UrlEncode(ClsPub.curDB) %>&amp;Id=-1" marginwidth="0" marginheight="0" frameborder="no" />
     </frameset>
 </frameset>
