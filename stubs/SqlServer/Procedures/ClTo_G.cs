@@ -190,5 +190,16 @@ namespace SqlServerStandIn
                 code |= Convert.ToInt64(row[0]);
             return code;
         }
+
+        /// <summary>
+        /// Cls_GetCatalogFromCID: the entries whose IDs @CIDs lists (comma-separated, as 144's
+        /// TW_GetPageData sends one page of a list), in the list's order.
+        /// </summary>
+        [Proc("GetCatalogFromCID")]
+        static void GetCatalogFromCID(ProcContext c)
+        {
+            c.CheckUser();
+            c.Select("select * from Catalog where instr(',' || @CIDs || ',', ',' || ID || ',') > 0 order by instr(',' || @CIDs || ',', ',' || ID || ',')");
+        }
     }
 }
