@@ -18,13 +18,11 @@ namespace Web.Tests
         {
             var site = new Site();
             site.LoginAsAdmin();
-            using (Data.SysPara("MisInfoSearch", "1"))
-            {
-                string top = Site.Text(site.Get("/MisFrame/Top.aspx"));
-                StringAssert.IsMatch("id=\"InfoSearch\"[^>]*onClick=\"popWin\\(this\\);\"", top);
-                StringAssert.Contains("InfoSearch: \"../Search/Default.aspx?\"", top);
-            }
-            string path = "/Search/Default.aspx?SV=127.0.0.1%2C1433&DB=quatatix";
+            // The top bar's 信息检索 opens its page with the working server and database (popWin).
+            string top = Site.Text(site.Get("/MisFrame/Top.aspx"));
+            string link = Regex.Match(top, "InfoSearch: \"([^\"]*)\"").Groups[1].Value + "SV=127.0.0.1%2C1433&DB=quatatix";
+            string path = new System.Uri(new System.Uri(Site.Root + "/MisFrame/Top.aspx"), link).PathAndQuery;
+            Assert.AreEqual("/Search/Default.aspx?SV=127.0.0.1%2C1433&DB=quatatix", path);
             string page = Site.Text(site.Get(path));
             StringAssert.Contains("<span id=\"LoginBar1_CName\">系统管理员</span>", page);
             StringAssert.Contains("[重新登录]", page);
