@@ -77,7 +77,8 @@ CREATE TABLE IF NOT EXISTS SMS (
 -- (Suffix '#...': '#Category', '#OrgCategory' ...) and files (Suffix their extension), each under its
 -- parent PID (0: the top). GDBH marks a special folder (addcategory's tag): mireMexUser a user's info
 -- box (Owner that user), mireMexMyArt and mireMexMyComm its articles and exchange zone, mireMexOrg an
--- organisation. Owner is the user who made the entry, Size a file's size in bytes.
+-- organisation. Owner is the user who made the entry, Size a file's size in bytes, Tag its number (编号), FileNO
+-- its sequence number (顺序号).
 CREATE TABLE IF NOT EXISTS Catalog (
     ID INTEGER PRIMARY KEY AUTOINCREMENT,
     PID BIGINT NOT NULL DEFAULT 0,
@@ -89,6 +90,7 @@ CREATE TABLE IF NOT EXISTS Catalog (
     BGQX SMALLINT NOT NULL DEFAULT 0, Quantity SMALLINT, Pages SMALLINT, Rela VARCHAR(255), Emergency VARCHAR(50),
     QZH VARCHAR(50), ArchiveNo VARCHAR(100), GeogID VARCHAR(50), ZTC VARCHAR(255), FLH VARCHAR(100),
     Description VARCHAR(2000),
+    Tag VARCHAR(255), FileNO VARCHAR(50),
     CreateDate DATETIME NOT NULL DEFAULT (strftime('%Y-%m-%d %H:%M:%f', 'now', 'localtime'))
 );
 CREATE INDEX IF NOT EXISTS CatalogPID ON Catalog (PID);

@@ -126,5 +126,22 @@ namespace SqlServerStandIn
                 && !System.DateTime.TryParse(text, out d)) d = System.DateTime.Now;
             return d.ToString("yyyy-MM-dd HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture);
         }
+
+        /// <summary>
+        /// Cls_AllFind: the catalogue entries whose subject (with @OtherField 1 also author, number,
+        /// subject words, description) is like @KeyX, dated from @T1 to @T2, under @CID when it is above 0,
+        /// ordered by @StrOrder (else folders first, then by subject). A search by condition ("%%###(...)")
+        /// is not written.
+        /// </summary>
+        [Proc("AllFind")]
+        static void AllFind(ProcContext c)
+        {
+            c.CheckUser();
+            if ((c.Str("KeyX") ?? "").StartsWith("%%###", System.StringComparison.Ordinal)) throw c.Raise("AllFind: a search by condition is not written");
+            string fields = c.Long("OtherField") == 1 ? "(Subject like @KeyX or Author like @KeyX or Tag like @KeyX or ZTC like @KeyX or Description like @KeyX)" : "Subject like @KeyX";
+            c.Select(ClTo_G.Tree + "select * from Catalog where " + fields + " and FileDate >= @From and FileDate <= @To and (@CID is null or @CID <= 0 or ID in (select ID from tree where ID <> @CID))" +
+                     ClTo_O.OrderBy(c, " order by case when ifnull(Suffix, '') like '#%' then 0 else 1 end, Subject, ID"),
+                     ("Node", c["CID"]), ("From", DateOf(c.Str("T1"))), ("To", DateOf(c.Str("T2"))));
+        }
     }
 }

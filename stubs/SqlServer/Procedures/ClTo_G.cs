@@ -66,12 +66,12 @@ namespace SqlServerStandIn
         /// <summary>The IDs of catalogue entry @Node and of everything under it (a WITH clause naming them tree).</summary>
         public const string Tree = "with recursive tree(ID) as (select ID from Catalog where ID = @Node union all select Catalog.ID from Catalog join tree on Catalog.PID = tree.ID) ";
 
-        /// <summary>Cls_GetCatalog: catalogue entry @CID (Subject, Owner, Mode, GDBH, Suffix ...).</summary>
+        /// <summary>Cls_GetCatalog: catalogue entry @CID (Subject, Owner, Mode, GDBH, Suffix ...), with Children, the count of the entries under it.</summary>
         [Proc("getcatalog")]
         static void GetCatalog(ProcContext c)
         {
             c.CheckUser();
-            c.Select("select * from Catalog where ID = @CID");
+            c.Select("select *, (select count(*) from Catalog s where s.PID = Catalog.ID) as Children from Catalog where ID = @CID");
         }
 
         /// <summary>
@@ -190,5 +190,20 @@ namespace SqlServerStandIn
                 code |= Convert.ToInt64(row[0]);
             return code;
         }
+
+        /// <summary>
+        /// Cls_GetFile_Ext: the extras (Files_Ext) of entry @CID, as CID, Sequence and size (bytes); the
+        /// stand-in keeps no subject, type or date of an extra (NULL).
+        /// </summary>
+        [Proc("getfile_ext")]
+        static void GetFileExt(ProcContext c)
+        {
+            c.CheckUser();
+            c.Select("select ID as CID, Sequence, null as Subject, null as Suffix, length(ConTent) as size, null as FileDate from Files_Ext where ID = @CID order by Sequence");
+        }
+
+        /// <summary>Cls_GetProp: @Prop, the field labels set for entry @CID (label and field, comma-separated); none are kept here ('': the defaults).</summary>
+        [Proc("GetProp")]
+        static void GetProp(ProcContext c) => c.Out("Prop", "");
     }
 }

@@ -7,14 +7,15 @@ namespace SqlServerStandIn
         /// <summary>
         /// Cls_OpenCategory: the entries directly under @CID, folders first, then in their order
         /// (Tier_Sequence) and as they came; @ToSeq above 0, only the @FromSeq-th to the @ToSeq-th
-        /// (counted from 1). @FromSeq -999 gives their count (quantity), -888 their IDs.
+        /// (counted from 1). @FromSeq -999 gives their count (quantity), -888 their IDs. @StrOrder, a
+        /// column of the catalogue with ASC or DESC ("Subject DESC"), orders them instead.
         /// </summary>
         [Proc("opencategory")]
         static void OpenCategory(ProcContext c)
         {
             c.CheckUser();
             const string Under = " from Catalog where PID = @CID";
-            const string Order = " order by case when ifnull(Suffix, '') like '#%' then 0 else 1 end, Tier_Sequence, ID";
+            string Order = OrderBy(c, " order by case when ifnull(Suffix, '') like '#%' then 0 else 1 end, Tier_Sequence, ID");
             switch (c.Long("FromSeq"))
             {
                 case -999: c.Select("select count(*) as quantity" + Under); break;
@@ -26,6 +27,14 @@ namespace SqlServerStandIn
                     else c.Select("select *" + Under + Order);
                     break;
             }
+        }
+
+        /// <summary>The order clause that @StrOrder asks for (a column of the catalogue, ASC or DESC), else <paramref name="fallback"/>.</summary>
+        public static string OrderBy(ProcContext c, string fallback)
+        {
+            var by = System.Text.RegularExpressions.Regex.Match(c.Str("StrOrder") ?? "", @"^\s*(\w+)(\s+(ASC|DESC))?\s*$", System.Text.RegularExpressions.RegexOptions.IgnoreCase);
+            if (!by.Success || c.Query("select name from pragma_table_info('Catalog') where name = @Column collate nocase", ("Column", by.Groups[1].Value)).Rows.Count == 0) return fallback;
+            return " order by " + by.Groups[1].Value + " " + (by.Groups[3].Success ? by.Groups[3].Value : "ASC") + ", ID";
         }
     }
 }
