@@ -190,5 +190,29 @@ namespace SqlServerStandIn
                 code |= Convert.ToInt64(row[0]);
             return code;
         }
+
+        /// <summary>
+        /// Cls_GetCatalogFromCID: the catalogue entries whose IDs @CIDs lists (comma-separated), in that
+        /// order, each with Children, the count of entries under it.
+        /// </summary>
+        [Proc("GetCatalogFromCID")]
+        static void GetCatalogFromCID(ProcContext c)
+        {
+            c.CheckUser();
+            const string At = "instr(',' || replace(@CIDs, ' ', '') || ',', ',' || ID || ',')";
+            c.Select("select *, (select count(*) from Catalog k where k.PID = Catalog.ID) as Children from Catalog where " + At + " > 0 order by " + At);
+        }
+
+        /// <summary>Cls_GetFileList: the stored files of entry @CID: its own (Sequence 0, the entry's Subject and Suffix, size in bytes).</summary>
+        [Proc("GetFilelist")]
+        static void GetFileList(ProcContext c)
+        {
+            c.CheckUser();
+            c.Select("select 0 as Sequence, k.Subject, k.Suffix, length(f.ConTent) as size from Files f join Catalog k on k.ID = f.ID where f.ID = @CID");
+        }
+
+        /// <summary>Cls_GetProp: @Prop, the field names of entry @CID's own (name,label,... pairs); none are kept, so it is empty and the defaults stand.</summary>
+        [Proc("GetProp")]
+        static void GetProp(ProcContext c) => c.Out("Prop", "");
     }
 }

@@ -7,15 +7,16 @@ namespace SqlServerStandIn
         /// <summary>
         /// Cls_OpenCategory: the entries directly under @CID, folders first, then in their order
         /// (Tier_Sequence) and as they came; @ToSeq above 0, only the @FromSeq-th to the @ToSeq-th
-        /// (counted from 1). @FromSeq -999 gives their count (quantity), -888 their IDs.
+        /// (counted from 1). @FromSeq -999 gives their count (quantity), -888 their IDs; so does @XML -888.
+        /// @StrOrder ("column [asc|desc]", a column of Catalog) orders them instead.
         /// </summary>
         [Proc("opencategory")]
         static void OpenCategory(ProcContext c)
         {
             c.CheckUser();
             const string Under = " from Catalog where PID = @CID";
-            const string Order = " order by case when ifnull(Suffix, '') like '#%' then 0 else 1 end, Tier_Sequence, ID";
-            switch (c.Long("FromSeq"))
+            string Order = OrderBy(c, " order by case when ifnull(Suffix, '') like '#%' then 0 else 1 end, Tier_Sequence, ID");
+            switch (c.Long("XML") == -888 ? -888 : c.Long("FromSeq"))
             {
                 case -999: c.Select("select count(*) as quantity" + Under); break;
                 case -888: c.Select("select ID" + Under + Order); break;
@@ -26,6 +27,14 @@ namespace SqlServerStandIn
                     else c.Select("select *" + Under + Order);
                     break;
             }
+        }
+
+        /// <summary>The order @StrOrder asks for ("column [asc|desc]", a column of Catalog), else <paramref name="fallback"/>.</summary>
+        public static string OrderBy(ProcContext c, string fallback)
+        {
+            var m = System.Text.RegularExpressions.Regex.Match(c.Str("StrOrder") ?? "", @"^\s*(\w+)(\s+(asc|desc))?\s*$", System.Text.RegularExpressions.RegexOptions.IgnoreCase);
+            if (!m.Success || c.Scalar("select name from pragma_table_info('Catalog') where name = @Column collate nocase", ("Column", m.Groups[1].Value)) is not string column) return fallback;
+            return " order by " + column + (m.Groups[3].Success ? " " + m.Groups[3].Value : "") + ", ID";
         }
     }
 }

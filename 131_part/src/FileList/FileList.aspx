@@ -1,0 +1,81 @@
+<%@ Page Language="C#" AutoEventWireup="true" Inherits="File_FileList_FileList" %>
+<html>
+<head>
+    <meta http-equiv="Content-Type" content="text/html; charset=utf-8" />
+    <title>文件列表</title>
+</head>
+<body onload="load()">
+    <form id="AjaxFileList" runat="server">
+        <asp:Label ID="Java" runat="server" />
+        <input type="hidden" id="RecordCount" runat="server" />
+        <input type="hidden" id="AddFlag" runat="server" />
+        <table width="100%">
+            <tr id="CategoryPicTR" runat="server"><td><span id="Cat_Name" runat="server"></span></td></tr>
+            <tr><td><asp:Label ID="fileTitle" runat="server" /> <asp:Label ID="path" runat="server" /></td></tr>
+            <tr><td><input type="button" value="返回" onclick="location.href = F.Goback(cid || 0, type).value" />
+                <span id="MenuBar"></span> <asp:HyperLink ID="BatchUp" runat="server" NavigateUrl="javascript:void(0)">批量修改</asp:HyperLink></td></tr>
+        </table>
+        <table id="List" width="100%" border="1" cellspacing="0"></table>
+        <div id="Pager"></div>
+        <div id="Meg"></div>
+        <iframe id="FindiFrame" runat="server" style="display:none"></iframe>
+    </form>
+    <script type="text/javascript">
+        var F = File_FileList_FileList, Q = {}, ids = [], cols, size, order = "";
+        location.search.substring(1).replace(/([^&=]+)=([^&]*)/g, function (a, k, v) { Q[k.toUpperCase()] = decodeURIComponent(v.replace(/\+/g, " ")); });
+        var cid = Q.CID || "", type = Q.TYPE || "", kind = Q.KIND || 0;
+        function text(v) { return v == null ? "" : String(v).replace(/&/g, "&amp;").replace(/</g, "&lt;"); }
+        function load() {
+            var name = F.GetCatName(type, cid).value;
+            document.getElementById("Cat_Name").innerHTML = text(name);
+            document.getElementById("fileTitle").innerHTML = text(name);
+            document.getElementById("path").innerHTML = text(F.GetPath(type, cid).value);
+            size = F.GetPageSize(document.body.clientHeight).value;
+            cols = F.GetXml(cid || 0, kind).value.Rows;
+            var bar = F.MenuBar(cid || 0, "DB,1").value.Rows, h = "";
+            for (var i = 0; i < bar.length; i++)
+                if (bar[i].mVisible == "1") h += "<input type='button' value='" + text(bar[i].mText) + "'" + (bar[i].mEnable == "1" ? "" : " disabled") + (bar[i].id == "1" ? " onclick='list()'" : "") + " /> ";
+            document.getElementById("MenuBar").innerHTML = h;
+            list();
+        }
+        // The entries' IDs (a folder's, or the search results the session holds), then a page of them.
+        function list() {
+            var r = type == "Search" ? F.Search(order) : type == "SearchSP" ? F.SearchSP() : F.openCatlog(cid || 0, order);
+            ids = r.value ? r.value.Rows : [];
+            document.getElementById("RecordCount").value = ids.length;
+            show(0);
+        }
+        function sort(field) { order = order == field + " asc" ? field + " desc" : field + " asc"; list(); }
+        function show(page) {
+            var names = [], part = [], h = "<tr><th></th>";
+            for (var i = 0; i < cols.length; i++) {
+                names.push(cols[i].SortExpression);
+                h += "<th><a href='javascript:sort(\"" + cols[i].SortExpression + "\")'>" + text(cols[i].HeaderText) + "</a></th>";
+            }
+            for (var i = page * size; i < ids.length && i < (page + 1) * size; i++) part.push(ids[i].ID);
+            var rows = part.length ? F.GetCatlog(part.join(","), names).value.Rows : [];
+            for (var i = 0; i < rows.length; i++) {
+                var r = rows[i], folder = r.Suffix.charAt(0) == "#";
+                h += "<tr style='" + r.Style + "' onclick='meg(" + r.ID + ")'><td><img src='" + r.SuffImg + "' /></td>";
+                for (var j = 0; j < names.length; j++) {
+                    var v = names[j] == "FileDate" ? text(r.HtmlDate) : text(r[names[j]]);
+                    if (j == 0 && folder) v = "<a href='FileList.aspx?SV=" + encodeURIComponent(r.SV) + "&DB=" + encodeURIComponent(r.DB) + "&CID=" + r.ID + "&Kind=" + r.Kind + "'>" + v + "</a>";
+                    h += "<td>" + v + (j == 0 ? (r.HtmlSubject || "") : "") + "</td>";
+                }
+                h += "</tr>";
+            }
+            document.getElementById("List").innerHTML = h;
+            var pages = Math.max(1, Math.ceil(ids.length / size)), p = "共" + ids.length + "条 " + (page + 1) + "/" + pages;
+            if (page > 0) p += " <a href='javascript:show(" + (page - 1) + ")'>上一页</a>";
+            if (page + 1 < pages) p += " <a href='javascript:show(" + (page + 1) + ")'>下一页</a>";
+            document.getElementById("Pager").innerHTML = p;
+        }
+        function meg(id) { document.getElementById("Meg").innerHTML = F.GetMeg(id).value; }
+        function callDialog1(url, width, height) { window.open(url, "_blank", "width=" + width + ",height=" + height); }
+        function openfile(sv, db, id, suffix, win) {
+            var s = id.split("|");
+            window.open("../file/Download.aspx?Cid=" + s[0] + "&Sequence=" + s[1]);
+        }
+    </script>
+</body>
+</html>

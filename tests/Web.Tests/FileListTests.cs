@@ -1,0 +1,95 @@
+using System;
+using System.IO;
+using System.Net;
+using System.Text;
+using System.Text.RegularExpressions;
+using NUnit.Framework;
+
+namespace Web.Tests
+{
+    /// <summary>
+    /// 131 FileList/FileList.aspx, the archive browser that the desktop's 更多 and the search dialogs link:
+    /// the page, then its client script's Ajax calls (File_FileList_FileList) in the same session.
+    /// </summary>
+    [TestFixture]
+    public class FileListTests
+    {
+        const string Db = "SV=127.0.0.1%2c1433&DB=quatatix";
+
+        [Test]
+        public void AFolderListsItsEntriesSortedAsAskedWithTheirMenu()
+        {
+            long parent = Convert.ToInt64(Data.AddCategory(0, "全宗", "").Rows[0]["ID"]);
+            long folder = Convert.ToInt64(Data.AddCategory(parent, "档案" + Guid.NewGuid().ToString("N"), "").Rows[0]["ID"]);
+            long a = Data.AddFile(folder, "A文件"), b = Data.AddFile(folder, "B文件");
+            var site = new Site();
+            site.LoginAsAdmin();
+            string page = Site.Text(site.Get("/FileList/Filelist.aspx?" + Db + "&CID=" + folder));
+            StringAssert.Contains("/ajax/File_FileList_FileList,Web.ashx", page);
+            StringAssert.Contains("var uid=10001", page);
+            StringAssert.Contains("\"value\":\"档案", Ajax(site, "GetCatName", "\"\"", "\"" + folder + "\""));
+            Assert.AreEqual("{\"Columns\":[\"ID\"],\"Rows\":[{\"ID\":" + b + "},{\"ID\":" + a + "}]}", Value(Ajax(site, "openCatlog", folder.ToString(), "\"Subject desc\"")));
+            string rows = Ajax(site, "GetCatlog", "\"" + a + "," + b + "\"", "[\"Subject\",\"Author\"]");
+            StringAssert.IsMatch("\"SuffImg\":\"/Resources/images/Suffix/HTML32.png\".*\"ID\":\"" + a + "\".*\"Subject\":\"A文件\".*\"ID\":\"" + b + "\".*\"Subject\":\"B文件\"", rows);
+            StringAssert.Contains("\"value\":\"FileList.aspx?SV=127.0.0.1,1433&DB=quatatix&CID=" + parent + "&Type=&Kind=0\"", Ajax(site, "Goback", folder.ToString(), "\"\""));
+            StringAssert.Contains("{\"id\":\"45\",\"mText\":\"新建目录\",\"mImg\":\"\",\"mBold\":\"0\",\"mEnable\":\"1\",\"mVisible\":\"1\"", Ajax(site, "MenuBar", folder.ToString(), "\"DB,1\""));
+        }
+
+        [Test]
+        public void ASearchListsWhatTheSessionAsks()
+        {
+            long folder = Convert.ToInt64(Data.AddCategory(0, "检索", "").Rows[0]["ID"]);
+            string key = Guid.NewGuid().ToString("N");
+            long found = Data.AddFile(folder, "报告" + key);
+            Data.AddFile(folder, "其他");
+            var site = new Site();
+            site.LoginAsAdmin();
+            Assert.AreEqual("{\"value\":true,\"error\":null}", Ajax(site, "AllFind", folder.ToString(), "\"" + key + "\""));
+            StringAssert.Contains("var uid=10001", Site.Text(site.Get("/Filelist/FileList.aspx?" + Db + "&Type=Search&CID=" + folder)));
+            StringAssert.Contains("\"value\":\"查找结果\"", Ajax(site, "GetCatName", "\"Search\"", "\"" + folder + "\""));
+            Assert.AreEqual("{\"Columns\":[\"ID\"],\"Rows\":[{\"ID\":" + found + "}]}", Value(Ajax(site, "Search", "\"\"")));
+        }
+
+        [Test]
+        public void WithoutAFolderThePageNamesTheDatabaseAndGoesBackToIt()
+        {
+            var site = new Site();
+            site.LoginAsAdmin();
+            StringAssert.Contains("var uid=10001", Site.Text(site.Get("/FileList/FileList.aspx?" + Db)));
+            Assert.AreEqual("{\"value\":\"quatatix\",\"error\":null}", Ajax(site, "GetCatName", "\"\"", "\"\""));
+            Assert.AreEqual("{\"value\":\"../MisFrame/misDataBase.aspx?DbDesc=&SV=127.0.0.1,1433&Db=quatatix\",\"error\":null}", Ajax(site, "Goback", "0", "\"\""));
+        }
+
+        [Test]
+        public void AUserWithoutRightsOnTheFolderCannotMakeOneInIt()
+        {
+            long folder = Convert.ToInt64(Data.AddCategory(0, "无权", "").Rows[0]["ID"]);
+            Data.Register("pw", out string name);
+            var site = new Site();
+            StringAssert.Contains("parent.closeWin();", site.Login(name, "pw"));
+            StringAssert.Contains("{\"id\":\"45\",\"mText\":\"新建目录\",\"mImg\":\"\",\"mBold\":\"0\",\"mEnable\":\"0\",\"mVisible\":\"0\"", Ajax(site, "MenuBar", folder.ToString(), "\"DB,1\""));
+        }
+
+        [Test]
+        public void TheMorePageAnswers()
+        {
+            var site = new Site();
+            site.LoginAsAdmin();
+            StringAssert.Contains("id=\"form1\"", Site.Text(site.Get("/FileList/FileList_More.aspx")));
+        }
+
+        static string Value(string answer) { return Regex.Match(answer, "^\\{\"value\":(.*),\"error\":null\\}$").Groups[1].Value; }
+
+        /// <summary>Calls an Ajax method of the page as its client script does, in the site's session.</summary>
+        static string Ajax(Site site, string method, params string[] args)
+        {
+            var request = (HttpWebRequest)WebRequest.Create(Site.Root + "/ajax/File_FileList_FileList,Web.ashx?_method=" + method);
+            request.Method = "POST";
+            request.ContentType = "application/json; charset=utf-8";
+            request.Headers.Add("Cookie", "ASP.NET_SessionId=" + site.Cookie("ASP.NET_SessionId"));
+            byte[] body = Encoding.UTF8.GetBytes("[" + string.Join(",", args) + "]");
+            using (Stream s = request.GetRequestStream()) s.Write(body, 0, body.Length);
+            return Site.Text((HttpWebResponse)request.GetResponse());
+        }
+    }
+}
