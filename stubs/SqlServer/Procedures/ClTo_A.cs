@@ -128,20 +128,20 @@ namespace SqlServerStandIn
         }
 
         /// <summary>
-        /// Cls_AllFind: the catalogue entries whose subject (with @OtherField 1 also author, number,
-        /// subject words, description) is like @KeyX, dated from @T1 to @T2, under @CID when it is above 0,
-        /// ordered by @StrOrder (else folders first, then by subject). A search by condition ("%%###(...)")
-        /// is not written.
+        /// Cls_AllFind (Search_Super): the entries under @CID (all when 0) made from @T1 to @T2 whose
+        /// subject holds @KeyX (with @OtherField also author, keywords, class number or description),
+        /// folders when @CateGory is set and files when @Catalog is; @XML -888 only their IDs. Ordered as
+        /// @StrOrder asks (opencategory), else newest first. Full text is not searched.
         /// </summary>
         [Proc("AllFind")]
         static void AllFind(ProcContext c)
         {
             c.CheckUser();
-            if ((c.Str("KeyX") ?? "").StartsWith("%%###", System.StringComparison.Ordinal)) throw c.Raise("AllFind: a search by condition is not written");
-            string fields = c.Long("OtherField") == 1 ? "(Subject like @KeyX or Author like @KeyX or Tag like @KeyX or ZTC like @KeyX or Description like @KeyX)" : "Subject like @KeyX";
-            c.Select(ClTo_G.Tree + "select * from Catalog where " + fields + " and FileDate >= @From and FileDate <= @To and (@CID is null or @CID <= 0 or ID in (select ID from tree where ID <> @CID))" +
-                     ClTo_O.OrderBy(c, " order by case when ifnull(Suffix, '') like '#%' then 0 else 1 end, Subject, ID"),
-                     ("Node", c["CID"]), ("From", DateOf(c.Str("T1"))), ("To", DateOf(c.Str("T2"))));
+            string fields = c.Long("OtherField") != 0 ? "Subject || ' ' || ifnull(Author, '') || ' ' || ifnull(ZTC, '') || ' ' || ifnull(FLH, '') || ' ' || ifnull(Description, '')" : "Subject";
+            c.Select((c.Long("CID") == 0 ? "with tree(ID) as (select ID from Catalog) " : ClTo_G.Tree) + "select " + (c.Long("XML") == -888 ? "ID" : "*") + " from Catalog where ID in (select ID from tree) and ID <> @Node " +
+                     "and instr(" + fields + ", ifnull(@KeyX, '')) > 0 and CreateDate between @From and @To " +
+                     "and (case when ifnull(Suffix, '') like '#%' then @CateGory else @Catalog end) <> 0" + ClTo_O.OrderBy(c, " order by CreateDate desc, ID desc"),
+                     ("Node", c.Long("CID")), ("From", DateOf(c.Str("T1"))), ("To", DateOf(c.Str("T2"))));
         }
     }
 }

@@ -192,14 +192,15 @@ namespace SqlServerStandIn
         }
 
         /// <summary>
-        /// Cls_GetCatalogFromCID: the entries whose IDs @CIDs lists (comma-separated, as 144's
-        /// TW_GetPageData sends one page of a list), in the list's order.
+        /// Cls_GetCatalogFromCID: the catalogue entries whose IDs @CIDs lists (comma-separated), in that
+        /// order, each with Children, the count of entries under it.
         /// </summary>
         [Proc("GetCatalogFromCID")]
         static void GetCatalogFromCID(ProcContext c)
         {
             c.CheckUser();
-            c.Select("select * from Catalog where instr(',' || @CIDs || ',', ',' || ID || ',') > 0 order by instr(',' || @CIDs || ',', ',' || ID || ',')");
+            const string At = "instr(',' || replace(@CIDs, ' ', '') || ',', ',' || ID || ',')";
+            c.Select("select *, (select count(*) from Catalog k where k.PID = Catalog.ID) as Children from Catalog where " + At + " > 0 order by " + At);
         }
 
         /// <summary>
@@ -213,7 +214,15 @@ namespace SqlServerStandIn
             c.Select("select ID as CID, Sequence, null as Subject, null as Suffix, length(ConTent) as size, null as FileDate from Files_Ext where ID = @CID order by Sequence");
         }
 
-        /// <summary>Cls_GetProp: @Prop, the field labels set for entry @CID (label and field, comma-separated); none are kept here ('': the defaults).</summary>
+        /// <summary>Cls_GetFileList: the stored files of entry @CID: its own (Sequence 0, the entry's Subject and Suffix, size in bytes).</summary>
+        [Proc("GetFilelist")]
+        static void GetFileList(ProcContext c)
+        {
+            c.CheckUser();
+            c.Select("select 0 as Sequence, k.Subject, k.Suffix, length(f.ConTent) as size from Files f join Catalog k on k.ID = f.ID where f.ID = @CID");
+        }
+
+        /// <summary>Cls_GetProp: @Prop, the field names of entry @CID's own (name,label,... pairs); none are kept, so it is empty and the defaults stand.</summary>
         [Proc("GetProp")]
         static void GetProp(ProcContext c) => c.Out("Prop", "");
     }

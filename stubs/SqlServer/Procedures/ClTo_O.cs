@@ -7,8 +7,8 @@ namespace SqlServerStandIn
         /// <summary>
         /// Cls_OpenCategory: the entries directly under @CID, folders first, then in their order
         /// (Tier_Sequence) and as they came; @ToSeq above 0, only the @FromSeq-th to the @ToSeq-th
-        /// (counted from 1). @FromSeq -999 gives their count (quantity), -888 their IDs. @StrOrder, a
-        /// column of the catalogue with ASC or DESC ("Subject DESC"), orders them instead.
+        /// (counted from 1). @FromSeq -999 gives their count (quantity), -888 their IDs; so does @XML -888.
+        /// @StrOrder ("column [asc|desc]", a column of Catalog) orders them instead.
         /// </summary>
         [Proc("opencategory")]
         static void OpenCategory(ProcContext c)
@@ -16,7 +16,7 @@ namespace SqlServerStandIn
             c.CheckUser();
             const string Under = " from Catalog where PID = @CID";
             string Order = OrderBy(c, " order by case when ifnull(Suffix, '') like '#%' then 0 else 1 end, Tier_Sequence, ID");
-            switch (c.Long("FromSeq"))
+            switch (c.Long("XML") == -888 ? -888 : c.Long("FromSeq"))
             {
                 case -999: c.Select("select count(*) as quantity" + Under); break;
                 case -888: c.Select("select ID" + Under + Order); break;
@@ -29,12 +29,12 @@ namespace SqlServerStandIn
             }
         }
 
-        /// <summary>The order clause that @StrOrder asks for (a column of the catalogue, ASC or DESC), else <paramref name="fallback"/>.</summary>
+        /// <summary>The order @StrOrder asks for ("column [asc|desc]", a column of Catalog), else <paramref name="fallback"/>.</summary>
         public static string OrderBy(ProcContext c, string fallback)
         {
-            var by = System.Text.RegularExpressions.Regex.Match(c.Str("StrOrder") ?? "", @"^\s*(\w+)(\s+(ASC|DESC))?\s*$", System.Text.RegularExpressions.RegexOptions.IgnoreCase);
-            if (!by.Success || c.Query("select name from pragma_table_info('Catalog') where name = @Column collate nocase", ("Column", by.Groups[1].Value)).Rows.Count == 0) return fallback;
-            return " order by " + by.Groups[1].Value + " " + (by.Groups[3].Success ? by.Groups[3].Value : "ASC") + ", ID";
+            var m = System.Text.RegularExpressions.Regex.Match(c.Str("StrOrder") ?? "", @"^\s*(\w+)(\s+(asc|desc))?\s*$", System.Text.RegularExpressions.RegexOptions.IgnoreCase);
+            if (!m.Success || c.Scalar("select name from pragma_table_info('Catalog') where name = @Column collate nocase", ("Column", m.Groups[1].Value)) is not string column) return fallback;
+            return " order by " + column + (m.Groups[3].Success ? " " + m.Groups[3].Value : "") + ", ID";
         }
     }
 }
