@@ -130,7 +130,7 @@ namespace SqlServerStandIn
         /// <summary>
         /// Cls_AllFind (Search_Super): the entries under @CID (all when 0) made from @T1 to @T2 whose
         /// subject holds @KeyX (with @OtherField also author, keywords, class number or description),
-        /// folders when @CateGory is set and files when @Catalog is; @XML -888 only their IDs. Ordered as
+        /// folders when @CateGory is set and files when @Catalog is. Ordered as
         /// @StrOrder asks (opencategory), else newest first. Full text is not searched.
         /// </summary>
         [Proc("AllFind")]
@@ -138,7 +138,7 @@ namespace SqlServerStandIn
         {
             c.CheckUser();
             string fields = c.Long("OtherField") != 0 ? "Subject || ' ' || ifnull(Author, '') || ' ' || ifnull(ZTC, '') || ' ' || ifnull(FLH, '') || ' ' || ifnull(Description, '')" : "Subject";
-            c.Select((c.Long("CID") == 0 ? "with tree(ID) as (select ID from Catalog) " : ClTo_G.Tree) + "select " + (c.Long("XML") == -888 ? "ID" : "*") + " from Catalog where ID in (select ID from tree) and ID <> @Node " +
+            c.Select((c.Long("CID") == 0 ? "with tree(ID) as (select ID from Catalog) " : ClTo_G.Tree) + "select * from Catalog where ID in (select ID from tree) and ID <> @Node " +
                      "and instr(" + fields + ", ifnull(@KeyX, '')) > 0 and CreateDate between @From and @To " +
                      "and (case when ifnull(Suffix, '') like '#%' then @CateGory else @Catalog end) <> 0" + ClTo_O.OrderBy(c, " order by CreateDate desc, ID desc"),
                      ("Node", c.Long("CID")), ("From", DateOf(c.Str("T1"))), ("To", DateOf(c.Str("T2"))));

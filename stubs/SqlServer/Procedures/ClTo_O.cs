@@ -7,7 +7,7 @@ namespace SqlServerStandIn
         /// <summary>
         /// Cls_OpenCategory: the entries directly under @CID, folders first, then in their order
         /// (Tier_Sequence) and as they came; @ToSeq above 0, only the @FromSeq-th to the @ToSeq-th
-        /// (counted from 1). @FromSeq -999 gives their count (quantity), -888 their IDs; so does @XML -888.
+        /// (counted from 1). @FromSeq -999 gives their count (quantity), -888 their IDs.
         /// @StrOrder ("column [asc|desc]", a column of Catalog) orders them instead.
         /// </summary>
         [Proc("opencategory")]
@@ -16,7 +16,7 @@ namespace SqlServerStandIn
             c.CheckUser();
             const string Under = " from Catalog where PID = @CID";
             string Order = OrderBy(c, " order by case when ifnull(Suffix, '') like '#%' then 0 else 1 end, Tier_Sequence, ID");
-            switch (c.Long("XML") == -888 ? -888 : c.Long("FromSeq"))
+            switch (c.Long("FromSeq"))
             {
                 case -999: c.Select("select count(*) as quantity" + Under); break;
                 case -888: c.Select("select ID" + Under + Order); break;
