@@ -2,7 +2,7 @@ Imports System.Web   '这个名字空间对于网络编程是必须的
 Imports System.Threading
 Imports System.Data.SqlClient
 
-Partial Class File_Download
+Partial Public Class File_Download
     Inherits System.Web.UI.Page
 #Region " Web 窗体设计器生成的代码 "
 
@@ -85,11 +85,11 @@ Partial Class File_Download
             If _Response.IsClientConnected Then
                 Dim Len As Integer = fileBuffer
                 If i = blockSize - 1 Then
-                    ' The last block carries the remainder, e.g. 25000 Mod 10240 = 4520, so the
-                    ' blocks are 10240 + 10240 + 4520 bytes.
-                    Len = _FileLength Mod fileBuffer
+                    ' The last block carries the rest of the range, e.g. (25000 - 500) Mod 10240 =
+                    ' 4020, so the blocks are 10240 + 10240 + 4020 bytes.
+                    Len = (_FileLength - _startPos) Mod fileBuffer
                 End If
-                _Response.BinaryWrite(GetCont(CID, ID, fileBuffer * i, Len))
+                _Response.BinaryWrite(GetCont(CID, ID, _startPos + fileBuffer * i, Len))
                 Thread.Sleep(sleep)
             Else
                 ' Setting i to blockSize ends the loop once the client disconnects, so no more

@@ -146,3 +146,10 @@ CREATE TABLE IF NOT EXISTS Mail_Attach (
     CID BIGINT NOT NULL, Batch SMALLINT NOT NULL, Sequence SMALLINT NOT NULL DEFAULT 0,
     Subject VARCHAR(255), Suffix VARCHAR(50), Size INT, FileDate DATETIME, ConTent BLOB
 );
+
+-- The security levels (GetMj): MjID, its name and description.
+CREATE TABLE IF NOT EXISTS Mj (
+    MjID SMALLINT NOT NULL PRIMARY KEY,
+    Name VARCHAR(50) NOT NULL,
+    Description VARCHAR(200)
+);

@@ -119,12 +119,25 @@ namespace SqlServerStandIn
         }
 
         /// <summary>A date the client sent as text (in its own culture or the invariant one); now when there is none.</summary>
-        static string DateOf(string text)
+        internal static string DateOf(string text)
         {
             System.DateTime d;
             if (!System.DateTime.TryParse(text, System.Globalization.CultureInfo.InvariantCulture, System.Globalization.DateTimeStyles.None, out d)
                 && !System.DateTime.TryParse(text, out d)) d = System.DateTime.Now;
             return d.ToString("yyyy-MM-dd HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture);
+        }
+
+        /// <summary>Cls_ArchiveNoFound (no operator): @IsFound 1 when an entry already has archive number @ArchiveNo, else 0.</summary>
+        [Proc("ArchiveNoFound")]
+        static void ArchiveNoFound(ProcContext c) =>
+            c.Out("IsFound", c.Scalar("select count(*) from Catalog where ArchiveNo = @ArchiveNo and ifnull(@ArchiveNo, '') <> ''") is long n && n > 0 ? 1 : 0);
+
+        /// <summary>Cls_AddUserRight: user or group @Uid gets the right bits @SlRole on entry @ID (@SlMj, the security level, is not kept).</summary>
+        [Proc("AddUserRight")]
+        static void AddUserRight(ProcContext c)
+        {
+            c.CheckUser();
+            c.Count(c.Exec("insert into CatalogRight (CID, UID, RightCode) values (@ID, @Uid, @SlRole) on conflict (CID, UID) do update set RightCode = excluded.RightCode"));
         }
     }
 }

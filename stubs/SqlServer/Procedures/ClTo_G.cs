@@ -190,5 +190,21 @@ namespace SqlServerStandIn
                 code |= Convert.ToInt64(row[0]);
             return code;
         }
+
+        /// <summary>Cls_GetMj (no operator): the security levels (MjID, Name, Description).</summary>
+        [Proc("GetMj")]
+        static void GetMj(ProcContext c) => c.Select("select MjID, Name, Description from Mj order by MjID");
+
+        /// <summary>
+        /// Cls_GetFileList: the files of entry @CID (CID, Sequence, Subject, Suffix, Size, FileDate): Sequence 0
+        /// its own content (Files), then its numbered extras (Files_Ext, which keep no name: the entry's is given).
+        /// </summary>
+        [Proc("GetFilelist")]
+        static void GetFileList(ProcContext c)
+        {
+            c.CheckUser();
+            c.Select("select k.ID as CID, 0 as Sequence, k.Subject, k.Suffix, length(f.ConTent) as Size, k.FileDate from Catalog k join Files f on f.ID = k.ID where k.ID = @CID " +
+                     "union all select k.ID, e.Sequence, k.Subject, k.Suffix, length(e.ConTent), k.FileDate from Catalog k join Files_Ext e on e.ID = k.ID where k.ID = @CID order by 2");
+        }
     }
 }

@@ -30,5 +30,16 @@ namespace SqlServerStandIn
             if (!c.IsSysAdmin()) throw c.Raise("只有系统管理员可以设置系统参数");
             c.Count(c.Exec("insert into SysPara (SysPara, SysValue) values (@InfoName, @InfoValue) on conflict (SysPara) do update set SysValue = excluded.SysValue"));
         }
+
+        /// <summary>
+        /// Cls_UpdateOtherFieldRefers: refreshes MasterID/MasterName of new entry @CID from @FromCID in the
+        /// extra-field tables (Archive, Archives, Item, Items), which the stand-in does not keep: nothing to do.
+        /// </summary>
+        [Proc("UpdateOtherFieldRefers")]
+        static void UpdateOtherFieldRefers(ProcContext c)
+        {
+            c.CheckUser();
+            c.Count(0);
+        }
     }
 }
