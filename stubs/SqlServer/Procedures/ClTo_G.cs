@@ -214,12 +214,20 @@ namespace SqlServerStandIn
             c.Select("select ID as CID, Sequence, null as Subject, null as Suffix, length(ConTent) as size, null as FileDate from Files_Ext where ID = @CID order by Sequence");
         }
 
-        /// <summary>Cls_GetFileList: the stored files of entry @CID: its own (Sequence 0, the entry's Subject and Suffix, size in bytes).</summary>
+        /// <summary>Cls_GetMj (no operator): the security levels (MjID, Name, Description).</summary>
+        [Proc("GetMj")]
+        static void GetMj(ProcContext c) => c.Select("select MjID, Name, Description from Mj order by MjID");
+
+        /// <summary>
+        /// Cls_GetFileList: the files of entry @CID (CID, Sequence, Subject, Suffix, Size, FileDate): Sequence 0
+        /// its own content (Files), then its numbered extras (Files_Ext, which keep no name: the entry's is given).
+        /// </summary>
         [Proc("GetFilelist")]
         static void GetFileList(ProcContext c)
         {
             c.CheckUser();
-            c.Select("select 0 as Sequence, k.Subject, k.Suffix, length(f.ConTent) as size from Files f join Catalog k on k.ID = f.ID where f.ID = @CID");
+            c.Select("select k.ID as CID, 0 as Sequence, k.Subject, k.Suffix, length(f.ConTent) as Size, k.FileDate from Catalog k join Files f on f.ID = k.ID where k.ID = @CID " +
+                     "union all select k.ID, e.Sequence, k.Subject, k.Suffix, length(e.ConTent), k.FileDate from Catalog k join Files_Ext e on e.ID = k.ID where k.ID = @CID order by 2");
         }
 
         /// <summary>Cls_GetProp: @Prop, the field names of entry @CID's own (name,label,... pairs); none are kept, so it is empty and the defaults stand.</summary>
