@@ -129,7 +129,7 @@ namespace SqlServerStandIn
 
         /// <summary>
         /// Cls_AllFind (Search_Super): the entries under @CID (all when 0) made from @T1 to @T2 whose
-        /// subject holds @KeyX (with @OtherField also author, keywords, class number or description),
+        /// subject is like @KeyX, its part before a condition (###), wrapped in % when it has none (with @OtherField also author, keywords, class number or description),
         /// folders when @CateGory is set and files when @Catalog is. Ordered as
         /// @StrOrder asks (opencategory), else newest first. Full text is not searched.
         /// </summary>
@@ -137,11 +137,12 @@ namespace SqlServerStandIn
         static void AllFind(ProcContext c)
         {
             c.CheckUser();
+            string key = (c.Str("KeyX") ?? "").Split(new[] { "###" }, System.StringSplitOptions.None)[0];
             string fields = c.Long("OtherField") != 0 ? "Subject || ' ' || ifnull(Author, '') || ' ' || ifnull(ZTC, '') || ' ' || ifnull(FLH, '') || ' ' || ifnull(Description, '')" : "Subject";
             c.Select((c.Long("CID") == 0 ? "with tree(ID) as (select ID from Catalog) " : ClTo_G.Tree) + "select * from Catalog where ID in (select ID from tree) and ID <> @Node " +
-                     "and instr(" + fields + ", ifnull(@KeyX, '')) > 0 and CreateDate between @From and @To " +
+                     "and " + fields + " like @Key and CreateDate between @From and @To " +
                      "and (case when ifnull(Suffix, '') like '#%' then @CateGory else @Catalog end) <> 0" + ClTo_O.OrderBy(c, " order by CreateDate desc, ID desc"),
-                     ("Node", c.Long("CID")), ("From", DateOf(c.Str("T1"))), ("To", DateOf(c.Str("T2"))));
+                     ("Node", c.Long("CID")), ("Key", key.Contains('%') ? key : "%" + key + "%"), ("From", DateOf(c.Str("T1"))), ("To", DateOf(c.Str("T2"))));
         }
 
         /// <summary>Cls_ArchiveNoFound (no operator): @IsFound 1 when an entry already has archive number @ArchiveNo, else 0.</summary>
