@@ -22,3 +22,6 @@ INSERT INTO SysPara (SysPara, SysValue, Description) VALUES
     ('MisClientManage', '0', '客户管理'),
     ('MisInfoSearch', '0', '信息检索'),
     ('gLPETotal', '0', '登录评价');
+-- The secret levels and retention periods that entries take and the search forms offer.
+INSERT INTO Mj (MjID, Name) VALUES (0, '公开'), (1, '内部'), (2, '秘密'), (3, '机密'), (4, '绝密');
+INSERT INTO BGQX (ID, BGQX) VALUES (1, '永久'), (2, '长期'), (3, '短期');

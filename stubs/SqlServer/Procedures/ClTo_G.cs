@@ -190,5 +190,21 @@ namespace SqlServerStandIn
                 code |= Convert.ToInt64(row[0]);
             return code;
         }
+
+        /// <summary>Cls_GetMj: the secret levels (MjID, Name, Description) that the search forms offer.</summary>
+        [Proc("GetMj")]
+        static void GetMj(ProcContext c) => c.Select("select MjID, Name, Description from Mj order by MjID");
+
+        /// <summary>Cls_GetBGQX: the retention periods (ID, BGQX) that the search forms offer.</summary>
+        [Proc("GetBGQX")]
+        static void GetBGQX(ProcContext c) => c.Select("select ID, BGQX from BGQX order by ID");
+
+        /// <summary>
+        /// Cls_GetProp (@CID, @Para): @Prop, the field labels of entry @CID ("label,field,..."), with a row
+        /// count of 1 when it has some. No labels are kept: the count is 0 and Cls_ProName's defaults apply.
+        /// </summary>
+        [Proc("GetProp")]
+        static void GetProp(ProcContext c) => c.Count(0);
     }
 }
+
