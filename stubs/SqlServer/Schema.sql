@@ -149,9 +149,10 @@ CREATE TABLE IF NOT EXISTS Mail_Attach (
     Subject VARCHAR(255), Suffix VARCHAR(50), Size INT, FileDate DATETIME, ConTent BLOB
 );
 
--- The security levels (GetMj): MjID, its name and description.
+-- The secret levels (GetMj; Catalog.MjID) and the retention periods (GetBGQX; Catalog.BGQX).
 CREATE TABLE IF NOT EXISTS Mj (
-    MjID SMALLINT NOT NULL PRIMARY KEY,
-    Name VARCHAR(50) NOT NULL,
-    Description VARCHAR(200)
+    MjID SMALLINT NOT NULL PRIMARY KEY, Name VARCHAR(50), Description VARCHAR(255)
+);
+CREATE TABLE IF NOT EXISTS BGQX (
+    ID INT NOT NULL PRIMARY KEY, BGQX VARCHAR(50)
 );

@@ -230,8 +230,15 @@ namespace SqlServerStandIn
                      "union all select k.ID, e.Sequence, k.Subject, k.Suffix, length(e.ConTent), k.FileDate from Catalog k join Files_Ext e on e.ID = k.ID where k.ID = @CID order by 2");
         }
 
-        /// <summary>Cls_GetProp: @Prop, the field names of entry @CID's own (name,label,... pairs); none are kept, so it is empty and the defaults stand.</summary>
+        /// <summary>Cls_GetBGQX: the retention periods (ID, BGQX) that the search forms offer.</summary>
+        [Proc("GetBGQX")]
+        static void GetBGQX(ProcContext c) => c.Select("select ID, BGQX from BGQX order by ID");
+
+        /// <summary>
+        /// Cls_GetProp (@CID, @Para): @Prop, the field labels of entry @CID ("label,field,..."), with a row
+        /// count of 1 when it has some. No labels are kept: the count is 0 and Cls_ProName's defaults apply.
+        /// </summary>
         [Proc("GetProp")]
-        static void GetProp(ProcContext c) => c.Out("Prop", "");
+        static void GetProp(ProcContext c) => c.Count(0);
     }
 }
