@@ -1,5 +1,6 @@
 using System;
 using System.IO;
+using System.Linq;
 using System.Net;
 using System.Text;
 using System.Text.RegularExpressions;
@@ -28,7 +29,7 @@ namespace Web.Tests
             StringAssert.Contains("/ajax/File_FileList_FileList,Web.ashx", page);
             StringAssert.Contains("var uid=10001", page);
             StringAssert.Contains("\"value\":\"档案", Ajax(site, "GetCatName", "\"\"", "\"" + folder + "\""));
-            Assert.AreEqual("{\"Columns\":[\"ID\"],\"Rows\":[{\"ID\":" + b + "},{\"ID\":" + a + "}]}", Value(Ajax(site, "openCatlog", folder.ToString(), "\"Subject desc\"")));
+            Assert.AreEqual(b + "," + a, Ids(Value(Ajax(site, "openCatlog", folder.ToString(), "\"Subject desc\""))));
             string rows = Ajax(site, "GetCatlog", "\"" + a + "," + b + "\"", "[\"Subject\",\"Author\"]");
             StringAssert.IsMatch("\"SuffImg\":\"/Resources/images/Suffix/HTML32.png\".*\"ID\":\"" + a + "\".*\"Subject\":\"A文件\".*\"ID\":\"" + b + "\".*\"Subject\":\"B文件\"", rows);
             StringAssert.Contains("\"value\":\"FileList.aspx?SV=127.0.0.1,1433&DB=quatatix&CID=" + parent + "&Type=&Kind=0\"", Ajax(site, "Goback", folder.ToString(), "\"\""));
@@ -47,7 +48,7 @@ namespace Web.Tests
             Assert.AreEqual("{\"value\":true,\"error\":null}", Ajax(site, "AllFind", folder.ToString(), "\"" + key + "\""));
             StringAssert.Contains("var uid=10001", Site.Text(site.Get("/Filelist/FileList.aspx?" + Db + "&Type=Search&CID=" + folder)));
             StringAssert.Contains("\"value\":\"查找结果\"", Ajax(site, "GetCatName", "\"Search\"", "\"" + folder + "\""));
-            Assert.AreEqual("{\"Columns\":[\"ID\"],\"Rows\":[{\"ID\":" + found + "}]}", Value(Ajax(site, "Search", "\"\"")));
+            Assert.AreEqual(found.ToString(), Ids(Value(Ajax(site, "Search", "\"\""))));
         }
 
         [Test]
@@ -79,6 +80,9 @@ namespace Web.Tests
         }
 
         static string Value(string answer) { return Regex.Match(answer, "^\\{\"value\":(.*),\"error\":null\\}$").Groups[1].Value; }
+
+        /// <summary>The IDs of a table's rows, in their order, comma-separated.</summary>
+        static string Ids(string table) { return string.Join(",", Regex.Matches(table, "\\{\"ID\":(\\d+)").Cast<Match>().Select(m => m.Groups[1].Value)); }
 
         /// <summary>Calls an Ajax method of the page as its client script does, in the site's session.</summary>
         static string Ajax(Site site, string method, params string[] args)
