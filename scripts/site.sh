@@ -1,7 +1,7 @@
 #!/bin/bash
 # Assembles the git-ignored site/ that the site's server serves (ARCHITECTURE.md, "The web site"): web/'s own files
-# (Web.config, Global.asax, SysInitVal.ini, static files; not the projects), every part's markup
-# (NNN_part/src/<path> is published as site/<path>), and bin/ with the built assemblies of the web
+# (Web.config, Global.asax, SysInitVal.ini, static files; not the projects), every part's markup and
+# settings files (.ini, .xml; NNN_part/src/<path> is published as site/<path>), and bin/ with the built assemblies of the web
 # projects and the native stand-ins beside them (start_site puts bin/ on LD_LIBRARY_PATH for Mono).
 set -eu
 ROOT=$(cd "$(dirname "$0")/.." && pwd)
@@ -17,8 +17,10 @@ mkdir -p "$SITE/bin"
 (cd "$ROOT/web" && find . \( -path ./bin -o -path ./obj \) -prune -o -type f ! -name '*.vbproj' ! -name '*.csproj' ! -name '*.vb' -print) | publish "$ROOT/web"
 for src in "$ROOT"/[0-9][0-9][0-9]_*/src; do
     (cd "$src" && find . \( -name bin -o -name obj \) -prune -o -type f \( -iname '*.aspx' -o -iname '*.ascx' \
-        -o -iname '*.asmx' -o -iname '*.ashx' -o -iname '*.asax' -o -iname '*.master' \) -print) | publish "$src"
+        -o -iname '*.asmx' -o -iname '*.ashx' -o -iname '*.asax' -o -iname '*.master' -o -iname '*.ini' -o -iname '*.xml' \) -print) | publish "$src"
 done
+# The folder where GARRAVEX.ICO.GetCreat writes the file-type icons it makes.
+mkdir -p "$SITE/Resources/images/Suffix"
 shopt -s nullglob
 for f in "$ROOT"/web/bin/*/Debug/net48/*.{dll,pdb,so}; do
     cp "$f" "$SITE/bin/"

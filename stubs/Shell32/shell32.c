@@ -1,5 +1,6 @@
 /* Stand-in for shell32.dll (Windows shell), only the function the program calls: SHGetFileInfoA,
- * from BraneRa's AToMod.GetIcon (the icon of a file type, shown in DocTo3Hmisweb's list).
+ * from BraneRa's AToMod.GetIcon (the icon of a file type, shown in DocTo3Hmisweb's list) and ZaltaTro's
+ * ClToMod.GetIcon (the file-type icons that the site's lists show, GARRAVEX.ICO.GetCreat).
  * Mono loads it as libshell32.so for the unchanged Declare. There is no Windows shell here, so
  * every file type gets one plain document icon, 16x16 with SHGFI_SMALLICON, else 32x32.
  * Under Mono an icon handle is a libgdiplus image (Icon.FromHandle clones it), and the caller
@@ -24,6 +25,9 @@ typedef struct {
 
 typedef int (*CreateBitmapFn)(int, int, int, int, void *, void **);
 typedef int (*SetPixelFn)(void *, int, int, unsigned int);
+typedef struct { unsigned int version; void *callback; int noThread, noCodecs; } StartupInput;
+typedef int (*StartupFn)(unsigned long *, const StartupInput *, void *);
+#define GdiplusNotInitialized 18
 
 int SHGetFileInfoA(const char *path, unsigned int attributes, SHFILEINFOA *psfi, unsigned int cb, unsigned int flags)
 {
@@ -42,7 +46,16 @@ int SHGetFileInfoA(const char *path, unsigned int attributes, SHFILEINFOA *psfi,
     setPixel = (SetPixelFn)dlsym(gdip, "GdipBitmapSetPixel");
     s = (flags & SHGFI_SMALLICON) ? 16 : 32;
     m = s / 8;
-    if (create == NULL || setPixel == NULL || create(s, s, 0, PixelFormat32bppARGB, NULL, &bmp) != 0) return 0;
+    if (create == NULL || setPixel == NULL) return 0;
+    /* A process that has drawn nothing yet (a web site) has not started GDI+: start it, as Windows has. */
+    if (create(s, s, 0, PixelFormat32bppARGB, NULL, &bmp) == GdiplusNotInitialized) {
+        StartupInput input = { 1, NULL, 0, 0 };
+        unsigned long token;
+        StartupFn startup = (StartupFn)dlsym(gdip, "GdiplusStartup");
+        if (startup == NULL || startup(&token, &input, NULL) != 0) return 0;
+        bmp = NULL;
+        if (create(s, s, 0, PixelFormat32bppARGB, NULL, &bmp) != 0) return 0;
+    } else if (bmp == NULL) return 0;
     /* A white page with a grey border, on a transparent ground. */
     for (y = 0; y < s; y++)
         for (x = m; x < s - m; x++)

@@ -126,5 +126,24 @@ namespace SqlServerStandIn
                 && !System.DateTime.TryParse(text, out d)) d = System.DateTime.Now;
             return d.ToString("yyyy-MM-dd HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture);
         }
+
+        /// <summary>
+        /// Cls_AllFind (GARRAVEX Search_Super): the entries under @CID (0: all) dated (FileDate) from @T1
+        /// to @T2, newest first, whose subject holds @KeyX (with @OtherField also author, keywords, class
+        /// number, description; % in @KeyX as in LIKE), folders when @CateGory is set and files when
+        /// @Catalog is: 5 archived ones only (Mode 50, 51), 6 the others.
+        /// </summary>
+        [Proc("AllFind")]
+        static void AllFind(ProcContext c)
+        {
+            c.CheckUser();
+            string Kinds(long flag, string suffix) => flag == 0 ? "" : " or (ifnull(Suffix, '') " + suffix + " like '#%'" +
+                (flag == 5 ? " and Mode in (50, 51)" : flag == 6 ? " and Mode not in (50, 51)" : "") + ")";
+            string fields = c.Long("OtherField") == 0 ? "Subject" : "ifnull(Subject, '') || ' ' || ifnull(Author, '') || ' ' || ifnull(ZTC, '') || ' ' || ifnull(FLH, '') || ' ' || ifnull(Description, '')";
+            c.Select((c.Long("CID") == 0 ? "with tree(ID) as (select ID from Catalog) " : ClTo_G.Tree) +
+                     "select * from Catalog where ID in (select ID from tree) and ID <> @CID and (0" + Kinds(c.Long("CateGory"), "") + Kinds(c.Long("Catalog"), "not") + ") " +
+                     "and FileDate >= @From and FileDate <= @To and " + fields + " like '%' || ifnull(@KeyX, '') || '%' order by FileDate desc, ID desc",
+                     ("Node", c["CID"]), ("From", DateOf(c.Str("T1"))), ("To", DateOf(c.Str("T2"))));
+        }
     }
 }

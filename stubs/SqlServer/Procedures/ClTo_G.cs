@@ -190,5 +190,25 @@ namespace SqlServerStandIn
                 code |= Convert.ToInt64(row[0]);
             return code;
         }
+
+        /// <summary>
+        /// Cls_GetCatalogFromCID: the entries @CIDs (IDs, comma-separated) in that order, each with its
+        /// count of Children; no Tag is kept.
+        /// </summary>
+        [Proc("GetCatalogFromCID")]
+        static void GetCatalogFromCID(ProcContext c)
+        {
+            c.CheckUser();
+            const string At = "instr(',' || replace(@CIDs, ' ', '') || ',', ',' || ID || ',')";
+            c.Select("select *, null as Tag, (select count(*) from Catalog k where k.PID = Catalog.ID) as Children from Catalog where " + At + " > 0 order by " + At);
+        }
+
+        /// <summary>Cls_GetFileList: the body of file @CID (Sequence 0: its subject, suffix and size); a folder has none.</summary>
+        [Proc("GetFilelist")]
+        static void GetFileList(ProcContext c)
+        {
+            c.CheckUser();
+            c.Select("select ID, 0 as Sequence, Subject, Suffix, Size from Catalog where ID = @CID and ifnull(Suffix, '') not like '#%'");
+        }
     }
 }
