@@ -26,6 +26,7 @@ namespace Web.Tests
             StringAssert.Contains("var uid=10000;", page);
             StringAssert.Contains("onclick=\"LoginPage();\"", page);
             StringAssert.Contains("/ajax/PublicFile_Default,Web.ashx", page);
+            StringAssert.Contains("AllLoad_1(el.id);", page); // a click on the tree lists the category
         }
 
         [Test]
