@@ -14,6 +14,8 @@ publish() { # publish FOLDER: copies the files that find lists on stdin, under F
 }
 rm -rf "$SITE"
 mkdir -p "$SITE/bin"
+# GARRAVEX.ICO.GetCreat writes the file-type icons it makes (GetIcon) into this folder.
+mkdir -p "$SITE/Resources/images/Suffix"
 (cd "$ROOT/web" && find . \( -path ./bin -o -path ./obj \) -prune -o -type f ! -name '*.vbproj' ! -name '*.csproj' ! -name '*.vb' -print) | publish "$ROOT/web"
 for src in "$ROOT"/[0-9][0-9][0-9]_*/src; do
     (cd "$src" && find . \( -name bin -o -name obj \) -prune -o -type f \( -iname '*.aspx' -o -iname '*.ascx' \

@@ -190,5 +190,18 @@ namespace SqlServerStandIn
                 code |= Convert.ToInt64(row[0]);
             return code;
         }
+
+        /// <summary>
+        /// Cls_GetFileList: the stored files of entry @CID (CID, Sequence, Subject, Suffix, Size, FileDate):
+        /// Sequence 0 its own content (Files), then its numbered extras (Files_Ext), which take the
+        /// entry's subject and suffix.
+        /// </summary>
+        [Proc("GetFilelist")]
+        static void GetFileList(ProcContext c)
+        {
+            c.CheckUser();
+            c.Select("select k.ID as CID, 0 as Sequence, k.Subject, k.Suffix, k.Size, k.FileDate from Catalog k join Files f on f.ID = k.ID where k.ID = @CID " +
+                     "union all select k.ID, x.Sequence, k.Subject, k.Suffix, ifnull(length(x.ConTent), 0), k.FileDate from Catalog k join Files_Ext x on x.ID = k.ID where k.ID = @CID order by Sequence");
+        }
     }
 }

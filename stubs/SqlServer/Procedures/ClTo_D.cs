@@ -1,0 +1,37 @@
+// Stands in for SQL Server: the stored procedures that ZaltaTro's module ClTo_D calls (deleting
+// catalogue entries).
+namespace SqlServerStandIn
+{
+    static class ClTo_D
+    {
+        /// <summary>
+        /// Cls_DeleteCatalog: entry @CID goes into the operator's recycle bin (his folder with Suffix
+        /// '#RecycleBin', made at the top when missing); an entry already in the bin goes for good, with
+        /// everything under it. Gives the entries moved or deleted (ID, FileDir: none is kept on disk).
+        /// </summary>
+        [Proc("DeleteCatalog")]
+        static void DeleteCatalog(ProcContext c)
+        {
+            c.CheckUser();
+            const string Bin = "select ID from Catalog where Suffix = '#RecycleBin' and Owner = @OperationUid";
+            if (c.Scalar(Bin) == null)
+                c.Exec("insert into Catalog (PID, Subject, Suffix, Owner, FileDate) values (0, '回收站', '#RecycleBin', @OperationUid, getdate())");
+            var bin = c.Scalar(Bin);
+            if (c.Scalar("select PID from Catalog where ID = @CID") is long pid && pid == (long)bin)
+            {
+                var gone = c.Select(ClTo_G.Tree + "select ID, null as FileDir from Catalog where ID in (select ID from tree)", ("Node", c["CID"]));
+                foreach (var row in gone.Rows)
+                {
+                    c.Exec("delete from Files where ID = @Gone", ("Gone", row[0]));
+                    c.Exec("delete from Files_Ext where ID = @Gone", ("Gone", row[0]));
+                    c.Exec("delete from Catalog where ID = @Gone", ("Gone", row[0]));
+                }
+            }
+            else
+            {
+                c.Exec("update Catalog set PID = @Bin where ID = @CID", ("Bin", bin));
+                c.Select("select ID, null as FileDir from Catalog where ID = @CID");
+            }
+        }
+    }
+}
