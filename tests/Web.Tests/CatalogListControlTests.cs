@@ -74,13 +74,7 @@ namespace Web.Tests
         /// <summary>GetPageHTML("Catalog", "DW", cid, one entry a page, index) in the site's session; its answer unescaped.</summary>
         static string GetPageHTML(Site site, long cid, int index)
         {
-            var request = (HttpWebRequest)WebRequest.Create(Site.Root + "/ajax/TWInfoManagement_CatalogListControl,Web.ashx?_method=GetPageHTML");
-            request.Method = "POST";
-            request.ContentType = "application/json; charset=utf-8";
-            request.Headers.Add("Cookie", "ASP.NET_SessionId=" + site.Cookie("ASP.NET_SessionId"));
-            byte[] body = Encoding.UTF8.GetBytes("[\"Catalog\",\"DW\"," + cid + ",1," + index + "]");
-            using (Stream s = request.GetRequestStream()) s.Write(body, 0, body.Length);
-            string answer = Regex.Unescape(Site.Text((HttpWebResponse)request.GetResponse()));
+            string answer = Regex.Unescape(site.Ajax("TWInfoManagement_CatalogListControl,Web", "GetPageHTML", "[\"Catalog\",\"DW\"," + cid + ",1," + index + "]"));
             StringAssert.EndsWith(",\"error\":null}", answer);
             return answer;
         }

@@ -52,15 +52,6 @@ namespace Web.Tests
         }
 
         /// <summary>Calls an Ajax method of the list as its client script does (args: its arguments as JSON), in the site's session.</summary>
-        static string Ajax(Site site, string method, string args)
-        {
-            var request = (HttpWebRequest)WebRequest.Create(Site.Root + "/ajax/FileBox_Filelist,Web.ashx?_method=" + method);
-            request.Method = "POST";
-            request.ContentType = "application/json; charset=utf-8";
-            request.Headers.Add("Cookie", "ASP.NET_SessionId=" + site.Cookie("ASP.NET_SessionId"));
-            byte[] body = Encoding.UTF8.GetBytes(args);
-            using (Stream s = request.GetRequestStream()) s.Write(body, 0, body.Length);
-            return Site.Text((HttpWebResponse)request.GetResponse());
-        }
+        static string Ajax(Site site, string method, string args) => site.Ajax("FileBox_Filelist,Web", method, args);
     }
 }

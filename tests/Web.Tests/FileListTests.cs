@@ -85,15 +85,6 @@ namespace Web.Tests
         static string Ids(string table) { return string.Join(",", Regex.Matches(table, "\\{\"ID\":(\\d+)").Cast<Match>().Select(m => m.Groups[1].Value)); }
 
         /// <summary>Calls an Ajax method of the page as its client script does, in the site's session.</summary>
-        static string Ajax(Site site, string method, params string[] args)
-        {
-            var request = (HttpWebRequest)WebRequest.Create(Site.Root + "/ajax/File_FileList_FileList,Web.ashx?_method=" + method);
-            request.Method = "POST";
-            request.ContentType = "application/json; charset=utf-8";
-            request.Headers.Add("Cookie", "ASP.NET_SessionId=" + site.Cookie("ASP.NET_SessionId"));
-            byte[] body = Encoding.UTF8.GetBytes("[" + string.Join(",", args) + "]");
-            using (Stream s = request.GetRequestStream()) s.Write(body, 0, body.Length);
-            return Site.Text((HttpWebResponse)request.GetResponse());
-        }
+        static string Ajax(Site site, string method, params string[] args) => site.Ajax("File_FileList_FileList,Web", method, "[" + string.Join(",", args) + "]");
     }
 }

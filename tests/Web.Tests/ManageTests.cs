@@ -92,16 +92,7 @@ namespace Web.Tests
         }
 
         /// <summary>Calls an Ajax method of the main frame as its client script does, in the site's session.</summary>
-        static string Ajax(Site site, string method)
-        {
-            var request = (HttpWebRequest)WebRequest.Create(Site.Root + "/ajax/MisFrame_Manage,WebCs.ashx?_method=" + method);
-            request.Method = "POST";
-            request.ContentType = "application/json; charset=utf-8";
-            request.Headers.Add("Cookie", "ASP.NET_SessionId=" + site.Cookie("ASP.NET_SessionId"));
-            byte[] body = Encoding.UTF8.GetBytes("[]");
-            using (Stream s = request.GetRequestStream()) s.Write(body, 0, body.Length);
-            return Site.Text((HttpWebResponse)request.GetResponse());
-        }
+        static string Ajax(Site site, string method) => site.Ajax("MisFrame_Manage,WebCs", method, "[]");
 
         static SqlConnection Open()
         {

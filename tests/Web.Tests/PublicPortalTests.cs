@@ -77,15 +77,6 @@ namespace Web.Tests
         }
 
         /// <summary>Calls an Ajax method of the portal as its client script does, in the site's session.</summary>
-        static string Ajax(Site site, string method, string args)
-        {
-            var request = (HttpWebRequest)WebRequest.Create(Site.Root + "/ajax/PublicFile_Default,Web.ashx?_method=" + method);
-            request.Method = "POST";
-            request.ContentType = "application/json; charset=utf-8";
-            request.Headers.Add("Cookie", "ASP.NET_SessionId=" + site.Cookie("ASP.NET_SessionId"));
-            byte[] body = Encoding.UTF8.GetBytes(args);
-            using (Stream s = request.GetRequestStream()) s.Write(body, 0, body.Length);
-            return Site.Text((HttpWebResponse)request.GetResponse());
-        }
+        static string Ajax(Site site, string method, string args) => site.Ajax("PublicFile_Default,Web", method, args);
     }
 }

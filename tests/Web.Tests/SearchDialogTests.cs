@@ -80,15 +80,6 @@ namespace Web.Tests
         }
 
         /// <summary>Calls an Ajax method of 043's form as its client script does, in the site's session.</summary>
-        string Ajax(string method, string args)
-        {
-            var request = (HttpWebRequest)WebRequest.Create(Site.Root + "/ajax/Search_Mfind,Web.ashx?_method=" + method);
-            request.Method = "POST";
-            request.ContentType = "application/json; charset=utf-8";
-            request.Headers.Add("Cookie", "ASP.NET_SessionId=" + site.Cookie("ASP.NET_SessionId"));
-            byte[] body = Encoding.UTF8.GetBytes(args);
-            using (Stream s = request.GetRequestStream()) s.Write(body, 0, body.Length);
-            return Site.Text((HttpWebResponse)request.GetResponse());
-        }
+        string Ajax(string method, string args) => site.Ajax("Search_Mfind,Web", method, args);
     }
 }

@@ -81,6 +81,18 @@ namespace Web.Tests
             body.Append(HttpUtility.UrlEncode(name)).Append('=').Append(HttpUtility.UrlEncode(value));
         }
 
+        /// <summary>Calls an Ajax method of a registered type (ajax/Type,Assembly.ashx) as a page's client script does, args its arguments as JSON.</summary>
+        public string Ajax(string type, string method, string args)
+        {
+            var request = (HttpWebRequest)WebRequest.Create(Root + "/ajax/" + type + ".ashx?_method=" + method);
+            request.Method = "POST";
+            request.ContentType = "application/json; charset=utf-8";
+            request.CookieContainer = cookies;
+            byte[] body = Encoding.UTF8.GetBytes(args);
+            using (Stream s = request.GetRequestStream()) s.Write(body, 0, body.Length);
+            return Text((HttpWebResponse)request.GetResponse());
+        }
+
         HttpWebResponse Send(string path, string form)
         {
             var request = (HttpWebRequest)WebRequest.Create(Root + path);
