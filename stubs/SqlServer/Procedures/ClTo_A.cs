@@ -157,5 +157,27 @@ namespace SqlServerStandIn
             c.CheckUser();
             c.Count(c.Exec("insert into CatalogRight (CID, UID, RightCode) values (@ID, @Uid, @SlRole) on conflict (CID, UID) do update set RightCode = excluded.RightCode"));
         }
+
+        /// <summary>
+        /// Cls_AutoTotalF: the entries under @CID made from @Sdate to @Edate (CreateDate), @TP 1 the
+        /// categories, 2 the folders ('#Folder'), counted by year and @TM: 1 security level, 2 retention
+        /// period, 3 creator (the owner's display name; @CreatorF given, only that one's).
+        /// </summary>
+        [Proc("AutoTotalF")]
+        static void AutoTotalF(ProcContext c)
+        {
+            c.CheckUser();
+            string kind = c.Long("TP") switch { 1 => ClTo_G.CategoryOnly, 2 => "Suffix = '#Folder'", _ => throw c.Raise("AutoTotalF: @TP " + c.Long("TP") + " is not written") };
+            string by = c.Long("TM") switch
+            {
+                1 => "ifnull((select Name from Mj where Mj.MjID = k.MjID), k.MjID) as 密级",
+                2 => "ifnull((select BGQX from BGQX where BGQX.ID = k.BGQX), k.BGQX) as 保管期限",
+                3 => "ifnull(u.CName, u.Name) as 创建者",
+                _ => throw c.Raise("AutoTotalF: @TM " + c.Long("TM") + " is not written")
+            };
+            c.Select(ClTo_G.Tree + "select strftime('%Y', k.CreateDate) as 年度, " + by + ", count(*) as 数量 from Catalog k left join Users u on u.UID = k.Owner " +
+                     "where k.ID in (select ID from tree) and k.ID <> @Node and " + kind.Replace("Suffix", "k.Suffix") + " and k.CreateDate between @Sdate and @Edate " +
+                     "and (@CreatorF is null or u.CName = @CreatorF or u.Name = @CreatorF) group by 1, 2 order by 1, 2", ("Node", c.Long("CID")));
+        }
     }
 }

@@ -240,5 +240,22 @@ namespace SqlServerStandIn
         /// </summary>
         [Proc("GetProp")]
         static void GetProp(ProcContext c) => c.Count(0);
+
+        /// <summary>
+        /// Cls_GetCategoryInfo (no operator): what lies under category @FolderID: CategoryCounts the
+        /// sub-categories (Suffix '#...' but '#Archive' and '#Folder'), CategoryCount the archives
+        /// ('#Archive'), FolderCount the folders ('#Folder'), ArchiveCount the files, FileCount their
+        /// extras (Files_Ext), Pages and Size (bytes) the files' sums (NULL when none).
+        /// </summary>
+        [Proc("GetCategoryInfo")]
+        static void GetCategoryInfo(ProcContext c) =>
+            c.Select(Tree + "select count(case when " + CategoryOnly + " then 1 end) as CategoryCounts, count(case when Suffix = '#Archive' then 1 end) as CategoryCount, " +
+                     "count(case when Suffix = '#Folder' then 1 end) as FolderCount, count(case when ifnull(Suffix, '') not like '#%' then 1 end) as ArchiveCount, " +
+                     "(select count(*) from Files_Ext where ID in (select ID from tree) and ID <> @Node) as FileCount, " +
+                     "sum(case when ifnull(Suffix, '') not like '#%' then Pages end) as Pages, sum(case when ifnull(Suffix, '') not like '#%' then Size end) as Size " +
+                     "from Catalog where ID in (select ID from tree) and ID <> @Node", ("Node", c["FolderID"]));
+
+        /// <summary>A catalogue entry that is a category: Suffix '#...', neither an archive nor a folder.</summary>
+        public const string CategoryOnly = "Suffix like '#%' and Suffix not in ('#Archive', '#Folder')";
     }
 }
