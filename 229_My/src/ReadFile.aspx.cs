@@ -267,7 +267,7 @@ public class File_ReadFile : System.Web.UI.Page, System.Web.SessionState.IRequir
         Response.Clear();
         Response.Charset = "GB2312";
         Response.HeaderEncoding = Encoding.GetEncoding("gb2312");
-        Response.AppendHeader("Content-Disposition:", Subject);
+        Response.AppendHeader("Content-Disposition", Subject);
         if ((Content == null | Microsoft.VisualBasic.Information.IsDBNull(Content)))
         {
             byte[] SendChar = new byte[] { 0 };

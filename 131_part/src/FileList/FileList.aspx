@@ -72,9 +72,9 @@
         }
         function meg(id) { document.getElementById("Meg").innerHTML = F.GetMeg(id).value; }
         function callDialog1(url, width, height) { window.open(url, "_blank", "width=" + width + ",height=" + height); }
+        // A file of an entry ("id|sequence"): 257's window, which shows it (229's ReadFile.aspx) under the entry's subject.
         function openfile(sv, db, id, suffix, win) {
-            var s = id.split("|");
-            window.open("../file/Download.aspx?Cid=" + s[0] + "&Sequence=" + s[1]);
+            window.open("../File/openFile.aspx?sv=" + encodeURIComponent(sv) + "&db=" + encodeURIComponent(db) + "&cid=" + encodeURIComponent(id));
         }
     </script>
 </body>

@@ -37,6 +37,10 @@
             getElById("List").innerHTML = html + "</table>";
         }
         function ShowMeg(id) { getElById("Meg").innerHTML = PublicFile_Default.GetMeg(id).value; }
+        // A file of the entry's details ("id|sequence"): 257's window, which shows it (229's ReadFile.aspx) under the entry's subject.
+        function openfile(sv, db, id, suffix, win) {
+            window.open("../File/openFile.aspx?sv=" + encodeURIComponent(sv) + "&db=" + encodeURIComponent(db) + "&cid=" + encodeURIComponent(id));
+        }
         // The login (036, ../UsbKey/PassWLogin.aspx) in a dialog frame: after it, it reloads this page and calls closeWin.
         function LoginPage() {
             getElById("LoginFrame").src = "../UsbKey/PassWLogin.aspx";

@@ -89,16 +89,16 @@ namespace SqlServerStandIn
         }
 
         /// <summary>
-        /// Cls_GetFileContent: the stored content (ConTent) of entry @CID: @TableName Files its own,
-        /// Files_Ext its extra number @ID (",###<image id>" after the name is not kept apart here).
+        /// Cls_GetFileContent: the stored content (ConTent) of entry @CID with the entry's Subject and Suffix (extras keep
+        /// no name): @TableName Files its own, Files_Ext its extra number @ID (",###<image id>" after the name is not kept apart here).
         /// </summary>
         [Proc("GetFileContent")]
         static void GetFileContent(ProcContext c)
         {
             c.CheckUser();
             var table = ProcContext.PasswordPart(c.Str("TableName")).Trim();
-            if (table.Equals("Files", StringComparison.OrdinalIgnoreCase)) c.Select("select ID, ConTent from Files where ID = @CID");
-            else if (table.Equals("Files_Ext", StringComparison.OrdinalIgnoreCase)) c.Select("select ID, Sequence, ConTent from Files_Ext where ID = @CID and Sequence = @ID");
+            if (table.Equals("Files", StringComparison.OrdinalIgnoreCase)) c.Select("select f.ID, k.Subject, k.Suffix, f.ConTent from Files f left join Catalog k on k.ID = f.ID where f.ID = @CID");
+            else if (table.Equals("Files_Ext", StringComparison.OrdinalIgnoreCase)) c.Select("select e.ID, e.Sequence, k.Subject, k.Suffix, e.ConTent from Files_Ext e left join Catalog k on k.ID = e.ID where e.ID = @CID and e.Sequence = @ID");
             else throw c.Raise("GetFileContent: no table " + table);
         }
 
@@ -240,5 +240,13 @@ namespace SqlServerStandIn
         /// </summary>
         [Proc("GetProp")]
         static void GetProp(ProcContext c) => c.Count(0);
+
+        /// <summary>Cls_GetMail_Attach: the attachments of batch @Batch of process mail @CID (@Sequence 0), or its attachment @Sequence.</summary>
+        [Proc("GetMail_Attach")]
+        static void GetMail_Attach(ProcContext c)
+        {
+            c.CheckUser();
+            c.Select("select * from Mail_Attach where CID = @CID and Batch = @Batch and (@Sequence = 0 or Sequence = @Sequence) order by Sequence, ID");
+        }
     }
 }
