@@ -319,6 +319,34 @@ Public Class ClsPub
         r.ID = id
         Return r.ClearRole(cn)
     End Function
+    ''' <summary>The network's description: the system parameter gAllNet.</summary>
+    Public Function getNetDesc(ByVal cn As SqlConnection) As String
+        Return getSysP(cn, "gAllNet")
+    End Function
+    ''' <summary>The servers (Name, Description) seen from server sv; name empty gives them all.</summary>
+    Public Function getServers(ByVal cn As SqlConnection, ByVal uid As Integer, ByVal psw As String, ByVal sv As String, ByVal name As String) As DataTable
+        Dim s As New ClTo_G.Cls_GetServers
+        s.OperationUid = uid
+        s.Password = psw
+        s.LocalServerName = sv
+        s.Name = name
+        Return s.GetServers(cn)
+    End Function
+    ''' <summary>The path (\subject\...) of catalogue entry cid, for the user of the session.</summary>
+    Public Function getPath(ByVal cn As SqlConnection, ByVal cid As Long) As String
+        Dim p As New ClTo_G.Cls_GetAllPath
+        p.OperationUid = OperationUid
+        p.Password = Password
+        p.CID = cid
+        Return p.GetAllPath(cn)
+    End Function
+    ''' <summary>The Suffix of catalogue entry cid (#Tpls, #RecycleBin, ... for a folder).</summary>
+    Public Function getSuffix(ByVal cn As SqlConnection, ByVal cid As Long) As String
+        Gca.OperationUid = OperationUid
+        Gca.Password = Password
+        Gca.CID = cid
+        Return Gca.GetCatalog(cn).Rows(0)("Suffix").ToString()
+    End Function
     ''' <summary>The entries of a catalogue; fromSeq -888 lists every ID under it.</summary>
     Public Function getCategory(ByVal cn As SqlConnection, ByVal uid As Integer, ByVal psw As String, ByVal cid As Long, ByVal fromSeq As Short) As DataTable
         Dim c As New ClTo_O.Cls_OpenCategory

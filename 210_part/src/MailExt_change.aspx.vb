@@ -17,7 +17,7 @@ Partial Class ProcessMail_MailExt_change
         Dim ItemX As Integer = Convert.ToInt64(dt.Rows(0)("Id"))
         Dim ExtendName As String = file.PostedFile.FileName.Substring(file.PostedFile.FileName.LastIndexOf("."))
         Dim conn = M.GetSqlDBconn
-        ClToMod.rsToBin(fStream, ItemX, M.UserUID, ExtendName, "Mail_Attach", conn, "", Request.QueryString("SequenceX"))
+        ClToMod.rsToBin(fStream, ItemX, M.UserUID, ExtendName, "Mail_Attach", conn, "", CShort(Request.QueryString("SequenceX")))
         conn.Close()
         Response.Write("<script>parent.GetdialogArguments().document.getElementById('Submit').click();parent.closeWin();</script>")
         Response.End()

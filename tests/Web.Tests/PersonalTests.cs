@@ -135,6 +135,31 @@ namespace Web.Tests
             return With(cn => add.AddMailTo(ref cn));
         }
 
+        /// <summary>Catalogue entry <paramref name="id"/> as getcatalog gives it (ArchiveNo, MjID, BGQX ...).</summary>
+        public static DataRow Entry(long id)
+        {
+            var get = new Cls_GetCatalog { OperationUid = Admin, Password = Hash("admin"), CID = id };
+            return With(cn => get.GetCatalog(ref cn)).Rows[0];
+        }
+
+        /// <summary>Adds an attachment (its content <paramref name="content"/>) to batch 1 of process mail <paramref name="mail"/>, as the mail's attachment dialog does; gives its Sequence.</summary>
+        public static short AddMailAttach(long mail, string subject, byte[] content)
+        {
+            var add = new Cls_AddMail_Attach { OperationUid = Admin, Password = Hash("admin"), CID = mail, Batch = 1, Subject = subject, Suffix = ".txt", Size = content.Length, FileDate = DateTime.Now };
+            return With(cn =>
+            {
+                DataRow row = add.AddMail_Attach(ref cn).Rows[0];
+                ZaltaTro.ClToMod.rsToBin(new System.IO.MemoryStream(content), Convert.ToInt64(row["ID"]), Admin, ".txt", "Mail_Attach", cn, "", Convert.ToInt16(row["Sequence"]));
+                return Convert.ToInt16(row["Sequence"]);
+            });
+        }
+
+        /// <summary>The content of attachment <paramref name="sequence"/> of batch 1 of process mail <paramref name="mail"/>.</summary>
+        public static byte[] MailAttachContent(long mail, short sequence)
+        {
+            return With(cn => (byte[])new SqlCommand("select ConTent from Mail_Attach where CID = @CID and Batch = 1 and Sequence = @Sequence", cn) { Parameters = { new SqlParameter("@CID", mail), new SqlParameter("@Sequence", sequence) } }.ExecuteScalar());
+        }
+
         /// <summary>Sets a system parameter as the administrator does; the value it had comes back when the result is disposed.</summary>
         public static IDisposable SysPara(string name, string value)
         {

@@ -35,6 +35,32 @@ namespace Web.Tests
             return Send(path, body.ToString());
         }
 
+        /// <summary>Posts the page's form back as multipart/form-data, as a form with a file box does: its hidden fields, the button and the file.</summary>
+        public HttpWebResponse PostFile(string path, string page, string button, string value, string fileField, string fileName, byte[] content)
+        {
+            string b = "----" + System.Guid.NewGuid().ToString("N");
+            var body = new MemoryStream();
+            void Part(string head, byte[] data)
+            {
+                byte[] h = Encoding.UTF8.GetBytes("--" + b + "\r\nContent-Disposition: form-data; " + head + "\r\n\r\n");
+                body.Write(h, 0, h.Length); body.Write(data, 0, data.Length); body.Write(new byte[] { 13, 10 }, 0, 2);
+            }
+            foreach (Match m in Regex.Matches(page, "<input type=\"hidden\" name=\"([^\"]+)\" id=\"[^\"]*\" value=\"([^\"]*)\""))
+                Part("name=\"" + m.Groups[1].Value + "\"", Encoding.UTF8.GetBytes(HttpUtility.HtmlDecode(m.Groups[2].Value)));
+            Part("name=\"" + button + "\"", Encoding.UTF8.GetBytes(value));
+            Part("name=\"" + fileField + "\"; filename=\"" + fileName + "\"\r\nContent-Type: application/octet-stream", content);
+            byte[] end = Encoding.UTF8.GetBytes("--" + b + "--\r\n");
+            body.Write(end, 0, end.Length);
+            var request = (HttpWebRequest)WebRequest.Create(Root + path);
+            request.CookieContainer = cookies;
+            request.AllowAutoRedirect = false;
+            request.Method = "POST";
+            request.ContentType = "multipart/form-data; boundary=" + b;
+            using (Stream s = request.GetRequestStream()) body.WriteTo(s);
+            try { return (HttpWebResponse)request.GetResponse(); }
+            catch (WebException e) when (e.Response != null) { return (HttpWebResponse)e.Response; }
+        }
+
         /// <summary>Logs in as the seeded administrator (admin/admin); throws when the login page refuses.</summary>
         public void LoginAsAdmin()
         {

@@ -157,5 +157,16 @@ namespace SqlServerStandIn
             c.CheckUser();
             c.Count(c.Exec("insert into CatalogRight (CID, UID, RightCode) values (@ID, @Uid, @SlRole) on conflict (CID, UID) do update set RightCode = excluded.RightCode"));
         }
+    
+
+        /// <summary>Cls_AddMail_Attach: a new attachment (@Subject, @Suffix, @Size, @FileDate) of batch @Batch of process mail @CID, numbered (Sequence) after the batch's last; gives its row (ID, Sequence), the content comes by WriteFile.</summary>
+        [Proc("AddMail_Attach")]
+        static void AddMail_Attach(ProcContext c)
+        {
+            c.CheckUser();
+            c.Exec("insert into Mail_Attach (CID, Batch, Sequence, Subject, Suffix, Size, FileDate) values (@CID, @Batch, " +
+                   "(select ifnull(max(Sequence), 0) + 1 from Mail_Attach where CID = @CID and Batch = @Batch), @Subject, @Suffix, @Size, @Date)", ("Date", DateOf(c.Str("FileDate"))));
+            c.Select("select ID, Sequence from Mail_Attach where ID = @New", ("New", c.LastId()));
+        }
     }
 }

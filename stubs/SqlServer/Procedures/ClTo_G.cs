@@ -240,5 +240,22 @@ namespace SqlServerStandIn
         /// </summary>
         [Proc("GetProp")]
         static void GetProp(ProcContext c) => c.Count(0);
+    
+
+        /// <summary>Cls_GetServers (@LocalServerName, @Name): the servers (Name, Description); the stand-in is the one server, @Name or else @LocalServerName, without a description.</summary>
+        [Proc("getservers")]
+        static void GetServers(ProcContext c)
+        {
+            c.CheckUser();
+            c.Select("select coalesce(nullif(@Name, ''), @LocalServerName) as Name, '' as Description");
+        }
+
+        /// <summary>Cls_GetMail_Attach: the attachments (Id, Subject, Suffix, Size, FileDate) of batch @Batch of process mail @CID; @Sequence above 0 only that one.</summary>
+        [Proc("GetMail_Attach")]
+        static void GetMail_Attach(ProcContext c)
+        {
+            c.CheckUser();
+            c.Select("select ID as Id, CID, Batch, Sequence, Subject, Suffix, Size, FileDate from Mail_Attach where CID = @CID and Batch = @Batch and (@Sequence = 0 or Sequence = @Sequence) order by Sequence, ID");
+        }
     }
 }

@@ -1,5 +1,5 @@
 // Stands in for SQL Server: the stored procedures that ZaltaTro's module ClTo_U calls (password change,
-// system parameters, the state of a process mail's step).
+// system parameters, the state of a process mail's step, archive numbers).
 namespace SqlServerStandIn
 {
     static class ClTo_U
@@ -40,6 +40,33 @@ namespace SqlServerStandIn
         {
             c.CheckUser();
             c.Count(0);
+        }
+    
+
+        /// <summary>
+        /// Cls_UpdateMode, @Mode 55 or 60 (205 gdbh.aspx): the files (not the folders) of category @CID are
+        /// given new archive numbers (ArchiveNo): a prefix (55: the one sent; 60: the category's own ArchiveNo),
+        /// the joint (LJFS_JH 1 '-', 2 '/', 3 '.', else none) and their number, 1 up, padded to Ws_JH digits,
+        /// numbered by FileDate (BHFS_JH 1), Subject (2) or as made. The settings come after ",###" in @Pslwd
+        /// (Suff_GD,Ws_JH,LJFS_JH,BHFS_JH). Gives the row count.
+        /// </summary>
+        [Proc("UpdateMode")]
+        static void UpdateMode(ProcContext c)
+        {
+            c.CheckUser();
+            string pslwd = c.Str("Pslwd") ?? "";
+            var set = (pslwd.Contains(",###") ? pslwd.Substring(pslwd.IndexOf(",###", System.StringComparison.Ordinal) + 4) : "").Split(',');
+            string Set(int i) => i < set.Length ? set[i] : "";
+            long mode = c.Long("Mode");
+            if (mode != 55 && mode != 60) throw c.Raise("UpdateMode: mode " + mode);
+            string prefix = mode == 60 ? c.Scalar("select ifnull(ArchiveNo, '') from Catalog where ID = @CID") as string ?? "" : Set(0);
+            string joint = Set(2) switch { "1" => "-", "2" => "/", "3" => ".", _ => "" };
+            int digits = int.TryParse(Set(1), out var d) && d > 0 && d < 20 ? d : 1;
+            string order = Set(3) switch { "1" => "FileDate, ID", "2" => "Subject, ID", _ => "ID" };
+            var files = c.Query("select ID from Catalog where PID = @CID and ifnull(Suffix, '') not like '#%' order by " + order).Rows;
+            for (int n = 0; n < files.Count; n++)
+                c.Exec("update Catalog set ArchiveNo = @No where ID = @File", ("No", prefix + joint + (n + 1).ToString().PadLeft(digits, '0')), ("File", files[n][0]));
+            c.Count(files.Count);
         }
     }
 }
