@@ -179,5 +179,16 @@ namespace SqlServerStandIn
                      "where k.ID in (select ID from tree) and k.ID <> @Node and " + kind.Replace("Suffix", "k.Suffix") + " and k.CreateDate between @Sdate and @Edate " +
                      "and (@CreatorF is null or u.CName = @CreatorF or u.Name = @CreatorF) group by 1, 2 order by 1, 2", ("Node", c.Long("CID")));
         }
+
+
+        /// <summary>Cls_AddMail_Attach: a new attachment (@Subject, @Suffix, @Size, @FileDate) of batch @Batch of process mail @CID, numbered (Sequence) after the batch's last; gives its row (ID, Sequence), the content comes by WriteFile.</summary>
+        [Proc("AddMail_Attach")]
+        static void AddMail_Attach(ProcContext c)
+        {
+            c.CheckUser();
+            c.Exec("insert into Mail_Attach (CID, Batch, Sequence, Subject, Suffix, Size, FileDate) values (@CID, @Batch, " +
+                   "(select ifnull(max(Sequence), 0) + 1 from Mail_Attach where CID = @CID and Batch = @Batch), @Subject, @Suffix, @Size, @Date)", ("Date", DateOf(c.Str("FileDate"))));
+            c.Select("select ID, Sequence from Mail_Attach where ID = @New", ("New", c.LastId()));
+        }
     }
 }

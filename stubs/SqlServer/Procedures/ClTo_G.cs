@@ -265,5 +265,13 @@ namespace SqlServerStandIn
             c.CheckUser();
             c.Select("select * from Mail_Attach where CID = @CID and Batch = @Batch and (@Sequence = 0 or Sequence = @Sequence) order by Sequence, ID");
         }
+
+        /// <summary>Cls_GetServers (@LocalServerName, @Name): the servers (Name, Description); the stand-in is the one server, @Name or else @LocalServerName, without a description.</summary>
+        [Proc("getservers")]
+        static void GetServers(ProcContext c)
+        {
+            c.CheckUser();
+            c.Select("select coalesce(nullif(@Name, ''), @LocalServerName) as Name, '' as Description");
+        }
     }
 }
