@@ -1,6 +1,6 @@
 Imports System.Data.SqlClient
 
-Partial Class Property_mireMexCardsTest
+Partial Public Class Property_mireMexCardsTest
     Inherits System.Web.UI.Page
 
     Private clpub As New ClsPub

@@ -40,7 +40,7 @@ Partial Class Property_Card_OW
             If irs = 0 Then
                 rd.Checked = True
             End If
-            rd.Attributes.Add("onclick", "Rdchange(this.value)")
+            rd.Attributes.Add("onclick", "Rdchange('" & Wvalue(irs) & "')")
             rd.Attributes.Add("value", Wvalue(irs))
             TDItem.Controls.Add(rd)
         Next

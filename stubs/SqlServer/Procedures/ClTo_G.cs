@@ -240,5 +240,29 @@ namespace SqlServerStandIn
         /// </summary>
         [Proc("GetProp")]
         static void GetProp(ProcContext c) => c.Count(0);
+    
+
+        /// <summary>Cls_GetState (@ID): the states of an entry or a process step (ID, StateName, OFR, PSR).</summary>
+        [Proc("GetState")]
+        static void GetState(ProcContext c) => c.Select("select ID, StateName, OFR, PSR from State order by ID");
+
+        /// <summary>Cls_GetRelaSele (@CID): the categories (ID, Subject) that entry @CID's relation (Rela "prefix#ID*info") can name.</summary>
+        [Proc("GetRelaSele")]
+        static void GetRelaSele(ProcContext c) => c.Select("select ID, Subject from Catalog where Suffix = '#Category' order by ID");
+
+        /// <summary>Cls_GetGoodsMaxMin: the stock limits (maxquantity, minquantity) of goods entry @CID, none when unset.</summary>
+        [Proc("GetGoodsMaxMin")]
+        static void GetGoodsMaxMin(ProcContext c)
+        {
+            c.CheckUser();
+            c.Select("select MaxQuantity as maxquantity, MinQuantity as minquantity from GoodsMaxMin where CID = @CID");
+        }
+
+        /// <summary>
+        /// Cls_GetOtherFieldRefer (@CID): where folder @CID takes its extra fields from (fromcid); no extra-field
+        /// tables are kept, so no row comes and the folder itself is taken.
+        /// </summary>
+        [Proc("GetOtherFieldRefer")]
+        static void GetOtherFieldRefer(ProcContext c) => c.Select("select null as fromcid where 0");
     }
 }
