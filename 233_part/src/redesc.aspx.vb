@@ -2,7 +2,7 @@ Imports ZaltaTro.ClTo_U
 Imports ZaltaTro.ClTo_R
 Imports system.Data.SqlClient
 
-Partial Class Def_ReDesc
+Partial Public Class Def_ReDesc
     Inherits System.Web.UI.Page
     Dim clPub As New ClsPub
     Private myconn As SqlConnection

@@ -5,7 +5,7 @@ Imports GARRAVEX
 Imports GARRAVEX.UserConn
 Imports System.Data.SqlClient
 
-Partial Class File_getImgData
+Partial Public Class File_getImgData
     Inherits System.Web.UI.Page
 
     Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load

@@ -1,7 +1,7 @@
 Imports System.Web
 Imports System.Web.UI
 
-Partial Class FileBox_Download
+Partial Public Class FileBox_Download
     Inherits System.Web.UI.Page    '鉴于性能考虑默认实现了SessionState 对资源下载一般是大数据，因不需要Session,所有一定要实现 IRequiresSessionState 避免页面Session独享造成下载的效率问题,
     'asp.net 2
     Implements System.Web.SessionState.IRequiresSessionState

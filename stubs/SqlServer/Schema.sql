@@ -156,3 +156,22 @@ CREATE TABLE IF NOT EXISTS Mj (
 CREATE TABLE IF NOT EXISTS BGQX (
     ID INT NOT NULL PRIMARY KEY, BGQX VARCHAR(50)
 );
+
+-- The descriptions given to servers and databases (ReDescribeServer, ReDescribeDataBase; getdbname gives them).
+CREATE TABLE IF NOT EXISTS Servers (
+    Name VARCHAR(128) NOT NULL COLLATE NOCASE PRIMARY KEY, Description VARCHAR(255)
+);
+CREATE TABLE IF NOT EXISTS DataBases (
+    ServerName VARCHAR(128) NOT NULL COLLATE NOCASE, DataBaseName VARCHAR(128) NOT NULL COLLATE NOCASE, Description VARCHAR(255),
+    PRIMARY KEY (ServerName, DataBaseName)
+);
+
+-- The pictures of a daybook entry or mail (rsToBin into DAYBOOKIMG: Batch the picture's number, ImgID its name
+-- from Temp) and each user's script (his signature picture, QuatatixUserScript, ID the user), read by getImgData.
+CREATE TABLE IF NOT EXISTS DayBookImg (
+    ID BIGINT NOT NULL, Batch INT NOT NULL, ImgID VARCHAR(50), Suffix VARCHAR(50), ConTent BLOB,
+    PRIMARY KEY (ID, Batch)
+);
+CREATE TABLE IF NOT EXISTS QuatatixUserScript (
+    ID INT NOT NULL PRIMARY KEY, Suffix VARCHAR(50), ConTent BLOB
+);

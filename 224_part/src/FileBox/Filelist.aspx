@@ -21,11 +21,14 @@
                 var r = list.Rows[i], folder = String(r.Suffix).charAt(0) == "#";
                 html += "<tr><td><input type='checkbox' name='Cid' value='" + r.ID + "'></td><td><a href='" +
                     (folder ? "#' onclick='AllLoad_1(" + r.ID + ");return false;'" : "../File/readfile.aspx?CID=" + r.ID + "' target='_blank'") +
-                    ">" + Html(r.Subject) + "</a></td><td>" + Html(folder ? "" : r.Suffix) + "</td><td>" + (r.FileDate ? r.FileDate.toLocaleDateString() : "") + "</td></tr>";
+                    ">" + Html(r.Subject) + "</a></td><td>" + Html(folder ? "" : r.Suffix) + "</td><td>" + (r.FileDate ? r.FileDate.toLocaleDateString() : "") +
+                    "</td><td>" + (folder ? "" : "<a href='Download.aspx?CID=" + r.ID + "&Sequence=0&Login=" + LoginStr() + "'>下载</a>") + "</td></tr>";
             }
             getElById("List").innerHTML = "<table>" + html + "</table>";
             getElById("CatalogMber").innerText = list.Rows.length;
         }
+        // 253 Download.aspx logs in from Login (GetLoginStr), as a download tool that has no session does.
+        function LoginStr() { return window.Login || (window.Login = FileBox_Filelist.GetLoginStr().value); }
         function Html(s) { var d = document.createElement("div"); d.innerText = s == null ? "" : s; return d.innerHTML; }
         function Checked() {
             var ids = [], boxes = document.getElementsByName("Cid");

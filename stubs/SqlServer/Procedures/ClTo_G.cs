@@ -90,7 +90,8 @@ namespace SqlServerStandIn
 
         /// <summary>
         /// Cls_GetFileContent: the stored content (ConTent) of entry @CID: @TableName Files its own,
-        /// Files_Ext its extra number @ID (",###<image id>" after the name is not kept apart here).
+        /// Files_Ext its extra number @ID, DayBookImg the pictures of daybook @CID (@ID 0: all; else that
+        /// batch); ",###<image id>" after the name is not kept apart here (getImgData picks by ImgID).
         /// </summary>
         [Proc("GetFileContent")]
         static void GetFileContent(ProcContext c)
@@ -99,6 +100,7 @@ namespace SqlServerStandIn
             var table = ProcContext.PasswordPart(c.Str("TableName")).Trim();
             if (table.Equals("Files", StringComparison.OrdinalIgnoreCase)) c.Select("select ID, ConTent from Files where ID = @CID");
             else if (table.Equals("Files_Ext", StringComparison.OrdinalIgnoreCase)) c.Select("select ID, Sequence, ConTent from Files_Ext where ID = @CID and Sequence = @ID");
+            else if (table.Equals("DayBookImg", StringComparison.OrdinalIgnoreCase)) c.Select("select ID, Batch, ImgID, Suffix, ConTent from DayBookImg where ID = @CID and (@ID = 0 or Batch = @ID) order by Batch");
             else throw c.Raise("GetFileContent: no table " + table);
         }
 
@@ -167,7 +169,8 @@ namespace SqlServerStandIn
 
         /// <summary>
         /// Cls_GetDbName: the databases of server @ServerName (this stand-in, under the name the caller
-        /// gives it), master aside; @DatabaseName, when given, only that one. No description is kept.
+        /// gives it), master aside; @DatabaseName, when given, only that one, each with the description
+        /// ReDescribeDataBase gave it (else empty).
         /// </summary>
         [Proc("getdbname")]
         static void GetDbName(ProcContext c)
@@ -177,7 +180,8 @@ namespace SqlServerStandIn
             var names = new Store(System.IO.Path.GetDirectoryName(c.Db.DataSource)).Names()
                 .Where(n => !Store.IsMaster(n) && (db == "" || string.Equals(n, db, StringComparison.OrdinalIgnoreCase))).ToList();
             string sql = "select @ServerName as ServerName, '' as DataBaseName, '' as Description where 0";
-            for (int i = 0; i < names.Count; i++) sql += " union all select @ServerName, @n" + i + ", ''";
+            for (int i = 0; i < names.Count; i++)
+                sql += " union all select @ServerName, @n" + i + ", ifnull((select Description from DataBases where ServerName = @ServerName and DataBaseName = @n" + i + "), '')";
             c.Select(sql, names.Select((n, i) => ("n" + i, (object)n)).ToArray());
         }
 
@@ -240,5 +244,13 @@ namespace SqlServerStandIn
         /// </summary>
         [Proc("GetProp")]
         static void GetProp(ProcContext c) => c.Count(0);
+
+        /// <summary>Cls_GetUserScript: the operator's script, his signature picture (QuatatixUserScript: Suffix, Content), none when he has none.</summary>
+        [Proc("GetUserScript")]
+        static void GetUserScript(ProcContext c)
+        {
+            c.CheckUser();
+            c.Select("select ID, Suffix, ConTent as Content from QuatatixUserScript where ID = @OperationUid");
+        }
     }
 }

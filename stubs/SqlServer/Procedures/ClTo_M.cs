@@ -1,4 +1,5 @@
-// Stands in for SQL Server: the stored procedures that ZaltaTro's module ClTo_M calls (menu rights, a mail's attachments).
+// Stands in for SQL Server: the stored procedures that ZaltaTro's module ClTo_M calls (menu rights, a mail's attachments,
+// moving an entry).
 using System.Text.RegularExpressions;
 
 namespace SqlServerStandIn
@@ -33,6 +34,22 @@ namespace SqlServerStandIn
             string where = c.UserOk() ? "(@Kind is null or upper(Kind) = @Kind) and (@RightCode = 0 or No = @RightCode) and (NeedRight = 0 or (NeedRight & @Rights) <> 0)" : "0";
             c.Select("select No, Name, case when AdminOnly = 0 or @Admin = 1 then 1 else 0 end as Enable, 1 as Visible, Sequence from Menu where " + where + " order by No",
                 ("Kind", kind.Success ? kind.Groups[1].Value.ToUpperInvariant() : null), ("Admin", c.IsSysAdmin() ? 1 : 0), ("Rights", ClTo_G.Rights(c, c["CID"])));
+        }
+
+        /// <summary>
+        /// Cls_MoveCatalog (@FromServerName, @FromDatabaseName: this database): entry @FromID goes under folder
+        /// @ToID (0: the top), its tier (and those below it) following; refused into itself or below itself,
+        /// or under what is no folder. @State (9) is not needed here. Gives the entry moved.
+        /// </summary>
+        [Proc("MoveCatalog")]
+        static void MoveCatalog(ProcContext c)
+        {
+            c.CheckUser();
+            if (c.Long("ToID") != 0 && c.Scalar("select 1 from Catalog where ID = @ToID and Suffix like '#%'") == null) throw c.Raise("目标不是目录");
+            if (c.Scalar(ClTo_G.Tree + "select 1 from tree where ID = @ToID", ("Node", c["FromID"])) != null) throw c.Raise("不能移动到自身或其下级目录中");
+            c.Exec(ClTo_G.Tree + "update Catalog set Tier = Tier - (select Tier from Catalog where ID = @FromID) + ifnull((select Tier from Catalog where ID = @ToID), 0) + 1 where ID in (select ID from tree)", ("Node", c["FromID"]));
+            c.Exec("update Catalog set PID = @ToID where ID = @FromID");
+            c.Select("select * from Catalog where ID = @FromID");
         }
     }
 }

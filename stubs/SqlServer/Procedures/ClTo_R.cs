@@ -1,5 +1,5 @@
 // Stands in for SQL Server: the stored procedures that ZaltaTro's module ClTo_R calls (changing one field
-// of an entry, reading a slice of an entry's content).
+// of an entry, reading a slice of an entry's content, describing a server or database, the tier index).
 using System;
 using System.Linq;
 
@@ -35,6 +35,32 @@ namespace SqlServerStandIn
             if (table.Equals("Files", StringComparison.OrdinalIgnoreCase)) c.Select(Slice + "Files where ID = @CID");
             else if (table.Equals("Files_Ext", StringComparison.OrdinalIgnoreCase)) c.Select(Slice + "Files_Ext where ID = @CID and Sequence = @ID");
             else throw c.Raise("ReadFileContent: no table " + table);
+        }
+
+        /// <summary>Cls_ReDescribeServer: server @Name takes the description @Description; a system administrator's job. Gives the row count.</summary>
+        [Proc("ReDescribeServer")]
+        static void ReDescribeServer(ProcContext c)
+        {
+            if (!c.IsSysAdmin()) throw c.Raise("只有系统管理员可以修改描述");
+            c.Count(c.Exec("insert into Servers (Name, Description) values (@Name, @Description) on conflict (Name) do update set Description = excluded.Description"));
+        }
+
+        /// <summary>Cls_ReDescribeDataBase: database @DatabaseName of server @ServerName takes the description @Description (getdbname gives it); a system administrator's job.</summary>
+        [Proc("ReDescribeDataBase")]
+        static void ReDescribeDataBase(ProcContext c)
+        {
+            if (!c.IsSysAdmin()) throw c.Raise("只有系统管理员可以修改描述");
+            c.Count(c.Exec("insert into DataBases (ServerName, DataBaseName, Description) values (@ServerName, @DatabaseName, @Description) " +
+                           "on conflict (ServerName, DataBaseName) do update set Description = excluded.Description"));
+        }
+
+        /// <summary>Cls_ReTier: rebuilds the tier index of the database: each entry's Tier is its depth (1 at the top, under PID 0). Gives the row count.</summary>
+        [Proc("ReTier")]
+        static void ReTier(ProcContext c)
+        {
+            c.CheckUser();
+            c.Count(c.Exec("with recursive t(ID, Tier) as (select ID, 1 from Catalog where PID = 0 union all select k.ID, t.Tier + 1 from Catalog k join t on k.PID = t.ID) " +
+                           "update Catalog set Tier = (select Tier from t where t.ID = Catalog.ID) where ID in (select ID from t)"));
         }
     }
 }

@@ -19,10 +19,16 @@ namespace SqlServerStandIn
             var columns = c.Query("select name from pragma_table_info(@Table)", ("Table", name[0].Trim())).Rows.Select(r => (string)r[0]).ToList();
             if (!columns.Contains("ConTent", StringComparer.OrdinalIgnoreCase)) throw c.Raise("WriteFile: no table " + name[0]);
             string table = "\"" + name[0].Trim() + "\"", seq = columns.Contains("Sequence", StringComparer.OrdinalIgnoreCase) ? " and Sequence = @Seq" : "";
+            // A table with a Batch column (DAYBOOKIMG: a picture of a daybook) keeps a row per batch.
+            string batch = columns.Contains("Batch", StringComparer.OrdinalIgnoreCase) ? " and Batch = @Batch" : "";
             var content = ("Seq", (object)(name.Length > 1 ? long.Parse(name[1]) : 0L));
             const string from = "(select content from filetemp where id = @ID and Batch = @Batch)";
-            if (c.Exec("update " + table + " set ConTent = " + from + " where ID = @ID" + seq, content) == 0)
-                c.Exec("insert into " + table + " (ID, " + (seq == "" ? "" : "Sequence, ") + "ConTent) values (@ID, " + (seq == "" ? "" : "@Seq, ") + from + ")", content);
+            if (c.Exec("update " + table + " set ConTent = " + from + " where ID = @ID" + seq + batch, content) == 0)
+                c.Exec("insert into " + table + " (ID, " + (seq == "" ? "" : "Sequence, ") + (batch == "" ? "" : "Batch, ") + "ConTent) values (@ID, " +
+                       (seq == "" ? "" : "@Seq, ") + (batch == "" ? "" : "@Batch, ") + from + ")", content);
+            // Where the table keeps them: the type (Suffix) and the picture's name that rsToBin gives in Temp (ImgID).
+            foreach (var (column, temp) in new[] { ("Suffix", "Suffix"), ("ImgID", "Temp") }.Where(k => columns.Contains(k.Item1, StringComparer.OrdinalIgnoreCase)))
+                c.Exec("update " + table + " set " + column + " = (select " + temp + " from filetemp where id = @ID and Batch = @Batch) where ID = @ID" + seq + batch, content);
             if (name[0].Trim().Equals("Files", StringComparison.OrdinalIgnoreCase))
                 c.Exec("update Catalog set Size = (select size from filetemp where id = @ID and Batch = @Batch) where ID = @ID");
             c.Count(c.Exec("delete from filetemp where id = @ID and Batch = @Batch"));
