@@ -58,6 +58,7 @@ Partial Class File_XMLHTTP
                 Me.tdbcon = Sys.cnQuatatix
                 uid = ClsPub.OperationUid
                 psw = ClsPub.Password
+                Response.Cookies.Set(Request.Cookies("login"))
                 Response.Cookies("login").Values("x5") = ClsPub.EncryptDES(uid, "YOUR_KEY")
                 gPathXml(cid, uid, psw, Me.tdbcon)
                 If Not (tdbcon Is Nothing) Then
@@ -111,7 +112,7 @@ Partial Class File_XMLHTTP
                         readsize = fileSize
                     End If
                     Array.Copy(filedata, fileindex, tempdata, 0, readsize)
-                    Response.OutputStream.Write(tempdata, 0, tempdata.Length - 1)
+                    Response.OutputStream.Write(tempdata, 0, readsize)
                     Response.Flush()
                     fileSize = fileSize - readsize
                     fileindex = fileindex + readsize

@@ -156,3 +156,14 @@ CREATE TABLE IF NOT EXISTS Mj (
 CREATE TABLE IF NOT EXISTS BGQX (
     ID INT NOT NULL PRIMARY KEY, BGQX VARCHAR(50)
 );
+
+-- A person entry's photo (rsToBin into personphoto from the entry's header, DelFile takes it away).
+CREATE TABLE IF NOT EXISTS personphoto (
+    ID BIGINT NOT NULL PRIMARY KEY,
+    ConTent BLOB
+);
+
+-- The stock limits of a goods entry (GetGoodsMaxMin).
+CREATE TABLE IF NOT EXISTS GoodsMaxMin (
+    CID BIGINT NOT NULL PRIMARY KEY, MaxQuantity INT, MinQuantity INT
+);

@@ -35,6 +35,25 @@ namespace Web.Tests
             return Send(path, body.ToString());
         }
 
+        /// <summary>
+        /// Posts the page's form back as a form with a file box does (multipart/form-data): its hidden fields, the
+        /// fields given and the file's bytes under fileField, named fileName.
+        /// </summary>
+        public HttpWebResponse PostFile(string path, string page, string fileField, string fileName, byte[] file, NameValueCollection fields = null)
+        {
+            string boundary = "----" + System.Guid.NewGuid().ToString("N");
+            var body = new MemoryStream();
+            System.Action<string, string> part = (head, text) => { byte[] b = Encoding.UTF8.GetBytes("--" + boundary + "\r\nContent-Disposition: form-data; " + head + "\r\n\r\n" + text); body.Write(b, 0, b.Length); };
+            foreach (Match m in Regex.Matches(page, "<input type=\"hidden\" name=\"([^\"]+)\" id=\"[^\"]*\" value=\"([^\"]*)\""))
+                if (fields == null || fields[m.Groups[1].Value] == null) part("name=\"" + m.Groups[1].Value + "\"", HttpUtility.HtmlDecode(m.Groups[2].Value) + "\r\n");
+            if (fields != null) foreach (string k in fields) part("name=\"" + k + "\"", fields[k] + "\r\n");
+            part("name=\"" + fileField + "\"; filename=\"" + fileName + "\"\r\nContent-Type: application/octet-stream", "");
+            body.Write(file, 0, file.Length);
+            byte[] end = Encoding.UTF8.GetBytes("\r\n--" + boundary + "--\r\n");
+            body.Write(end, 0, end.Length);
+            return Send(path, body.ToArray(), "multipart/form-data; boundary=" + boundary);
+        }
+
         /// <summary>Logs in as the seeded administrator (admin/admin); throws when the login page refuses.</summary>
         public void LoginAsAdmin()
         {
@@ -95,15 +114,19 @@ namespace Web.Tests
 
         HttpWebResponse Send(string path, string form)
         {
+            return Send(path, form == null ? null : Encoding.UTF8.GetBytes(form), "application/x-www-form-urlencoded");
+        }
+
+        HttpWebResponse Send(string path, byte[] data, string contentType)
+        {
             var request = (HttpWebRequest)WebRequest.Create(Root + path);
             request.CookieContainer = cookies;
             request.AllowAutoRedirect = false;
             request.Timeout = 120000;
-            if (form != null)
+            if (data != null)
             {
                 request.Method = "POST";
-                request.ContentType = "application/x-www-form-urlencoded";
-                byte[] data = Encoding.UTF8.GetBytes(form);
+                request.ContentType = contentType;
                 using (Stream s = request.GetRequestStream()) s.Write(data, 0, data.Length);
             }
             try { return (HttpWebResponse)request.GetResponse(); }

@@ -157,5 +157,26 @@ namespace SqlServerStandIn
             c.CheckUser();
             c.Count(c.Exec("insert into CatalogRight (CID, UID, RightCode) values (@ID, @Uid, @SlRole) on conflict (CID, UID) do update set RightCode = excluded.RightCode"));
         }
+
+        /// <summary>
+        /// Cls_AddFile_Ext: a new extra of entry @CID, the number after its last (Files_Ext, content to come
+        /// through rsToBin/WriteFile; its @Subject, @Suffix, @FileDate are not kept). Gives its row (ID, Sequence).
+        /// </summary>
+        [Proc("AddFile_Ext")]
+        static void AddFile_Ext(ProcContext c)
+        {
+            c.CheckUser();
+            c.Exec("insert into Files_Ext (ID, Sequence) values (@CID, 1 + (select ifnull(max(Sequence), 0) from Files_Ext where ID = @CID))");
+            c.Select("select ID, max(Sequence) as Sequence from Files_Ext where ID = @CID");
+        }
+
+        /// <summary>Cls_AddMail_Attach: an attachment @Subject (@Suffix, @Size bytes, @FileDate) of batch @Batch of mail @CID, content to come (rsToBin/WriteFile by its ID). Gives its row (ID ...).</summary>
+        [Proc("AddMail_Attach")]
+        static void AddMail_Attach(ProcContext c)
+        {
+            c.CheckUser();
+            c.Exec("insert into Mail_Attach (CID, Batch, Subject, Suffix, Size, FileDate) values (@CID, @Batch, @Subject, @Suffix, @Size, @Date)", ("Date", DateOf(c.Str("FileDate"))));
+            c.Select("select * from Mail_Attach where ID = @New", ("New", c.LastId()));
+        }
     }
 }

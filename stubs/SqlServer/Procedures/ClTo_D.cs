@@ -33,5 +33,13 @@ namespace SqlServerStandIn
                 c.Select("select ID, null as FileDir from Catalog where ID = @CID");
             }
         }
+
+        /// <summary>Cls_DelFile: the photo (personphoto) of person entry @CID goes. Gives the row count.</summary>
+        [Proc("DelFile")]
+        static void DelFile(ProcContext c)
+        {
+            c.CheckUser();
+            c.Count(c.Exec("delete from personphoto where ID = @CID"));
+        }
     }
 }

@@ -240,5 +240,26 @@ namespace SqlServerStandIn
         /// </summary>
         [Proc("GetProp")]
         static void GetProp(ProcContext c) => c.Count(0);
+
+        /// <summary>
+        /// Cls_GetFile2Disk: entry @CID and everything under it, parents first (ID, Subject, Suffix), each
+        /// with Path, the subjects of the folders from @CID down to its parent, each after a backslash ('' for @CID).
+        /// </summary>
+        [Proc("GetFile2Disk")]
+        static void GetFile2Disk(ProcContext c)
+        {
+            c.CheckUser();
+            c.Select("with recursive tree(ID, Path, Depth) as (select ID, '', 0 from Catalog where ID = @CID union all " +
+                     "select k.ID, tree.Path || '\\' || p.Subject, Depth + 1 from Catalog k join tree on k.PID = tree.ID join Catalog p on p.ID = tree.ID) " +
+                     "select k.ID, k.Subject, k.Suffix, tree.Path from tree join Catalog k on k.ID = tree.ID order by Depth, k.ID");
+        }
+
+        /// <summary>Cls_GetGoodsMaxMin: the stock limits (maxquantity, minquantity) of goods entry @CID; none when it has none.</summary>
+        [Proc("GetGoodsMaxMin")]
+        static void GetGoodsMaxMin(ProcContext c)
+        {
+            c.CheckUser();
+            c.Select("select CID, MaxQuantity as maxquantity, MinQuantity as minquantity from GoodsMaxMin where CID = @CID");
+        }
     }
 }
