@@ -184,3 +184,8 @@ CREATE TABLE IF NOT EXISTS DayBookImg (
 CREATE TABLE IF NOT EXISTS QuatatixUserScript (
     ID INT NOT NULL PRIMARY KEY, Suffix VARCHAR(50), ConTent BLOB
 );
+-- A person entry's photo (rsToBin into personphoto from the entry's header, DelFile takes it away).
+CREATE TABLE IF NOT EXISTS personphoto (
+    ID BIGINT NOT NULL PRIMARY KEY,
+    ConTent BLOB
+);

@@ -19,7 +19,7 @@ namespace Web.Tests
             StringAssert.Contains("&UploadID=", path);
             string page = Site.Text(site.Get(path));
             StringAssert.Contains("<span id=\"Subjecttext\">附件二</span>", page);
-            string answer = Site.Text(site.PostFile(path, page, "Button1", "更换", "file", "新.txt", Encoding.UTF8.GetBytes("新内容")));
+            string answer = Site.Text(site.PostFile(path, page, "file", "新.txt", Encoding.UTF8.GetBytes("新内容"), new System.Collections.Specialized.NameValueCollection { { "Button1", "更换" } }));
             StringAssert.StartsWith("<script>parent.GetdialogArguments()", answer);
             Assert.AreEqual("新内容", Encoding.UTF8.GetString(Data.MailAttachContent(mail, two)));
             Assert.AreEqual("一", Encoding.UTF8.GetString(Data.MailAttachContent(mail, one)));

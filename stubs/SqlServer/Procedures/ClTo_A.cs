@@ -180,7 +180,6 @@ namespace SqlServerStandIn
                      "and (@CreatorF is null or u.CName = @CreatorF or u.Name = @CreatorF) group by 1, 2 order by 1, 2", ("Node", c.Long("CID")));
         }
 
-
         /// <summary>Cls_AddMail_Attach: a new attachment (@Subject, @Suffix, @Size, @FileDate) of batch @Batch of process mail @CID, numbered (Sequence) after the batch's last; gives its row (ID, Sequence), the content comes by WriteFile.</summary>
         [Proc("AddMail_Attach")]
         static void AddMail_Attach(ProcContext c)
@@ -189,6 +188,18 @@ namespace SqlServerStandIn
             c.Exec("insert into Mail_Attach (CID, Batch, Sequence, Subject, Suffix, Size, FileDate) values (@CID, @Batch, " +
                    "(select ifnull(max(Sequence), 0) + 1 from Mail_Attach where CID = @CID and Batch = @Batch), @Subject, @Suffix, @Size, @Date)", ("Date", DateOf(c.Str("FileDate"))));
             c.Select("select ID, Sequence from Mail_Attach where ID = @New", ("New", c.LastId()));
+        }
+
+        /// <summary>
+        /// Cls_AddFile_Ext: a new extra of entry @CID, the number after its last (Files_Ext, content to come
+        /// through rsToBin/WriteFile; its @Subject, @Suffix, @FileDate are not kept). Gives its row (ID, Sequence).
+        /// </summary>
+        [Proc("AddFile_Ext")]
+        static void AddFile_Ext(ProcContext c)
+        {
+            c.CheckUser();
+            c.Exec("insert into Files_Ext (ID, Sequence) values (@CID, 1 + (select ifnull(max(Sequence), 0) from Files_Ext where ID = @CID))");
+            c.Select("select ID, max(Sequence) as Sequence from Files_Ext where ID = @CID");
         }
     }
 }

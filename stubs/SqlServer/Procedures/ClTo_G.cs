@@ -308,5 +308,18 @@ namespace SqlServerStandIn
             c.CheckUser();
             c.Select("select ID, Suffix, ConTent as Content from QuatatixUserScript where ID = @OperationUid");
         }
+
+        /// <summary>
+        /// Cls_GetFile2Disk: entry @CID and everything under it, parents first (ID, Subject, Suffix), each
+        /// with Path, the subjects of the folders from @CID down to its parent, each after a backslash ('' for @CID).
+        /// </summary>
+        [Proc("GetFile2Disk")]
+        static void GetFile2Disk(ProcContext c)
+        {
+            c.CheckUser();
+            c.Select("with recursive tree(ID, Path, Depth) as (select ID, '', 0 from Catalog where ID = @CID union all " +
+                     "select k.ID, tree.Path || '\\' || p.Subject, Depth + 1 from Catalog k join tree on k.PID = tree.ID join Catalog p on p.ID = tree.ID) " +
+                     "select k.ID, k.Subject, k.Suffix, tree.Path from tree join Catalog k on k.ID = tree.ID order by Depth, k.ID");
+        }
     }
 }
