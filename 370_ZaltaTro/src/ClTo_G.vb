@@ -1514,10 +1514,10 @@ Partial Public Module ClTo_G
             End Get
         End Property
         '文件管理员
-        Public ReadOnly Property isBriraRenManger() As Boolean
+        Public ReadOnly Property isLeiXinManger() As Boolean
             Get
                 ' Depends only on bit 2048. The owner plays no part.
-                isBriraRenManger = (m_iRightCode And 2048) <> 0
+                isLeiXinManger = (m_iRightCode And 2048) <> 0
             End Get
         End Property
 

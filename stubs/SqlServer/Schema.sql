@@ -78,7 +78,8 @@ CREATE TABLE IF NOT EXISTS SMS (
 -- parent PID (0: the top). GDBH marks a special folder (addcategory's tag): mireMexUser a user's info
 -- box (Owner that user), mireMexMyArt and mireMexMyComm its articles and exchange zone, mireMexOrg an
 -- organisation. Owner is the user who made the entry, Size a file's size in bytes, Tag its number (编号), FileNO
--- its sequence number (顺序号).
+-- its sequence number (顺序号), Category_No a category's number (标识), StartDate and EndDate the dates its
+-- files span (起始日期, 终止日期), which the property cards show.
 CREATE TABLE IF NOT EXISTS Catalog (
     ID INTEGER PRIMARY KEY AUTOINCREMENT,
     PID BIGINT NOT NULL DEFAULT 0,
@@ -90,7 +91,7 @@ CREATE TABLE IF NOT EXISTS Catalog (
     BGQX SMALLINT NOT NULL DEFAULT 0, Quantity SMALLINT, Pages SMALLINT, Rela VARCHAR(255), Emergency VARCHAR(50),
     QZH VARCHAR(50), ArchiveNo VARCHAR(100), GeogID VARCHAR(50), ZTC VARCHAR(255), FLH VARCHAR(100),
     Description VARCHAR(2000),
-    Tag VARCHAR(255), FileNO VARCHAR(50),
+    Tag VARCHAR(255), FileNO VARCHAR(50), Category_No INT, StartDate DATETIME, EndDate DATETIME,
     CreateDate DATETIME NOT NULL DEFAULT (strftime('%Y-%m-%d %H:%M:%f', 'now', 'localtime'))
 );
 CREATE INDEX IF NOT EXISTS CatalogPID ON Catalog (PID);
@@ -155,4 +156,13 @@ CREATE TABLE IF NOT EXISTS Mj (
 );
 CREATE TABLE IF NOT EXISTS BGQX (
     ID INT NOT NULL PRIMARY KEY, BGQX VARCHAR(50)
+);
+
+-- The states of an entry or a process step (GetState; Catalog.State): OFR, PSR the rights a process step gives.
+CREATE TABLE IF NOT EXISTS State (
+    ID SMALLINT NOT NULL PRIMARY KEY, StateName VARCHAR(50), OFR INT NOT NULL DEFAULT 0, PSR INT NOT NULL DEFAULT 0
+);
+-- The urgencies a card offers (GetEmergency; Catalog.Emergency).
+CREATE TABLE IF NOT EXISTS Emergency (
+    ID INT NOT NULL PRIMARY KEY, Emergency VARCHAR(50)
 );

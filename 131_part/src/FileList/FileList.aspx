@@ -56,7 +56,7 @@
             var rows = part.length ? F.GetCatlog(part.join(","), names).value.Rows : [];
             for (var i = 0; i < rows.length; i++) {
                 var r = rows[i], folder = r.Suffix.charAt(0) == "#";
-                h += "<tr style='" + r.Style + "' onclick='meg(" + r.ID + ")'><td><img src='" + r.SuffImg + "' /></td>";
+                h += "<tr style='" + r.Style + "' onclick='meg(" + r.ID + "," + r.Kind + ")'><td><img src='" + r.SuffImg + "' /></td>";
                 for (var j = 0; j < names.length; j++) {
                     var v = names[j] == "FileDate" ? text(r.HtmlDate) : text(r[names[j]]);
                     if (j == 0 && folder) v = "<a href='FileList.aspx?SV=" + encodeURIComponent(r.SV) + "&DB=" + encodeURIComponent(r.DB) + "&CID=" + r.ID + "&Kind=" + r.Kind + "'>" + v + "</a>";
@@ -70,7 +70,12 @@
             if (page + 1 < pages) p += " <a href='javascript:show(" + (page + 1) + ")'>下一页</a>";
             document.getElementById("Pager").innerHTML = p;
         }
-        function meg(id) { document.getElementById("Meg").innerHTML = F.GetMeg(id).value; }
+        // An entry's details, and its property cards as the property tabs open them (Card_TZH; Card_T by its kind).
+        function meg(id, kind) {
+            document.getElementById("Meg").innerHTML = F.GetMeg(id).value +
+                "<a href='javascript:callDialog1(\"../Property/Card_TZH.aspx?ItemID=" + id + "\",650,520)'>属性</a> " +
+                "<a href='javascript:callDialog1(\"../Property/Card_T" + (["JB", "RY", "DW", "ZC", "MB"][kind] || "JB") + ".aspx?ItemID=" + id + "\",650,520)'>卡片</a>";
+        }
         function callDialog1(url, width, height) { window.open(url, "_blank", "width=" + width + ",height=" + height); }
         function openfile(sv, db, id, suffix, win) {
             var s = id.split("|");

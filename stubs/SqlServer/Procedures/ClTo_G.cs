@@ -66,12 +66,12 @@ namespace SqlServerStandIn
         /// <summary>The IDs of catalogue entry @Node and of everything under it (a WITH clause naming them tree).</summary>
         public const string Tree = "with recursive tree(ID) as (select ID from Catalog where ID = @Node union all select Catalog.ID from Catalog join tree on Catalog.PID = tree.ID) ";
 
-        /// <summary>Cls_GetCatalog: catalogue entry @CID (Subject, Owner, Mode, GDBH, Suffix ...), with Children, the count of the entries under it.</summary>
+        /// <summary>Cls_GetCatalog: catalogue entry @CID (Subject, Owner, Mode, GDBH, Suffix ...), with Mj, its security level's name, and Children, the count of the entries under it.</summary>
         [Proc("getcatalog")]
         static void GetCatalog(ProcContext c)
         {
             c.CheckUser();
-            c.Select("select *, (select count(*) from Catalog s where s.PID = Catalog.ID) as Children from Catalog where ID = @CID");
+            c.Select("select *, (select Name from Mj where Mj.MjID = Catalog.MjID) as Mj, (select count(*) from Catalog s where s.PID = Catalog.ID) as Children from Catalog where ID = @CID");
         }
 
         /// <summary>
@@ -240,5 +240,34 @@ namespace SqlServerStandIn
         /// </summary>
         [Proc("GetProp")]
         static void GetProp(ProcContext c) => c.Count(0);
+
+        /// <summary>Cls_GetOtherField (@CID, @Sequence): the extra fields of entry @CID (Name, OfType, Value, SubItems, otright, Sequence); none are kept.</summary>
+        [Proc("GetOtherField")]
+        static void GetOtherField(ProcContext c)
+        {
+            c.CheckUser();
+            c.Select("select '' as Name, 1 as OfType, '' as Value, '' as SubItems, 0 as otright, 0 as Sequence where 0");
+        }
+
+        /// <summary>Cls_GetQZH: the fonds (QZH, QZName) that a card offers; none are kept.</summary>
+        [Proc("getQZH")]
+        static void GetQZH(ProcContext c) => c.Select("select '' as QZH, '' as QZName where 0");
+
+        /// <summary>Cls_GetState (@ID): the states of an entry or a process step (ID, StateName, OFR, PSR).</summary>
+        [Proc("GetState")]
+        static void GetState(ProcContext c) => c.Select("select ID, StateName, OFR, PSR from State order by ID");
+
+        /// <summary>Cls_GetEmergency: the urgencies (Emergency) a card offers.</summary>
+        [Proc("GetEmergency")]
+        static void GetEmergency(ProcContext c) => c.Select("select Emergency from Emergency order by ID");
+
+        /// <summary>Cls_GetRelaSele (@CID): the categories (ID, Subject) that entry @CID's relation (Rela "prefix#ID*info") can name.</summary>
+        [Proc("GetRelaSele")]
+        static void GetRelaSele(ProcContext c) => c.Select("select ID, Subject from Catalog where Suffix = '#Category' order by ID");
+
+        /// <summary>Cls_GetAuthor (@ID, @CID): the authors (Author) to pick for entry @CID: those of the entries in its folder.</summary>
+        [Proc("GetAuthor")]
+        static void GetAuthor(ProcContext c) =>
+            c.Select("select distinct Author from Catalog where PID = (select PID from Catalog where ID = @CID) and ifnull(Author, '') <> '' order by Author");
     }
 }

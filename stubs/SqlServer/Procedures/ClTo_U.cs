@@ -41,5 +41,19 @@ namespace SqlServerStandIn
             c.CheckUser();
             c.Count(0);
         }
+
+        /// <summary>
+        /// Cls_UpdateCatalog: the standard fields of catalogue entry @CID (Subject, Author, FileDate, Tag, MjID,
+        /// Emergency, Quantity, Pages, BGQX, Rela, State, GeogID, QZH, ZTC, FLH, Description); gives its row.
+        /// </summary>
+        [Proc("updatecatalog")]
+        static void UpdateCatalog(ProcContext c)
+        {
+            c.CheckUser();
+            c.Exec("update Catalog set Subject = @Subject, Author = @Author, FileDate = @Date, Tag = @Tag, MjID = @MjID, Emergency = @Emergency, Quantity = @Quantity, Pages = @Pages, " +
+                   "BGQX = @BGQX, Rela = @Rela, State = @State, GeogID = @GeogID, QZH = @QZH, ZTC = @ZTC, FLH = @FLH, Description = @Description where ID = @CID",
+                   ("Date", ClTo_A.DateOf(c.Str("FileDate"))));
+            c.Select("select * from Catalog where ID = @CID");
+        }
     }
 }
