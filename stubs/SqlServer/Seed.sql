@@ -25,5 +25,6 @@ INSERT INTO SysPara (SysPara, SysValue, Description) VALUES
 -- The secret levels and retention periods that entries take and the search forms offer.
 INSERT INTO Mj (MjID, Name) VALUES (0, '公开'), (1, '内部'), (2, '秘密'), (3, '机密'), (4, '绝密');
 INSERT INTO BGQX (ID, BGQX) VALUES (1, '永久'), (2, '长期'), (3, '短期');
+-- The states and urgencies that the property cards offer.
 INSERT INTO State (ID, StateName) VALUES (0, '正常'), (1, '提交'), (2, '审批');
 INSERT INTO Emergency (ID, Emergency) VALUES (1, '一般'), (2, '急件'), (3, '特急');

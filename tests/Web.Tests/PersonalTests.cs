@@ -116,15 +116,15 @@ namespace Web.Tests
             return Convert.ToInt64(With(cn => reg.GetRegUser(ref cn)).Rows[0]["CID"]);
         }
 
-        public static DataTable AddCategory(long under, string subject, string tag, int uid = Admin, string password = "admin")
+        public static DataTable AddCategory(long under, string subject, string tag, int uid = Admin, string password = "admin", string suffix = "#Category")
         {
-            var add = new Cls_AddCategory { OperationUid = uid, Password = Hash(password), Operation = "新建类型", CategoryName = subject, CategoryTag = tag, ToID = under, CategorySuffix = "#Category", Mode = 1, Tier = 1, Author = "test" };
+            var add = new Cls_AddCategory { OperationUid = uid, Password = Hash(password), Operation = "新建类型", CategoryName = subject, CategoryTag = tag, ToID = under, CategorySuffix = suffix, Mode = 1, Tier = 1, Author = "test" };
             return With(cn => add.AddCategory(ref cn));
         }
 
-        public static long AddFile(long folder, string subject, int uid = Admin, string password = "admin")
+        public static long AddFile(long folder, string subject, int uid = Admin, string password = "admin", string author = "test")
         {
-            var add = new Cls_AddFile { OperationUid = uid, Password = Hash(password), Operation = "新建", ToFolderID = folder, Subject = subject, Suffix = ".html", Author = "test", FileDate = DateTime.Now.ToString() };
+            var add = new Cls_AddFile { OperationUid = uid, Password = Hash(password), Operation = "新建", ToFolderID = folder, Subject = subject, Suffix = ".html", Author = author, FileDate = DateTime.Now.ToString() };
             return Convert.ToInt64(With(cn => add.AddFile(ref cn)).Rows[0]["ID"]);
         }
 
