@@ -189,3 +189,7 @@ CREATE TABLE IF NOT EXISTS personphoto (
     ID BIGINT NOT NULL PRIMARY KEY,
     ConTent BLOB
 );
+-- The urgencies a card offers (GetEmergency; Catalog.Emergency).
+CREATE TABLE IF NOT EXISTS Emergency (
+    ID INT NOT NULL PRIMARY KEY, Emergency VARCHAR(50)
+);
