@@ -52,6 +52,22 @@ namespace Web.Tests
         }
 
         [Test]
+        public void ItsSearchLinksOpenTheSearchDialogsOnTheFolder()
+        {
+            long folder = Convert.ToInt64(Data.AddCategory(0, "检索" + Guid.NewGuid().ToString("N"), "").Rows[0]["ID"]);
+            var site = new Site();
+            site.LoginAsAdmin();
+            string page = Site.Text(site.Get("/FileList/FileList.aspx?" + Db + "&CID=" + folder));
+            StringAssert.Contains("function find(url) { window.open(url + \"?CID=\" + cid,", page);
+            StringAssert.Contains("function GetRightWindow() { return window; }", page);
+            StringAssert.Contains("showModalDialog('../File/Find/cFind.aspx?CID=' + cid, window)", page);
+            var dialogs = Regex.Matches(page, "javascript:find\\('\\.\\.(/[^']+)'\\)").Cast<Match>().Select(m => m.Groups[1].Value).Concat(new[] { "/File/Find/cFind.aspx" });
+            CollectionAssert.AreEquivalent(new[] { "/File/Find/efind.aspx", "/File/Find/mFind.aspx", "/Search/Mfind.aspx", "/File/Find/cFind.aspx" }, dialogs);
+            foreach (string d in dialogs)
+                using (HttpWebResponse r = site.Get(d + "?CID=" + folder)) Assert.AreEqual(HttpStatusCode.OK, r.StatusCode, d);
+        }
+
+        [Test]
         public void WithoutAFolderThePageNamesTheDatabaseAndGoesBackToIt()
         {
             var site = new Site();

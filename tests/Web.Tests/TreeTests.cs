@@ -24,7 +24,7 @@ namespace Web.Tests
         static string Node(long id, string text, string cls = "")
         {
             return "<a id=\"" + id + "\" " + Where + cls + " target=\"right\" href=\"/MisFrame/RightPage.aspx?Id=" + id +
-                   "&amp;SV=127.0.0.1%2c1433&amp;DB=quatatix\" onclick=\"MisTree_Click(this);\">" + text + "</a>";
+                   "&amp;SV=127.0.0.1%2c1433&amp;DB=quatatix\" onclick=\"MisTree_Click(this);\" oncontextmenu=\"return MisTreeView1_Menu(this);\">" + text + "</a>";
         }
 
         [Test]
@@ -51,6 +51,21 @@ namespace Web.Tests
             long year = Convert.ToInt64(Data.AddCategory(top, "年度" + name, "").Rows[0]["ID"]);
             string page = Site.Text(LoggedIn().Get("/MisFrame/tree.aspx?ShowCat=" + year));
             StringAssert.Contains(Node(top, "档案" + name) + "<ul><li>" + Node(year, "年度" + name, " class=\"sel\"") + "</li></ul>", page);
+        }
+
+        [Test]
+        public void ANodesContextMenuAsksRightMenuAndItsNewFolderOpensTheAddDialogUnderTheNode()
+        {
+            string name = "档案" + Guid.NewGuid().ToString("N").Substring(0, 8);
+            long top = Convert.ToInt64(Data.AddCategory(0, name, "").Rows[0]["ID"]);
+            var site = LoggedIn();
+            string page = Site.Text(site.Get("/MisFrame/tree.aspx"));
+            StringAssert.Contains("function MisTreeView1_Menu(el) { RightMenu(el);", page);
+            StringAssert.Contains("x.open(\"POST\", \"rightmenu.aspx\", false);", page);
+            var dialog = Regex.Match(page, "if \\(no == 45\\) showModalDialog\\(\"([^\"]+)\" \\+ id \\+ \"&suf=\" \\+ \\(id > 0 \\? \"(\\w+)\"").Groups;
+            string add = Site.Text(site.Get("/MisFrame/" + dialog[1].Value + top + "&suf=" + dialog[2].Value));
+            StringAssert.Contains("<span id=\"Path\">\\" + name + "</span>", add);
+            StringAssert.Contains("<input value=\"#Category\" id=\"Radio2\" type=\"radio\" name=\"Suffix\" checked=\"checked\" />", add);
         }
 
         [Test]

@@ -10,6 +10,7 @@
         MisTreeView1.TopId = -2;
         MisTreeView1.ShowHead = 255;
         MisTreeView1._ShowCat = Request.QueryString["ShowCat"];
+        MisTreeView1.JavaScript_oncontextmenu = "RightMenu(el);";
     }
 </script>
 <html>
@@ -43,9 +44,38 @@
             li.appendChild(n);
             ul.appendChild(li);
         }
+        // A node's context menu: the items rightmenu.aspx (270) gives for it (MenuData.xml with the user's rights).
+        function RightMenu(el) {
+            var id = el.id, sv = el.getAttribute("sv"), db = el.getAttribute("db"), x = new XMLHttpRequest();
+            x.open("POST", "rightmenu.aspx", false);
+            x.setRequestHeader("Content-Type", "application/x-www-form-urlencoded");
+            x.send("sv=" + encodeURIComponent(sv) + "&db=" + encodeURIComponent(db) + "&cid=" + id + "&istv=true&mpara=" +
+                (id == -2 ? "ALLNET,1" : id == -1 ? "SERVER,1" : "DB,1"));
+            // Read as text: Mono writes the DTD as "<!DOCTYPE Root[", which Chromium's XML parser refuses.
+            var m = document.getElementById("Menu"), h = "";
+            x.responseText.replace(/mId="m(\d+)" mText="([^"]*)" mEnable="(\d)" mVisible="(\d)"/g, function (a, no, text, enable, visible) {
+                if (visible == "1") h += enable == "1" ? "<div><a href='javascript:void(0)' onclick='MenuClick(" + no + "," + id + ")'>" + text + "</a></div>"
+                    : "<div style='color:gray'>" + text + "</div>";
+            });
+            m.innerHTML = h;
+            m.style.left = event.clientX + "px";
+            m.style.top = event.clientY + "px";
+            m.style.display = h ? "" : "none";
+            MenuNode = el;
+        }
+        var MenuNode;
+        // 1 刷新: the node read again; 45 新建目录: 208's dialog (a top category under a database, a category
+        // under a category), then the node read again. 46 新建文件 and 102 上传文件: no page serves them.
+        function MenuClick(no, id) {
+            document.getElementById("Menu").style.display = "none";
+            var sv = MenuNode.getAttribute("sv"), db = MenuNode.getAttribute("db");
+            if (no == 45) showModalDialog("../File/mireMexAddCategory.aspx?PID=" + id + "&suf=" + (id > 0 ? "Category" : "OrgCategory"), window, "dialogWidth:560px;dialogHeight:420px");
+            if (no == 1 || no == 45) subHide(id, sv, db);
+        }
     </script>
 </head>
-<body style="margin: 4px; font-size: 12px;">
+<body style="margin: 4px; font-size: 12px;" onclick="document.getElementById('Menu').style.display='none'">
+    <div id="Menu" style="display:none; position:absolute; background:#fff; border:1px solid #888; padding:2px 8px;"></div>
     <uc:MisTreeView ID="MisTreeView1" runat="server" />
 </body>
 </html>

@@ -14,6 +14,8 @@
             <tr><td><asp:Label ID="fileTitle" runat="server" /> <asp:Label ID="path" runat="server" /></td></tr>
             <tr><td><input type="button" value="返回" onclick="location.href = F.Goback(cid || 0, type).value" />
                 <span id="MenuBar"></span> <asp:HyperLink ID="BatchUp" runat="server" NavigateUrl="javascript:void(0)">批量修改</asp:HyperLink></td></tr>
+            <tr><td>检索: <a href="javascript:find('../File/Find/efind.aspx')">查找文件</a> <a href="javascript:find('../File/Find/mFind.aspx')">高级查找</a>
+                <a href="javascript:void(showModalDialog('../File/Find/cFind.aspx?CID=' + cid, window))">按责任者查找</a> <a href="javascript:find('../Search/Mfind.aspx')">高级检索</a></td></tr>
         </table>
         <table id="List" width="100%" border="1" cellspacing="0"></table>
         <div id="Pager"></div>
@@ -71,6 +73,9 @@
             document.getElementById("Pager").innerHTML = p;
         }
         function meg(id) { document.getElementById("Meg").innerHTML = F.GetMeg(id).value; }
+        // The search dialogs (340, 360, 043) answer into their opener's right frame; 360 and 071 ask it by GetRightWindow.
+        function find(url) { window.open(url + "?CID=" + cid, "_blank", "width=640,height=480,resizable=yes"); }
+        function GetRightWindow() { return window; }
         function callDialog1(url, width, height) { window.open(url, "_blank", "width=" + width + ",height=" + height); }
         function openfile(sv, db, id, suffix, win) {
             var s = id.split("|");
