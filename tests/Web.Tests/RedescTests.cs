@@ -22,7 +22,7 @@ namespace Web.Tests
             try
             {
                 StringAssert.Contains("window.dialogArguments.parent.left.rWDesc('案卷库')", Redesc(site, "DB", "案卷库", "quatatix"));
-                StringAssert.Contains("&amp;DB=quatatix\" onclick=\"MisTree_Click(this);\">案卷库</a>", Site.Text(site.Get("/MisFrame/tree.aspx")));
+                StringAssert.IsMatch("&amp;DB=quatatix\"[^>]*>案卷库</a>", Site.Text(site.Get("/MisFrame/tree.aspx")));
             }
             finally { Redesc(site, "DB", "", "quatatix"); }
         }

@@ -119,6 +119,17 @@ namespace Web.Tests
 
         HttpWebResponse Send(string path, byte[] data, string contentType)
         {
+            HttpWebResponse response = Request(path, data, contentType);
+            // Mono 6.8 now and then hands the thread abort of an ended response (Response.Redirect) to a later request
+            // on the same thread, which then fails with "Unable to reset abort": as a browser's reload would, a GET
+            // that answers 500 is asked once more (a page that fails for its own reasons fails again).
+            if (data != null || response.StatusCode != HttpStatusCode.InternalServerError) return response;
+            response.Close();
+            return Request(path, null, contentType);
+        }
+
+        HttpWebResponse Request(string path, byte[] data, string contentType)
+        {
             var request = (HttpWebRequest)WebRequest.Create(Root + path);
             request.CookieContainer = cookies;
             request.AllowAutoRedirect = false;

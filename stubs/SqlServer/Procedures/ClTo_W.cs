@@ -19,8 +19,9 @@ namespace SqlServerStandIn
             var columns = c.Query("select name from pragma_table_info(@Table)", ("Table", name[0].Trim())).Rows.Select(r => (string)r[0]).ToList();
             if (!columns.Contains("ConTent", StringComparer.OrdinalIgnoreCase)) throw c.Raise("WriteFile: no table " + name[0]);
             string table = "\"" + name[0].Trim() + "\"", seq = columns.Contains("Sequence", StringComparer.OrdinalIgnoreCase) ? " and Sequence = @Seq" : "";
-            // A table with a Batch column (DAYBOOKIMG: a picture of a daybook) keeps a row per batch.
-            string batch = columns.Contains("Batch", StringComparer.OrdinalIgnoreCase) ? " and Batch = @Batch" : "";
+            // A table with a Batch column and no Sequence (DAYBOOKIMG: a picture of a daybook) keeps a row per batch;
+            // Mail_Attach's Batch is the mail's, its rows are numbered by Sequence.
+            string batch = seq == "" && columns.Contains("Batch", StringComparer.OrdinalIgnoreCase) ? " and Batch = @Batch" : "";
             var content = ("Seq", (object)(name.Length > 1 ? long.Parse(name[1]) : 0L));
             const string from = "(select content from filetemp where id = @ID and Batch = @Batch)";
             if (c.Exec("update " + table + " set ConTent = " + from + " where ID = @ID" + seq + batch, content) == 0)
