@@ -193,3 +193,20 @@ CREATE TABLE IF NOT EXISTS personphoto (
 CREATE TABLE IF NOT EXISTS Emergency (
     ID INT NOT NULL PRIMARY KEY, Emergency VARCHAR(50)
 );
+-- The document numbers (文号) given out per year and prefix (QuatatixFWbh): Bh the next number of prefix Wjz.
+CREATE TABLE IF NOT EXISTS FWbh (
+    YearNo INT NOT NULL, Wjz VARCHAR(50) NOT NULL, Bh INT NOT NULL DEFAULT 1, PRIMARY KEY (YearNo, Wjz)
+);
+-- The subject terms (getZTC, UpdateZTC): the term, its related terms (Gfc), class number (FLH), remarks.
+CREATE TABLE IF NOT EXISTS t_ZTC (
+    ZTCID VARCHAR(50) NOT NULL PRIMARY KEY, ZTC VARCHAR(100), Gfc VARCHAR(255), FLH VARCHAR(50), Description VARCHAR(255)
+);
+-- The paper copies of an entry (AddPaper, getpapers, UpdatePaperState), numbered by Sequence.
+CREATE TABLE IF NOT EXISTS Papers (
+    CID BIGINT NOT NULL, Sequence SMALLINT NOT NULL, State VARCHAR(50) NOT NULL DEFAULT '正常', Borrower VARCHAR(50),
+    borrowid INT, Frequency INT NOT NULL DEFAULT 0, Description VARCHAR(255), PRIMARY KEY (CID, Sequence)
+);
+-- The geographic maps (GeogMapInfo; the picture through rsToBin/WriteFile into ConTent, by ID).
+CREATE TABLE IF NOT EXISTS GeogMap (
+    ID INTEGER PRIMARY KEY AUTOINCREMENT, MapName VARCHAR(100), MapWidth INT, MapHeith INT, Suffix VARCHAR(50), Size INT, ConTent BLOB
+);

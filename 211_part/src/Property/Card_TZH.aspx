@@ -13,7 +13,12 @@
             var r = window.showModalDialog("AuthorList.aspx?CID=" + cid, window, "dialogWidth:300px;dialogHeight:150px;status:no");
             if (r != null) field("Author").value = r;
         }
-        function onFileAutoNo() { }
+        // The number box (Tag): a document number of the file date's year from the numbering dialog (168).
+        function onFileAutoNo() {
+            var d = field("FileDate"), y = (d && /^\d{4}/.exec(d.value) || [new Date().getFullYear()])[0];
+            var r = window.showModalDialog("fileautono.aspx?YearX=" + y, window, "dialogWidth:420px;dialogHeight:260px;status:no");
+            if (r != null) field("Tag").value = r;
+        }
         function GetZtc() { var v = Property_Card_TZH.Gztc(field("Subject").value).value; if (v) field("ZTC").value = v; }
         function GetFlh() { var v = Property_Card_TZH.Gflh(field("Subject").value).value; if (v) field("FLH").value = v; }
         function ShowWbxz(box, items) { var v = prompt(items, box.value); if (v != null) box.value = v; }

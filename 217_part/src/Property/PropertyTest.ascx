@@ -31,6 +31,11 @@
     // The web-page body: changed or removed in its editor.
     function fGkzw() { var f = document.getElementById("IFRAME_9"); if (f) window.open(f.lang); }
     function fDelFile() { fGkzw(); }
+    // A body-text template applied to the file (070's dialog), then the card read again.
+    function fTymb() {
+        var r = window.showModalDialog("TaoYongZW.aspx?CID=" + document.getElementById("PutCID").value, window, "dialogWidth:600px;dialogHeight:420px");
+        if (r != null) location.reload();
+    }
 </script>
 <table width="740" cellpadding="0" cellspacing="0">
     <tr>
@@ -64,7 +69,7 @@
         <td id="TDzy" runat="server">
             <table><tr>
                 <td id="TDGhzw" runat="server"><a id="AGhzw" runat="server"></a></td>
-                <td id="TDTymb" runat="server"><a id="ATymb" runat="server"></a></td>
+                <td id="TDTymb" runat="server"><a id="ATymb" runat="server" href="#" onclick="fTymb()">套用模板</a></td>
                 <td id="TDWbxg" runat="server"><a id="AWbxg" runat="server"></a></td>
             </tr></table>
         </td>

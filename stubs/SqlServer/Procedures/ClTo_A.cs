@@ -201,5 +201,16 @@ namespace SqlServerStandIn
             c.Exec("insert into Files_Ext (ID, Sequence) values (@CID, 1 + (select ifnull(max(Sequence), 0) from Files_Ext where ID = @CID))");
             c.Select("select ID, max(Sequence) as Sequence from Files_Ext where ID = @CID");
         }
+
+        /// <summary>Cls_AddPaper: entry @CID gets paper copies (state 正常) up to @Quantity in all; gives the row count.</summary>
+        [Proc("AddPaper")]
+        static void AddPaper(ProcContext c)
+        {
+            c.CheckUser();
+            int added = 0;
+            for (long n = 1 + System.Convert.ToInt64(c.Scalar("select count(*) from Papers where CID = @CID")); n <= c.Long("Quantity"); n++)
+                added += c.Exec("insert into Papers (CID, Sequence) values (@CID, @N)", ("N", n));
+            c.Count(added);
+        }
     }
 }

@@ -342,5 +342,36 @@ namespace SqlServerStandIn
         [Proc("GetAuthor")]
         static void GetAuthor(ProcContext c) =>
             c.Select("select distinct Author from Catalog where PID = (select PID from Catalog where ID = @CID) and ifnull(Author, '') <> '' order by Author");
+
+        /// <summary>Cls_GetZTC (@ZTCID, empty for all): the subject terms (ZTCID, ZTC, Gfc, FLH, Description).</summary>
+        [Proc("getZTC")]
+        static void GetZTC(ProcContext c) =>
+            c.Select("select ZTCID, ZTC, Gfc, FLH, Description from t_ZTC where ifnull(@ZTCID, '') = '' or ZTCID = @ZTCID order by ZTCID");
+
+        /// <summary>Cls_GetPapers (@CID, @Sequence, 0 for all): the paper copies of entry @CID (Sequence, State, Borrower, Frequency, Description).</summary>
+        [Proc("getpapers")]
+        static void GetPapers(ProcContext c)
+        {
+            c.CheckUser();
+            c.Select("select * from Papers where CID = @CID and (ifnull(@Sequence, 0) = 0 or Sequence = @Sequence) order by Sequence");
+        }
+
+        /// <summary>
+        /// Cls_GeogMapInfo (@Operation, @MapID, @MapName, @MapWidth, @MapHeith, @Suffix, @Size): AddMap a new map (its
+        /// picture comes through rsToBin into GeogMap), giving its MapID; GetMap map @MapID (MapName, Suffix, Content ...).
+        /// </summary>
+        [Proc("GeogMapInfo")]
+        static void GeogMapInfo(ProcContext c)
+        {
+            c.CheckUser();
+            long id = c.Long("MapID");
+            if (c.Str("Operation") == "AddMap")
+            {
+                c.Exec("insert into GeogMap (MapName, MapWidth, MapHeith, Suffix, Size) values (@MapName, @MapWidth, @MapHeith, @Suffix, @Size)");
+                id = c.LastId();
+            }
+            else if (c.Str("Operation") != "GetMap") throw c.Raise("GeogMapInfo: unknown @Operation " + c.Str("Operation"));
+            c.Select("select ID as MapID, MapName, MapWidth, MapHeith, Suffix, Size, ConTent as Content from GeogMap where ID = @ID", ("ID", id));
+        }
     }
 }

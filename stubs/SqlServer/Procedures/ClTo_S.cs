@@ -29,5 +29,22 @@ namespace SqlServerStandIn
             c.Exec("update SMS set Status = @Status, SendTime = getdate() where ID = @ID");
             c.Select("select * from SMS where ID = @ID");
         }
+
+        /// <summary>
+        /// Cls_QuatatixFWbh (@UserName, @Pslwd the login and its password hash; @YearNo, @Wjz, @Bh): the document
+        /// numbers of a year. @Bz U: number @Bh of prefix @Wjz is taken (the next is @Bh + 1); D: prefix @Wjz is dropped;
+        /// G (and after U, D): the year's prefixes (Wjz) with their next number (Bh).
+        /// </summary>
+        [Proc("QuatatixFWbh")]
+        static void QuatatixFWbh(ProcContext c)
+        {
+            if (c.Scalar("select UID from Users where Name = @UserName and lower(Pslwd) = lower(@Pass)", ("Pass", ProcContext.PasswordPart(c.Str("Pslwd")))) == null)
+                throw c.Raise("操作员口令错误");
+            if (c.Str("Bz") == "U")
+                c.Exec("insert into FWbh (YearNo, Wjz, Bh) values (@YearNo, @Wjz, @Bh + 1) on conflict (YearNo, Wjz) do update set Bh = excluded.Bh");
+            else if (c.Str("Bz") == "D")
+                c.Exec("delete from FWbh where YearNo = @YearNo and Wjz = @Wjz");
+            c.Select("select Wjz, Bh from FWbh where YearNo = @YearNo order by Wjz");
+        }
     }
 }

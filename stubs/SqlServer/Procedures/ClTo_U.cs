@@ -91,5 +91,22 @@ namespace SqlServerStandIn
             c.Count(c.Exec("insert into GoodsMaxMin (CID, MaxQuantity, MinQuantity) values (@CID, @MaxQuantity, @MinQuantity) " +
                            "on conflict (CID) do update set MaxQuantity = excluded.MaxQuantity, MinQuantity = excluded.MinQuantity"));
         }
+
+        /// <summary>Cls_UpdateZTC: subject term @ZTCID (added when new) takes @ZTC, @Gfc, @FLH, @Description; gives the row count.</summary>
+        [Proc("UpdateZTC")]
+        static void UpdateZTC(ProcContext c)
+        {
+            c.CheckUser();
+            c.Count(c.Exec("insert into t_ZTC (ZTCID, ZTC, Gfc, FLH, Description) values (@ZTCID, @ZTC, @Gfc, @FLH, @Description) " +
+                           "on conflict (ZTCID) do update set ZTC = excluded.ZTC, Gfc = excluded.Gfc, FLH = excluded.FLH, Description = excluded.Description"));
+        }
+
+        /// <summary>Cls_UpdatePaperState: paper copy @Sequence of entry @CID takes @State and @Description; gives the row count.</summary>
+        [Proc("UpdatePaperState")]
+        static void UpdatePaperState(ProcContext c)
+        {
+            c.CheckUser();
+            c.Count(c.Exec("update Papers set State = @State, Description = @Description where CID = @CID and Sequence = @Sequence"));
+        }
     }
 }

@@ -1,0 +1,17 @@
+<%@ Page Language="C#" Inherits="Property_TaoYongZW" %>
+<html>
+<head>
+    <meta http-equiv="Content-Type" content="text/html; charset=utf-8" />
+    <title>套用正文模板</title>
+    <script type="text/javascript">
+        // The dialog frame's function where the page is its own parent.
+        function closeWin() { window.close(); }
+    </script>
+</head>
+<body style="margin: 0">
+    <form id="FormTYZW" runat="server">
+        <input type="hidden" id="TaoCID" runat="server" />
+        <iframe id="IFRAME_ZW" runat="server" frameborder="0" style="width:100%;height:360px"></iframe>
+    </form>
+</body>
+</html>
