@@ -332,6 +332,15 @@ Public Class ClsPub
         s.Name = name
         Return s.GetServers(cn)
     End Function
+    ''' <summary>The users and groups (UID, Name, CName, IsMember ...) that GetUsers gives for mode (0 by login or display name, 2 all) and name.</summary>
+    Public Function getUser(ByVal cn As SqlConnection, ByVal uid As Integer, ByVal psw As String, ByVal mode As Integer, ByVal name As String) As DataTable
+        Dim u As New ClTo_G.Cls_GetUsers
+        u.OperationUid = uid
+        u.Password = psw
+        u.Mode = mode
+        u.Name = name
+        Return u.GetUsers(cn)
+    End Function
     ''' <summary>The path (\subject\...) of catalogue entry cid, for the user of the session.</summary>
     Public Function getPath(ByVal cn As SqlConnection, ByVal cid As Long) As String
         Dim p As New ClTo_G.Cls_GetAllPath

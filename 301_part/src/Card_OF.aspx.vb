@@ -89,7 +89,7 @@ Partial Public Class Property_Card_OF : Inherits System.Web.UI.Page : Implements
                             Td.Controls.Add(lbl)
                             lbl = New TextBox
                             If IsNumeric(.Item("Value")) Then
-                                CType(lbl, TextBox).Text = Format(Val(.Item("Value")), "#,##0.00")
+                                CType(lbl, TextBox).Text = Format(CDbl(.Item("Value")), "#,##0.00")
                             End If
                             CType(lbl, TextBox).Attributes.Add("lang", i)
                         Case 1

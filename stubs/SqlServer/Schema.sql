@@ -193,3 +193,21 @@ CREATE TABLE IF NOT EXISTS personphoto (
 CREATE TABLE IF NOT EXISTS Emergency (
     ID INT NOT NULL PRIMARY KEY, Emergency VARCHAR(50)
 );
+-- The search conditions of a saved-search category (246 card-os.aspx: GetSearchPara, UpdateSearchPara).
+CREATE TABLE IF NOT EXISTS SearchPara (
+    CID BIGINT NOT NULL PRIMARY KEY, SearchWord VARCHAR(255), StartDate DATETIME, EndDate DATETIME,
+    FullText TINYINT, OtherField TINYINT, Category TINYINT, Catalog TINYINT, XMLa SMALLINT, StrOrder VARCHAR(255),
+    CategoryID BIGINT, Description VARCHAR(255)
+);
+-- An entry's extra fields (GetOtherField, UpdateOtherField, UpdateOtherFieldValue), where it copied them from
+-- (UpdateOtherFieldRefers) and who may read or write one of them (QtRightInfo).
+CREATE TABLE IF NOT EXISTS OtherField (
+    CID BIGINT NOT NULL, Sequence SMALLINT NOT NULL, Name VARCHAR(100), OfType SMALLINT, SubItems VARCHAR(2000), Value VARCHAR(2000),
+    PRIMARY KEY (CID, Sequence)
+);
+CREATE TABLE IF NOT EXISTS OtherFieldRefer (
+    CID BIGINT NOT NULL PRIMARY KEY, FromCID BIGINT
+);
+CREATE TABLE IF NOT EXISTS OtherFieldRight (
+    ID INTEGER PRIMARY KEY AUTOINCREMENT, CID BIGINT NOT NULL, Sequence SMALLINT NOT NULL, UID INT NOT NULL, RID INT NOT NULL DEFAULT 0
+);

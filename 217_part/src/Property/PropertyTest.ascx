@@ -31,6 +31,12 @@
     // The web-page body: changed or removed in its editor.
     function fGkzw() { var f = document.getElementById("IFRAME_9"); if (f) window.open(f.lang); }
     function fDelFile() { fGkzw(); }
+    // 附加属性套用: the fields of the template picked in 214's dialog are copied into the 附加属性 frame's entry.
+    function CopyOf() {
+        var r = showModalDialog("CopyOtherFieldTpls.aspx", window, "dialogWidth:600px;dialogHeight:400px");
+        var f = document.getElementById("IFRAME_8");
+        if (r && f) f.contentWindow.CopyOf(r);
+    }
 </script>
 <table width="740" cellpadding="0" cellspacing="0">
     <tr>
@@ -83,6 +89,6 @@
 </table>
 <table id="TableBZ" runat="server" width="720"><tr><td></td></tr></table>
 <table id="TableOF" runat="server" width="720">
-    <tr><td id="TDoftao" runat="server"><a id="Aotch" runat="server">附加属性套用</a></td></tr>
+    <tr><td id="TDoftao" runat="server"><a id="Aotch" runat="server" href="javascript:CopyOf()">附加属性套用</a></td></tr>
     <tr><td id="TDOf" runat="server"></td></tr>
 </table>

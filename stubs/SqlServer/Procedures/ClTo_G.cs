@@ -188,7 +188,7 @@ namespace SqlServerStandIn
         /// <summary>The right bits of the user and of the groups the user is in on catalog entry <paramref name="cid"/> (all bits for a system administrator).</summary>
         public static long Rights(ProcContext c, object cid)
         {
-            if (c.IsSysAdmin()) return 0x7FFF;
+            if (c.IsSysAdmin()) return 0xFFFF;
             long code = 0;
             foreach (var row in c.Query("select RightCode from CatalogRight where CID = @Node and (UID = @OperationUid or UID in (select GroupUID from GroupMembers where MemberUID = @OperationUid))", ("Node", cid)).Rows)
                 code |= Convert.ToInt64(row[0]);
@@ -294,12 +294,9 @@ namespace SqlServerStandIn
             c.Select("select MaxQuantity as maxquantity, MinQuantity as minquantity from GoodsMaxMin where CID = @CID");
         }
 
-        /// <summary>
-        /// Cls_GetOtherFieldRefer (@CID): where folder @CID takes its extra fields from (fromcid); no extra-field
-        /// tables are kept, so no row comes and the folder itself is taken.
-        /// </summary>
+        /// <summary>Cls_GetOtherFieldRefer (@CID): where entry @CID took its extra fields from (fromcid, UpdateOtherFieldRefers); no row when from nowhere.</summary>
         [Proc("GetOtherFieldRefer")]
-        static void GetOtherFieldRefer(ProcContext c) => c.Select("select null as fromcid where 0");
+        static void GetOtherFieldRefer(ProcContext c) => c.Select("select FromCID as fromcid from OtherFieldRefer where CID = @CID");
 
         /// <summary>Cls_GetUserScript: the operator's script, his signature picture (QuatatixUserScript: Suffix, Content), none when he has none.</summary>
         [Proc("GetUserScript")]
@@ -322,12 +319,19 @@ namespace SqlServerStandIn
                      "select k.ID, k.Subject, k.Suffix, tree.Path from tree join Catalog k on k.ID = tree.ID order by Depth, k.ID");
         }
 
-        /// <summary>Cls_GetOtherField (@CID, @Sequence): the extra fields of entry @CID (Name, OfType, Value, SubItems, otright, Sequence); none are kept.</summary>
+        /// <summary>
+        /// Cls_GetOtherField (@CID, @Sequence: all when NULL): the extra fields of entry @CID (Name, OfType, Value,
+        /// SubItems, Sequence, OldSequence), each with otright, the operator's right on it: with the entry's
+        /// extra-field write right (16384) that bit plus his own right on the field (QtRightInfo's RID; 7 when he
+        /// has none), else 0.
+        /// </summary>
         [Proc("GetOtherField")]
         static void GetOtherField(ProcContext c)
         {
             c.CheckUser();
-            c.Select("select '' as Name, 1 as OfType, '' as Value, '' as SubItems, 0 as otright, 0 as Sequence where 0");
+            c.Select("select Name, OfType, Value, SubItems, Sequence, Sequence as OldSequence, case when @Write = 0 then 0 else 16384 + ifnull((select RID from OtherFieldRight r " +
+                     "where r.CID = o.CID and r.Sequence = o.Sequence and r.UID = @OperationUid), 7) end as otright from OtherField o where CID = @CID and (@Sequence is null or Sequence = @Sequence) order by Sequence",
+                     ("Write", Rights(c, c["CID"]) & 16384));
         }
 
         /// <summary>Cls_GetQZH: the fonds (QZH, QZName) that a card offers; none are kept.</summary>
@@ -342,5 +346,32 @@ namespace SqlServerStandIn
         [Proc("GetAuthor")]
         static void GetAuthor(ProcContext c) =>
             c.Select("select distinct Author from Catalog where PID = (select PID from Catalog where ID = @CID) and ifnull(Author, '') <> '' order by Author");
+    
+
+        /// <summary>Cls_GetSearchPara: the search conditions of saved-search category @CID (UpdateSearchPara), none when unset.</summary>
+        [Proc("GetSearchPara")]
+        static void GetSearchPara(ProcContext c)
+        {
+            c.CheckUser();
+            c.Select("select SearchWord, StartDate, EndDate, FullText, OtherField, Category, Catalog, XMLa, StrOrder, CategoryID, Description from SearchPara where CID = @CID");
+        }
+
+        /// <summary>Cls_GetPath (@CID): @Path, the subjects from the top down to category @CID, each after a backslash; empty for what is no category.</summary>
+        [Proc("getpath")]
+        static void GetPath(ProcContext c)
+        {
+            var path = new System.Text.StringBuilder();
+            object id = c["CID"];
+            if (Convert.ToString(c.Scalar("select Suffix from Catalog where ID = @CID") ?? "").StartsWith("#"))
+                for (int depth = 0; depth < 100; depth++)
+                {
+                    var rs = c.Query("select PID, Subject from Catalog where ID = @Node", ("Node", id));
+                    if (rs.Rows.Count == 0) break;
+                    path.Insert(0, "\\" + rs.Rows[0][1]);
+                    id = rs.Rows[0][0];
+                }
+            c.Out("Path", path.ToString());
+            c.Count(1);
+        }
     }
 }

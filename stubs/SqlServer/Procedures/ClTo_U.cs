@@ -32,14 +32,18 @@ namespace SqlServerStandIn
         }
 
         /// <summary>
-        /// Cls_UpdateOtherFieldRefers: refreshes MasterID/MasterName of new entry @CID from @FromCID in the
-        /// extra-field tables (Archive, Archives, Item, Items), which the stand-in does not keep: nothing to do.
+        /// Cls_UpdateOtherFieldRefers (@FromCID of this database): entry @CID's extra fields become copies of
+        /// @FromCID's (names, kinds, items, values), and @FromCID is kept as where they came from
+        /// (GetOtherFieldRefer); gives the count of fields.
         /// </summary>
         [Proc("UpdateOtherFieldRefers")]
         static void UpdateOtherFieldRefers(ProcContext c)
         {
             c.CheckUser();
-            c.Count(0);
+            c.Exec("delete from OtherField where CID = @CID");
+            int n = c.Exec("insert into OtherField (CID, Sequence, Name, OfType, SubItems, Value) select @CID, Sequence, Name, OfType, SubItems, Value from OtherField where CID = @FromCID");
+            c.Exec("insert into OtherFieldRefer (CID, FromCID) values (@CID, @FromCID) on conflict (CID) do update set FromCID = excluded.FromCID");
+            c.Count(n);
         }
     
 
@@ -90,6 +94,41 @@ namespace SqlServerStandIn
             c.CheckUser();
             c.Count(c.Exec("insert into GoodsMaxMin (CID, MaxQuantity, MinQuantity) values (@CID, @MaxQuantity, @MinQuantity) " +
                            "on conflict (CID) do update set MaxQuantity = excluded.MaxQuantity, MinQuantity = excluded.MinQuantity"));
+        }
+    
+
+        /// <summary>Cls_UpdateSearchPara: the search conditions of saved-search category @CID; @SearchWord '&&&Delete' drops them. Gives the row count.</summary>
+        [Proc("UpdateSearchPara")]
+        static void UpdateSearchPara(ProcContext c)
+        {
+            c.CheckUser();
+            if (c.Str("SearchWord") == "&&&Delete") { c.Count(c.Exec("delete from SearchPara where CID = @CID")); return; }
+            c.Count(c.Exec("insert or replace into SearchPara (CID, SearchWord, StartDate, EndDate, FullText, OtherField, Category, Catalog, XMLa, StrOrder, CategoryID, Description) " +
+                           "values (@CID, @SearchWord, @StartDate, @EndDate, @FullText, @OtherField, @Category, @Catalog, @XMLa, @StrOrder, @CategoryID, @Desc)"));
+        }
+
+        /// <summary>Cls_UpdateOtherFieldValue: the value of extra field @Sequence of entry @CID becomes @Value; gives the row count.</summary>
+        [Proc("UpdateOtherFieldValue")]
+        static void UpdateOtherFieldValue(ProcContext c)
+        {
+            c.CheckUser();
+            c.Count(c.Exec("update OtherField set Value = @Value where CID = @CID and Sequence = @Sequence"));
+        }
+
+        /// <summary>
+        /// Cls_UpdateOtherField: extra field @OldSequence of entry @CID moves to @Sequence (@Name '9999####'), or takes
+        /// @Sequence, @Name, @OfType, @SubItems and @Value; with @OldSequence NULL a new field @Sequence. Gives the row count.
+        /// </summary>
+        [Proc("UpdateOtherField")]
+        static void UpdateOtherField(ProcContext c)
+        {
+            c.CheckUser();
+            if (!c.Has("OldSequence"))
+                c.Count(c.Exec("insert or replace into OtherField (CID, Sequence, Name, OfType, SubItems, Value) values (@CID, @Sequence, @Name, @OfType, @SubItems, @Value)"));
+            else if (c.Str("Name") == "9999####")
+                c.Count(c.Exec("update OtherField set Sequence = @Sequence where CID = @CID and Sequence = @OldSequence"));
+            else
+                c.Count(c.Exec("update OtherField set Sequence = @Sequence, Name = @Name, OfType = @OfType, SubItems = @SubItems, Value = @Value where CID = @CID and Sequence = @OldSequence"));
         }
     }
 }
