@@ -193,3 +193,16 @@ CREATE TABLE IF NOT EXISTS personphoto (
 CREATE TABLE IF NOT EXISTS Emergency (
     ID INT NOT NULL PRIMARY KEY, Emergency VARCHAR(50)
 );
+-- The extra fields of a catalogue entry (GetOtherField; its list edited by 234's card_of_zymb: UpdateOtherField, ClearOtherField).
+CREATE TABLE IF NOT EXISTS OtherField (
+    CID BIGINT NOT NULL, Sequence SMALLINT NOT NULL, Name VARCHAR(50), OfType VARCHAR(10), SubItems VARCHAR(255), Value VARCHAR(255),
+    PRIMARY KEY (CID, Sequence)
+);
+-- An entry's field labels (UpdateProp, GetProp; 256's ProName.aspx): Prop its own, PropSub those it and the entries below it take.
+CREATE TABLE IF NOT EXISTS Prop (
+    CID BIGINT NOT NULL PRIMARY KEY, Prop VARCHAR(255), PropSub VARCHAR(255)
+);
+-- An entry's card display styles (PropDispInfo; 287's modcardmu.aspx): the fields shown and their names, comma-separated.
+CREATE TABLE IF NOT EXISTS PropDisp (
+    ID INTEGER PRIMARY KEY AUTOINCREMENT, CID BIGINT NOT NULL, FieldName VARCHAR(2000), DispName VARCHAR(2000), DefDisp SMALLINT, SorO SMALLINT
+);

@@ -31,6 +31,11 @@
     // The web-page body: changed or removed in its editor.
     function fGkzw() { var f = document.getElementById("IFRAME_9"); if (f) window.open(f.lang); }
     function fDelFile() { fGkzw(); }
+    // 附加属性套用: the entry's display styles and extra fields (287's modcardmu.aspx), then its extra-field tab read again.
+    function fOftao() {
+        showModalDialog("modcardmu.aspx?CID=" + document.getElementById("PutCID").value, window, "dialogWidth:640px;dialogHeight:560px");
+        var f = document.getElementById("IFRAME_8"); if (f && f.getAttribute("src")) f.src = f.src;
+    }
 </script>
 <table width="740" cellpadding="0" cellspacing="0">
     <tr>
@@ -83,6 +88,6 @@
 </table>
 <table id="TableBZ" runat="server" width="720"><tr><td></td></tr></table>
 <table id="TableOF" runat="server" width="720">
-    <tr><td id="TDoftao" runat="server"><a id="Aotch" runat="server">附加属性套用</a></td></tr>
+    <tr><td id="TDoftao" runat="server"><a id="Aotch" runat="server" href="javascript:fOftao()">附加属性套用</a></td></tr>
     <tr><td id="TDOf" runat="server"></td></tr>
 </table>

@@ -185,10 +185,10 @@ namespace SqlServerStandIn
             c.Select(sql, names.Select((n, i) => ("n" + i, (object)n)).ToArray());
         }
 
-        /// <summary>The right bits of the user and of the groups the user is in on catalog entry <paramref name="cid"/> (all bits for a system administrator).</summary>
+        /// <summary>The right bits of the user and of the groups the user is in on catalog entry <paramref name="cid"/> (all bits for a system administrator, 32768 the right to the extra fields' titles among them).</summary>
         public static long Rights(ProcContext c, object cid)
         {
-            if (c.IsSysAdmin()) return 0x7FFF;
+            if (c.IsSysAdmin()) return 0xFFFF;
             long code = 0;
             foreach (var row in c.Query("select RightCode from CatalogRight where CID = @Node and (UID = @OperationUid or UID in (select GroupUID from GroupMembers where MemberUID = @OperationUid))", ("Node", cid)).Rows)
                 code |= Convert.ToInt64(row[0]);
@@ -239,11 +239,21 @@ namespace SqlServerStandIn
         static void GetBGQX(ProcContext c) => c.Select("select ID, BGQX from BGQX order by ID");
 
         /// <summary>
-        /// Cls_GetProp (@CID, @Para): @Prop, the field labels of entry @CID ("label,field,..."), with a row
-        /// count of 1 when it has some. No labels are kept: the count is 0 and Cls_ProName's defaults apply.
+        /// Cls_GetProp (@CID, @Para): @Prop, the field labels of entry @CID ("label,2,..."), its own (UpdateProp's
+        /// @Prop) or else the @PropSub of it or the nearest entry above; a row count of 1 when it has some, else 0
+        /// and Cls_ProName's defaults apply.
         /// </summary>
         [Proc("GetProp")]
-        static void GetProp(ProcContext c) => c.Count(0);
+        static void GetProp(ProcContext c)
+        {
+            var prop = c.Scalar(Up + "select coalesce((select nullif(Prop, '') from Prop where CID = @CID), " +
+                                "(select p.PropSub from up join Prop p on p.CID = up.ID where ifnull(p.PropSub, '') <> '' order by Depth limit 1))");
+            c.Out("Prop", prop);
+            c.Count(prop is string ? 1 : 0);
+        }
+
+        /// <summary>Entry @CID and those above it (up: ID, Depth 0 for @CID).</summary>
+        public const string Up = "with recursive up(ID, PID, Depth) as (select ID, PID, 0 from Catalog where ID = @CID union all select k.ID, k.PID, Depth + 1 from Catalog k join up on k.ID = up.PID) ";
 
         /// <summary>
         /// Cls_GetCategoryInfo (no operator): what lies under category @FolderID: CategoryCounts the
@@ -322,12 +332,12 @@ namespace SqlServerStandIn
                      "select k.ID, k.Subject, k.Suffix, tree.Path from tree join Catalog k on k.ID = tree.ID order by Depth, k.ID");
         }
 
-        /// <summary>Cls_GetOtherField (@CID, @Sequence): the extra fields of entry @CID (Name, OfType, Value, SubItems, otright, Sequence); none are kept.</summary>
+        /// <summary>Cls_GetOtherField (@CID, @Sequence): the extra fields of entry @CID (Name, OfType, Value, SubItems, otright, Sequence, OldSequence), or field @Sequence.</summary>
         [Proc("GetOtherField")]
         static void GetOtherField(ProcContext c)
         {
             c.CheckUser();
-            c.Select("select '' as Name, 1 as OfType, '' as Value, '' as SubItems, 0 as otright, 0 as Sequence where 0");
+            c.Select("select Name, OfType, Value, SubItems, 0 as otright, Sequence, Sequence as OldSequence from OtherField where CID = @CID and (@Sequence is null or Sequence = @Sequence) order by Sequence");
         }
 
         /// <summary>Cls_GetQZH: the fonds (QZH, QZName) that a card offers; none are kept.</summary>

@@ -6,17 +6,26 @@ namespace SqlServerStandIn
         /// <summary>
         /// Cls_PropDispInfo, @Operation GetNextT: the display names (FieldName, DispName, comma-separated)
         /// that folder @CID gives its fields; none are kept, so no row comes and the defaults stand.
-        /// GetDisp: the fields a card of entry @CID shows (FieldName, DispName, SorO, DefDisp); no style is
-        /// kept, so every standard field of an archive file (Cls_ProName.strWich(0)) under its default name.
+        /// GetDisp: the display styles of a card of entry @CID (ID, CID, FieldName, DispName comma-separated, SorO,
+        /// DefDisp): those of @CID or of the nearest entry above that has some (287's modcardmu.aspx keeps them:
+        /// Add under @CID, Update and Delete by @ID); with none, every standard field of an archive file
+        /// (Cls_ProName.strWich(0)) under its default name.
         /// </summary>
         [Proc("PropDispInfo")]
         static void PropDispInfo(ProcContext c)
         {
             c.CheckUser();
-            if (c.Str("Operation") == "GetDisp")
+            switch (c.Str("Operation"))
             {
-                c.Select("select 0 as ID, @CID as CID, 'Subject,Author,FileDate,Tag,Emergency,Mj,GeogID,BGQX,Pages,Quantity,QZH,ArchiveNo,Tier_Sequence,ZTC,FLH,Description,Rela,State,FileNo,GDBH,Category_No,StartDate,EndDate' as FieldName, " +
-                         "'' as DispName, 0 as SorO, 0 as DefDisp");
+                case "Add": c.Exec("insert into PropDisp (CID, FieldName, DispName, DefDisp, SorO) values (@CID, @FieldName, @DispName, @DefDisp, @SorO)"); break;
+                case "Update": c.Exec("update PropDisp set CID = @CID, FieldName = @FieldName, DispName = @DispName, DefDisp = @DefDisp, SorO = @SorO where ID = @ID"); break;
+                case "Delete": c.Exec("delete from PropDisp where ID = @ID"); break;
+            }
+            if (c.Str("Operation") is "GetDisp" or "Add" or "Update" or "Delete")
+            {
+                c.Select(ClTo_G.Up + "select ID, CID, FieldName, DispName, SorO, DefDisp from PropDisp where CID = (select up.ID from up join PropDisp d on d.CID = up.ID order by Depth limit 1) union all " +
+                         "select 0, @CID, 'Subject,Author,FileDate,Tag,Emergency,Mj,GeogID,BGQX,Pages,Quantity,QZH,ArchiveNo,Tier_Sequence,ZTC,FLH,Description,Rela,State,FileNo,GDBH,Category_No,StartDate,EndDate', " +
+                         "'', 0, 0 where not exists (select 1 from up join PropDisp d on d.CID = up.ID) order by ID");
                 return;
             }
             if (c.Str("Operation") != "GetNextT") throw c.Raise("PropDispInfo: unknown @Operation " + c.Str("Operation"));

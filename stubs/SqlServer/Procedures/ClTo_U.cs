@@ -32,14 +32,16 @@ namespace SqlServerStandIn
         }
 
         /// <summary>
-        /// Cls_UpdateOtherFieldRefers: refreshes MasterID/MasterName of new entry @CID from @FromCID in the
-        /// extra-field tables (Archive, Archives, Item, Items), which the stand-in does not keep: nothing to do.
+        /// Cls_UpdateOtherFieldRefers: entry @CID takes the extra fields of @FromCID (this database's; 287's
+        /// inheritance, 301's copy), in place of its own; nothing when @FromCID is @CID or no entry. Gives the row count.
         /// </summary>
         [Proc("UpdateOtherFieldRefers")]
         static void UpdateOtherFieldRefers(ProcContext c)
         {
             c.CheckUser();
-            c.Count(0);
+            if (c.Long("FromCID") == c.Long("CID") || c.Scalar("select ID from Catalog where ID = @FromCID") == null) { c.Count(0); return; }
+            c.Exec("delete from OtherField where CID = @CID");
+            c.Count(c.Exec("insert into OtherField (CID, Sequence, Name, OfType, SubItems, Value) select @CID, Sequence, Name, OfType, SubItems, Value from OtherField where CID = @FromCID"));
         }
     
 
@@ -90,6 +92,35 @@ namespace SqlServerStandIn
             c.CheckUser();
             c.Count(c.Exec("insert into GoodsMaxMin (CID, MaxQuantity, MinQuantity) values (@CID, @MaxQuantity, @MinQuantity) " +
                            "on conflict (CID) do update set MaxQuantity = excluded.MaxQuantity, MinQuantity = excluded.MinQuantity"));
+        }
+
+        /// <summary>
+        /// Cls_UpdateOtherField (234 card_of_zymb): extra field @OldSequence of entry @CID becomes field @Sequence;
+        /// with @Name '9999####' only its number changes, else it takes @Name, @OfType, @SubItems, @Value; with
+        /// @OldSequence NULL a new field @Sequence is made. Gives the row count.
+        /// </summary>
+        [Proc("UpdateOtherField")]
+        static void UpdateOtherField(ProcContext c)
+        {
+            c.CheckUser();
+            if (c.Str("Name") == "9999####")
+                c.Count(c.Exec("update OtherField set Sequence = @Sequence where CID = @CID and Sequence = @OldSequence"));
+            else if (!c.Has("OldSequence"))
+                c.Count(c.Exec("insert into OtherField (CID, Sequence, Name, OfType, SubItems, Value) values (@CID, @Sequence, @Name, @OfType, @SubItems, @Value)"));
+            else
+                c.Count(c.Exec("update OtherField set Sequence = @Sequence, Name = @Name, OfType = @OfType, SubItems = @SubItems, Value = @Value where CID = @CID and Sequence = @OldSequence"));
+        }
+
+        /// <summary>
+        /// Cls_UpdateProp (256 ProName.aspx): entry @CID's field labels ("label,2,label,2,..."), @Prop its own,
+        /// @PropSub those it and the entries below it take (GetProp); a NULL leaves that one as it is. Gives 1.
+        /// </summary>
+        [Proc("UpdateProp")]
+        static void UpdateProp(ProcContext c)
+        {
+            c.CheckUser();
+            c.Count(c.Exec("insert into Prop (CID, Prop, PropSub) values (@CID, @Prop, @PropSub) " +
+                           "on conflict (CID) do update set Prop = coalesce(excluded.Prop, Prop), PropSub = coalesce(excluded.PropSub, PropSub)"));
         }
     }
 }

@@ -1,0 +1,17 @@
+// Stands in for SQL Server: the stored procedures that ZaltaTro's module ClTo_C calls (an entry's extra fields cleared).
+namespace SqlServerStandIn
+{
+    static class ClTo_C
+    {
+        /// <summary>
+        /// Cls_ClearOtherField: the extra fields of entry @CID go: all (@Sequence NULL), those still parked at
+        /// 10000 and above by UpdateOtherField (22222), or field @Sequence. Gives the row count.
+        /// </summary>
+        [Proc("ClearOtherField")]
+        static void ClearOtherField(ProcContext c)
+        {
+            c.CheckUser();
+            c.Count(c.Exec("delete from OtherField where CID = @CID and (@Sequence is null or (@Sequence = 22222 and Sequence >= 10000) or Sequence = @Sequence)"));
+        }
+    }
+}
