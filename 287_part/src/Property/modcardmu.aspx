@@ -35,12 +35,18 @@
             var d = disp[i], f = d ? d.FieldName.split(",") : [], n = d && d.DispName ? d.DispName.split(",") : [], s = $("lSel");
             cur = d && d.CID == cid ? d.ID : 0;
             s.options.length = 0;
-            for (var j = 0; j < f.length; j++) if (f[j]) s.add(new Option(n[j] || f[j], f[j]));
+            for (var j = 0; j < f.length; j++) if (f[j]) s.add(new Option(n[j] || name(f[j]), f[j]));
             $("Ser0").checked = d ? d.SorO % 10 == 1 : false;
         }
+        // A standard field's name as the list gives it ("name-field"), else the field itself.
+        function name(f) { var o = $("lBZ").options; for (var i = 0; i < o.length; i++) if (o[i].value == f) return o[i].text.split("-")[0]; return f; }
         function addField(from) {
-            var o = $(from).options;
-            for (var i = 0; i < o.length; i++) if (o[i].selected) $("lSel").add(new Option($(from) == $("lBZ") ? o[i].text.split("-")[0] : o[i].text, o[i].value));
+            var o = $(from).options, s = $("lSel").options;
+            for (var i = 0; i < o.length; i++) {
+                if (!o[i].selected) continue;
+                for (var j = 0; j < s.length && s[j].value != o[i].value; j++);
+                if (j == s.length) $("lSel").add(new Option(from == "lBZ" ? name(o[i].value) : o[i].text, o[i].value));
+            }
         }
         function dropField() { var s = $("lSel"); if (s.selectedIndex >= 0) s.remove(s.selectedIndex); }
         function SetName() { $("newName").disabled = !$("Ser0").checked; }
