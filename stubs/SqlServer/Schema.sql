@@ -228,3 +228,11 @@ CREATE TABLE IF NOT EXISTS OtherFieldRefer (
 CREATE TABLE IF NOT EXISTS OtherFieldRight (
     ID INTEGER PRIMARY KEY AUTOINCREMENT, CID BIGINT NOT NULL, Sequence SMALLINT NOT NULL, UID INT NOT NULL, RID INT NOT NULL DEFAULT 0
 );
+-- An entry's field labels (UpdateProp, GetProp; 256's ProName.aspx): Prop its own, PropSub those it and the entries below it take.
+CREATE TABLE IF NOT EXISTS Prop (
+    CID BIGINT NOT NULL PRIMARY KEY, Prop VARCHAR(255), PropSub VARCHAR(255)
+);
+-- An entry's card display styles (PropDispInfo; 287's modcardmu.aspx): the fields shown and their names, comma-separated.
+CREATE TABLE IF NOT EXISTS PropDisp (
+    ID INTEGER PRIMARY KEY AUTOINCREMENT, CID BIGINT NOT NULL, FieldName VARCHAR(2000), DispName VARCHAR(2000), DefDisp SMALLINT, SorO SMALLINT
+);

@@ -146,5 +146,17 @@ namespace SqlServerStandIn
             else
                 c.Count(c.Exec("update OtherField set Sequence = @Sequence, Name = @Name, OfType = @OfType, SubItems = @SubItems, Value = @Value where CID = @CID and Sequence = @OldSequence"));
         }
+
+        /// <summary>
+        /// Cls_UpdateProp (256 ProName.aspx): entry @CID's field labels ("label,2,label,2,..."), @Prop its own,
+        /// @PropSub those it and the entries below it take (GetProp); a NULL leaves that one as it is. Gives 1.
+        /// </summary>
+        [Proc("UpdateProp")]
+        static void UpdateProp(ProcContext c)
+        {
+            c.CheckUser();
+            c.Count(c.Exec("insert into Prop (CID, Prop, PropSub) values (@CID, @Prop, @PropSub) " +
+                           "on conflict (CID) do update set Prop = coalesce(excluded.Prop, Prop), PropSub = coalesce(excluded.PropSub, PropSub)"));
+        }
     }
 }
