@@ -34,18 +34,18 @@ namespace SqlServerStandIn
         /// <summary>
         /// Cls_UpdateOtherFieldRefers (@FromCID of this database): entry @CID's extra fields become copies of
         /// @FromCID's (names, kinds, items, values), and @FromCID is kept as where they came from
-        /// (GetOtherFieldRefer); gives the count of fields.
+        /// (GetOtherFieldRefer); gives the count of fields. Nothing when @FromCID is @CID or no entry.
         /// </summary>
         [Proc("UpdateOtherFieldRefers")]
         static void UpdateOtherFieldRefers(ProcContext c)
         {
             c.CheckUser();
+            if (c.Long("FromCID") == c.Long("CID") || c.Scalar("select ID from Catalog where ID = @FromCID") == null) { c.Count(0); return; }
             c.Exec("delete from OtherField where CID = @CID");
             int n = c.Exec("insert into OtherField (CID, Sequence, Name, OfType, SubItems, Value) select @CID, Sequence, Name, OfType, SubItems, Value from OtherField where CID = @FromCID");
             c.Exec("insert into OtherFieldRefer (CID, FromCID) values (@CID, @FromCID) on conflict (CID) do update set FromCID = excluded.FromCID");
             c.Count(n);
         }
-    
 
         /// <summary>
         /// Cls_UpdateMode, @Mode 55 or 60 (205 gdbh.aspx): the files (not the folders) of category @CID are
