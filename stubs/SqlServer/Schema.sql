@@ -193,3 +193,13 @@ CREATE TABLE IF NOT EXISTS personphoto (
 CREATE TABLE IF NOT EXISTS Emergency (
     ID INT NOT NULL PRIMARY KEY, Emergency VARCHAR(50)
 );
+-- The paper copies of an entry (getpapers, AddPaper): State 正常/已发放/..., the borrower of one lent.
+CREATE TABLE IF NOT EXISTS Papers (
+    CID BIGINT NOT NULL, Sequence SMALLINT NOT NULL, State VARCHAR(50), Borrower VARCHAR(50), Frequency INT NOT NULL DEFAULT 0,
+    Description VARCHAR(255), BorrowID INT, PRIMARY KEY (CID, Sequence)
+);
+-- The display styles of the property cards (PropDispInfo, 089 Card_MuSie): the fields (Description, comma-separated)
+-- the entries under category CID show, and DefDisp (0 standard, 20-24 the combined card).
+CREATE TABLE IF NOT EXISTS PropDisp (
+    ID INTEGER PRIMARY KEY AUTOINCREMENT, CID BIGINT NOT NULL UNIQUE, DefDisp SMALLINT NOT NULL DEFAULT 0, Description VARCHAR(2000)
+);

@@ -201,5 +201,16 @@ namespace SqlServerStandIn
             c.Exec("insert into Files_Ext (ID, Sequence) values (@CID, 1 + (select ifnull(max(Sequence), 0) from Files_Ext where ID = @CID))");
             c.Select("select ID, max(Sequence) as Sequence from Files_Ext where ID = @CID");
         }
+    
+        /// <summary>Cls_AddPaper: entry @CID gets new paper copies (Papers, state 正常) until it has @Quantity. Gives the row count.</summary>
+        [Proc("AddPaper")]
+        static void AddPaper(ProcContext c)
+        {
+            c.CheckUser();
+            int added = 0;
+            while (System.Convert.ToInt64(c.Scalar("select count(*) from Papers where CID = @CID")) < c.Long("Quantity"))
+                added += c.Exec("insert into Papers (CID, Sequence, State, Frequency) values (@CID, 1 + (select ifnull(max(Sequence), 0) from Papers where CID = @CID), '正常', 0)");
+            c.Count(added);
+        }
     }
 }

@@ -41,5 +41,13 @@ namespace SqlServerStandIn
             c.CheckUser();
             c.Count(c.Exec("delete from personphoto where ID = @CID"));
         }
+    
+        /// <summary>Cls_DelFile_Ext_No: extra number @Sequence of entry @CID (Files_Ext) goes. Gives the row count.</summary>
+        [Proc("Delfile_ext_No")]
+        static void DelFileExtNo(ProcContext c)
+        {
+            c.CheckUser();
+            c.Count(c.Exec("delete from Files_Ext where ID = @CID and Sequence = @Sequence"));
+        }
     }
 }

@@ -138,14 +138,17 @@ namespace SqlServerStandIn
 
         /// <summary>
         /// Cls_GetMailTo: the steps (MailTo rows) of process mail @CID, of batch @Batch (NULL: every
-        /// batch) in step order; @Batch -9999 gives the one step whose MailID is @CID.
+        /// batch) in step order; @Batch -9999 gives the one step whose MailID is @CID. Each with the
+        /// daybook entry of its answer (Re_Time its time, DayBookID, AUID its writer; NULL before it).
         /// </summary>
         [Proc("getmailto")]
         static void GetMailTo(ProcContext c)
         {
             c.CheckUser();
-            if (c.Long("Batch") == -9999) c.Select("select * from MailTo where MailID = @CID");
-            else c.Select("select * from MailTo where CID = @CID and (@Batch is null or Batch = @Batch) order by Batch, Sequence, MailID");
+            const string Answer = "(select {0} from DayBook d where d.MailID = m.MailID order by d.ID desc limit 1) as {1}";
+            string steps = "select m.*, " + string.Format(Answer, "Time", "Re_Time") + ", " + string.Format(Answer, "ID", "DayBookID") + ", " + string.Format(Answer, "UID", "AUID") + " from MailTo m ";
+            if (c.Long("Batch") == -9999) c.Select(steps + "where MailID = @CID");
+            else c.Select(steps + "where CID = @CID and (@Batch is null or Batch = @Batch) order by Batch, Sequence, MailID");
         }
 
         /// <summary>Cls_GetSysPara: @sysPara gives @sysValue (NULL when it is not set).</summary>
@@ -342,5 +345,58 @@ namespace SqlServerStandIn
         [Proc("GetAuthor")]
         static void GetAuthor(ProcContext c) =>
             c.Select("select distinct Author from Catalog where PID = (select PID from Catalog where ID = @CID) and ifnull(Author, '') <> '' order by Author");
+    
+        /// <summary>Cls_GetKind (no operator): @Kind, the kind of entry @CID (0 archive file, 1 person, 2 unit, 3 asset, 4 goods).</summary>
+        [Proc("GetKind")]
+        static void GetKind(ProcContext c)
+        {
+            c.Out("Kind", c.Scalar("select Kind from Catalog where ID = @CID") ?? 0L);
+        }
+
+        /// <summary>Cls_GetDaybook: the daybook of entry @CID (ID, Time, Process, Author, Address, Description); "NotMail" after ",###" in @Pslwd, only the notes, not the mails' steps.</summary>
+        [Proc("getdaybook")]
+        static void GetDayBook(ProcContext c)
+        {
+            c.CheckUser();
+            bool notMail = (c.Str("Pslwd") ?? "").Contains(",###NotMail");
+            c.Select("select ID, Time, Process, Author, Address, Description from DayBook where CID = @CID" + (notMail ? " and ifnull(MailID, 0) = 0" : "") + " order by Time, ID");
+        }
+
+        /// <summary>Cls_GetBorrow: the lendings of entry @CID; none are kept (the lending pages are not built).</summary>
+        [Proc("getborrow")]
+        static void GetBorrow(ProcContext c) =>
+            c.Select("select 0 as Sequence, '' as Mode, '' as Borrower, '' as Bo_Officer, '' as Ratifier, '' as Address, null as Bo_Time, null as Re_Time, '' as Re_Officer where 0");
+
+        /// <summary>Cls_GetPapers: the paper copies of entry @CID (table Papers; @Sequence above 0 only that one): Sequence, State, Borrower, Frequency, Description, BorrowID.</summary>
+        [Proc("getpapers")]
+        static void GetPapers(ProcContext c)
+        {
+            c.CheckUser();
+            c.Select("select Sequence, State, Borrower, Frequency, Description, BorrowID from Papers where CID = @CID and (ifnull(@Sequence, 0) = 0 or Sequence = @Sequence) order by Sequence");
+        }
+
+        /// <summary>Cls_GetHistory: the change log of entry @CID (Operation, UpdateUser, UpdateTime, Description); none is kept.</summary>
+        [Proc("gethistory")]
+        static void GetHistory(ProcContext c) =>
+            c.Select("select '' as Operation, '' as UpdateUser, null as UpdateTime, '' as Description where 0");
+
+        /// <summary>Cls_GetGoodsIn, Cls_GetGoodsOut: the goods taken in and given out of entry @CID; none are kept (GoodInOut.aspx is not built).</summary>
+        [Proc("getgoodsin")]
+        static void GetGoodsIn(ProcContext c) => c.Select("select '' as officer, null as indate, 0 as quantity, '' as Description where 0");
+
+        [Proc("getgoodsout")]
+        static void GetGoodsOut(ProcContext c) => c.Select("select '' as goodsuser, null as outdate, 0 as quantity, '' as officer, '' as Description where 0");
+
+        /// <summary>
+        /// Cls_GetRelaInfo (no operator): the entries related to entry @CID (ID, Subject, Suffix, FileDate): those whose relation
+        /// (Rela "prefix#ID*info") names @CID or the category @CID's names, @CID aside.
+        /// </summary>
+        [Proc("GetRelaInfo")]
+        static void GetRelaInfo(ProcContext c)
+        {
+            const string Named = "cast(substr(Rela, instr(Rela, '#') + 1, instr(Rela, '*') - instr(Rela, '#') - 1) as integer)";
+            c.Select("select ID, Subject, Suffix, FileDate from Catalog where ID <> @CID and instr(ifnull(Rela, ''), '#') > 0 and instr(Rela, '*') > 0 and " +
+                     "(" + Named + " = @CID or " + Named + " = (select " + Named + " from Catalog where ID = @CID and instr(ifnull(Rela, ''), '#') > 0 and instr(Rela, '*') > 0)) order by FileDate, ID");
+        }
     }
 }

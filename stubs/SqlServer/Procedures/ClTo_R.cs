@@ -9,12 +9,21 @@ namespace SqlServerStandIn
     {
         /// <summary>
         /// Cls_ReFieldValue: the column @FieldName of catalogue entry @ID becomes @FieldValue (converted to a
-        /// date for a date column, as SQL Server converts it); gives the row count.
+        /// date for a date column, as SQL Server converts it); gives the row count. @FieldName Mult_Tier_Sequence:
+        /// each entry the operator put in filetemp (Batch -888) takes its size there as its Tier_Sequence, and
+        /// those rows go.
         /// </summary>
         [Proc("ReFieldValue")]
         static void ReFieldValue(ProcContext c)
         {
             c.CheckUser();
+            if (c.Str("FieldName") == "Mult_Tier_Sequence")
+            {
+                const string Mine = " from filetemp where Batch = -888 and uid = @OperationUid";
+                c.Count(c.Exec("update Catalog set Tier_Sequence = (select size" + Mine + " and id = Catalog.ID) where ID in (select id" + Mine + ")"));
+                c.Exec("delete" + Mine);
+                return;
+            }
             var field = c.Query("select name, type from pragma_table_info('Catalog') where name = @FieldName collate nocase").Rows.FirstOrDefault();
             if (field == null) throw c.Raise("ReFieldValue: no field " + c.Str("FieldName"));
             object value = (string)field[1] == "DATETIME" ? ClTo_A.DateOf(c.Str("FieldValue")) : c["FieldValue"];
