@@ -4,7 +4,7 @@ Imports GARRAVEX.[Function]
 Imports GARRAVEX.Archive
 Imports GARRAVEX.Catalog
 
-Partial Class Archive_cancle
+Partial Public Class Archive_cancle
     Inherits System.Web.UI.Page
 
     Protected WithEvents Button1 As System.Web.UI.WebControls.Button

@@ -57,6 +57,9 @@
                 if (visible == "1") h += enable == "1" ? "<div><a href='javascript:void(0)' onclick='MenuClick(" + no + "," + id + ")'>" + text + "</a></div>"
                     : "<div style='color:gray'>" + text + "</div>";
             });
+            // Items no menu row numbers: 修改描述 (053) of the network, a server or a database, 数据整理 (127) of a database.
+            if (id <= 0) h += "<div><a href='javascript:void(0)' onclick='MenuClick(\"Desc\"," + id + ")'>修改描述</a></div>";
+            if (id == 0) h += "<div><a href='javascript:void(0)' onclick='MenuClick(\"ReTier\"," + id + ")'>数据整理</a></div>";
             m.innerHTML = h;
             m.style.left = event.clientX + "px";
             m.style.top = event.clientY + "px";
@@ -71,6 +74,13 @@
             var sv = MenuNode.getAttribute("sv"), db = MenuNode.getAttribute("db");
             if (no == 45) showModalDialog("../File/mireMexAddCategory.aspx?PID=" + id + "&suf=" + (id > 0 ? "Category" : "OrgCategory"), window, "dialogWidth:560px;dialogHeight:420px");
             if (no == 1 || no == 45) subHide(id, sv, db);
+            // Desc: 053's dialog, whose form posts to 233's redesc.aspx; that gives the selected node the new caption
+            // (left frame rWDesc) and reads the right frame again, its dialog argument. ReTier: 127's dialog.
+            if (no == "Desc") {
+                MisTree_Select(MenuNode);
+                showModalDialog("redescription.aspx?SV=" + (id < -1 ? "" : encodeURIComponent(sv)) + "&DB=" + (id < 0 ? "" : encodeURIComponent(db)), top.right, "dialogWidth:420px;dialogHeight:220px");
+            }
+            if (no == "ReTier") showModalDialog("../File/Retier.aspx", window, "dialogWidth:360px;dialogHeight:160px");
         }
     </script>
 </head>

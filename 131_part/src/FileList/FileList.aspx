@@ -76,7 +76,13 @@
         function meg(id, kind) {
             document.getElementById("Meg").innerHTML = F.GetMeg(id).value +
                 "<a href='javascript:callDialog1(\"../Property/Card_TZH.aspx?ItemID=" + id + "\",650,520)'>属性</a> " +
-                "<a href='javascript:callDialog1(\"../Property/Card_T" + (["JB", "RY", "DW", "ZC", "MB"][kind] || "JB") + ".aspx?ItemID=" + id + "\",650,520)'>卡片</a>";
+                "<a href='javascript:callDialog1(\"../Property/Card_T" + (["JB", "RY", "DW", "ZC", "MB"][kind] || "JB") + ".aspx?ItemID=" + id + "\",650,520)'>卡片</a> " +
+                "<a href='javascript:arcDialog(\"../File/ToArcBox.aspx?CIDs=" + id + "\")'>移入预归档</a> <a href='javascript:arcDialog(\"../Archive/cancel.aspx?CID=" + id + "\")'>注销</a>";
+        }
+        // 071 ToArcBox (the entry into the pre-archive box, then GetRightWindow's list again), 116 cancel (its archive
+        // number cancelled, then the tree's subHide and the list again): modal dialogs with this window as argument.
+        function arcDialog(url) {
+            showModalDialog(url + "&SV=" + encodeURIComponent(Q.SV || "") + "&DB=" + encodeURIComponent(Q.DB || ""), window, "dialogWidth:360px;dialogHeight:160px");
         }
         // The search dialogs (340, 360, 043) answer into their opener's right frame; 360 and 071 ask it by GetRightWindow.
         function find(url) { window.open(url + "?CID=" + cid, "_blank", "width=640,height=480,resizable=yes"); }

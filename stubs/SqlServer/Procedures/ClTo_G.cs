@@ -270,12 +270,12 @@ namespace SqlServerStandIn
             c.Select("select * from Mail_Attach where CID = @CID and Batch = @Batch and (@Sequence = 0 or Sequence = @Sequence) order by Sequence, ID");
         }
 
-        /// <summary>Cls_GetServers (@LocalServerName, @Name): the servers (Name, Description); the stand-in is the one server, @Name or else @LocalServerName, without a description.</summary>
+        /// <summary>Cls_GetServers (@LocalServerName, @Name): the servers (Name, Description); the stand-in is the one server, @Name or else @LocalServerName, with the description ReDescribeServer gave it.</summary>
         [Proc("getservers")]
         static void GetServers(ProcContext c)
         {
             c.CheckUser();
-            c.Select("select coalesce(nullif(@Name, ''), @LocalServerName) as Name, '' as Description");
+            c.Select("select coalesce(nullif(@Name, ''), @LocalServerName) as Name, ifnull((select Description from Servers where Name = coalesce(nullif(@Name, ''), @LocalServerName)), '') as Description");
         }
 
         /// <summary>Cls_GetState (@ID): the states of an entry or a process step (ID, StateName, OFR, PSR).</summary>
@@ -342,5 +342,28 @@ namespace SqlServerStandIn
         [Proc("GetAuthor")]
         static void GetAuthor(ProcContext c) =>
             c.Select("select distinct Author from Catalog where PID = (select PID from Catalog where ID = @CID) and ifnull(Author, '') <> '' order by Author");
+
+        /// <summary>
+        /// Cls_GetRtfFile (@TableName): the stored content (Content) of entry @CID in table @TableName (personphoto
+        /// a person's photo, Files its own, a description table), with its Suffix (the table's own, else the entry's).
+        /// </summary>
+        [Proc("getrtffile")]
+        static void GetRtfFile(ProcContext c)
+        {
+            c.CheckUser();
+            string name = (c.Str("TableName") ?? "").Trim();
+            var columns = c.Query("select name from pragma_table_info(@Table)", ("Table", name)).Rows.Select(r => (string)r[0]).ToList();
+            if (!columns.Contains("ConTent", StringComparer.OrdinalIgnoreCase)) throw c.Raise("getrtffile: no table " + name);
+            string suffix = columns.Contains("Suffix", StringComparer.OrdinalIgnoreCase) ? "t.Suffix" : "k.Suffix";
+            c.Select("select t.ID, " + suffix + " as Suffix, t.ConTent as Content from \"" + name + "\" t left join Catalog k on k.ID = t.ID where t.ID = @CID");
+        }
+
+        /// <summary>Cls_GetDayBookFile (@DayBookID): the text (Content) of daybook entry @DayBookID of mail @CID (DAYBOOKFILES).</summary>
+        [Proc("getdaybookfile")]
+        static void GetDayBookFile(ProcContext c)
+        {
+            c.CheckUser();
+            c.Select("select f.ID, f.ConTent as Content from DAYBOOKFILES f join DayBook d on d.ID = f.ID where f.ID = @DayBookID and d.CID = @CID");
+        }
     }
 }

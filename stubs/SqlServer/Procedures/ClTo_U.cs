@@ -48,12 +48,14 @@ namespace SqlServerStandIn
         /// given new archive numbers (ArchiveNo): a prefix (55: the one sent; 60: the category's own ArchiveNo),
         /// the joint (LJFS_JH 1 '-', 2 '/', 3 '.', else none) and their number, 1 up, padded to Ws_JH digits,
         /// numbered by FileDate (BHFS_JH 1), Subject (2) or as made. The settings come after ",###" in @Pslwd
-        /// (Suff_GD,Ws_JH,LJFS_JH,BHFS_JH). Gives the row count.
+        /// (Suff_GD,Ws_JH,LJFS_JH,BHFS_JH). Gives the row count. @Mode 52 (116 cancel.aspx, ArchiveBase.Archive_Cancel):
+        /// entry @CID's archive number is cancelled (ArchiveNo NULL).
         /// </summary>
         [Proc("UpdateMode")]
         static void UpdateMode(ProcContext c)
         {
             c.CheckUser();
+            if (c.Long("Mode") == 52) { c.Count(c.Exec("update Catalog set ArchiveNo = null where ID = @CID")); return; }
             string pslwd = c.Str("Pslwd") ?? "";
             var set = (pslwd.Contains(",###") ? pslwd.Substring(pslwd.IndexOf(",###", System.StringComparison.Ordinal) + 4) : "").Split(',');
             string Set(int i) => i < set.Length ? set[i] : "";
