@@ -38,7 +38,7 @@ Public Class Property_Card_MuFr
     Sub rptName(ByVal Rs As DataTable)
         Dim ProNameC As New Cls_ProName
 
-        Dim Is_txtUse As DataTable
+        Dim Is_txtUse As Boolean
         Dim GetOtherFieldc As Cls_GetOtherField
 
         Dim classN As String = ""

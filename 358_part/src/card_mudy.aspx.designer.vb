@@ -1,7 +1,7 @@
 Option Strict On
 Option Explicit On
 
-Partial Class Property_Card_MuDy
+Partial Public Class Property_Card_MuDy
 
     '''<summary>
     '''Labwhich 控件。

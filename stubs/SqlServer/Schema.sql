@@ -193,3 +193,9 @@ CREATE TABLE IF NOT EXISTS personphoto (
 CREATE TABLE IF NOT EXISTS Emergency (
     ID INT NOT NULL PRIMARY KEY, Emergency VARCHAR(50)
 );
+-- The display sets of the cards (PropDispInfo; kept by 326's Card_MuFr.aspx): at folder or entry CID, for the
+-- kind of entry shown (Description: . files, #Archive, #Folder, # categories), its fields and their names.
+CREATE TABLE IF NOT EXISTS PropDisp (
+    ID INTEGER PRIMARY KEY AUTOINCREMENT, CID BIGINT NOT NULL, Description VARCHAR(50) NOT NULL,
+    FieldName VARCHAR(4000), DispName VARCHAR(4000), SorO SMALLINT, DefDisp SMALLINT
+);

@@ -11,5 +11,6 @@
         <input type="hidden" id="IsTV" runat="server" />
         <uc:PropertyTest ID="MyProCard" runat="server" />
     </form>
+    <% if (newCID > 0) { %><a href="card_mudy.aspx?CID=<%= newCID %>" target="_blank">显示方式</a><% } %>
 </body>
 </html>
