@@ -18,7 +18,6 @@ namespace Web.Tests
             long folder = Convert.ToInt64(Data.AddCategory(0, "卡片类", null).Rows[0]["ID"]);
             long entry = Data.AddFile(folder, "客户甲", author: "王五");
             string page = Site.Text(site.Get("/BankCard/CardExt.aspx?CID=" + entry));
-            TestContext.Progress.WriteLine(page);
             StringAssert.Contains("value=\"客户甲\"", page);
             StringAssert.Contains("<script>openEdit();</script>", page);
         }

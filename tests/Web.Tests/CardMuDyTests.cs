@@ -19,7 +19,6 @@ namespace Web.Tests
             long entry = PropertyTestTests.NewEntry(site, folder, out string card);
             StringAssert.Contains("<a href=\"card_mudy.aspx?CID=" + entry + "\"", card);
             string page = Site.Text(site.Get("/Property/card_mudy.aspx?CID=" + entry));
-            TestContext.Progress.WriteLine(page);
             StringAssert.Contains("<input id=\"Rb_file\" type=\"radio\" name=\"RbDy\" value=\"Rb_file\" checked=\"checked\"", page);
             StringAssert.Contains("Src=\"Card_MuFr.aspx?CID=" + entry + "&amp;Kind=4&amp;tType=Rb_file\"", page);
             page = Site.Text(site.Get("/Property/card_mudy.aspx?CID=" + folder));

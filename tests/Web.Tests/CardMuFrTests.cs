@@ -19,13 +19,10 @@ namespace Web.Tests
             long entry = PropertyTestTests.NewEntry(site, PropertyTestTests.GoodsFolder(), out _);
             string path = "/Property/Card_MuFr.aspx?CID=" + entry + "&Kind=4&tType=Rb_file";
             string page = Site.Text(site.Get(path));
-            TestContext.Progress.WriteLine(page);
             StringAssert.Contains("<input id=\"RbSv3\" type=\"radio\" name=\"RbS\" value=\"RbSv3\" checked=\"checked\"", page);
             page = Save(site, path, page, "RbSv3", "Subject,Author$名称,作者");
-            TestContext.Progress.WriteLine(page);
             StringAssert.Contains("<option value=\"Author\" class=\"sfblue\">作者</option>", page);
             string card = Site.Text(site.Get("/Property/mireMexCards.aspx?ItemID=" + entry));
-            TestContext.Progress.WriteLine(card);
             StringAssert.Contains("Card_TZH.aspx?ItemID=" + entry, card);
             // A second new set of the same kind is refused.
             StringAssert.Contains("alert('新建失败，已存在该自定义属性方式", Save(site, path, page, "RbSv3", "Subject$名称"));
