@@ -79,7 +79,7 @@
                 "<a href='javascript:callDialog1(\"../Property/Card_TZH.aspx?ItemID=" + id + "\",650,520)'>属性</a> " +
                 "<a href='javascript:callDialog1(\"../Property/Card_T" + (["JB", "RY", "DW", "ZC", "MB"][kind] || "JB") + ".aspx?ItemID=" + id + "\",650,520)'>卡片</a> " +
                 "<a href='javascript:void(showModalDialog(\"../File/InputTier_Sequence.aspx?CID=" + id + "\", window))'>顺序</a> " +
-                "<a href='javascript:void(showModalDialog(\"../Property/Card_MuSie.aspx?CID=" + id + "&Kind=" + kind + "\", window))'>显示样式</a>" +
+                "<a href='javascript:void(showModalDialog(\"../Property/Card_MuSie.aspx?CID=" + id + "&Kind=" + kind + "\", window))'>显示样式</a> " +
                 "<a href='javascript:arcDialog(\"../File/ToArcBox.aspx?CIDs=" + id + "\")'>移入预归档</a> <a href='javascript:arcDialog(\"../Archive/cancel.aspx?CID=" + id + "\")'>注销</a>";
         }
         // 071 ToArcBox (the entry into the pre-archive box, then GetRightWindow's list again), 116 cancel (its archive
