@@ -46,14 +46,14 @@ Public Class updatafile
         Dim strinfo() As String = New String() {"Ready"}
         If Not Progress Is Nothing Then
             Select Case Progress.State
-                Case UploadState.Uploding
+                Case UploadState.ReceivingData
                     Dim strlength As String = SizeToString(Progress.ContentLength)
                     Dim strRea As String = SizeToString(Progress.BytesRead)
                     Dim StrTime As TimeSpan = DateTime.Now - Progress.Start
                     Dim StrSpeed As String = SizeToString(Progress.BytesRead / StrTime.TotalSeconds) + "/s"
                     Dim StrPer As String = (Progress.BytesRead / Progress.ContentLength).ToString("0%")
                     strinfo = New String() {"ReceivingData", strlength.ToString, strRea.ToString, StrSpeed, StrTime.TotalSeconds.ToString("0.0") + "s", StrPer}
-                Case UploadState.Completed
+                Case UploadState.Complete
                     strinfo = New String() {"completed"}
                 Case Else
                     strinfo = New String() {"error"}

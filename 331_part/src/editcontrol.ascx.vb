@@ -271,10 +271,10 @@ Partial Public Class HtmlEdit_EditControl
 
             Dim Tb As DataTable = ClsGetScript.GetUserScript(DBConn)
             If Tb.Rows.Count > 0 Then
-                Dim BID As Integer = ZaltaTro.ClToMod.rsToBin(Tb.Rows.Item(0).Item("Content"), _
+                Dim BID As Integer = ZaltaTro.ClToMod.rsToBin(CType(Tb.Rows.Item(0).Item("Content"), Byte()), _
                                                                 nId, _
                                                                 Conn.UserUID, _
-                                                                Tb.Rows.Item(0).Item("Suffix"), _
+                                                                CStr(Tb.Rows.Item(0).Item("Suffix")), _
                                                                 "DAYBOOKIMG", _
                                                                 DBConn, _
                                                                 "DBRmtimgNo." + pic_i.ToString, _

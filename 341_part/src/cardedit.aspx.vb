@@ -3,7 +3,7 @@ Imports System.Web.UI
 Imports System.Web.UI.WebControls
 Imports GARRAVEXLibrary
 
-Partial Class CardEdit
+Partial Public Class CardEdit
     Inherits System.Web.UI.Page
 
 #Region " Web 窗体设计器生成的代码 "
@@ -169,7 +169,7 @@ Partial Class CardEdit
             CS = CS.Substring(0, CS.IndexOf(">") + 1)
             Dim SInnerHtml As HtmlControls.HtmlGenericControl = CType(e.Item.Cells(1).FindControl("Suffix"), HtmlControls.HtmlGenericControl)
             SInnerHtml.InnerHtml = "<a href ='" & _
-            Request.ApplicationPath & "/file/ReadFile.aspx?sv=" & DBCF.SerSVName & "&db=" & DBCF.SerDBName & "&CID=" & CIDint & "&Sequence=" & e.Item.Cells(7).Text & _
+            Request.ApplicationPath.TrimEnd("/"c) & "/file/ReadFile.aspx?sv=" & DBCF.SerSVName & "&db=" & DBCF.SerDBName & "&CID=" & CIDint & "&Sequence=" & e.Item.Cells(7).Text & _
              "' target='_blank' border='0'>" & CS & "</a>"
         End If
         If e.Item.ItemType = ListItemType.Item Or e.Item.ItemType = ListItemType.AlternatingItem Then

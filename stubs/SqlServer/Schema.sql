@@ -193,3 +193,13 @@ CREATE TABLE IF NOT EXISTS personphoto (
 CREATE TABLE IF NOT EXISTS Emergency (
     ID INT NOT NULL PRIMARY KEY, Emergency VARCHAR(50)
 );
+-- The file types a new file can take (mireMexAddFile, 332: filetemplates, read as a table).
+CREATE TABLE IF NOT EXISTS filetemplates (
+    Suffix VARCHAR(50) NOT NULL PRIMARY KEY, Description VARCHAR(100)
+);
+-- An extra's title, type and date (AddFile_Ext; getfile_ext gives them, 341's card edit changes them), by its
+-- entry and number in Files_Ext.
+CREATE TABLE IF NOT EXISTS Files_ExtInfo (
+    ID BIGINT NOT NULL, Sequence INT NOT NULL, Subject VARCHAR(255), Suffix VARCHAR(50), FileDate DATETIME,
+    PRIMARY KEY (ID, Sequence)
+);

@@ -28,3 +28,5 @@ INSERT INTO BGQX (ID, BGQX) VALUES (1, '永久'), (2, '长期'), (3, '短期');
 -- The states and urgencies that the property cards offer; state 3 is a new entry's (086's card page, 003's AddFile).
 INSERT INTO State (ID, StateName) VALUES (0, '正常'), (1, '提交'), (2, '审批'), (3, '新建');
 INSERT INTO Emergency (ID, Emergency) VALUES (1, '一般'), (2, '急件'), (3, '特急');
+-- The types a new file offers (332; ".txt" chosen first).
+INSERT INTO filetemplates (Suffix, Description) VALUES ('.txt', '文本'), ('.htm', '网页'), ('.doc', 'Word'), ('.xls', 'Excel');

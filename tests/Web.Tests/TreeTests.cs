@@ -69,6 +69,21 @@ namespace Web.Tests
         }
 
         [Test]
+        public void NewFileAndUploadOpenTheirDialogsOnTheNodeAndTheNewFilesCard()
+        {
+            string name = "档案" + Guid.NewGuid().ToString("N").Substring(0, 8);
+            long top = Convert.ToInt64(Data.AddCategory(0, name, "").Rows[0]["ID"]);
+            var site = LoggedIn();
+            string page = Site.Text(site.Get("/MisFrame/tree.aspx"));
+            var add = Regex.Match(page, "if \\(no == 46\\) \\{ var r = showModalDialog\\(\"([^\"]+)\" \\+ id, .*?; if \\(r\\) window.open\\(\"([^\"]+)\" \\+ r").Groups;
+            StringAssert.Contains("\\" + name + "</td>", Site.Text(site.Get("/MisFrame/" + add[1].Value + top)));
+            Assert.AreEqual("../Property/mireMexCards.aspx?ItemID=", add[2].Value);
+            string upload = Regex.Match(page, "if \\(no == 102\\) showModalDialog\\(\"([^\"]+)\" \\+ id, top.right").Groups[1].Value;
+            string path = Site.Follow("/MisFrame/" + upload + top, site.Get("/MisFrame/" + upload + top));
+            StringAssert.Contains("<span id=\"Path\">\\" + name + "</span>", Site.Text(site.Get(path)));
+        }
+
+        [Test]
         public void TheMainFramesLeftFrameHoldsTheFunctionsThePagesCall()
         {
             var site = LoggedIn();

@@ -65,11 +65,14 @@
         }
         var MenuNode;
         // 1 刷新: the node read again; 45 新建目录: 208's dialog (a top category under a database, a category
-        // under a category), then the node read again. 46 新建文件 and 102 上传文件: no page serves them.
+        // under a category), then the node read again; 46 新建文件: 332's dialog, whose answer ("0&IsTl=3&PID=..")
+        // opens the new entry's card (086 makes it); 102 上传文件: 325's dialog, which reads the right frame again.
         function MenuClick(no, id) {
             document.getElementById("Menu").style.display = "none";
             var sv = MenuNode.getAttribute("sv"), db = MenuNode.getAttribute("db");
             if (no == 45) showModalDialog("../File/mireMexAddCategory.aspx?PID=" + id + "&suf=" + (id > 0 ? "Category" : "OrgCategory"), window, "dialogWidth:560px;dialogHeight:420px");
+            if (no == 46) { var r = showModalDialog("../File/mireMexAddFile.aspx?CID=" + id, window, "dialogWidth:420px;dialogHeight:260px"); if (r) window.open("../Property/mireMexCards.aspx?ItemID=" + r + "&ISTV=true"); }
+            if (no == 102) showModalDialog("../File/updatafile.aspx?CID=" + id, top.right, "dialogWidth:460px;dialogHeight:360px");
             if (no == 1 || no == 45) subHide(id, sv, db);
         }
     </script>

@@ -199,6 +199,8 @@ namespace SqlServerStandIn
         {
             c.CheckUser();
             c.Exec("insert into Files_Ext (ID, Sequence) values (@CID, 1 + (select ifnull(max(Sequence), 0) from Files_Ext where ID = @CID))");
+            c.Exec("insert or replace into Files_ExtInfo (ID, Sequence, Subject, Suffix, FileDate) select ID, max(Sequence), @Subject, @Suffix, @Date from Files_Ext where ID = @CID",
+                   ("Date", DateOf(c.Str("FileDate"))));
             c.Select("select ID, max(Sequence) as Sequence from Files_Ext where ID = @CID");
         }
     }

@@ -208,14 +208,15 @@ namespace SqlServerStandIn
         }
 
         /// <summary>
-        /// Cls_GetFile_Ext: the extras (Files_Ext) of entry @CID, as CID, Sequence and size (bytes); the
-        /// stand-in keeps no subject, type or date of an extra (NULL).
+        /// Cls_GetFile_Ext: the extras (Files_Ext) of entry @CID: ID (the extra's own), CID, Sequence, size (bytes),
+        /// and the Subject, Suffix and FileDate that AddFile_Ext kept (Files_ExtInfo; NULL for one written without it).
         /// </summary>
         [Proc("getfile_ext")]
         static void GetFileExt(ProcContext c)
         {
             c.CheckUser();
-            c.Select("select ID as CID, Sequence, null as Subject, null as Suffix, length(ConTent) as size, null as FileDate from Files_Ext where ID = @CID order by Sequence");
+            c.Select("select e.rowid as ID, e.ID as CID, e.Sequence, i.Subject, i.Suffix, length(e.ConTent) as size, i.FileDate from Files_Ext e " +
+                     "left join Files_ExtInfo i on i.ID = e.ID and i.Sequence = e.Sequence where e.ID = @CID order by e.Sequence");
         }
 
         /// <summary>Cls_GetMj (no operator): the security levels (MjID, Name, Description).</summary>
@@ -342,5 +343,16 @@ namespace SqlServerStandIn
         [Proc("GetAuthor")]
         static void GetAuthor(ProcContext c) =>
             c.Select("select distinct Author from Catalog where PID = (select PID from Catalog where ID = @CID) and ifnull(Author, '') <> '' order by Author");
+    
+
+        /// <summary>Cls_GetRtfFile (@TableName): the content (Content) of entry @CID in that table (Files, DAYBOOKFILES: ID and ConTent).</summary>
+        [Proc("getrtffile")]
+        static void GetRtfFile(ProcContext c)
+        {
+            c.CheckUser();
+            var table = (c.Str("TableName") ?? "").Trim();
+            if (c.Scalar("select 1 from pragma_table_info(@Table) where name = 'ConTent' collate nocase", ("Table", table)) == null) throw c.Raise("getrtffile: no table " + table);
+            c.Select("select ConTent as Content from \"" + table + "\" where ID = @CID");
+        }
     }
 }

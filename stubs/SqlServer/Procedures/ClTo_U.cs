@@ -77,6 +77,7 @@ namespace SqlServerStandIn
         static void UpdateCatalog(ProcContext c)
         {
             c.CheckUser();
+            if (c.Long("State") == -999) { UpdateExt(c); return; }
             c.Exec("update Catalog set Subject = @Subject, Author = @Author, FileDate = @Date, Tag = @Tag, MjID = @MjID, Emergency = @Emergency, Quantity = @Quantity, Pages = @Pages, " +
                    "BGQX = @BGQX, Rela = @Rela, State = @State, GeogID = @GeogID, QZH = @QZH, ZTC = @ZTC, FLH = @FLH, Description = @Description where ID = @CID",
                    ("Date", ClTo_A.DateOf(c.Str("FileDate"))));
@@ -90,6 +91,26 @@ namespace SqlServerStandIn
             c.CheckUser();
             c.Count(c.Exec("insert into GoodsMaxMin (CID, MaxQuantity, MinQuantity) values (@CID, @MaxQuantity, @MinQuantity) " +
                            "on conflict (CID) do update set MaxQuantity = excluded.MaxQuantity, MinQuantity = excluded.MinQuantity"));
+        }
+    
+
+        /// <summary>
+        /// updatecatalog with @State -999 (341's card edit): extra @Quantity (getfile_ext's ID) of entry @CID takes
+        /// number @Pages (the extra that had it takes the old one), title @Subject and date @FileDate.
+        /// </summary>
+        static void UpdateExt(ProcContext c)
+        {
+            var old = ("Old", c.Scalar("select Sequence from Files_Ext where rowid = @Quantity and ID = @CID"));
+            if (old.Item2 == null) { c.Count(0); return; }
+            foreach (var table in new[] { "Files_Ext", "Files_ExtInfo" })
+            {
+                c.Exec("update " + table + " set Sequence = -1 where ID = @CID and Sequence = @Pages");
+                c.Exec("update " + table + " set Sequence = @Pages where ID = @CID and Sequence = @Old", old);
+                c.Exec("update " + table + " set Sequence = @Old where ID = @CID and Sequence = -1", old);
+            }
+            c.Exec("insert or ignore into Files_ExtInfo (ID, Sequence) values (@CID, @Pages)");
+            c.Exec("update Files_ExtInfo set Subject = @Subject, FileDate = @Date where ID = @CID and Sequence = @Pages", ("Date", ClTo_A.DateOf(c.Str("FileDate"))));
+            c.Select("select * from Catalog where ID = @CID");
         }
     }
 }
