@@ -41,12 +41,13 @@ namespace SqlServerStandIn
             c.CheckUser();
             c.Count(c.Exec("delete from personphoto where ID = @CID"));
         }
-    
-        /// <summary>Cls_DelFile_Ext_No: extra number @Sequence of entry @CID (Files_Ext) goes. Gives the row count.</summary>
+
+        /// <summary>Cls_DelFile_Ext_No: extra @Sequence of entry @CID goes (Files_Ext, with its title). Gives the row count.</summary>
         [Proc("Delfile_ext_No")]
         static void DelFileExtNo(ProcContext c)
         {
             c.CheckUser();
+            c.Exec("delete from Files_ExtInfo where ID = @CID and Sequence = @Sequence");
             c.Count(c.Exec("delete from Files_Ext where ID = @CID and Sequence = @Sequence"));
         }
     }
