@@ -370,6 +370,25 @@ Public Class ClsPub
     Public Function getFileContent(ByVal cn As SqlConnection, ByVal uid As Integer, ByVal psw As String, ByVal cid As Long) As DataTable
         Return getFileInfo(cn, uid, psw, "Files", cid, 0)
     End Function
+    ''' <summary>System parameter name set to value by the user of the session (067 setstate: the default boxes).</summary>
+    Public Function UpdateSysinfo(ByVal cn As SqlConnection, ByVal name As String, ByVal value As String) As Integer
+        Dim s As New ClTo_U.Cls_UpdateQuatatix_Sys
+        s.OperationUid = OperationUid
+        s.Password = Password
+        s.InfoName = name
+        s.InfoValue = value
+        s.RightCode = 4096
+        Return s.UpdateQuatatix_Sys(cn)
+    End Function
+    ''' <summary>The State of catalogue entry cid (067 setstate).</summary>
+    Public Function UpdateState(ByVal cn As SqlConnection, ByVal uid As Integer, ByVal psw As String, ByVal state As Short, ByVal cid As Long) As Integer
+        Dim s As New ClTo_U.Cls_UpdateState
+        s.OperationUid = uid
+        s.Password = psw
+        s.CID = cid
+        s.State = state
+        Return s.UpdateState(cn)
+    End Function
 #End Region
 
 #Region "Values"

@@ -27,7 +27,7 @@ Partial Class File_AutoTier_Sequence
             TIER2 = Me.Select2.Value
         End If
         Dim CID As Long = CLng(Request.QueryString("CID"))
-        GARRAVEX_F.F_AutoTier_Sequence(CID, TIER1, Me.Radio1.Checked, TIER2, Me.Radio2.Checked)
+        GARRAVEX_F.F_AutoTier_Sequence(CID, TIER1, Me.Radio1.Checked, TIER2, Me.Radio3.Checked)
         Response.Write("<script>try{window.dialogArguments.GetRightWindow().document.all('AddFlag').value=1;" & vbLf & vbCr)
         Response.Write("window.dialogArguments.GetRightWindow().document.forms[0].submit();")
         ' If the opener cannot be reached, the dialog returns 'True' instead.

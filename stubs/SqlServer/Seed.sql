@@ -11,6 +11,9 @@ INSERT INTO Menu (No, Name, Kind, Sequence) VALUES (999, '版本', 'DB', 1);
 -- The context menu of a node of the database tree (270 MisFrame/rightmenu.aspx, web/MisFrame/MenuData.xml):
 -- refresh for everyone; new folder (write, 256), new file and upload (new file, 32) by the rights on the node.
 INSERT INTO Menu (No, Name, Kind, NeedRight) VALUES (1, '刷新', 'DB', 0), (45, '新建目录', 'DB', 256), (46, '新建文件', 'DB', 32), (102, '上传文件', 'DB', 32);
+-- The folder as the default pre-archive box (312; administrators), as the user's send box (351); a category's entries
+-- renumbered (335), an entry's archive number (336): by the write right on the node.
+INSERT INTO Menu (No, Name, Kind, AdminOnly, NeedRight) VALUES (39, '设为默认预归档箱', 'DB', 1, 0), (107, '设为默认发送箱', 'DB', 0, 0), (40, '自动排序', 'DB', 0, 256), (41, '修改档号', 'DB', 0, 256);
 -- The main frame's own layout: the main frameset shown (MisAllCtrl), the optional home pages off.
 INSERT INTO SysPara (SysPara, SysValue, Description) VALUES
     ('MisAllCtrl', '1', '主框架'),

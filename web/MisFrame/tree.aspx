@@ -44,6 +44,15 @@
             li.appendChild(n);
             ul.appendChild(li);
         }
+        // 312 defarcprebox, 351 defsendbox: the folder CID becomes the default pre-archive box (STATE 39) or the
+        // user's send box (107), through 067's setstate.aspx.
+        function setState(SV, DB, CID, STATE) {
+            var x = new XMLHttpRequest();
+            x.open("GET", "../File/setstate.aspx?SV=" + encodeURIComponent(SV) + "&DB=" + encodeURIComponent(DB) + "&CID=" + CID + "&STATE=" + STATE, false);
+            x.send();
+        }
+        // 335 autotier_sequence: the right frame, whose list it reads again.
+        function GetRightWindow() { return top.right; }
         // A node's context menu: the items rightmenu.aspx (270) gives for it (MenuData.xml with the user's rights).
         function RightMenu(el) {
             var id = el.id, sv = el.getAttribute("sv"), db = el.getAttribute("db"), x = new XMLHttpRequest();
@@ -71,6 +80,9 @@
             var sv = MenuNode.getAttribute("sv"), db = MenuNode.getAttribute("db");
             if (no == 45) showModalDialog("../File/mireMexAddCategory.aspx?PID=" + id + "&suf=" + (id > 0 ? "Category" : "OrgCategory"), window, "dialogWidth:560px;dialogHeight:420px");
             if (no == 1 || no == 45) subHide(id, sv, db);
+            // 39 预归档箱 (312), 107 发送箱 (351), 40 自动排序 (335), 41 修改档号 (336): their dialogs on the node.
+            var dialog = { 39: "../File/defarcprebox.aspx", 107: "../File/defsendbox.aspx", 40: "../File/autotier_sequence.aspx", 41: "../File/ArchiveNoUpdate.aspx" }[no];
+            if (dialog) showModalDialog(dialog + "?CID=" + id, window, "dialogWidth:420px;dialogHeight:240px");
         }
     </script>
 </head>

@@ -84,6 +84,11 @@
         function callDialog1(url, width, height) { window.open(url, "_blank", "width=" + width + ",height=" + height); }
         // A file of an entry ("id|sequence"): 257's window, which shows it (229's ReadFile.aspx) under the entry's subject.
         function openfile(sv, db, id, suffix, win) {
+            // 350 xmlhttp2.aspx: the user's right on it, 0 no reading.
+            var x = new XMLHttpRequest();
+            x.open("GET", "../File/xmlhttp2.aspx?sType=ReadFile&cid=" + encodeURIComponent(id), false);
+            x.send();
+            if (x.responseText == "0") return alert("没有阅读权限");
             window.open("../File/openFile.aspx?sv=" + encodeURIComponent(sv) + "&db=" + encodeURIComponent(db) + "&cid=" + encodeURIComponent(id));
         }
     </script>

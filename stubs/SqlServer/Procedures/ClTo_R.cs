@@ -15,6 +15,15 @@ namespace SqlServerStandIn
         static void ReFieldValue(ProcContext c)
         {
             c.CheckUser();
+            // Mult_Tier_Sequence (335, F_AutoTier_Sequence): the entries under @ID that filetemp holds for the operator
+            // (Batch -888) take its Size as their Tier_Sequence; those rows go.
+            if (string.Equals(c.Str("FieldName"), "Mult_Tier_Sequence", StringComparison.OrdinalIgnoreCase))
+            {
+                const string Mine = "from filetemp where Batch = -888 and uid = @OperationUid";
+                c.Count(c.Exec("update Catalog set Tier_Sequence = (select size " + Mine + " and id = Catalog.ID) where PID = @ID and ID in (select id " + Mine + ")"));
+                c.Exec("delete " + Mine);
+                return;
+            }
             var field = c.Query("select name, type from pragma_table_info('Catalog') where name = @FieldName collate nocase").Rows.FirstOrDefault();
             if (field == null) throw c.Raise("ReFieldValue: no field " + c.Str("FieldName"));
             object value = (string)field[1] == "DATETIME" ? ClTo_A.DateOf(c.Str("FieldValue")) : c["FieldValue"];

@@ -91,5 +91,18 @@ namespace SqlServerStandIn
             c.Count(c.Exec("insert into GoodsMaxMin (CID, MaxQuantity, MinQuantity) values (@CID, @MaxQuantity, @MinQuantity) " +
                            "on conflict (CID) do update set MaxQuantity = excluded.MaxQuantity, MinQuantity = excluded.MinQuantity"));
         }
+
+        /// <summary>
+        /// Cls_UpdateArchiveNO (336 ArchiveNoUpdate.aspx): entry @CID's archive number @FromArchiveNO becomes @ToArchiveNO, and
+        /// so does that start of the numbers of the entries below it; gives the row count.
+        /// </summary>
+        [Proc("UpdateArchiveNO")]
+        static void UpdateArchiveNO(ProcContext c)
+        {
+            c.CheckUser();
+            c.Count(c.Exec("with recursive Below(ID) as (select ID from Catalog where PID = @CID union all select Catalog.ID from Catalog join Below on Catalog.PID = Below.ID) " +
+                           "update Catalog set ArchiveNo = case when ID = @CID then @ToArchiveNO else @ToArchiveNO || substr(ArchiveNo, length(@FromArchiveNO) + 1) end " +
+                           "where ID = @CID or (ID in (select ID from Below) and ifnull(@FromArchiveNO, '') <> '' and substr(ArchiveNo, 1, length(@FromArchiveNO)) = @FromArchiveNO)"));
+        }
     }
 }
