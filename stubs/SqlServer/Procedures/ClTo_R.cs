@@ -17,6 +17,8 @@ namespace SqlServerStandIn
         static void ReFieldValue(ProcContext c)
         {
             c.CheckUser();
+            // Mult_Tier_Sequence (165, 335): the entries that filetemp holds for the operator (Batch -888) take its Size
+            // as their Tier_Sequence; those rows go.
             if (c.Str("FieldName") == "Mult_Tier_Sequence")
             {
                 const string Mine = " from filetemp where Batch = -888 and uid = @OperationUid";
