@@ -232,7 +232,8 @@ CREATE TABLE IF NOT EXISTS OtherFieldRight (
 CREATE TABLE IF NOT EXISTS Prop (
     CID BIGINT NOT NULL PRIMARY KEY, Prop VARCHAR(255), PropSub VARCHAR(255)
 );
--- An entry's card display styles (PropDispInfo; 287's modcardmu.aspx): the fields shown and their names, comma-separated.
+-- An entry's card display set, one per entry (PropDispInfo; kept by 287's modcardmu.aspx, 089's Card_MuSie.aspx,
+-- 326's Card_MuFr.aspx): the fields shown and their names, comma-separated, SorO, DefDisp (20-24 the combined card).
 CREATE TABLE IF NOT EXISTS PropDisp (
     ID INTEGER PRIMARY KEY AUTOINCREMENT, CID BIGINT NOT NULL, FieldName VARCHAR(2000), DispName VARCHAR(2000), DefDisp SMALLINT, SorO SMALLINT
 );

@@ -6,26 +6,32 @@ namespace SqlServerStandIn
         /// <summary>
         /// Cls_PropDispInfo, @Operation GetNextT: the display names (FieldName, DispName, comma-separated)
         /// that folder @CID gives its fields; none are kept, so no row comes and the defaults stand.
-        /// GetDisp: the display styles of a card of entry @CID (ID, CID, FieldName, DispName comma-separated, SorO,
-        /// DefDisp): those of @CID or of the nearest entry above that has some (287's modcardmu.aspx keeps them:
-        /// Add under @CID, Update and Delete by @ID); with none, every standard field of an archive file
+        /// GetDisp (and Get, 089's first call): the display set of a card of entry @CID (ID, CID, FieldName,
+        /// DispName comma-separated, SorO, DefDisp, Description the fields again, as 089 reads them), the one of @CID or
+        /// of the nearest entry above that has one, whatever kind @Description names (sets are kept per entry, not per
+        /// kind); with none, no row when a kind is named (326), else every standard field of an archive file
         /// (Cls_ProName.strWich(0)) under its default name.
+        /// Add: a set for @CID (FieldName, or 089's fields in @Description), no row when @CID has one (326); Update:
+        /// set @ID; Delete: set @ID, or with @ID 0 the set of @CID (089). Kept by 287, 089 and 326 (table PropDisp).
         /// </summary>
         [Proc("PropDispInfo")]
         static void PropDispInfo(ProcContext c)
         {
             c.CheckUser();
+            var fields = ("Fields", (object)(c.Str("FieldName") == "" ? c.Str("Description") : c.Str("FieldName")));
             switch (c.Str("Operation"))
             {
-                case "Add": c.Exec("insert into PropDisp (CID, FieldName, DispName, DefDisp, SorO) values (@CID, @FieldName, @DispName, @DefDisp, @SorO)"); break;
-                case "Update": c.Exec("update PropDisp set CID = @CID, FieldName = @FieldName, DispName = @DispName, DefDisp = @DefDisp, SorO = @SorO where ID = @ID"); break;
-                case "Delete": c.Exec("delete from PropDisp where ID = @ID"); break;
+                case "Add":
+                    if (c.Scalar("select ID from PropDisp where CID = @CID") != null) { c.Select("select ID, CID from PropDisp where 0"); return; }
+                    c.Exec("insert into PropDisp (CID, FieldName, DispName, DefDisp, SorO) values (@CID, @Fields, @DispName, @DefDisp, @SorO)", fields); break;
+                case "Update": c.Exec("update PropDisp set CID = @CID, FieldName = @Fields, DispName = @DispName, DefDisp = @DefDisp, SorO = @SorO where ID = @ID", fields); break;
+                case "Delete": c.Exec("delete from PropDisp where ID = @ID or (@ID = 0 and CID = @CID)"); break;
             }
-            if (c.Str("Operation") is "GetDisp" or "Add" or "Update" or "Delete")
+            if (c.Str("Operation") is "GetDisp" or "Get" or "Add" or "Update" or "Delete")
             {
-                c.Select(ClTo_G.Up + "select ID, CID, FieldName, DispName, SorO, DefDisp from PropDisp where CID = (select up.ID from up join PropDisp d on d.CID = up.ID order by Depth limit 1) union all " +
-                         "select 0, @CID, 'Subject,Author,FileDate,Tag,Emergency,Mj,GeogID,BGQX,Pages,Quantity,QZH,ArchiveNo,Tier_Sequence,ZTC,FLH,Description,Rela,State,FileNo,GDBH,Category_No,StartDate,EndDate', " +
-                         "'', 0, 0 where not exists (select 1 from up join PropDisp d on d.CID = up.ID) order by ID");
+                c.Select(ClTo_G.Up + "select ID, CID, FieldName, DispName, SorO, DefDisp, FieldName as Description from PropDisp where CID = (select up.ID from up join PropDisp d on d.CID = up.ID order by Depth limit 1) union all " +
+                         "select 0, @CID, @Standard, '', 0, 0, @Standard where @Description = '' and not exists (select 1 from up join PropDisp d on d.CID = up.ID) order by ID",
+                         ("Standard", "Subject,Author,FileDate,Tag,Emergency,Mj,GeogID,BGQX,Pages,Quantity,QZH,ArchiveNo,Tier_Sequence,ZTC,FLH,Description,Rela,State,FileNo,GDBH,Category_No,StartDate,EndDate"));
                 return;
             }
             if (c.Str("Operation") != "GetNextT") throw c.Raise("PropDispInfo: unknown @Operation " + c.Str("Operation"));
