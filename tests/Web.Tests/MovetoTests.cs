@@ -24,6 +24,8 @@ namespace Web.Tests
             long file = Data.AddFile(from, "报告" + name);
             var site = new Site();
             site.LoginAsAdmin();
+            // The main tree's context menu opens it on an entry (移动).
+            StringAssert.Contains("showModalDialog(\"../File/moveto.aspx?CID=\" + id, top.right", Site.Text(site.Get("/MisFrame/tree.aspx")));
             StringAssert.Contains("移动: \\甲" + name + "\\报告" + name, Site.Text(site.Get("/File/moveto.aspx?CID=" + file)));
             StringAssert.Contains("top.left.frames[0].subHide(" + file + ",'127.0.0.1,1433','quatatix')", Move(site, file, to));
             Move(site, sub, to);

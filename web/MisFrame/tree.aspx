@@ -66,9 +66,11 @@
                 if (visible == "1") h += enable == "1" ? "<div><a href='javascript:void(0)' onclick='MenuClick(" + no + "," + id + ")'>" + text + "</a></div>"
                     : "<div style='color:gray'>" + text + "</div>";
             });
-            // Items no menu row numbers: 修改描述 (053) of the network, a server or a database, 数据整理 (127) of a database.
+            // Items no menu row numbers: 修改描述 (053) of the network, a server or a database, 数据整理 (127) of a database,
+            // 移动 (284) of an entry.
             if (id <= 0) h += "<div><a href='javascript:void(0)' onclick='MenuClick(\"Desc\"," + id + ")'>修改描述</a></div>";
             if (id == 0) h += "<div><a href='javascript:void(0)' onclick='MenuClick(\"ReTier\"," + id + ")'>数据整理</a></div>";
+            if (id > 0) h += "<div><a href='javascript:void(0)' onclick='MenuClick(\"Move\"," + id + ")'>移动</a></div>";
             m.innerHTML = h;
             m.style.left = event.clientX + "px";
             m.style.top = event.clientY + "px";
@@ -93,6 +95,8 @@
                 showModalDialog("redescription.aspx?SV=" + (id < -1 ? "" : encodeURIComponent(sv)) + "&DB=" + (id < 0 ? "" : encodeURIComponent(db)), top.right, "dialogWidth:420px;dialogHeight:220px");
             }
             if (no == "ReTier") showModalDialog("../File/Retier.aspx", window, "dialogWidth:360px;dialogHeight:160px");
+            // Move: 284's dialog, which submits its argument's form and reads the tree again at the node's old place.
+            if (no == "Move") showModalDialog("../File/moveto.aspx?CID=" + id, top.right, "dialogWidth:420px;dialogHeight:420px");
             // 39 预归档箱 (312), 107 发送箱 (351), 40 自动排序 (335), 41 修改档号 (336): their dialogs on the node.
             var dialog = { 39: "../File/defarcprebox.aspx", 107: "../File/defsendbox.aspx", 40: "../File/autotier_sequence.aspx", 41: "../File/ArchiveNoUpdate.aspx" }[no];
             if (dialog) showModalDialog(dialog + "?CID=" + id, window, "dialogWidth:420px;dialogHeight:240px");
