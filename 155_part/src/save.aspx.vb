@@ -10,7 +10,7 @@ Imports ZaltaTro.ClTo_S  'Cls_SaveToProcessModel
 Imports ZaltaTro.ClTo_U  'Cls_UpdateProcessModel
 Imports ZaltaTro.ClTo_G  'Cls_GetProcessModel
 
-Partial Class ProcessMail_ProcessModel_save
+Partial Public Class ProcessMail_ProcessModel_save
     Inherits System.Web.UI.Page
 
 

@@ -246,3 +246,18 @@ CREATE TABLE IF NOT EXISTS Files_ExtInfo (
     ID BIGINT NOT NULL, Sequence INT NOT NULL, Subject VARCHAR(255), Suffix VARCHAR(50), FileDate DATETIME,
     PRIMARY KEY (ID, Sequence)
 );
+-- The process models, flow templates (155's save.aspx: SaveToProcessModel from a mail's batch, UpdateProcessModel,
+-- GetProcessModel): Prop 0 shared (UID 0), 1 a group's, 2 a user's; PMUID the author. Their steps (ProcessMMailto) and
+-- the form file of each (ProcessModelForm, 145's upload: ProcessModelFormInfo).
+CREATE TABLE IF NOT EXISTS ProcessModel (
+    PMID INTEGER PRIMARY KEY AUTOINCREMENT, Subject VARCHAR(255), Tag VARCHAR(255), UID INT NOT NULL DEFAULT 0,
+    Sequence SMALLINT NOT NULL DEFAULT 0, PMUID INT, "Desc" VARCHAR(500), Prop SMALLINT NOT NULL DEFAULT 0
+);
+CREATE TABLE IF NOT EXISTS ProcessMMailto (
+    PMMID INTEGER PRIMARY KEY AUTOINCREMENT, PMID INT NOT NULL, Sequence SMALLINT, Mode VARCHAR(50), MailType TINYINT,
+    Process VARCHAR(100), ProcessDesc VARCHAR(500), Receiver VARCHAR(100), UID INT, IsAnswer TINYINT, Days SMALLINT,
+    SMS SMALLINT, Mphone VARCHAR(50), Tel VARCHAR(500)
+);
+CREATE TABLE IF NOT EXISTS ProcessModelForm (
+    PMFID INTEGER PRIMARY KEY AUTOINCREMENT, PMID INT NOT NULL UNIQUE, Description VARCHAR(500), Size BIGINT, Content BLOB
+);

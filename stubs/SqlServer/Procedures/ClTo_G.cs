@@ -485,5 +485,13 @@ namespace SqlServerStandIn
             c.CheckUser();
             c.Select("select f.ID, f.ConTent as Content from DAYBOOKFILES f join DayBook d on d.ID = f.ID where f.ID = @DayBookID and d.CID = @CID");
         }
+
+        /// <summary>Cls_GetProcessModel (@PMID): process model @PMID (Subject, Tag, Desc, UID, PMUID, Prop).</summary>
+        [Proc("GetProcessModel")]
+        static void GetProcessModel(ProcContext c)
+        {
+            c.CheckUser();
+            c.Select("select * from ProcessModel where PMID = @PMID");
+        }
     }
 }

@@ -31,5 +31,21 @@ namespace SqlServerStandIn
             if (c.Str("Operation") != "GetNextT") throw c.Raise("PropDispInfo: unknown @Operation " + c.Str("Operation"));
             c.Select("select '' as FieldName, '' as DispName where 0");
         }
+
+        /// <summary>
+        /// Cls_ProcessModelFormInfo, @Operation Get: the form file of process model @PMID (PMFID, PMID, Description,
+        /// Size, Content); Update (145 Processmail_BDnew.aspx): it becomes @Content (@Size, @Description), made
+        /// when the model has none. Gives the form's row.
+        /// </summary>
+        [Proc("ProcessModelFormInfo")]
+        static void ProcessModelFormInfo(ProcContext c)
+        {
+            c.CheckUser();
+            if (c.Str("Operation") == "Update")
+                c.Exec("insert into ProcessModelForm (PMID, Description, Size, Content) values (@PMID, @Description, @Size, @Content) " +
+                       "on conflict (PMID) do update set Description = excluded.Description, Size = excluded.Size, Content = excluded.Content");
+            else if (c.Str("Operation") != "Get") throw c.Raise("ProcessModelFormInfo: unknown @Operation " + c.Str("Operation"));
+            c.Select("select PMFID, PMID, Description, Size, Content from ProcessModelForm where PMID = @PMID");
+        }
     }
 }

@@ -46,5 +46,21 @@ namespace SqlServerStandIn
                 c.Exec("delete from FWbh where YearNo = @YearNo and Wjz = @Wjz");
             c.Select("select Wjz, Bh from FWbh where YearNo = @YearNo order by Wjz");
         }
+
+        /// <summary>
+        /// Cls_SaveToProcessModel (155 save.aspx?type=save): a new process model (@Subject, @Tag, @UID, @PMUID, @Desc)
+        /// with the steps of the batch of mail step @MailID. Gives its row.
+        /// </summary>
+        [Proc("SaveToProcessModel")]
+        static void SaveToProcessModel(ProcContext c)
+        {
+            c.CheckUser();
+            c.Exec("insert into ProcessModel (Subject, Tag, UID, Sequence, PMUID, \"Desc\", Prop) values (@Subject, @Tag, @UID, ifnull(@Sequence, 0), @PMUID, @Desc, " + ClTo_U.ModelProp + ")");
+            long id = c.LastId();
+            c.Exec("insert into ProcessMMailto (PMID, Sequence, Mode, MailType, Process, ProcessDesc, Receiver, UID, IsAnswer, Days, SMS, Mphone, Tel) " +
+                   "select @Id, m.Sequence, m.Mode, m.MailType, m.Process, m.ProcessDesc, m.Receiver, m.UID, m.IsAnswer, m.Days, m.SMS, m.Mphone, m.Tel " +
+                   "from MailTo m join MailTo s on s.CID = m.CID and s.Batch = m.Batch where s.MailID = @MailID order by m.Sequence", ("Id", id));
+            c.Select("select * from ProcessModel where PMID = @Id", ("Id", id));
+        }
     }
 }

@@ -193,5 +193,26 @@ namespace SqlServerStandIn
                            "update Catalog set ArchiveNo = case when ID = @CID then @ToArchiveNO else @ToArchiveNO || substr(ArchiveNo, length(@FromArchiveNO) + 1) end " +
                            "where ID = @CID or (ID in (select ID from Below) and ifnull(@FromArchiveNO, '') <> '' and substr(ArchiveNo, 1, length(@FromArchiveNO)) = @FromArchiveNO)"));
         }
+
+        /// <summary>The Prop of a process model kept for @UID: 0 shared (UID 0), 1 a group's, 2 a user's.</summary>
+        internal const string ModelProp = "case when @UID = 0 then 0 when (select IsMember from Users where UID = @UID) = 1 then 1 else 2 end";
+
+        /// <summary>
+        /// Cls_UpdateProcessModel (155 save.aspx): process model @PMID (0: a new one) takes @Subject, @Tag, @UID (its
+        /// owner, 0 shared), @PMUID (its author), @Desc, its Prop from @UID. Gives its PMID and Prop.
+        /// </summary>
+        [Proc("UpdateProcessModel")]
+        static void UpdateProcessModel(ProcContext c)
+        {
+            c.CheckUser();
+            long id = c.Long("PMID");
+            if (id == 0)
+            {
+                c.Exec("insert into ProcessModel (Subject, Tag, UID, Sequence, PMUID, \"Desc\", Prop) values (@Subject, @Tag, @UID, ifnull(@Sequence, 0), @PMUID, @Desc, " + ModelProp + ")");
+                id = c.LastId();
+            }
+            else c.Exec("update ProcessModel set Subject = @Subject, Tag = @Tag, UID = @UID, PMUID = @PMUID, \"Desc\" = @Desc, Prop = " + ModelProp + " where PMID = @PMID");
+            c.Select("select PMID, Prop from ProcessModel where PMID = @Id", ("Id", id));
+        }
     }
 }

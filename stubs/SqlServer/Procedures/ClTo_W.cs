@@ -18,10 +18,12 @@ namespace SqlServerStandIn
             var name = (c.Str("TableName") ?? "").Split(',');
             var columns = c.Query("select name from pragma_table_info(@Table)", ("Table", name[0].Trim())).Rows.Select(r => (string)r[0]).ToList();
             if (!columns.Contains("ConTent", StringComparer.OrdinalIgnoreCase)) throw c.Raise("WriteFile: no table " + name[0]);
-            string table = "\"" + name[0].Trim() + "\"", seq = columns.Contains("Sequence", StringComparer.OrdinalIgnoreCase) ? " and Sequence = @Seq" : "";
-            // A table with a Batch column and no Sequence (DAYBOOKIMG: a picture of a daybook) keeps a row per batch;
-            // Mail_Attach's Batch is the mail's, its rows are numbered by Sequence.
-            string batch = seq == "" && columns.Contains("Batch", StringComparer.OrdinalIgnoreCase) ? " and Batch = @Batch" : "";
+            // A row with an ID of its own (Mail_Attach's, as AddMail_Attach gives it: its callers send Sequence 0 or the
+            // attachment's; its Batch is the mail's) is found by that ID alone.
+            bool ownId = Convert.ToString(c.Scalar("select group_concat(name) from pragma_table_info(@Table) where pk > 0", ("Table", name[0].Trim()))) == "ID";
+            string table = "\"" + name[0].Trim() + "\"", seq = !ownId && columns.Contains("Sequence", StringComparer.OrdinalIgnoreCase) ? " and Sequence = @Seq" : "";
+            // A table with a Batch column and no Sequence (DAYBOOKIMG: a picture of a daybook) keeps a row per batch.
+            string batch = !ownId && seq == "" && columns.Contains("Batch", StringComparer.OrdinalIgnoreCase) ? " and Batch = @Batch" : "";
             var content = ("Seq", (object)(name.Length > 1 ? long.Parse(name[1]) : 0L));
             const string from = "(select content from filetemp where id = @ID and Batch = @Batch)";
             if (c.Exec("update " + table + " set ConTent = " + from + " where ID = @ID" + seq + batch, content) == 0)
