@@ -246,3 +246,11 @@ CREATE TABLE IF NOT EXISTS Files_ExtInfo (
     ID BIGINT NOT NULL, Sequence INT NOT NULL, Subject VARCHAR(255), Suffix VARCHAR(50), FileDate DATETIME,
     PRIMARY KEY (ID, Sequence)
 );
+-- The marker points of the maps (GeogMapPointInfo: 192 Add-point.aspx, 201 GeogMap/Default.aspx).
+CREATE TABLE IF NOT EXISTS GeogMapPoint (
+    PointID INTEGER PRIMARY KEY AUTOINCREMENT, GeogStr VARCHAR(255), MapID INT, PointX INT, PointY INT, ShowMode INT
+);
+-- The storage locations (GetGeog, UpdateGeog, IsGeogID: 245 addgeog.aspx), which entries name in GeogID.
+CREATE TABLE IF NOT EXISTS Geog (
+    GeogID VARCHAR(50) NOT NULL PRIMARY KEY, Zone VARCHAR(100), Description VARCHAR(255)
+);

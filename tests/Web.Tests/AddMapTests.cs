@@ -29,7 +29,7 @@ namespace Web.Tests
             using (var map = site.Get("/File/ReadFile.aspx?CID=0&MapId=" + two)) StringAssert.EndsWith(".png", map.Headers["Content-Disposition"]);
         }
 
-        static int Upload(Site site, string name, string fileName)
+        internal static int Upload(Site site, string name, string fileName)
         {
             string page = Site.Text(site.Get("/GeogMap/add_map.aspx"));
             string answer = Site.Text(site.PostFile("/GeogMap/add_map.aspx", page, "File1", fileName, Png, new NameValueCollection { { "GeogText", name }, { "__EVENTTARGET", "Button1" } }));

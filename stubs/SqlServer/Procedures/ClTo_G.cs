@@ -376,7 +376,8 @@ namespace SqlServerStandIn
 
         /// <summary>
         /// Cls_GeogMapInfo (@Operation, @MapID, @MapName, @MapWidth, @MapHeith, @Suffix, @Size): AddMap a new map (its
-        /// picture comes through rsToBin into GeogMap), giving its MapID; GetMap map @MapID (MapName, Suffix, Content ...).
+        /// picture comes through rsToBin into GeogMap), giving its MapID; GetMap map @MapID (MapName, Suffix, Content ...),
+        /// every map for @MapID 0; DelMap map @MapID and its points.
         /// </summary>
         [Proc("GeogMapInfo")]
         static void GeogMapInfo(ProcContext c)
@@ -388,8 +389,13 @@ namespace SqlServerStandIn
                 c.Exec("insert into GeogMap (MapName, MapWidth, MapHeith, Suffix, Size) values (@MapName, @MapWidth, @MapHeith, @Suffix, @Size)");
                 id = c.LastId();
             }
+            else if (c.Str("Operation") == "DelMap")
+            {
+                c.Exec("delete from GeogMapPoint where MapID = @MapID");
+                c.Exec("delete from GeogMap where ID = @MapID");
+            }
             else if (c.Str("Operation") != "GetMap") throw c.Raise("GeogMapInfo: unknown @Operation " + c.Str("Operation"));
-            c.Select("select ID as MapID, MapName, MapWidth, MapHeith, Suffix, Size, ConTent as Content from GeogMap where ID = @ID", ("ID", id));
+            c.Select("select ID as MapID, MapName, MapWidth, MapHeith, Suffix, Size, ConTent as Content from GeogMap where ID = @ID or @ID = 0 order by ID", ("ID", id));
         }
 
         /// <summary>Cls_GetSearchPara: the search conditions of saved-search category @CID (UpdateSearchPara), none when unset.</summary>
@@ -485,5 +491,31 @@ namespace SqlServerStandIn
             c.CheckUser();
             c.Select("select f.ID, f.ConTent as Content from DAYBOOKFILES f join DayBook d on d.ID = f.ID where f.ID = @DayBookID and d.CID = @CID");
         }
+
+        /// <summary>
+        /// Cls_GeogMapPointInfo (@Operation, @PointID, @GeogStr, @MapID, @PointX, @PointY, @ShowMode), the marker points of
+        /// the maps: AddPoint, DelPoint @PointID, GetPoint @PointID, SearchPoint those whose GeogStr holds @GeogStr.
+        /// </summary>
+        [Proc("GeogMapPointInfo")]
+        static void GeogMapPointInfo(ProcContext c)
+        {
+            c.CheckUser();
+            const string columns = "select PointID as PointId, GeogStr, MapID as MapId, PointX, PointY, ShowMode from GeogMapPoint ";
+            switch (c.Str("Operation"))
+            {
+                case "AddPoint":
+                    c.Exec("insert into GeogMapPoint (GeogStr, MapID, PointX, PointY, ShowMode) values (@GeogStr, @MapID, @PointX, @PointY, @ShowMode)");
+                    c.Select(columns + "where PointID = @ID", ("ID", c.LastId()));
+                    break;
+                case "DelPoint": c.Count(c.Exec("delete from GeogMapPoint where PointID = @PointID")); break;
+                case "GetPoint": c.Select(columns + "where PointID = @PointID"); break;
+                case "SearchPoint": c.Select(columns + "where instr(lower(GeogStr), lower(ifnull(@GeogStr, ''))) > 0 order by PointID"); break;
+                default: throw c.Raise("GeogMapPointInfo: unknown @Operation " + c.Str("Operation"));
+            }
+        }
+
+        /// <summary>Cls_GetGeog: the storage locations (GeogID, Zone, Description).</summary>
+        [Proc("GetGeog")]
+        static void GetGeog(ProcContext c) => c.Select("select GeogID, Zone, Description from Geog order by GeogID");
     }
 }

@@ -29,5 +29,10 @@ namespace SqlServerStandIn
         /// <summary>Cls_IsSysAdmin: @IsSysA is 1 for a system administrator, else 0.</summary>
         [Proc("issysadmin")]
         static void IsSysAdmin(ProcContext c) => c.Out("IsSysA", c.IsSysAdmin() ? 1 : 0);
+
+        /// <summary>Cls_IsGeogID (no operator): @IsGeogID 1 when storage location @GeogID is there, else 0.</summary>
+        [Proc("IsGeogID")]
+        static void IsGeogID(ProcContext c) =>
+            c.Out("IsGeogID", System.Convert.ToInt64(c.Scalar("select count(*) from Geog where GeogID = @GeogID")) > 0 ? 1 : 0);
     }
 }

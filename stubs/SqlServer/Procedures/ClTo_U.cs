@@ -193,5 +193,14 @@ namespace SqlServerStandIn
                            "update Catalog set ArchiveNo = case when ID = @CID then @ToArchiveNO else @ToArchiveNO || substr(ArchiveNo, length(@FromArchiveNO) + 1) end " +
                            "where ID = @CID or (ID in (select ID from Below) and ifnull(@FromArchiveNO, '') <> '' and substr(ArchiveNo, 1, length(@FromArchiveNO)) = @FromArchiveNO)"));
         }
+
+        /// <summary>Cls_UpdateGeog (245 addgeog.aspx): storage location @GeogID added, or its @Zone and @Description changed.</summary>
+        [Proc("UpdateGeog")]
+        static void UpdateGeog(ProcContext c)
+        {
+            c.CheckUser();
+            c.Count(c.Exec("insert into Geog (GeogID, Zone, Description) values (@GeogID, @Zone, @Description) " +
+                           "on conflict(GeogID) do update set Zone = @Zone, Description = @Description"));
+        }
     }
 }
