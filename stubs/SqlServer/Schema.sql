@@ -262,3 +262,11 @@ CREATE TABLE IF NOT EXISTS ProcessMMailto (
 CREATE TABLE IF NOT EXISTS ProcessModelForm (
     PMFID INTEGER PRIMARY KEY AUTOINCREMENT, PMID INT NOT NULL UNIQUE, Description VARCHAR(500), Size BIGINT, Content BLOB
 );
+-- The marker points of the maps (GeogMapPointInfo: 192 Add-point.aspx, 201 GeogMap/Default.aspx).
+CREATE TABLE IF NOT EXISTS GeogMapPoint (
+    PointID INTEGER PRIMARY KEY AUTOINCREMENT, GeogStr VARCHAR(255), MapID INT, PointX INT, PointY INT, ShowMode INT
+);
+-- The storage locations (GetGeog, UpdateGeog, IsGeogID: 245 addgeog.aspx), which entries name in GeogID.
+CREATE TABLE IF NOT EXISTS Geog (
+    GeogID VARCHAR(50) NOT NULL PRIMARY KEY, Zone VARCHAR(100), Description VARCHAR(255)
+);

@@ -214,5 +214,14 @@ namespace SqlServerStandIn
             else c.Exec("update ProcessModel set Subject = @Subject, Tag = @Tag, UID = @UID, PMUID = @PMUID, \"Desc\" = @Desc, Prop = " + ModelProp + " where PMID = @PMID");
             c.Select("select PMID, Prop from ProcessModel where PMID = @Id", ("Id", id));
         }
+
+        /// <summary>Cls_UpdateGeog (245 addgeog.aspx): storage location @GeogID added, or its @Zone and @Description changed.</summary>
+        [Proc("UpdateGeog")]
+        static void UpdateGeog(ProcContext c)
+        {
+            c.CheckUser();
+            c.Count(c.Exec("insert into Geog (GeogID, Zone, Description) values (@GeogID, @Zone, @Description) " +
+                           "on conflict(GeogID) do update set Zone = @Zone, Description = @Description"));
+        }
     }
 }
