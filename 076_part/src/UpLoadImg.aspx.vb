@@ -81,7 +81,7 @@ Public Class HtmlEdit_UpLoadImg
         p = UpLoad_IHttpModule.HttpUploadModule.GetProgress(upid, Current.Application)
         If Not (p Is Nothing) Then
             Select Case p.State
-                Case UpLoad_IHttpModule.UploadState.Receiving
+                Case UpLoad_IHttpModule.UploadState.ReceivingData
                     Dim size, ByteRead, Speed, UseTime As String
                     Dim Complete As String
                     Dim second As TimeSpan
@@ -96,7 +96,7 @@ Public Class HtmlEdit_UpLoadImg
                     ' NaN.
                     Complete = ((p.BytesRead / p.ContentLength).ToString("0%"))
                     Progess = New String() {"ReceivingData", size.ToString, ByteRead.ToString, Speed, UseTime, Complete}
-                Case UpLoad_IHttpModule.UploadState.Completed
+                Case UpLoad_IHttpModule.UploadState.Complete
                     Progess = New String() {"completed"}
                 Case Else
                     Progess = New String() {"error"}

@@ -1,6 +1,6 @@
 Imports System.Web.HttpContext
 
-Partial Class Control_HtmlEditor_MediaEditor
+Partial Public Class Control_HtmlEditor_MediaEditor
     Inherits System.Web.UI.Page
     Implements System.Web.SessionState.IRequiresSessionState
 

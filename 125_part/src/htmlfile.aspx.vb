@@ -11,7 +11,7 @@ Imports System.Text.RegularExpressions
 Imports ZaltaTro.ClToMod
 Imports ZaltaTro.ClTo_W.Cls_WriteFile
 
-Partial Class _HtmlFile
+Partial Public Class _HtmlFile
     Inherits System.Web.UI.Page
     Public content As String
     Public cid As Integer

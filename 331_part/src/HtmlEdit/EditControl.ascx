@@ -5,6 +5,8 @@
     function EditBox() { return document.getElementById("<%= content.ClientID %>_box"); }
     function EditCmd(cmd, arg) { EditBox().focus(); document.execCommand(cmd, false, arg || null); }
     function insertText(a) { EditCmd("insertText", a.innerText); }
+    // The picture dialog (UpLoadImg.aspx) inserts the picture it put into FileTemp through format.
+    function format(cmd, arg) { EditCmd(cmd, arg); }
     function EditSave() { document.getElementById("<%= content.ClientID %>").value = encodeURIComponent(EditBox().innerHTML); }
     window.addEventListener("load", function () {
         EditBox().innerHTML = document.getElementById("<%= content.ClientID %>").value;
@@ -30,7 +32,7 @@
         <td id="InsertunorderedlistButton" runat="server"><a href="javascript:EditCmd('insertUnorderedList')">项目</a></td>
         <td id="OutdentButton" runat="server"><a href="javascript:EditCmd('outdent')">减少缩进</a></td>
         <td id="IndentButton" runat="server"><a href="javascript:EditCmd('indent')">增加缩进</a></td>
-        <td id="createImgButton" runat="server"><a href="javascript:EditCmd('insertImage', prompt('图片地址', 'http://'))">图片</a></td>
+        <td id="createImgButton" runat="server"><a href="javascript:void(0)" onclick="window.open('<%= ResolveUrl("~/HtmlEdit/UpLoadImg.aspx") %>?Id=<%= content.ClientID %>', '', 'width=420,height=160')">图片</a></td>
         <td id="PortraitButton" runat="server" visible="false"></td>
         <td id="UsualphraseButton" runat="server"><a href="javascript:void(0)" onclick="var g=this.nextSibling;g.style.display=g.style.display?'':'none'">常用语</a><div id="UsualphraseGrid" runat="server" style="display:none; position:absolute; background:#fff; border:1px solid #888"></div></td>
         <td id="setModeButton" runat="server"></td>
