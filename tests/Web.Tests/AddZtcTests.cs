@@ -33,7 +33,7 @@ namespace Web.Tests
         }
 
         /// <summary>The form posted by its 确定 (a server button: __doPostBack('OK')), the number read-only when editing is posted too.</summary>
-        static string Save(Site site, string path, string id, string name)
+        internal static string Save(Site site, string path, string id, string name)
         {
             var fields = new NameValueCollection { { "Seq_No", id }, { "Name", name }, { "FWC", "范围" }, { "FLC", "F1" }, { "Des", "说明" } };
             return Site.Text(site.PostBack(path, Site.Text(site.Get(path)), "__EVENTTARGET", "OK", fields));

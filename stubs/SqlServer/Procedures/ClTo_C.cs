@@ -1,4 +1,4 @@
-// Stands in for SQL Server: the stored procedures that ZaltaTro's module ClTo_C calls (an entry's extra fields cleared).
+// Stands in for SQL Server: the stored procedures that ZaltaTro's module ClTo_C calls (an entry's extra fields cleared; a subject term, a retention period deleted).
 namespace SqlServerStandIn
 {
     static class ClTo_C
@@ -12,6 +12,22 @@ namespace SqlServerStandIn
         {
             c.CheckUser();
             c.Count(c.Exec("delete from OtherField where CID = @CID and (@Sequence is null or (@Sequence = 22222 and Sequence >= 10000) or Sequence = @Sequence)"));
+        }
+
+        /// <summary>Cls_ClearZTC: subject term @ZTCID goes (ZTCTab's delete); gives the row count.</summary>
+        [Proc("ClearZTC")]
+        static void ClearZTC(ProcContext c)
+        {
+            c.CheckUser();
+            c.Count(c.Exec("delete from t_ZTC where ZTCID = @ZTCID"));
+        }
+
+        /// <summary>Cls_ClearBGQX: retention period @ID goes (BGQXTab's delete); gives the row count.</summary>
+        [Proc("ClearBGQX")]
+        static void ClearBGQX(ProcContext c)
+        {
+            c.CheckUser();
+            c.Count(c.Exec("delete from BGQX where ID = @ID"));
         }
     }
 }
