@@ -1,4 +1,4 @@
-Partial Class soacsharp_MailExtOpen
+Partial Public Class soacsharp_MailExtOpen
     Inherits System.Web.UI.Page
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load

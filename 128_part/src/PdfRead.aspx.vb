@@ -10,7 +10,7 @@ Imports SOAPDFX
 Imports System.Drawing.Printing
 Imports System.Web.SessionState
 
-Partial Class soacsharp_PdfRead
+Partial Public Class soacsharp_PdfRead
     Inherits System.Web.UI.Page
     Implements IRequiresSessionState
 
@@ -42,7 +42,7 @@ Partial Class soacsharp_PdfRead
         ' The viewer port stays fixed at 4357 whatever port the request used.
         SoapdfCtrl.ServerPort = "4357"
         SoapdfCtrl.Titlebar = False
-        SoapdfCtrl.WebOpen("")
+        SoapdfCtrl.WebOpen(MailExt)
 
 
     End Sub

@@ -246,3 +246,12 @@ CREATE TABLE IF NOT EXISTS Files_ExtInfo (
     ID BIGINT NOT NULL, Sequence INT NOT NULL, Subject VARCHAR(255), Suffix VARCHAR(50), FileDate DATETIME,
     PRIMARY KEY (ID, Sequence)
 );
+-- The process-mail templates (UpdateProcessModel, GetProcessModel): Prop 0 public (UID 0), 1 a group's (UID the
+-- group), 2 personal (UID the operator who saved it); PMUID its author. ProcessModelForm: a template's HTML form.
+CREATE TABLE IF NOT EXISTS ProcessModel (
+    PMID INTEGER PRIMARY KEY AUTOINCREMENT, Subject VARCHAR(255), Tag VARCHAR(255), UID INT NOT NULL DEFAULT 0,
+    PMUID INT NOT NULL DEFAULT 0, Sequence SMALLINT NOT NULL DEFAULT 0, "Desc" VARCHAR(2000), Prop SMALLINT NOT NULL DEFAULT 0
+);
+CREATE TABLE IF NOT EXISTS ProcessModelForm (
+    PMFID INTEGER PRIMARY KEY AUTOINCREMENT, PMID BIGINT NOT NULL UNIQUE, Description VARCHAR(500), Size BIGINT, Content BLOB
+);

@@ -50,5 +50,15 @@ namespace SqlServerStandIn
             c.Exec("delete from Files_ExtInfo where ID = @CID and Sequence = @Sequence");
             c.Count(c.Exec("delete from Files_Ext where ID = @CID and Sequence = @Sequence"));
         }
+
+        /// <summary>Cls_DelProcessModel: process-mail template @PMID goes, with its form, when the operator wrote it or is a system administrator. Gives the row count.</summary>
+        [Proc("DelProcessModel")]
+        static void DelProcessModel(ProcContext c)
+        {
+            c.CheckUser();
+            int n = c.Exec("delete from ProcessModel where PMID = @PMID and (PMUID = @OperationUid or @Admin = 1)", ("Admin", c.IsSysAdmin() ? 1 : 0));
+            if (n > 0) c.Exec("delete from ProcessModelForm where PMID = @PMID");
+            c.Count(n);
+        }
     }
 }

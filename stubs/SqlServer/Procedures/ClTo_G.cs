@@ -485,5 +485,20 @@ namespace SqlServerStandIn
             c.CheckUser();
             c.Select("select f.ID, f.ConTent as Content from DAYBOOKFILES f join DayBook d on d.ID = f.ID where f.ID = @DayBookID and d.CID = @CID");
         }
+
+        /// <summary>
+        /// Cls_GetProcessModel: process-mail template @PMID, or with @PMID 0 the templates (PMID, Subject, Tag, UID,
+        /// PMUID, Desc, Prop, UIDName who uses it, PMmName its author) that the operator may use (@Para 1: public, his
+        /// own, his groups'), with @Para 5 also those he wrote (a system administrator: all).
+        /// </summary>
+        [Proc("GetProcessModel")]
+        static void GetProcessModel(ProcContext c)
+        {
+            c.CheckUser();
+            string which = c.Long("PMID") != 0 ? "m.PMID = @PMID" : c.IsSysAdmin() && c.Long("Para") == 5 ? "1" :
+                "(m.UID in (0, @OperationUid) or m.UID in (select GroupUID from GroupMembers where MemberUID = @OperationUid)" + (c.Long("Para") == 5 ? " or m.PMUID = @OperationUid)" : ")");
+            c.Select("select m.PMID, m.Subject, m.Tag, m.UID, m.PMUID, m.Sequence, m.\"Desc\", m.Prop, case when m.UID = 0 then '共享' else ifnull(u.CName, u.Name) end as UIDName, " +
+                     "ifnull(a.CName, a.Name) as PMmName from ProcessModel m left join Users u on u.UID = m.UID left join Users a on a.UID = m.PMUID where " + which + " order by m.Prop, m.PMID");
+        }
     }
 }

@@ -51,5 +51,17 @@ namespace SqlServerStandIn
             c.Exec("update Catalog set PID = @ToID where ID = @FromID");
             c.Select("select * from Catalog where ID = @FromID");
         }
+
+        /// <summary>
+        /// Cls_MailToFiles: the attachments of batch @Batch of process mail @CID become the mail entry's extras, each
+        /// under its own number (Files_Ext, its title, type and date in Files_ExtInfo). Gives the row count.
+        /// </summary>
+        [Proc("MailToFiles")]
+        static void MailToFiles(ProcContext c)
+        {
+            c.CheckUser();
+            c.Exec("insert or replace into Files_ExtInfo (ID, Sequence, Subject, Suffix, FileDate) select CID, Sequence, Subject, Suffix, FileDate from Mail_Attach where CID = @CID and Batch = @Batch");
+            c.Count(c.Exec("insert or replace into Files_Ext (ID, Sequence, ConTent) select CID, Sequence, ConTent from Mail_Attach where CID = @CID and Batch = @Batch"));
+        }
     }
 }

@@ -31,5 +31,25 @@ namespace SqlServerStandIn
             if (c.Str("Operation") != "GetNextT") throw c.Raise("PropDispInfo: unknown @Operation " + c.Str("Operation"));
             c.Select("select '' as FieldName, '' as DispName where 0");
         }
+
+        /// <summary>
+        /// Cls_ProcessModelFormInfo: the HTML form of process-mail template @PMID (PMFID, PMID, Description, Size,
+        /// Content): @Operation Get gives it, Update stores @Description, @Size, @Content as it (made when missing).
+        /// </summary>
+        [Proc("ProcessModelFormInfo")]
+        static void ProcessModelFormInfo(ProcContext c)
+        {
+            c.CheckUser();
+            switch (c.Str("Operation"))
+            {
+                case "Get": break;
+                case "Update":
+                    c.Exec("insert or ignore into ProcessModelForm (PMID) values (@PMID)");
+                    c.Exec("update ProcessModelForm set Description = @Description, Size = @Size, Content = @Content where PMID = @PMID");
+                    break;
+                default: throw c.Raise("ProcessModelFormInfo: unknown @Operation " + c.Str("Operation"));
+            }
+            c.Select("select PMFID, PMID, Description, Size, Content from ProcessModelForm where PMID = @PMID");
+        }
     }
 }

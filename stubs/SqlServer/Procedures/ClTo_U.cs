@@ -193,5 +193,25 @@ namespace SqlServerStandIn
                            "update Catalog set ArchiveNo = case when ID = @CID then @ToArchiveNO else @ToArchiveNO || substr(ArchiveNo, length(@FromArchiveNO) + 1) end " +
                            "where ID = @CID or (ID in (select ID from Below) and ifnull(@FromArchiveNO, '') <> '' and substr(ArchiveNo, 1, length(@FromArchiveNO)) = @FromArchiveNO)"));
         }
+
+        /// <summary>
+        /// Cls_UpdateProcessModel: process-mail template @PMID (0: a new one) takes @Subject, @Tag, @UID (0 public, the
+        /// operator personal, else a group's), @Sequence, @PMUID (its author), @Desc; gives its row (PMID, Prop).
+        /// </summary>
+        [Proc("UpdateProcessModel")]
+        static void UpdateProcessModel(ProcContext c)
+        {
+            c.CheckUser();
+            var prop = ("Prop", c.Long("UID") == 0 ? 0 : c.Long("UID") == c.Long("OperationUid") ? 2 : 1);
+            long pmid = c.Long("PMID");
+            if (pmid == 0)
+            {
+                c.Exec("insert into ProcessModel (Subject, Tag, UID, PMUID, Sequence, \"Desc\", Prop) values (@Subject, @Tag, @UID, @PMUID, @Sequence, @Desc, @Prop)", prop);
+                pmid = c.LastId();
+            }
+            else
+                c.Exec("update ProcessModel set Subject = @Subject, Tag = @Tag, UID = @UID, PMUID = @PMUID, Sequence = @Sequence, \"Desc\" = @Desc, Prop = @Prop where PMID = @PMID", prop);
+            c.Select("select PMID, Prop from ProcessModel where PMID = @Id", ("Id", pmid));
+        }
     }
 }
