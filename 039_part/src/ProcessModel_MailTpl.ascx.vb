@@ -3,7 +3,7 @@ Imports ZaltaTro
 Imports ZaltaTro.ClTo_G
 Imports ZaltaTro.ClTo_D
 
-Partial Class ProcessMail_MailTpl
+Partial Public Class ProcessMail_MailTpl
     Inherits System.Web.UI.UserControl
 
     Enum ListModes

@@ -94,7 +94,7 @@ Public Class ProcessMail_MailExt
         Dim oIcon As New GARRAVEX.ICO.GetCreat
         Dim DtMailAtt As DataTable = oMailBase.GetMail_Attach(ItemCid, ItemBatChID, 0)
         Dim oRow As DataRow = DtMailAtt.Rows(0)
-        SuffixPhoto.ImageUrl = oIcon.GetSufImgPath(oRow.Item("Suffix"), 0, 0, 0, "", "32")
+        SuffixPhoto.ImageUrl = oIcon.GetSufImgPath(oRow.Item("Suffix"), 0, 0, 0, "", "32", False)
         Subject.Text = oRow.Item("Subject")
         FileDate.Text = CType(oRow.Item("FileDate"), System.DateTime).ToLongDateString
         Tag.Text = oBase.Get_Catalog_Columns_Value(ItemCid, "Tag").ToString
@@ -163,7 +163,7 @@ Public Class ProcessMail_MailExt
     End Sub
     Public Function GetICO(ByVal Suffix As String) As String
         Dim oIodGetCreat As New GARRAVEX.ICO.GetCreat
-        Dim FileUrl As String = oIodGetCreat.GetSufImgPath(Suffix, 0, 0, 0, "", "16")
+        Dim FileUrl As String = oIodGetCreat.GetSufImgPath(Suffix, 0, 0, 0, "", "16", False)
         Return FileUrl
     End Function
 

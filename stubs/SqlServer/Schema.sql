@@ -111,7 +111,7 @@ CREATE TABLE IF NOT EXISTS Files_Ext (
 
 -- The steps of the process mails (addmailto, GetUserProcessing): the mail is catalogue entry CID, each
 -- step (Batch, Sequence; MailID its own number) goes to user UID, with its process name (提醒 a
--- reminder), its sending time and its state (ProcessState 11: overdue).
+-- reminder), its sending time and its state (ProcessState 11: overdue), Taken (171: 2 and up locks the attachments).
 CREATE TABLE IF NOT EXISTS MailTo (
     MailID INTEGER PRIMARY KEY AUTOINCREMENT,
     CID BIGINT NOT NULL,
@@ -121,7 +121,7 @@ CREATE TABLE IF NOT EXISTS MailTo (
     MailType TINYINT NOT NULL DEFAULT 0, Receiver VARCHAR(100), IsAnswer TINYINT NOT NULL DEFAULT 0, Days SMALLINT NOT NULL DEFAULT 0,
     Mode VARCHAR(50), Process VARCHAR(100), Officer VARCHAR(100), Address VARCHAR(200), Zip VARCHAR(20), Tel VARCHAR(500),
     MailToTime DATETIME, Description VARCHAR(500), SMS SMALLINT NOT NULL DEFAULT 0, Mphone VARCHAR(50), ProcessDesc VARCHAR(500),
-    ProcessState SMALLINT NOT NULL DEFAULT 0
+    ProcessState SMALLINT NOT NULL DEFAULT 0, Taken SMALLINT NOT NULL DEFAULT 0
 );
 
 -- A file's content on its way in (ZaltaTro rsToBin): a SqlCommandBuilder adds the row (id the entry, Batch

@@ -30,6 +30,8 @@ INSERT INTO Mj (MjID, Name) VALUES (0, '公开'), (1, '内部'), (2, '秘密'), 
 INSERT INTO BGQX (ID, BGQX) VALUES (1, '永久'), (2, '长期'), (3, '短期');
 -- The states and urgencies that the property cards offer; state 3 is a new entry's (086's card page, 003's AddFile).
 INSERT INTO State (ID, StateName) VALUES (0, '正常'), (1, '提交'), (2, '审批'), (3, '新建');
+-- A process step's rights (003 GetProcessRight): OFR on the mail's attachments (1 add, 2 edit, 3 delete); the writer's 提交 may all.
+UPDATE State SET OFR = 3 WHERE StateName = '提交';
 INSERT INTO Emergency (ID, Emergency) VALUES (1, '一般'), (2, '急件'), (3, '特急');
 -- The types a new file offers (332; ".txt" chosen first).
 INSERT INTO filetemplates (Suffix, Description) VALUES ('.txt', '文本'), ('.htm', '网页'), ('.doc', 'Word'), ('.xls', 'Excel');

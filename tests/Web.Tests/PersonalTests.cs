@@ -131,7 +131,7 @@ namespace Web.Tests
         /// <summary>Sends step 1 of batch 1 of process mail <paramref name="mail"/> to user <paramref name="uid"/>, from the administrator.</summary>
         public static DataTable AddMailTo(long mail, int uid, string process)
         {
-            var add = new Cls_AddMailTo { OperationUid = Admin, Password = Hash("admin"), CID = mail, Batch = 1, Sequence = 1, UID = uid, Process = process, MailToTime = DateTime.Now };
+            var add = new Cls_AddMailTo { OperationUid = Admin, Password = Hash("admin"), CID = mail, Batch = 1, Sequence = 1, UID = uid, Process = process, Receiver = "收件人", MailToTime = DateTime.Now };
             return With(cn => add.AddMailTo(ref cn));
         }
 
@@ -173,6 +173,13 @@ namespace Web.Tests
         {
             var set = new Cls_UpdateQuatatix_Sys { OperationUid = Admin, Password = Hash("admin"), InfoName = name, InfoValue = value };
             Assert.AreEqual(1, With(cn => set.UpdateQuatatix_Sys(ref cn)), name);
+        }
+
+        /// <summary>Step <paramref name="mailId"/> (batch 1, step 1) of process mail <paramref name="mail"/> takes state <paramref name="state"/>, as 003's NewMail sets the writer's step in progress (1).</summary>
+        public static void SetProcessState(long mail, long mailId, short state)
+        {
+            var set = new Cls_UpdateProcessState { OperationUid = Admin, Password = Hash("admin"), CID = mail, Batch = 1, Sequence = 1, MailID = mailId, ProcessState = state };
+            With(cn => set.UpdateProcessState(ref cn));
         }
 
         sealed class Restore : IDisposable

@@ -50,5 +50,13 @@ namespace SqlServerStandIn
             c.Exec("delete from Files_ExtInfo where ID = @CID and Sequence = @Sequence");
             c.Count(c.Exec("delete from Files_Ext where ID = @CID and Sequence = @Sequence"));
         }
+
+        /// <summary>Cls_DelMail_Attach: attachment @Sequence of batch @Batch of process mail @CID goes. Gives the row count.</summary>
+        [Proc("DelMail_Attach")]
+        static void DelMail_Attach(ProcContext c)
+        {
+            c.CheckUser();
+            c.Count(c.Exec("delete from Mail_Attach where CID = @CID and Batch = @Batch and Sequence = @Sequence"));
+        }
     }
 }

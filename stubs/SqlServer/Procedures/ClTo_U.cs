@@ -193,5 +193,18 @@ namespace SqlServerStandIn
                            "update Catalog set ArchiveNo = case when ID = @CID then @ToArchiveNO else @ToArchiveNO || substr(ArchiveNo, length(@FromArchiveNO) + 1) end " +
                            "where ID = @CID or (ID in (select ID from Below) and ifnull(@FromArchiveNO, '') <> '' and substr(ArchiveNo, 1, length(@FromArchiveNO)) = @FromArchiveNO)"));
         }
+
+        /// <summary>
+        /// Cls_UpdateMailTo: step @MailID of a process mail takes the values sent (process, receiver, Tel's
+        /// named values, days, answer, SMS ...); @UID and @SMS NULL keep theirs. Gives the row count.
+        /// </summary>
+        [Proc("UpdateMailTo")]
+        static void UpdateMailTo(ProcContext c)
+        {
+            c.CheckUser();
+            c.Count(c.Exec("update MailTo set Mode = @Mode, MailType = @MailType, Process = @Process, Address = @Address, Receiver = @Receiver, Zip = @Zip, Tel = @Tel, " +
+                           "Officer = @Officer, IsAnswer = @IsAnswer, Days = @Days, Description = @Description, UID = ifnull(@UID, UID), SMS = ifnull(@SMS, SMS), " +
+                           "Mphone = @Mphone, ProcessDesc = @ProcessDesc where MailID = @MailID"));
+        }
     }
 }
