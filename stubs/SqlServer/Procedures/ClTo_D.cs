@@ -60,5 +60,13 @@ namespace SqlServerStandIn
             if (n > 0) c.Exec("delete from ProcessModelForm where PMID = @PMID");
             c.Count(n);
         }
+
+        /// <summary>Cls_DelMail_Attach: attachment @Sequence of batch @Batch of process mail @CID goes. Gives the row count.</summary>
+        [Proc("DelMail_Attach")]
+        static void DelMail_Attach(ProcContext c)
+        {
+            c.CheckUser();
+            c.Count(c.Exec("delete from Mail_Attach where CID = @CID and Batch = @Batch and Sequence = @Sequence"));
+        }
     }
 }

@@ -223,5 +223,18 @@ namespace SqlServerStandIn
             c.Count(c.Exec("insert into Geog (GeogID, Zone, Description) values (@GeogID, @Zone, @Description) " +
                            "on conflict(GeogID) do update set Zone = @Zone, Description = @Description"));
         }
+
+        /// <summary>
+        /// Cls_UpdateMailTo: step @MailID of a process mail takes the values sent (process, receiver, Tel's
+        /// named values, days, answer, SMS ...); @UID and @SMS NULL keep theirs. Gives the row count.
+        /// </summary>
+        [Proc("UpdateMailTo")]
+        static void UpdateMailTo(ProcContext c)
+        {
+            c.CheckUser();
+            c.Count(c.Exec("update MailTo set Mode = @Mode, MailType = @MailType, Process = @Process, Address = @Address, Receiver = @Receiver, Zip = @Zip, Tel = @Tel, " +
+                           "Officer = @Officer, IsAnswer = @IsAnswer, Days = @Days, Description = @Description, UID = ifnull(@UID, UID), SMS = ifnull(@SMS, SMS), " +
+                           "Mphone = @Mphone, ProcessDesc = @ProcessDesc where MailID = @MailID"));
+        }
     }
 }
