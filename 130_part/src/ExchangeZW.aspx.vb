@@ -196,7 +196,7 @@ Public Class File_ExchangeZW
 
         If up Is Nothing = False Then
 
-            If up.State = UploadState.Uploading Then
+            If up.State = UploadState.ReceivingData Then
 
                 '数据传输过程中     
                 Dim FileSize As String = SizeToString(up.ContentLength)         '文件大小
@@ -207,7 +207,7 @@ Public Class File_ExchangeZW
 
                 Return New String() {"ReceivingData", FileSize.ToString(), Received.ToString(), Speed, UseTime.TotalSeconds.ToString("0.0") & "s", pre}
 
-            ElseIf up.State = UploadState.Completed Then
+            ElseIf up.State = UploadState.Complete Then
                 Return New String() {"completed"}
             Else
                 Return New String() {"error"}

@@ -27,7 +27,8 @@
                     <input type="button" id="Button1" runat="server" value="签到" />
                 </td>
                 <td valign="top">
-                    <div><b><%= BoardTitle %></b> <%= Mcount %><%= MWcount %> <%= Mmore %></div>
+                    <div><b><%= BoardTitle %></b> <%= Mcount %><%= MWcount %> <%= Mmore %>
+                        <% if (BoardTitle == "最新公告") { %><a href="javascript:void(showModalDialog('../File/3Hmisaffiche.aspx', window, 'dialogWidth:520px;dialogHeight:480px'))">发布公告</a><% } %></div>
                     <asp:DataList ID="DataList2" runat="server" Width="100%">
                         <ItemTemplate>
                             <span class="subject"><%# Eval("SubjectTitle") %></span>

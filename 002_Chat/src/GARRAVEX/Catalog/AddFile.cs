@@ -27,6 +27,19 @@ namespace GARRAVEX.Catalog
 		
 		public long Cat_ToFolderID	{set{AddFile_Cat.ToFolderID		= value;}}
 
+		// The form 106 (3Hmisaffiche) calls: a new file under the folder given, its fields, then WriteFile.
+		public AddFile(){}
+		public AddFile(long ToFolderID){AddFile_Cat.ToFolderID = ToFolderID;}
+		public string Subject{set{AddFile_Cat.Subject = value;}}
+		public string Tag{set{AddFile_Cat.Tag = value;}}
+		public DateTime FileDate{set{AddFile_Cat.FileDate = value.ToString("yyyy-MM-dd");}}
+		public string Author{set{AddFile_Cat.Author = value;}}
+		public string Description{set{AddFile_Cat.Description = value;}}
+		public int MjID{set{AddFile_Cat.MjID = (short)value;}}
+		public string Emergency{set{AddFile_Cat.Emergency = value;}}
+		public long WriteFile(System.Web.HttpPostedFile File){return NewFile_InputFile(File);}
+		public long WriteFile(string Str, string Suffix){AddFile_Cat.Suffix = Suffix; return NewFile(Str);}
+
 		public long Add_Catalog()
 		{
 			GetPre();
