@@ -1,0 +1,26 @@
+using System;
+using System.Text.RegularExpressions;
+using NUnit.Framework;
+
+namespace Web.Tests
+{
+    /// <summary>321 ProcessMail/MailToList.aspx?CID=&amp;BatChID=&amp;MailId=: a process mail's steps, receivers and opinions (its Ajax method GetMaito), a receiver deleted (DelMailTo).</summary>
+    [TestFixture]
+    public class MailToListTests
+    {
+        [Test]
+        public void TheStepsListTheirReceivers()
+        {
+            var site = new Site();
+            site.LoginAsAdmin();
+            long mail = Data.AddFile(0, "流程列表");
+            long mailId = Convert.ToInt64(Data.AddMailTo(mail, Data.Admin, "审批").Rows[0]["MailID"]);
+            string page = Site.Text(site.Get("/ProcessMail/MailToList.aspx?CID=" + mail + "&BatChID=1&Sequence=1&MailId=" + mailId));
+            StringAssert.Contains("MailToList_more.aspx?CID=" + mail, page);
+            string list = Regex.Unescape(site.Ajax("ProcessMail_MailToList,Web", "GetMaito", "[" + mail + ",1," + mailId + "]"));
+            StringAssert.Contains("【流程:1】", list);
+            StringAssert.Contains("【审批】", list);
+            StringAssert.Contains("【尚未添加批注】", list);
+        }
+    }
+}
