@@ -17,7 +17,7 @@ namespace Web.Tests
         [Test]
         public void DownloadsTheWholeContent()
         {
-            var response = Download(Stored(), null);
+            var response = Download(Stored(Content), null);
             Assert.AreEqual(200, (int)response.StatusCode);
             StringAssert.StartsWith("attachment;filename=", response.Headers["Content-Disposition"]);
             CollectionAssert.AreEqual(Content, Body(response));
@@ -26,17 +26,16 @@ namespace Web.Tests
         [Test]
         public void ARangeResumesFromItsStart()
         {
-            var response = Download(Stored(), 15000);
+            var response = Download(Stored(Content), 15000);
             Assert.AreEqual(206, (int)response.StatusCode);
             Assert.AreEqual("bytes 15000-24999/25000", response.Headers["Content-Range"].Trim());
             CollectionAssert.AreEqual(Content.Skip(15000).ToArray(), Body(response));
         }
 
         /// <summary>A new file entry whose content is put in as the program puts it (rsToBin: filetemp, then WriteFile into Files).</summary>
-        static long Stored()
+        internal static long Stored(byte[] content)
         {
             long id = Data.AddFile(0, "报告");
-            byte[] content = Content;
             using (var cn = new SqlConnection("Data Source=127.0.0.1,1433;uid=sa;pwd=sa;Initial Catalog=quatatix"))
             {
                 cn.Open();
@@ -50,14 +49,20 @@ namespace Web.Tests
         {
             var site = new Site();
             site.LoginAsAdmin();
-            var request = (HttpWebRequest)WebRequest.Create(Site.Root + "/File/Download.aspx?CID=" + id + "&Sequence=0");
+            return Download("/File/Download.aspx?CID=" + id + "&Sequence=0", site, from);
+        }
+
+        /// <summary>Asks for path in site's session (none when site is null); from given, with the header Range: bytes=from-.</summary>
+        internal static HttpWebResponse Download(string path, Site site, int? from)
+        {
+            var request = (HttpWebRequest)WebRequest.Create(Site.Root + path);
             request.CookieContainer = new CookieContainer();
-            request.CookieContainer.Add(new Uri(Site.Root), new Cookie("ASP.NET_SessionId", site.Cookie("ASP.NET_SessionId"), "/"));
+            if (site != null) request.CookieContainer.Add(new Uri(Site.Root), new Cookie("ASP.NET_SessionId", site.Cookie("ASP.NET_SessionId"), "/"));
             if (from != null) request.AddRange(from.Value);
             return (HttpWebResponse)request.GetResponse();
         }
 
-        static byte[] Body(HttpWebResponse response)
+        internal static byte[] Body(HttpWebResponse response)
         {
             using (response)
             using (var body = new MemoryStream())
