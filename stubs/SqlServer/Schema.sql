@@ -270,3 +270,8 @@ CREATE TABLE IF NOT EXISTS GeogMapPoint (
 CREATE TABLE IF NOT EXISTS Geog (
     GeogID VARCHAR(50) NOT NULL PRIMARY KEY, Zone VARCHAR(100), Description VARCHAR(255)
 );
+-- The delegations of process mails (GetMailAgent, AddMailAgent, CancelMailAgent: 297 mailagent.aspx): user CUID's mails go to AUID from FromTime to ToTime; State 0 in force, 1 ended.
+CREATE TABLE IF NOT EXISTS MailAgent (
+    ID INTEGER PRIMARY KEY AUTOINCREMENT, CUID INT NOT NULL, AUID INT NOT NULL, Subject VARCHAR(255),
+    FromTime DATETIME, ToTime DATETIME, Description VARCHAR(500), State SMALLINT NOT NULL DEFAULT 0
+);

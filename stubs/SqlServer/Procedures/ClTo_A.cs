@@ -214,5 +214,15 @@ namespace SqlServerStandIn
                 added += c.Exec("insert into Papers (CID, Sequence) values (@CID, @N)", ("N", n));
             c.Count(added);
         }
+            /// <summary>Cls_AddMailAgent: user @CUID's process mails go to @AUID from @FromTime to @ToTime (the one delegation in force, state 0); refused when it ends before it starts.</summary>
+        [Proc("AddMailAgent")]
+        static void AddMailAgent(ProcContext c)
+        {
+            c.CheckUser();
+            c.Exec("update MailAgent set State = 1 where CUID = @CUID and State = 0");
+            c.Exec("insert into MailAgent (CUID, AUID, Subject, FromTime, ToTime, Description) values (@CUID, @AUID, @Subject, @From, @To, @Description)",
+                   ("From", DateOf(c.Str("FromTime"))), ("To", DateOf(c.Str("ToTime"))));
+            c.Select("select * from MailAgent where ID = last_insert_rowid()");
+        }
     }
 }

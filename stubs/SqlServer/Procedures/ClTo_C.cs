@@ -29,5 +29,12 @@ namespace SqlServerStandIn
             c.CheckUser();
             c.Count(c.Exec("delete from BGQX where ID = @ID"));
         }
+            /// <summary>Cls_CancelMailAgent: user @CUID's delegation in force ends (state 1); gives the row count.</summary>
+        [Proc("CancelMailAgent")]
+        static void CancelMailAgent(ProcContext c)
+        {
+            c.CheckUser();
+            c.Count(c.Exec("update MailAgent set State = 1 where CUID = @CUID and State = 0"));
+        }
     }
 }

@@ -494,7 +494,7 @@ namespace SqlServerStandIn
 
         /// <summary>
         /// Cls_GetProcessModel: process-mail template @PMID, or with @PMID 0 the templates (PMID, Subject, Tag, UID,
-        /// PMUID, Desc, Prop, UIDName who uses it, PMmName its author) that the operator may use (@Para 1: public, his
+        /// PMUID, Desc, Prop, UIDName who uses it, PMmName its author, CreateName the same for 295) that the operator may use (@Para 1: public, his
         /// own, his groups'), with @Para 5 also those he wrote (a system administrator: all).
         /// </summary>
         [Proc("GetProcessModel")]
@@ -504,7 +504,7 @@ namespace SqlServerStandIn
             string which = c.Long("PMID") != 0 ? "m.PMID = @PMID" : c.IsSysAdmin() && c.Long("Para") == 5 ? "1" :
                 "(m.UID in (0, @OperationUid) or m.UID in (select GroupUID from GroupMembers where MemberUID = @OperationUid)" + (c.Long("Para") == 5 ? " or m.PMUID = @OperationUid)" : ")");
             c.Select("select m.PMID, m.Subject, m.Tag, m.UID, m.PMUID, m.Sequence, m.\"Desc\", m.Prop, case when m.UID = 0 then '共享' else ifnull(u.CName, u.Name) end as UIDName, " +
-                     "ifnull(a.CName, a.Name) as PMmName from ProcessModel m left join Users u on u.UID = m.UID left join Users a on a.UID = m.PMUID where " + which + " order by m.Prop, m.PMID");
+                     "ifnull(a.CName, a.Name) as PMmName, ifnull(a.CName, a.Name) as CreateName from ProcessModel m left join Users u on u.UID = m.UID left join Users a on a.UID = m.PMUID where " + which + " order by m.Prop, m.PMID");
         }
 
         /// <summary>
@@ -532,5 +532,23 @@ namespace SqlServerStandIn
         /// <summary>Cls_GetGeog: the storage locations (GeogID, Zone, Description).</summary>
         [Proc("GetGeog")]
         static void GetGeog(ProcContext c) => c.Select("select GeogID, Zone, Description from Geog order by GeogID");
+            /// <summary>Cls_GetMailAgent (@CUID, @State): user @CUID's delegations in state @State (0: in force), newest first.</summary>
+        [Proc("GetMailAgent")]
+        static void GetMailAgent(ProcContext c)
+        {
+            c.CheckUser();
+            c.Select("select * from MailAgent where CUID = @CUID and State = @State order by ID desc");
+        }
+
+        /// <summary>Cls_GetGroupMembers (@GroupUid; -2: the groups the operator is in): their UID and CName.</summary>
+        [Proc("GetGroupMembers")]
+        static void GetGroupMembers(ProcContext c)
+        {
+            c.CheckUser();
+            if (c.Long("GroupUid") == -2)
+                c.Select("select UID, CName from Users where UID in (select GroupUID from GroupMembers where MemberUID = @OperationUid) order by CName");
+            else
+                c.Select("select UID, CName from Users where UID in (select MemberUID from GroupMembers where GroupUID = @GroupUid) order by CName");
+        }
     }
 }

@@ -72,5 +72,23 @@ namespace SqlServerStandIn
             c.Exec("insert or replace into Files_ExtInfo (ID, Sequence, Subject, Suffix, FileDate) select CID, Sequence, Subject, Suffix, FileDate from Mail_Attach where CID = @CID and Batch = @Batch");
             c.Count(c.Exec("insert or replace into Files_Ext (ID, Sequence, ConTent) select CID, Sequence, ConTent from Mail_Attach where CID = @CID and Batch = @Batch"));
         }
+            /// <summary>
+        /// Cls_MailToInbox: process mail @CID, as batch @Batch has it, is copied into the operator's box (GDBH mireMexUser, 0 when
+        /// none): a new entry (owner the operator) with the mail's content and the batch's other attachments as its extras. Gives the new entry (Id).
+        /// </summary>
+        [Proc("MailToCatalog")]
+        static void MailToCatalog(ProcContext c)
+        {
+            c.CheckUser();
+            if (c.Scalar("select 1 from Catalog where ID = @CID") == null) throw c.Raise("该邮件不存在");
+            long box = System.Convert.ToInt64(c.Scalar("select ifnull(min(ID), 0) from Catalog where GDBH = 'mireMexUser' and Owner = @OperationUid"));
+            c.Exec("insert into Catalog (PID, Subject, Suffix, Owner, Author, FileDate, Size, Tier) select @Box, Subject, Suffix, @OperationUid, Author, FileDate, Size, " +
+                   "ifnull((select Tier from Catalog where ID = @Box), 0) + 1 from Catalog where ID = @CID", ("Box", box));
+            long id = c.LastId();
+            c.Exec("insert into Files (ID, ConTent) select @Id, ConTent from Files where ID = @CID", ("Id", id));
+            c.Exec("insert into Files_Ext (ID, Sequence, ConTent) select @Id, Sequence - 1, ConTent from Mail_Attach where CID = @CID and Batch = @Batch and Sequence > 1", ("Id", id));
+            c.Exec("insert into Files_ExtInfo (ID, Sequence, Subject, Suffix, FileDate) select @Id, Sequence - 1, Subject, Suffix, FileDate from Mail_Attach where CID = @CID and Batch = @Batch and Sequence > 1", ("Id", id));
+            c.Select("select ID as Id, Subject from Catalog where ID = @Id", ("Id", id));
+        }
     }
 }
