@@ -42,7 +42,9 @@ start_site() {
     "$root/scripts/site.sh" || return 1
     mkdir -p "$root/data/nginx"
     sed -e "s|@DATA@|$root/data/nginx|g" -e "s|@SITE@|$root/site|g" "$root/scripts/nginx.conf" >"$root/data/nginx/nginx.conf"
-    MONO_IOMAP=all LD_LIBRARY_PATH="$root/site/bin${LD_LIBRARY_PATH:+:$LD_LIBRARY_PATH}" \
+    # Mono caches the configuration of 100 of the site's paths by default; the site has more (site.log then warns
+    # that the LRUcache evictions count reached its max size).
+    MONO_ASPNET_WEBCONFIG_CACHESIZE=2000 MONO_IOMAP=all LD_LIBRARY_PATH="$root/site/bin${LD_LIBRARY_PATH:+:$LD_LIBRARY_PATH}" \
         fastcgi-mono-server4 /applications=/:"$root/site" /socket=tcp:127.0.0.1:9000 >"$root/data/site.log" 2>&1 &
     SERVICE_PIDS+=($!)
     nginx -c "$root/data/nginx/nginx.conf" >"$root/data/nginx.log" 2>&1 &

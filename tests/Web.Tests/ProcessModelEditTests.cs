@@ -15,8 +15,9 @@ namespace Web.Tests
             site.LoginAsAdmin();
             string name = "模板" + Guid.NewGuid().ToString("N").Substring(0, 6);
             const string Page = "/ProcessMail/ProcessModel_Edit.aspx";
-            var made = site.PostBack(Page, Site.Text(site.Get(Page)), "OK", "新建模板", new NameValueCollection { { "Name", name }, { "Ower", "0" } });
-            string edit = made.Headers["Location"];
+            string edit;
+            using (var made = site.PostBack(Page, Site.Text(site.Get(Page)), "OK", "新建模板", new NameValueCollection { { "Name", name }, { "Ower", "0" } }))
+                edit = made.Headers["Location"];
             StringAssert.Contains("ProcessModel_Edit.aspx?type=edit&pmid=", edit);
             edit = "/ProcessMail/" + edit.Substring(edit.LastIndexOf('/') + 1);
             string page = Site.Text(site.Get(edit));

@@ -13,6 +13,9 @@ namespace Web.Tests
         public const string Root = "http://127.0.0.1:8080";
         readonly CookieContainer cookies = new CookieContainer();
 
+        // A response that a test leaves undisposed keeps its connection; with the default two a host, the next request waits for ever.
+        static Site() { ServicePointManager.DefaultConnectionLimit = 100; }
+
         public HttpWebResponse Get(string path) { return Send(path, null); }
 
         /// <summary>Posts the fields given, as a page's client script does.</summary>
