@@ -15,6 +15,10 @@ Public Class ProcessMail_ProcessForm
         ''' 编辑
         ''' </summary>
         _Edit = 2
+        ''' <summary>
+        ''' 打印（同只读）
+        ''' </summary>
+        Print = _ReadOnly
     End Enum
 
 

@@ -252,7 +252,7 @@ CREATE TABLE IF NOT EXISTS Files_ExtInfo (
 -- the form file of each (ProcessModelForm, 145's upload: ProcessModelFormInfo).
 CREATE TABLE IF NOT EXISTS ProcessModel (
     PMID INTEGER PRIMARY KEY AUTOINCREMENT, Subject VARCHAR(255), Tag VARCHAR(255), UID INT NOT NULL DEFAULT 0,
-    Sequence SMALLINT NOT NULL DEFAULT 0, PMUID INT, "Desc" VARCHAR(500), Prop SMALLINT NOT NULL DEFAULT 0
+    Sequence SMALLINT NOT NULL DEFAULT 0, PMUID INT, "Desc" VARCHAR(500), Prop SMALLINT NOT NULL DEFAULT 0, Size INT, Content BLOB
 );
 CREATE TABLE IF NOT EXISTS ProcessMMailto (
     PMMID INTEGER PRIMARY KEY AUTOINCREMENT, PMID INT NOT NULL, Sequence SMALLINT, Mode VARCHAR(50), MailType TINYINT,
@@ -269,4 +269,17 @@ CREATE TABLE IF NOT EXISTS GeogMapPoint (
 -- The storage locations (GetGeog, UpdateGeog, IsGeogID: 245 addgeog.aspx), which entries name in GeogID.
 CREATE TABLE IF NOT EXISTS Geog (
     GeogID VARCHAR(50) NOT NULL PRIMARY KEY, Zone VARCHAR(100), Description VARCHAR(255)
+);
+-- The fields of a process model's form (ProcessModelFormControlInfo: 280's processmail_bdedit.aspx?PMID=), the steps
+-- whose opinions a field shows (ProcessMcD), and 243's test table of form fields (FormControl, its own SQL).
+CREATE TABLE IF NOT EXISTS ProcessModelFormControl (
+    PMFcID INTEGER PRIMARY KEY AUTOINCREMENT, PMFID INT NOT NULL, Sequence SMALLINT, Name VARCHAR(100), OfType SMALLINT,
+    SubItems VARCHAR(2000), Value VARCHAR(4000), CanWrite VARCHAR(500), Description VARCHAR(500)
+);
+CREATE TABLE IF NOT EXISTS ProcessMcD (
+    PMcDID INTEGER PRIMARY KEY AUTOINCREMENT, PMMID INT, PMFcID INT
+);
+CREATE TABLE IF NOT EXISTS FormControl (
+    TbID BIGINT, CID BIGINT, BachId INT, ofType SMALLINT, Name VARCHAR(100), Sequence SMALLINT, Value VARCHAR(4000),
+    Decription VARCHAR(500), CanWrite VARCHAR(500)
 );

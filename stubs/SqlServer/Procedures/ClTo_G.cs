@@ -532,5 +532,13 @@ namespace SqlServerStandIn
         /// <summary>Cls_GetGeog: the storage locations (GeogID, Zone, Description).</summary>
         [Proc("GetGeog")]
         static void GetGeog(ProcContext c) => c.Select("select GeogID, Zone, Description from Geog order by GeogID");
-    }
+    
+        /// <summary>Cls_GetProcessMMailto: the steps of process model @PMID (@PMMID, when not 0, only that one).</summary>
+        [Proc("GetProcessMMailto")]
+        static void GetProcessMMailto(ProcContext c)
+        {
+            c.CheckUser();
+            c.Select("select * from ProcessMMailto where PMID = @PMID and (ifnull(@PMMID, 0) = 0 or PMMID = @PMMID) order by Sequence");
+        }
+}
 }

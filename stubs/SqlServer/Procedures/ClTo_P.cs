@@ -50,8 +50,39 @@ namespace SqlServerStandIn
             if (c.Str("Operation") == "Update")
                 c.Exec("insert into ProcessModelForm (PMID, Description, Size, Content) values (@PMID, @Description, @Size, @Content) " +
                        "on conflict (PMID) do update set Description = excluded.Description, Size = excluded.Size, Content = excluded.Content");
+            else if (c.Str("Operation") == "UpdateFile") // 280's 保存: the edited form, only where the model has one
+                c.Exec("update ProcessModelForm set Size = @Size, Content = @Content where PMID = @PMID");
             else if (c.Str("Operation") != "Get") throw c.Raise("ProcessModelFormInfo: unknown @Operation " + c.Str("Operation"));
             c.Select("select PMFID, PMID, Description, Size, Content from ProcessModelForm where PMID = @PMID");
         }
-    }
+    
+        /// <summary>
+        /// Cls_ProcessModelFormControlInfo (280): Del_PMFID drops the fields of form @PMFID; Update adds field @Name
+        /// (@Sequence, @OfType, @SubItems, @Value, @CanWrite, @Description) and gives its row (PMFcID).
+        /// </summary>
+        [Proc("ProcessModelFormControlInfo")]
+        static void ProcessModelFormControlInfo(ProcContext c)
+        {
+            c.CheckUser();
+            switch (c.Str("Operation"))
+            {
+                case "Del_PMFID": c.Exec("delete from ProcessMcD where PMFcID in (select PMFcID from ProcessModelFormControl where PMFID = @PMFID)");
+                    c.Count(c.Exec("delete from ProcessModelFormControl where PMFID = @PMFID")); break;
+                case "Update": c.Exec("insert into ProcessModelFormControl (PMFID, Sequence, Name, OfType, SubItems, Value, CanWrite, Description) " +
+                                      "values (@PMFID, @Sequence, @Name, @OfType, @SubItems, @Value, @CanWrite, @Description)");
+                    c.Select("select * from ProcessModelFormControl where PMFcID = @Id", ("Id", c.LastId())); break;
+                case "Get": c.Select("select * from ProcessModelFormControl where PMFID = @PMFID order by Sequence"); break;
+                default: throw c.Raise("ProcessModelFormControlInfo: unknown @Operation " + c.Str("Operation"));
+            }
+        }
+
+        /// <summary>Cls_ProcessMcDInfo (280): Update ties form field @PMFcID to step @PMMID, whose opinion it shows.</summary>
+        [Proc("ProcessMcDInfo")]
+        static void ProcessMcDInfo(ProcContext c)
+        {
+            c.CheckUser();
+            if (c.Str("Operation") != "Update") throw c.Raise("ProcessMcDInfo: unknown @Operation " + c.Str("Operation"));
+            c.Count(c.Exec("insert into ProcessMcD (PMMID, PMFcID) values (@PMMID, @PMFcID)"));
+        }
+}
 }
