@@ -14,7 +14,7 @@ namespace Web.Tests
             string page = Site.Text(site.Get("/ProcessMail/ProcessModel_MailBiaoDan.aspx?type=edit&PMid=42"));
             StringAssert.Contains("src=\"ProcessFileShow.aspx?tType=SH&amp;PMID=42\"", page);
             StringAssert.Contains("var PMID = 42;", page);
-            StringAssert.Contains("processmail_bdedit.aspx?PMID=' + PMID", page);
+            StringAssert.Contains("processmail_bdedit.aspx?PMID=&#39; + PMID", page);
         }
     }
 }

@@ -1,4 +1,4 @@
-<%@ Page Language="C#" AutoEventWireup="false" Inherits="ProcessMail_Test_SaveFrom" %>
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="ProcessMail_Test_SaveFrom" ValidateRequest="false" %>
 <html><head><title>SaveFrom</title></head>
 <body>
 <form id="form1" runat="server">
