@@ -283,3 +283,15 @@ CREATE TABLE IF NOT EXISTS FormControl (
     TbID BIGINT, CID BIGINT, BachId INT, ofType SMALLINT, Name VARCHAR(100), Sequence SMALLINT, Value VARCHAR(4000),
     Decription VARCHAR(500), CanWrite VARCHAR(500)
 );
+-- A process mail's form (MailFormInfo: 280's processmail_bdedit.aspx?CID=&MailId=), its fields (MailFormControlInfo,
+-- read and filled in by 152's ProcessForm.ascx) and the steps whose opinions a field shows (MailFcD).
+CREATE TABLE IF NOT EXISTS MailForm (
+    MailFID INTEGER PRIMARY KEY AUTOINCREMENT, CID BIGINT NOT NULL, MailID BIGINT, Description VARCHAR(500), Size BIGINT, Content BLOB
+);
+CREATE TABLE IF NOT EXISTS MailFormControl (
+    MFcID INTEGER PRIMARY KEY AUTOINCREMENT, MailFID INT NOT NULL, CID BIGINT, Sequence SMALLINT, Name VARCHAR(100), OfType SMALLINT,
+    SubItems VARCHAR(2000), Value VARCHAR(4000), CanWrite VARCHAR(500), Description VARCHAR(500)
+);
+CREATE TABLE IF NOT EXISTS MailFcD (
+    MailfcDID INTEGER PRIMARY KEY AUTOINCREMENT, MailID BIGINT, MFcID INT
+);

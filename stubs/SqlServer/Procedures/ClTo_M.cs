@@ -72,5 +72,60 @@ namespace SqlServerStandIn
             c.Exec("insert or replace into Files_ExtInfo (ID, Sequence, Subject, Suffix, FileDate) select CID, Sequence, Subject, Suffix, FileDate from Mail_Attach where CID = @CID and Batch = @Batch");
             c.Count(c.Exec("insert or replace into Files_Ext (ID, Sequence, ConTent) select CID, Sequence, ConTent from Mail_Attach where CID = @CID and Batch = @Batch"));
         }
-    }
+    
+        /// <summary>
+        /// Cls_MailFormInfo: the form of process mail @CID. Get, that of step @MailID; GetC (152), the mail's newest;
+        /// Update adds it for step @MailID (@Description, @Size, @Content); UpdateFile (280) changes form @MailFID.
+        /// Gives the form's row (MailFID, CID, MailID, Description, Size, Content).
+        /// </summary>
+        [Proc("MailFormInfo")]
+        static void MailFormInfo(ProcContext c)
+        {
+            c.CheckUser();
+            switch (c.Str("Operation"))
+            {
+                case "Get": c.Select("select * from MailForm where CID = @CID and MailID = @MailID"); break;
+                case "GetC": c.Select("select * from MailForm where CID = @CID order by MailFID desc limit 1"); break;
+                case "Update": c.Exec("insert into MailForm (CID, MailID, Description, Size, Content) values (@CID, @MailID, @Description, @Size, @Content)");
+                    c.Select("select * from MailForm where MailFID = @Id", ("Id", c.LastId())); break;
+                case "UpdateFile": c.Exec("update MailForm set Description = @Description, Size = @Size, Content = @Content where MailFID = @MailFID");
+                    c.Select("select * from MailForm where MailFID = @MailFID"); break;
+                default: throw c.Raise("MailFormInfo: unknown @Operation " + c.Str("Operation"));
+            }
+        }
+
+        /// <summary>
+        /// Cls_MailFormControlInfo: the fields of mail form @MailFID. Get them; UpdateValue (152) sets field @MFcID's @Value;
+        /// Del_MailFID (280) drops them; Update (280) adds field @Name of mail @CID and gives its row (MFcID).
+        /// </summary>
+        [Proc("MailFormControlInfo")]
+        static void MailFormControlInfo(ProcContext c)
+        {
+            c.CheckUser();
+            switch (c.Str("Operation"))
+            {
+                case "Get": c.Select("select * from MailFormControl where MailFID = @MailFID order by Sequence"); break;
+                case "UpdateValue": c.Count(c.Exec("update MailFormControl set Value = @Value where MFcID = @MFcID")); break;
+                case "Del_MailFID": c.Exec("delete from MailFcD where MFcID in (select MFcID from MailFormControl where MailFID = @MailFID)");
+                    c.Count(c.Exec("delete from MailFormControl where MailFID = @MailFID")); break;
+                case "Update": c.Exec("insert into MailFormControl (MailFID, CID, Sequence, Name, OfType, SubItems, Value, CanWrite, Description) " +
+                                      "values (@MailFID, @CID, @Sequence, @Name, @OfType, @SubItems, @Value, @CanWrite, @Description)");
+                    c.Select("select * from MailFormControl where MFcID = @Id", ("Id", c.LastId())); break;
+                default: throw c.Raise("MailFormControlInfo: unknown @Operation " + c.Str("Operation"));
+            }
+        }
+
+        /// <summary>Cls_MailFcDInfo: Update ties form field @MFcID to step @MailID, whose opinion it shows; Get_MFcID gives that tie.</summary>
+        [Proc("MailFcDInfo")]
+        static void MailFcDInfo(ProcContext c)
+        {
+            c.CheckUser();
+            switch (c.Str("Operation"))
+            {
+                case "Update": c.Count(c.Exec("insert into MailFcD (MailID, MFcID) values (@MailID, @MFcID)")); break;
+                case "Get_MFcID": c.Select("select * from MailFcD where MFcID = @MFcID"); break;
+                default: throw c.Raise("MailFcDInfo: unknown @Operation " + c.Str("Operation"));
+            }
+        }
+}
 }
