@@ -252,7 +252,7 @@ CREATE TABLE IF NOT EXISTS Files_ExtInfo (
 -- the form file of each (ProcessModelForm, 145's upload: ProcessModelFormInfo).
 CREATE TABLE IF NOT EXISTS ProcessModel (
     PMID INTEGER PRIMARY KEY AUTOINCREMENT, Subject VARCHAR(255), Tag VARCHAR(255), UID INT NOT NULL DEFAULT 0,
-    Sequence SMALLINT NOT NULL DEFAULT 0, PMUID INT, "Desc" VARCHAR(500), Prop SMALLINT NOT NULL DEFAULT 0
+    Sequence SMALLINT NOT NULL DEFAULT 0, PMUID INT, "Desc" VARCHAR(500), Prop SMALLINT NOT NULL DEFAULT 0, Size INT, Content BLOB
 );
 CREATE TABLE IF NOT EXISTS ProcessMMailto (
     PMMID INTEGER PRIMARY KEY AUTOINCREMENT, PMID INT NOT NULL, Sequence SMALLINT, Mode VARCHAR(50), MailType TINYINT,
@@ -274,4 +274,29 @@ CREATE TABLE IF NOT EXISTS Geog (
 CREATE TABLE IF NOT EXISTS MailAgent (
     ID INTEGER PRIMARY KEY AUTOINCREMENT, CUID INT NOT NULL, AUID INT NOT NULL, Subject VARCHAR(255),
     FromTime DATETIME, ToTime DATETIME, Description VARCHAR(500), State SMALLINT NOT NULL DEFAULT 0
+);
+-- The fields of a process model's form (ProcessModelFormControlInfo: 280's processmail_bdedit.aspx?PMID=), the steps
+-- whose opinions a field shows (ProcessMcD), and 243's test table of form fields (FormControl, its own SQL).
+CREATE TABLE IF NOT EXISTS ProcessModelFormControl (
+    PMFcID INTEGER PRIMARY KEY AUTOINCREMENT, PMFID INT NOT NULL, Sequence SMALLINT, Name VARCHAR(100), OfType SMALLINT,
+    SubItems VARCHAR(2000), Value VARCHAR(4000), CanWrite VARCHAR(500), Description VARCHAR(500)
+);
+CREATE TABLE IF NOT EXISTS ProcessMcD (
+    PMcDID INTEGER PRIMARY KEY AUTOINCREMENT, PMMID INT, PMFcID INT
+);
+CREATE TABLE IF NOT EXISTS FormControl (
+    TbID BIGINT, CID BIGINT, BachId INT, ofType SMALLINT, Name VARCHAR(100), Sequence SMALLINT, Value VARCHAR(4000),
+    Decription VARCHAR(500), CanWrite VARCHAR(500)
+);
+-- A process mail's form (MailFormInfo: 280's processmail_bdedit.aspx?CID=&MailId=), its fields (MailFormControlInfo,
+-- read and filled in by 152's ProcessForm.ascx) and the steps whose opinions a field shows (MailFcD).
+CREATE TABLE IF NOT EXISTS MailForm (
+    MailFID INTEGER PRIMARY KEY AUTOINCREMENT, CID BIGINT NOT NULL, MailID BIGINT, Description VARCHAR(500), Size BIGINT, Content BLOB
+);
+CREATE TABLE IF NOT EXISTS MailFormControl (
+    MFcID INTEGER PRIMARY KEY AUTOINCREMENT, MailFID INT NOT NULL, CID BIGINT, Sequence SMALLINT, Name VARCHAR(100), OfType SMALLINT,
+    SubItems VARCHAR(2000), Value VARCHAR(4000), CanWrite VARCHAR(500), Description VARCHAR(500)
+);
+CREATE TABLE IF NOT EXISTS MailFcD (
+    MailfcDID INTEGER PRIMARY KEY AUTOINCREMENT, MailID BIGINT, MFcID INT
 );

@@ -550,5 +550,13 @@ namespace SqlServerStandIn
             else
                 c.Select("select UID, CName from Users where UID in (select MemberUID from GroupMembers where GroupUID = @GroupUid) order by CName");
         }
-    }
+
+        /// <summary>Cls_GetProcessMMailto: the steps of process model @PMID (@PMMID, when not 0, only that one).</summary>
+        [Proc("GetProcessMMailto")]
+        static void GetProcessMMailto(ProcContext c)
+        {
+            c.CheckUser();
+            c.Select("select * from ProcessMMailto where PMID = @PMID and (ifnull(@PMMID, 0) = 0 or PMMID = @PMMID) order by Sequence");
+        }
+}
 }
