@@ -7,7 +7,6 @@ using System.Web.UI.WebControls;
 using System.Web.UI.HtmlControls;
 using System.Data.SqlClient;
 using GARRAVEX;
-using GARRAVEX.DBSql;
 using GARRAVEX.ProcessMail;
 using GARRAVEX.UserConn;
 using static ZaltaTro.ClTo_G;

@@ -16,7 +16,6 @@ using System.Data.Sql;
 
 using static ZaltaTro.ClTo_G;
 using static ZaltaTro.ClToMod;
-using ZaltaTro.Db_Help;
 
 public class MailViewRpt2 : System.Web.UI.Page, IRequiresSessionState
 {

@@ -270,3 +270,8 @@ CREATE TABLE IF NOT EXISTS GeogMapPoint (
 CREATE TABLE IF NOT EXISTS Geog (
     GeogID VARCHAR(50) NOT NULL PRIMARY KEY, Zone VARCHAR(100), Description VARCHAR(255)
 );
+-- The reminders (督办) given on process-mail steps (AddProcessTrace, GetProcessTrace: 225 processtrace.aspx, 293 MailViewRpt4.aspx).
+CREATE TABLE IF NOT EXISTS ProcessTrace (
+    ID INTEGER PRIMARY KEY AUTOINCREMENT, CID BIGINT, MailID BIGINT, Batch INT, Sequence INT, PSDate DATETIME, Mode INT,
+    Process VARCHAR(100), CNameR VARCHAR(100), CNameT VARCHAR(100), SMSPhone VARCHAR(255), Description VARCHAR(1000)
+);

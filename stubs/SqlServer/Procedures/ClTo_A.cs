@@ -214,5 +214,19 @@ namespace SqlServerStandIn
                 added += c.Exec("insert into Papers (CID, Sequence) values (@CID, @N)", ("N", n));
             c.Count(added);
         }
+    
+
+        /// <summary>
+        /// Cls_AddProcessTrace: a reminder (@Mode 1 SMS, 2 printed, 3 phone, 4 prompt) by @CNameT to
+        /// @CNameR on the step @MailID (@Batch/@Sequence) of mail @CID. Gives the row.
+        /// </summary>
+        [Proc("AddProcessTrace")]
+        static void AddProcessTrace(ProcContext c)
+        {
+            c.CheckUser();
+            c.Exec("insert into ProcessTrace (CID, MailID, Batch, Sequence, PSDate, Mode, Process, CNameR, CNameT, SMSPhone, Description) " +
+                   "values (@CID, @MailID, @Batch, @Sequence, @At, @Mode, @Process, @CNameR, @CNameT, @SMSPhone, @Description)", ("At", DateOf(c.Str("PSDate"))));
+            c.Select("select * from ProcessTrace where ID = @New", ("New", c.LastId()));
+        }
     }
 }

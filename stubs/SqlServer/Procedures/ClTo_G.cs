@@ -532,5 +532,11 @@ namespace SqlServerStandIn
         /// <summary>Cls_GetGeog: the storage locations (GeogID, Zone, Description).</summary>
         [Proc("GetGeog")]
         static void GetGeog(ProcContext c) => c.Select("select GeogID, Zone, Description from Geog order by GeogID");
+    
+
+        /// <summary>Cls_GetProcessTrace: the reminders of mail @CID's batch @Batch (of step @Sequence unless 0), oldest first.</summary>
+        [Proc("GetProcessTrace")]
+        static void GetProcessTrace(ProcContext c) =>
+            c.Select("select * from ProcessTrace where CID = @CID and Batch = @Batch and (@Sequence = 0 or Sequence = @Sequence) order by ID");
     }
 }
