@@ -558,5 +558,10 @@ namespace SqlServerStandIn
             c.CheckUser();
             c.Select("select * from ProcessMMailto where PMID = @PMID and (ifnull(@PMMID, 0) = 0 or PMMID = @PMMID) order by Sequence");
         }
+
+        /// <summary>Cls_GetProcessTrace: the reminders of mail @CID's batch @Batch (of step @Sequence unless 0), oldest first.</summary>
+        [Proc("GetProcessTrace")]
+        static void GetProcessTrace(ProcContext c) =>
+            c.Select("select * from ProcessTrace where CID = @CID and Batch = @Batch and (@Sequence = 0 or Sequence = @Sequence) order by ID");
 }
 }
