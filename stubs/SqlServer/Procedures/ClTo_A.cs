@@ -214,5 +214,28 @@ namespace SqlServerStandIn
                 added += c.Exec("insert into Papers (CID, Sequence) values (@CID, @N)", ("N", n));
             c.Count(added);
         }
+            /// <summary>Cls_AddMailAgent: user @CUID's process mails go to @AUID from @FromTime to @ToTime (the one delegation in force, state 0); refused when it ends before it starts.</summary>
+        [Proc("AddMailAgent")]
+        static void AddMailAgent(ProcContext c)
+        {
+            c.CheckUser();
+            c.Exec("update MailAgent set State = 1 where CUID = @CUID and State = 0");
+            c.Exec("insert into MailAgent (CUID, AUID, Subject, FromTime, ToTime, Description) values (@CUID, @AUID, @Subject, @From, @To, @Description)",
+                   ("From", DateOf(c.Str("FromTime"))), ("To", DateOf(c.Str("ToTime"))));
+            c.Select("select * from MailAgent where ID = last_insert_rowid()");
+        }
+
+        /// <summary>
+        /// Cls_AddProcessTrace: a reminder (@Mode 1 SMS, 2 printed, 3 phone, 4 prompt) by @CNameT to
+        /// @CNameR on the step @MailID (@Batch/@Sequence) of mail @CID. Gives the row.
+        /// </summary>
+        [Proc("AddProcessTrace")]
+        static void AddProcessTrace(ProcContext c)
+        {
+            c.CheckUser();
+            c.Exec("insert into ProcessTrace (CID, MailID, Batch, Sequence, PSDate, Mode, Process, CNameR, CNameT, SMSPhone, Description) " +
+                   "values (@CID, @MailID, @Batch, @Sequence, @At, @Mode, @Process, @CNameR, @CNameT, @SMSPhone, @Description)", ("At", DateOf(c.Str("PSDate"))));
+            c.Select("select * from ProcessTrace where ID = @New", ("New", c.LastId()));
+        }
     }
 }
