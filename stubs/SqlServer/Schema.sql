@@ -160,7 +160,7 @@ CREATE TABLE IF NOT EXISTS BGQX (
 
 -- The states of an entry or a process step (GetState; Catalog.State): OFR, PSR the rights a process step gives.
 CREATE TABLE IF NOT EXISTS State (
-    ID SMALLINT NOT NULL PRIMARY KEY, StateName VARCHAR(50), OFR INT NOT NULL DEFAULT 0, PSR INT NOT NULL DEFAULT 0
+    ID SMALLINT NOT NULL PRIMARY KEY, StateName VARCHAR(50), OFR INT NOT NULL DEFAULT 0, PSR INT NOT NULL DEFAULT 0, Description VARCHAR(255)
 );
 -- The stock limits of a goods entry (GetGoodsMaxMin, updateGoodsMaxMin).
 CREATE TABLE IF NOT EXISTS GoodsMaxMin (

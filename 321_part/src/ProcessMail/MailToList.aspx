@@ -11,7 +11,8 @@
         function Load() {
             ProcessMail_MailToList.GetMaito(Key("CID"), Key("BatChID"), Key("MailId"), function (r) { document.getElementById("List").innerHTML = r.value[1]; });
         }
-        function EditPro() { window.open("Mail_Send.aspx?" + Args() + "&Type=edit"); }
+        // 编辑流程: the step (Sequence) of the list (ProTable<Sequence>) whose button was clicked.
+        function EditPro() { window.open("Mail_Send.aspx?" + Args() + "&Type=Ch&Sequence=" + event.target.closest("div[id^=ProTable]").id.substring(8)); }
         function AddPro() { window.open("Mail_Send.aspx?" + Args()); }
         function DelmailTo(seq, mail) {
             if (!confirm("删除该处理人?")) return;
@@ -27,7 +28,7 @@
 <body onload="Load()">
     <form id="form1" runat="server">
         <a id="AddModel" runat="server" href="javascript:AddPro()">添加流程</a>
-        <a id="saveModel" runat="server" href="javascript:EditPro()">编辑流程</a>
+        <a id="saveModel" runat="server" href="javascript:window.open('ProcessModel/save.aspx?type=save&Mid=' + Key('MailId'))">存为流程模板</a>
         <asp:HyperLink ID="Pm1" runat="server" Target="_blank" Text="打印1" />
         <asp:HyperLink ID="Pm2" runat="server" Target="_blank" Text="打印2" />
         <asp:HyperLink ID="Pm3" runat="server" Target="_blank" Text="打印3" />

@@ -68,5 +68,13 @@ namespace SqlServerStandIn
             c.CheckUser();
             c.Count(c.Exec("delete from Mail_Attach where CID = @CID and Batch = @Batch and Sequence = @Sequence"));
         }
+
+        /// <summary>Cls_DelMailtoBatchSequence: step @Batch/@Sequence of process mail @CID loses receiver @MailID (0: all its receivers). Gives the row count.</summary>
+        [Proc("DelMailtoBatchSequence")]
+        static void DelMailtoBatchSequence(ProcContext c)
+        {
+            c.CheckUser();
+            c.Count(c.Exec("delete from MailTo where CID = @CID and Batch = @Batch and Sequence = @Sequence and (@MailID = 0 or MailID = @MailID)"));
+        }
     }
 }

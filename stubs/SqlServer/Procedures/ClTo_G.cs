@@ -39,7 +39,7 @@ namespace SqlServerStandIn
             switch (c.Long("Mode"))
             {
                 case 0: c.Select(from + "where ifnull(@Name, '') = '' or Name = @Name or CName = @Name order by IsMember desc, CName"); break;
-                case 1: c.Select(from + "where IsSysAdmin = 1 order by CName"); break;
+                case 1: c.Select("select " + UserColumns + ", UID as seq, null as WorkerID from Users where IsSysAdmin = 1 order by CName"); break;
                 case 2: c.Select(from + "order by IsMember desc, CName"); break;
                 case 4: c.Select(from + "where IsMember = 1 order by CName"); break;
                 default: c.Select(from + "where UID = @Mode"); break;
@@ -292,9 +292,9 @@ namespace SqlServerStandIn
             c.Select("select coalesce(nullif(@Name, ''), @LocalServerName) as Name, ifnull((select Description from Servers where Name = coalesce(nullif(@Name, ''), @LocalServerName)), '') as Description");
         }
 
-        /// <summary>Cls_GetState (@ID): the states of an entry or a process step (ID, StateName, OFR, PSR).</summary>
+        /// <summary>Cls_GetState (@ID): the states of an entry or a process step (ID, StateName, OFR, PSR, Description).</summary>
         [Proc("GetState")]
-        static void GetState(ProcContext c) => c.Select("select ID, StateName, OFR, PSR from State order by ID");
+        static void GetState(ProcContext c) => c.Select("select ID, StateName, OFR, PSR, Description from State order by ID");
 
         /// <summary>Cls_GetRelaSele (@CID): the categories (ID, Subject) that entry @CID's relation (Rela "prefix#ID*info") can name.</summary>
         [Proc("GetRelaSele")]
@@ -540,15 +540,24 @@ namespace SqlServerStandIn
             c.Select("select * from MailAgent where CUID = @CUID and State = @State order by ID desc");
         }
 
-        /// <summary>Cls_GetGroupMembers (@GroupUid; -2: the groups the operator is in): their UID and CName.</summary>
+        /// <summary>
+        /// Cls_GetGroupMembers (@GroupUid): the members of group @GroupUid (users and groups, seq their order); 0 the groups
+        /// in no group, -1 the users in no group, 4096 the system administrators, -2 the groups the operator is in.
+        /// </summary>
         [Proc("GetGroupMembers")]
         static void GetGroupMembers(ProcContext c)
         {
             c.CheckUser();
-            if (c.Long("GroupUid") == -2)
-                c.Select("select UID, CName from Users where UID in (select GroupUID from GroupMembers where MemberUID = @OperationUid) order by CName");
-            else
-                c.Select("select UID, CName from Users where UID in (select MemberUID from GroupMembers where GroupUID = @GroupUid) order by CName");
+            string which;
+            switch (c.Long("GroupUid"))
+            {
+                case -2: which = "UID in (select GroupUID from GroupMembers where MemberUID = @OperationUid)"; break;
+                case 0: which = "IsMember = 1 and UID not in (select MemberUID from GroupMembers)"; break;
+                case -1: which = "IsMember = 0 and UID not in (select MemberUID from GroupMembers)"; break;
+                case 4096: which = "IsSysAdmin = 1"; break;
+                default: which = "UID in (select MemberUID from GroupMembers where GroupUID = @GroupUid)"; break;
+            }
+            c.Select("select " + UserColumns + ", UID as seq from Users where " + which + " order by CName");
         }
 
         /// <summary>Cls_GetProcessMMailto: the steps of process model @PMID (@PMMID, when not 0, only that one).</summary>
