@@ -173,7 +173,7 @@ namespace SqlServerStandIn
         /// <summary>
         /// Cls_GetDbName: the databases of server @ServerName (this stand-in, under the name the caller
         /// gives it), master aside; @DatabaseName, when given, only that one, each with the description
-        /// ReDescribeDataBase gave it (else empty).
+        /// ReDescribeDataBase gave it (else empty), and Sequence, its number (from 1).
         /// </summary>
         [Proc("getdbname")]
         static void GetDbName(ProcContext c)
@@ -182,9 +182,9 @@ namespace SqlServerStandIn
             string db = c.Str("DatabaseName") ?? "";
             var names = new Store(System.IO.Path.GetDirectoryName(c.Db.DataSource)).Names()
                 .Where(n => !Store.IsMaster(n) && (db == "" || string.Equals(n, db, StringComparison.OrdinalIgnoreCase))).ToList();
-            string sql = "select @ServerName as ServerName, '' as DataBaseName, '' as Description where 0";
+            string sql = "select @ServerName as ServerName, '' as DataBaseName, '' as Description, 0 as Sequence where 0";
             for (int i = 0; i < names.Count; i++)
-                sql += " union all select @ServerName, @n" + i + ", ifnull((select Description from DataBases where ServerName = @ServerName and DataBaseName = @n" + i + "), '')";
+                sql += " union all select @ServerName, @n" + i + ", ifnull((select Description from DataBases where ServerName = @ServerName and DataBaseName = @n" + i + "), ''), " + (i + 1);
             c.Select(sql, names.Select((n, i) => ("n" + i, (object)n)).ToArray());
         }
 
@@ -284,12 +284,13 @@ namespace SqlServerStandIn
             c.Select("select * from Mail_Attach where CID = @CID and Batch = @Batch and (@Sequence = 0 or Sequence = @Sequence) order by Sequence, ID");
         }
 
-        /// <summary>Cls_GetServers (@LocalServerName, @Name): the servers (Name, Description); the stand-in is the one server, @Name or else @LocalServerName, with the description ReDescribeServer gave it.</summary>
+        /// <summary>Cls_GetServers (@LocalServerName, @Name): the servers (ID, Name, Description); the stand-in is the one server, @Name or else @LocalServerName (both empty: this computer's name), with the description ReDescribeServer gave it.</summary>
         [Proc("getservers")]
         static void GetServers(ProcContext c)
         {
             c.CheckUser();
-            c.Select("select coalesce(nullif(@Name, ''), @LocalServerName) as Name, ifnull((select Description from Servers where Name = coalesce(nullif(@Name, ''), @LocalServerName)), '') as Description");
+            const string Name = "coalesce(nullif(@Name, ''), nullif(@LocalServerName, ''), @Self)";
+            c.Select("select 1 as ID, " + Name + " as Name, ifnull((select Description from Servers where Name = " + Name + "), '') as Description", ("Self", Environment.MachineName));
         }
 
         /// <summary>Cls_GetState (@ID): the states of an entry or a process step (ID, StateName, OFR, PSR).</summary>
@@ -532,5 +533,9 @@ namespace SqlServerStandIn
         /// <summary>Cls_GetGeog: the storage locations (GeogID, Zone, Description).</summary>
         [Proc("GetGeog")]
         static void GetGeog(ProcContext c) => c.Select("select GeogID, Zone, Description from Geog order by GeogID");
+
+        /// <summary>Cls_GetQuatatix_Sys (no operator): the system parameters (InfoName, InfoValue).</summary>
+        [Proc("GetQuatatix_Sys")]
+        static void GetQuatatix_Sys(ProcContext c) => c.Select("select SysPara as InfoName, SysValue as InfoValue from SysPara");
     }
 }
