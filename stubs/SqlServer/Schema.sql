@@ -79,7 +79,8 @@ CREATE TABLE IF NOT EXISTS SMS (
 -- box (Owner that user), mireMexMyArt and mireMexMyComm its articles and exchange zone, mireMexOrg an
 -- organisation. Owner is the user who made the entry, Size a file's size in bytes, Tag its number (编号), FileNO
 -- its sequence number (顺序号), Category_No a category's number (标识), StartDate and EndDate the dates its
--- files span (起始日期, 终止日期), which the property cards show.
+-- files span (起始日期, 终止日期), which the property cards show; Operation the one it was made by (addcategory,
+-- addfile), which garteRix's copy sends again.
 CREATE TABLE IF NOT EXISTS Catalog (
     ID INTEGER PRIMARY KEY AUTOINCREMENT,
     PID BIGINT NOT NULL DEFAULT 0,
@@ -92,6 +93,7 @@ CREATE TABLE IF NOT EXISTS Catalog (
     QZH VARCHAR(50), ArchiveNo VARCHAR(100), GeogID VARCHAR(50), ZTC VARCHAR(255), FLH VARCHAR(100),
     Description VARCHAR(2000),
     Tag VARCHAR(255), FileNO VARCHAR(50), Category_No INT, StartDate DATETIME, EndDate DATETIME,
+    Operation VARCHAR(50),
     CreateDate DATETIME NOT NULL DEFAULT (strftime('%Y-%m-%d %H:%M:%f', 'now', 'localtime'))
 );
 CREATE INDEX IF NOT EXISTS CatalogPID ON Catalog (PID);

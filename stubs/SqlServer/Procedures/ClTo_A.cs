@@ -64,8 +64,8 @@ namespace SqlServerStandIn
                 var user = c.Scalar("select UID from Users where Name = @Who and IsMember = 0 and not exists (select 1 from Catalog where GDBH = 'mireMexUser' and Owner = Users.UID)", ("Who", tag.Substring(12)));
                 if (user != null) { gdbh = "mireMexUser"; owner = user; }
             }
-            c.Exec("insert into Catalog (PID, Subject, Suffix, GDBH, Owner, Author, FileDate, Mode, Kind, MjID, Tier, Tier_Sequence, State, BGQX, Rela, QZH, ArchiveNo, GeogID, Description) " +
-                   "values (ifnull(@ToID, 0), @CategoryName, ifnull(nullif(@Categorysuffix, ''), '#Category'), @Gdbh, @Owner, @Author, getdate(), @Mode, @Kind, @MjID, @Tier, @Tier_Sequence, @State, @BGQX, @Rela, @QZH, @ArchiveNo, @GeogID, @Description)",
+            c.Exec("insert into Catalog (PID, Subject, Suffix, GDBH, Owner, Author, FileDate, Mode, Kind, MjID, Tier, Tier_Sequence, State, BGQX, Rela, QZH, ArchiveNo, GeogID, Description, Operation) " +
+                   "values (ifnull(@ToID, 0), @CategoryName, ifnull(nullif(@Categorysuffix, ''), '#Category'), @Gdbh, @Owner, @Author, getdate(), @Mode, @Kind, @MjID, @Tier, @Tier_Sequence, @State, @BGQX, @Rela, @QZH, @ArchiveNo, @GeogID, @Description, @Operation)",
                    ("Gdbh", gdbh), ("Owner", owner));
             c.Select("select * from Catalog where ID = @New", ("New", c.LastId()));
         }
@@ -79,8 +79,8 @@ namespace SqlServerStandIn
         {
             c.CheckUser();
             if (c.Str("Operation") != "新建") throw c.Raise("addfile: unknown @Operation " + c.Str("Operation"));
-            c.Exec("insert into Catalog (PID, Subject, Suffix, GDBH, Owner, Author, FileDate, Size, Mode, Kind, MjID, Tier, Tier_Sequence, State, BGQX, Quantity, Pages, Rela, Emergency, QZH, ArchiveNo, GeogID, ZTC, FLH, Description) " +
-                   "values (@ToFolderID, @Subject, @Suffix, nullif(@Tag, ''), @OperationUid, @Author, @Date, ifnull(@Size, 0), @Mode, @Kind, @MjID, @Tier, @Tier_Sequence, @State, @BGQX, @Quantity, @Pages, @Rela, @Emergency, @QZH, @ArchiveNo, @GeogID, @ZTC, @FLH, @Description)",
+            c.Exec("insert into Catalog (PID, Subject, Suffix, GDBH, Owner, Author, FileDate, Size, Mode, Kind, MjID, Tier, Tier_Sequence, State, BGQX, Quantity, Pages, Rela, Emergency, QZH, ArchiveNo, GeogID, ZTC, FLH, Description, Operation) " +
+                   "values (@ToFolderID, @Subject, @Suffix, nullif(@Tag, ''), @OperationUid, @Author, @Date, ifnull(@Size, 0), @Mode, @Kind, @MjID, @Tier, @Tier_Sequence, @State, @BGQX, @Quantity, @Pages, @Rela, @Emergency, @QZH, @ArchiveNo, @GeogID, @ZTC, @FLH, @Description, @Operation)",
                    ("Date", DateOf(c.Str("FileDate"))));
             c.Select("select * from Catalog where ID = @New", ("New", c.LastId()));
         }
