@@ -144,6 +144,7 @@ namespace SqlServerStandIn
                 try
                 {
                     if (QuatatixDbTo.Database(_store, trimmed, w, doneToken)) continue;
+                    if (AlreTro.Statement(_store, trimmed, ps, w, doneToken)) continue;
                     if (trimmed.IndexOf("sysdatabases", StringComparison.OrdinalIgnoreCase) >= 0) ListDatabases();
                     using var cmd = _db.CreateCommand();
                     cmd.Transaction = _tx;
@@ -178,14 +179,14 @@ namespace SqlServerStandIn
         {
             using var cmd = _db.CreateCommand();
             cmd.Transaction = _tx;
-            cmd.CommandText = "create temp table if not exists sysdatabases (name text, dbid int, status int); delete from temp.sysdatabases;";
+            cmd.CommandText = "create temp table if not exists sysdatabases (name text, dbid int, status int, sid int); delete from temp.sysdatabases;";
             cmd.ExecuteNonQuery();
             int id = 1;
             foreach (var name in _store.Names())
             {
                 // status: master 24 (trunc. log on chkpt., torn page detection), the others 4194312
-                // (trunc. log on chkpt., autoshrink).
-                cmd.CommandText = "insert into temp.sysdatabases values ($n, $i, $s)";
+                // (trunc. log on chkpt., autoshrink); sid: the owner, master's 0x01 (sa).
+                cmd.CommandText = "insert into temp.sysdatabases values ($n, $i, $s, $s = 24)";
                 cmd.Parameters.Clear();
                 cmd.Parameters.AddWithValue("$n", name); cmd.Parameters.AddWithValue("$i", id++); cmd.Parameters.AddWithValue("$s", Store.IsMaster(name) ? 24 : 4194312);
                 cmd.ExecuteNonQuery();
@@ -225,7 +226,7 @@ namespace SqlServerStandIn
                 return;
             }
             var own = _tx == null ? _db.BeginTransaction() : null;
-            var ctx = new ProcContext(name, _db, own ?? _tx, ps, w);
+            var ctx = new ProcContext(name, _db, own ?? _tx, ps, w) { Store = _store };
             try
             {
                 proc(ctx);

@@ -37,6 +37,8 @@ namespace SqlServerStandIn
         public readonly SqliteConnection Db;
         public readonly SqliteTransaction Tx;
         public readonly string Name;
+        /// <summary>The server's databases (for the procedures of master, whose Db is in memory).</summary>
+        public Store Store;
         readonly Dictionary<string, RpcParam> _params = new Dictionary<string, RpcParam>(StringComparer.OrdinalIgnoreCase);
         readonly TdsWriter _w;
         public int Return;
