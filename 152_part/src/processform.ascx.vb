@@ -72,7 +72,7 @@ Public Class ProcessMail_ProcessForm
 
     Public Function SaveForm(ByVal ControlText As String) As Boolean
         Dim PostControl As Control
-        PostControl = Me.TemplateControl.ParseControl(ControlText)
+        PostControl = Me.TemplateControl.ParseControl("<%@ Control LinePragmas=""false"" %>" & ControlText)
         For Each oControl As Control In PostControl.Controls
             Try
                 Dim Hc As HtmlControl = CType(oControl, HtmlControl)
@@ -131,7 +131,7 @@ Public Class ProcessMail_ProcessForm
         Dim EnCode As System.Text.Encoding = System.Text.Encoding.GetEncoding("gb2312")
         Dim StrFile As String = EnCode.GetString(ByteFile)
         Dim PostControl As Control
-        PostControl = Me.TemplateControl.ParseControl(StrFile)
+        PostControl = Me.TemplateControl.ParseControl("<%@ Control LinePragmas=""false"" %>" & StrFile)
         Dim MailFid As Long = Dt.Rows(0)("MailFID")
         Dt = GetFormControls(MailFid)
         Dim sc As HtmlControls.HtmlGenericControl

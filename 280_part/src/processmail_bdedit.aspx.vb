@@ -215,7 +215,7 @@ Public Class ProcessMail_ProcessMail_BdEdit
                 dt.Dispose()
                 Dim ben As New Cls_ProcessMcDInfo
                 ben.Operation = "Update"
-                Dim c As Control = Page.ParseControl(EditControl1.content_innerHTML)
+                Dim c As Control = Page.ParseControl("<%@ Control LinePragmas=""false"" %>" & EditControl1.content_innerHTML)
                 Dim hcontrol As HtmlControl, s As Short
                 Dim ctr As Control
                 For Each ctr In c.Controls
@@ -272,7 +272,7 @@ Public Class ProcessMail_ProcessMail_BdEdit
                 dt.Dispose()
                 Dim mfdi As New Cls_MailFcDInfo
                 mfdi.Operation = "Update"
-                Dim c As Control = Page.ParseControl(EditControl1.content_innerHTML)
+                Dim c As Control = Page.ParseControl("<%@ Control LinePragmas=""false"" %>" & EditControl1.content_innerHTML)
                 Dim hcontrol As HtmlControl, s As Short
                 Dim ctr As Control
                 For Each ctr In c.Controls
