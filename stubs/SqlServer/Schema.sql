@@ -270,3 +270,8 @@ CREATE TABLE IF NOT EXISTS GeogMapPoint (
 CREATE TABLE IF NOT EXISTS Geog (
     GeogID VARCHAR(50) NOT NULL PRIMARY KEY, Zone VARCHAR(100), Description VARCHAR(255)
 );
+-- Where an entry's content (CID, Sequence 0 its body, n its extra n) lies on the file server (FilesDirInfo, ClearFiles: 307 FileSavePro):
+-- FileDir under the system parameter FileSysDir.
+CREATE TABLE IF NOT EXISTS FilesDir (
+    DID INTEGER PRIMARY KEY AUTOINCREMENT, CID BIGINT NOT NULL, Sequence SMALLINT NOT NULL DEFAULT 0, Suffix VARCHAR(50), FileDir VARCHAR(500)
+);

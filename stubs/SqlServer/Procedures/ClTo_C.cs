@@ -1,4 +1,4 @@
-// Stands in for SQL Server: the stored procedures that ZaltaTro's module ClTo_C calls (an entry's extra fields cleared; a subject term, a retention period deleted).
+// Stands in for SQL Server: the stored procedures that ZaltaTro's module ClTo_C calls (an entry's extra fields cleared; a subject term, a retention period deleted; the content kept on the file server cleared).
 namespace SqlServerStandIn
 {
     static class ClTo_C
@@ -28,6 +28,20 @@ namespace SqlServerStandIn
         {
             c.CheckUser();
             c.Count(c.Exec("delete from BGQX where ID = @ID"));
+        }
+
+        /// <summary>
+        /// Cls_ClearFiles: the stored content (Files, Files_Ext) that FilesDir records on the file server is cleared from the
+        /// database (the rows stay, their ConTent NULL); a system administrator's job. @State 'OK'; gives the row count.
+        /// </summary>
+        [Proc("ClearFiles")]
+        static void ClearFiles(ProcContext c)
+        {
+            if (!c.IsSysAdmin()) throw c.Raise("只有系统管理员可以清除正文");
+            int n = c.Exec("update Files set ConTent = null where exists (select 1 from FilesDir d where d.CID = Files.ID and d.Sequence = 0)") +
+                    c.Exec("update Files_Ext set ConTent = null where exists (select 1 from FilesDir d where d.CID = Files_Ext.ID and d.Sequence = Files_Ext.Sequence)");
+            c.Out("State", "OK");
+            c.Count(n);
         }
     }
 }
