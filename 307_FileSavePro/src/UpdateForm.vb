@@ -409,7 +409,7 @@ Public Class UpdateForm
 
     Public Function writeFileSer(ByVal fullName As String, ByVal Buf As Byte()) As Boolean
         Try
-            Dim dif As New FileInfo(fullName)
+            Dim dif As New FileInfo(fullName.Replace("\"c, Path.DirectorySeparatorChar))
             If dif.Directory.Exists = False Then
                 dif.Directory.Create()
             End If
@@ -499,7 +499,7 @@ Public Class UpdateForm
                         Pub3HmisToZenteNia.fsDir.Sequence = i
                         Dim ObjDS As DataTable = Pub3HmisToZenteNia.fsDir.FilesDirInfo(Pub3HmisToZenteNia.cnQuatatix)
                         If ObjDS Is Nothing = False AndAlso ObjDS.Rows.Count > 0 Then
-                            Dim f As New FileInfo(Pub3HmisToZenteNia.zdPath & Pub3HmisToZenteNia.fsDir.FileDir)
+                            Dim f As New FileInfo((Pub3HmisToZenteNia.zdPath & Pub3HmisToZenteNia.fsDir.FileDir).Replace("\"c, Path.DirectorySeparatorChar))
                             ' Only the directory is checked. A missing file makes OpenRead throw,
                             ' the Catch logs it, and the next attachment still runs.
                             If f.Directory.Exists Then
