@@ -114,6 +114,7 @@ Public Class UpdateForm
 
         ' The form goes no further unless the login dialog reports success.
         fction.ShowDialog()
+        fction.Dispose()
 
         If fction.isOk = False Then
             WindowState = FormWindowState.Minimized
@@ -762,6 +763,7 @@ Public Class UpdateForm
         ' returns OK.
         If MySysSetForm Is Nothing Then
             MySysSetForm = New SysSetForm
+            components.Add(MySysSetForm)
         End If
         If MySysSetForm.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
             ReshGroup1()
