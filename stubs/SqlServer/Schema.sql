@@ -307,3 +307,8 @@ CREATE TABLE IF NOT EXISTS ProcessTrace (
     ID INTEGER PRIMARY KEY AUTOINCREMENT, CID BIGINT, MailID BIGINT, Batch INT, Sequence INT, PSDate DATETIME, Mode INT,
     Process VARCHAR(100), CNameR VARCHAR(100), CNameT VARCHAR(100), SMSPhone VARCHAR(255), Description VARCHAR(1000)
 );
+-- Where an entry's content (CID, Sequence 0 its body, n its extra n) lies on the file server (FilesDirInfo, ClearFiles: 307 FileSavePro):
+-- FileDir under the system parameter FileSysDir.
+CREATE TABLE IF NOT EXISTS FilesDir (
+    DID INTEGER PRIMARY KEY AUTOINCREMENT, CID BIGINT NOT NULL, Sequence SMALLINT NOT NULL DEFAULT 0, Suffix VARCHAR(50), FileDir VARCHAR(500)
+);
