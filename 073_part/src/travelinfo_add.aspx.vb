@@ -85,6 +85,7 @@ Partial Class QKSystem_TravelInfo_Add
 
                     objTravel.DbTravelInfo.StartTime = CDate(STime.Value)
                     objTravel.DbTravelInfo.UID = CInt(Request.QueryString("XUID"))
+                    objTravel.DbTravelInfo.PlanNo = Id
                     ds = objTravel.TravelInfoAdd(objTravel.DbTravelInfo.StartTime, objTravel.DbTravelInfo.EndTime)
 
                     If Id = 0 Then
@@ -92,7 +93,7 @@ Partial Class QKSystem_TravelInfo_Add
                     End If
                 End If
             Next
-            Response.Redirect("LeavelInfo.aspx?XUID=" & Request.QueryString("XUID") & "&Date=" & Request.QueryString("Date") & "&Type=Travel")
+            Response.Redirect("LeaveInfo.aspx?XUID=" & Request.QueryString("XUID") & "&Date=" & Request.QueryString("Date") & "&Type=Travel")
         End If
     End Sub
 

@@ -29,31 +29,31 @@ Partial Public Class QKSystem_TimeInfo_Add
         For Each ItemX As DataGridItem In Me.DataGrid1.Items
             If (ItemX.ItemType = ListItemType.Item Or ItemX.ItemType = ListItemType.AlternatingItem) And ItemX.ItemType <> ListItemType.EditItem Then
 
-                WorkTimeInfo.WorkTimeInfo.IsCheck = CShort(Me.Select2.Value)
-                WorkTimeInfo.WorkTimeInfo.KQType = CShort(Me.Select1.Value)
-                WorkTimeInfo.WorkTimeInfo.WName = Me.WName.Value
-                WorkTimeInfo.WorkTimeInfo.StartY = CShort(Me.StartY.Text)
-                WorkTimeInfo.WorkTimeInfo.EndY = CShort(Me.StartY.Text)
-                WorkTimeInfo.WorkTimeInfo.PlanNo = PlanNo
-                WorkTimeInfo.WorkTimeInfo.Part = CShort(0)
-                WorkTimeInfo.WorkTimeInfo.UID = CInt(Request.QueryString("XUID"))
-                WorkTimeInfo.WorkTimeInfo.WorkDate = CDate(ItemX.Cells(0).Text)
+                WorkTimeInfo.Cls_SL_KQWorkTimeInfo.IsCheck = CShort(Me.Select2.Value)
+                WorkTimeInfo.Cls_SL_KQWorkTimeInfo.KQType = CShort(Me.Select1.Value)
+                WorkTimeInfo.Cls_SL_KQWorkTimeInfo.WName = Me.WName.Value
+                WorkTimeInfo.Cls_SL_KQWorkTimeInfo.StartY = CShort(Me.StartY.Text)
+                WorkTimeInfo.Cls_SL_KQWorkTimeInfo.EndY = CShort(Me.StartY.Text)
+                WorkTimeInfo.Cls_SL_KQWorkTimeInfo.PlanNo = PlanNo
+                WorkTimeInfo.Cls_SL_KQWorkTimeInfo.Part = CShort(0)
+                WorkTimeInfo.Cls_SL_KQWorkTimeInfo.UID = CInt(Request.QueryString("XUID"))
+                WorkTimeInfo.Cls_SL_KQWorkTimeInfo.WorkDate = CDate(ItemX.Cells(0).Text)
                 Dim oHour As System.Web.UI.HtmlControls.HtmlInputText
                 Dim vHour As System.Web.UI.HtmlControls.HtmlInputText
                 Dim planHour As System.Web.UI.HtmlControls.HtmlInputText
                 Dim Check As HtmlInputCheckBox
                 planHour = CType(ItemX.FindControl("planHour"), HtmlInputText)
-                WorkTimeInfo.WorkTimeInfo.PlanHour = CSng(planHour.Value)
+                WorkTimeInfo.Cls_SL_KQWorkTimeInfo.PlanHour = CSng(planHour.Value)
                 oHour = CType(ItemX.FindControl("OHour"), HtmlInputText)
-                WorkTimeInfo.WorkTimeInfo.OHour = CSng(oHour.Value)
+                WorkTimeInfo.Cls_SL_KQWorkTimeInfo.OHour = CSng(oHour.Value)
                 vHour = CType(ItemX.FindControl("VHour"), HtmlInputText)
-                WorkTimeInfo.WorkTimeInfo.VHour = CSng(vHour.Value)
-                WorkTimeInfo.WorkTimeInfo.Whour = WorkTimeInfo.WorkTimeInfo.PlanHour + _
-                                                                        WorkTimeInfo.WorkTimeInfo.OHour - WorkTimeInfo.WorkTimeInfo.VHour
+                WorkTimeInfo.Cls_SL_KQWorkTimeInfo.VHour = CSng(vHour.Value)
+                WorkTimeInfo.Cls_SL_KQWorkTimeInfo.Whour = WorkTimeInfo.Cls_SL_KQWorkTimeInfo.PlanHour + _
+                                                                        WorkTimeInfo.Cls_SL_KQWorkTimeInfo.OHour - WorkTimeInfo.Cls_SL_KQWorkTimeInfo.VHour
                 For ICount = 1 To 4
                     Check = CType(ItemX.FindControl("XC1" & ICount), HtmlInputCheckBox)
                     If Check.Checked Then
-                        WorkTimeInfo.WorkTimeInfo.Part += 1
+                        WorkTimeInfo.Cls_SL_KQWorkTimeInfo.Part += 1
                         Dim ToDate1 As System.Web.UI.HtmlControls.HtmlInputText
                         Dim Todate2 As System.Web.UI.HtmlControls.HtmlInputText
                         Dim SD As Date
@@ -62,10 +62,10 @@ Partial Public Class QKSystem_TimeInfo_Add
                         Todate2 = CType(ItemX.FindControl("XT1" & ICount & "b"), HtmlInputText)
                         SD = CDate(ItemX.Cells(0).Text & " " & ToDate1.Value)
                         ED = CDate(ItemX.Cells(0).Text & " " & Todate2.Value)
-                        Dim Put As System.Reflection.PropertyInfo = WorkTimeInfo.WorkTimeInfo.GetType().GetProperty("StartTime" & WorkTimeInfo.WorkTimeInfo.Part)
-                        Put.SetValue(WorkTimeInfo.WorkTimeInfo, SD, Nothing)
-                        Dim Put2 As System.Reflection.PropertyInfo = WorkTimeInfo.WorkTimeInfo.GetType().GetProperty("EndTime" & WorkTimeInfo.WorkTimeInfo.Part)
-                        Put2.SetValue(WorkTimeInfo.WorkTimeInfo, ED, Nothing)
+                        Dim Put As System.Reflection.PropertyInfo = WorkTimeInfo.Cls_SL_KQWorkTimeInfo.GetType().GetProperty("StartTime" & WorkTimeInfo.Cls_SL_KQWorkTimeInfo.Part)
+                        Put.SetValue(WorkTimeInfo.Cls_SL_KQWorkTimeInfo, SD, Nothing)
+                        Dim Put2 As System.Reflection.PropertyInfo = WorkTimeInfo.Cls_SL_KQWorkTimeInfo.GetType().GetProperty("EndTime" & WorkTimeInfo.Cls_SL_KQWorkTimeInfo.Part)
+                        Put2.SetValue(WorkTimeInfo.Cls_SL_KQWorkTimeInfo, ED, Nothing)
                     End If
                 Next ICount
                 Dim dt As DataTable = WorkTimeInfo.WorkTimeInfoAdd()

@@ -75,6 +75,7 @@ Partial Class QKSystem_LeaveInfo_addDay
                     End Try
                     DbLeaveInfo.DbLeaveInfo.StartTime = CDate(StartTime.Value)
                     DbLeaveInfo.DbLeaveInfo.UID = CInt(Request.QueryString("XUID"))
+                    DbLeaveInfo.DbLeaveInfo.PlanNo = PlanNo
                     DbLeaveInfo.DbLeaveInfo.Category = CShort(Select1.Value)
                     Dim dt As DataTable
                     dt = DbLeaveInfo.LeaveInfoAdd(DbLeaveInfo.DbLeaveInfo.StartTime, DbLeaveInfo.DbLeaveInfo.EndTime)

@@ -13,7 +13,7 @@ Partial Public Class QKSystem_TimeInfo
 
     Protected Sub Button1_ServerClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button1.ServerClick
         Dim WT_Info As WorkTimeInfo = New WorkTimeInfo
-        With WT_Info.WorkTimeInfo
+        With WT_Info.Cls_SL_KQWorkTimeInfo
             .WName = WName.Value
             .StartY = GetInt(StartY.Text)
             .EndY = GetInt(EndY.Text)
@@ -30,16 +30,16 @@ Partial Public Class QKSystem_TimeInfo
         While j2 <= 4
             Dim CB_X1 As HtmlInputCheckBox = Page.FindControl("XC" & j1 & j2)
             If CB_X1.Checked = True Then
-                WT_Info.WorkTimeInfo.Part += 1
+                WT_Info.Cls_SL_KQWorkTimeInfo.Part += 1
                 Dim t_x1 As HtmlInputText = Page.FindControl("XT" & j1 & j2 & "a")
                 Dim day1 As DateTime = WorkDate.Value & " " & t_x1.Value
-                Dim p_s As System.Reflection.PropertyInfo = WT_Info.WorkTimeInfo.GetType().GetProperty("StartTime" & j2)
-                p_s.SetValue(WT_Info.WorkTimeInfo, day1, Nothing)
+                Dim p_s As System.Reflection.PropertyInfo = WT_Info.Cls_SL_KQWorkTimeInfo.GetType().GetProperty("StartTime" & j2)
+                p_s.SetValue(WT_Info.Cls_SL_KQWorkTimeInfo, day1, Nothing)
 
                 Dim t_x2 As HtmlInputText = Page.FindControl("XT" & j1 & j2 & "b")
                 Dim day2 As DateTime = WorkDate.Value & " " & t_x2.Value
-                Dim p_e As System.Reflection.PropertyInfo = WT_Info.WorkTimeInfo.GetType().GetProperty("EndTime" & j2)
-                p_e.SetValue(WT_Info.WorkTimeInfo, day2, Nothing)
+                Dim p_e As System.Reflection.PropertyInfo = WT_Info.Cls_SL_KQWorkTimeInfo.GetType().GetProperty("EndTime" & j2)
+                p_e.SetValue(WT_Info.Cls_SL_KQWorkTimeInfo, day2, Nothing)
             End If
             j2 += 1
         End While

@@ -270,3 +270,16 @@ CREATE TABLE IF NOT EXISTS GeogMapPoint (
 CREATE TABLE IF NOT EXISTS Geog (
     GeogID VARCHAR(50) NOT NULL PRIMARY KEY, Zone VARCHAR(100), Description VARCHAR(255)
 );
+-- Attendance (003's KQSystem): the kinds of leave (Category 200) and of work time (50) (SL_KQGetJia, seeded); leave
+-- and business trips, a row a day, the days of one entry sharing a PlanNo (SL_KQLeaveInfo, SL_KQTravelInfo).
+CREATE TABLE IF NOT EXISTS KQJia (
+    Jia INT NOT NULL PRIMARY KEY, JiaName VARCHAR(50), Category TINYINT NOT NULL
+);
+CREATE TABLE IF NOT EXISTS KQLeaveInfo (
+    ID INTEGER PRIMARY KEY AUTOINCREMENT, UID INT NOT NULL, WName VARCHAR(255), StartTime DATETIME, EndTime DATETIME,
+    WHour FLOAT, Category TINYINT, Description VARCHAR(500), PlanNo INT NOT NULL DEFAULT 0
+);
+CREATE TABLE IF NOT EXISTS KQTravelInfo (
+    ID INTEGER PRIMARY KEY AUTOINCREMENT, UID INT NOT NULL, Subject VARCHAR(255), PlanNo INT NOT NULL DEFAULT 0,
+    StartTime DATETIME, EndTime DATETIME, Whour FLOAT, RestDays TINYINT, IsCheck TINYINT
+);

@@ -35,3 +35,7 @@ UPDATE State SET OFR = 3 WHERE StateName = '提交';
 INSERT INTO Emergency (ID, Emergency) VALUES (1, '一般'), (2, '急件'), (3, '特急');
 -- The types a new file offers (332; ".txt" chosen first).
 INSERT INTO filetemplates (Suffix, Description) VALUES ('.txt', '文本'), ('.htm', '网页'), ('.doc', 'Word'), ('.xls', 'Excel');
+-- The kinds of attendance (KQJia): of a work-time plan (Category 50: 50 normal, 51/53/55 time off in lieu), of leave
+-- (200: 200 overtime, 230 annual leave); 271's month report counts 51, 53, 55, 200 and 230.
+INSERT INTO KQJia (Jia, JiaName, Category) VALUES (50, '正常', 50), (51, '补休', 50), (53, '调休', 50), (55, '倒休', 50),
+    (200, '加班', 200), (210, '事假', 200), (220, '病假', 200), (230, '年假', 200);

@@ -1,7 +1,5 @@
-<%@ Page Language="vb" AutoEventWireup="false" CodeFile="TimeInfo_Add.aspx.vb" Inherits="QKSystem_TimeInfo_Add" debug="true"%>
+<%@ Page Language="C#" Inherits="QKSystem_TimeInfo_Add" %>
 
-<%@ Register Assembly="App_SubCode_vb_Code" Namespace="ZaltaTro.Sel_V" TagPrefix="cc2" %>
-<%@ Register Assembly="App_SubCode_vb_Code" Namespace="ZaltaTro.Data" TagPrefix="cc1" %>
 
 <!DOCTYPE html PUBLIC "-//W3C//DTD XHTML 1.0 Transitional//EN" "http://www.w3.org/TR/xhtml1/DTD/xhtml1-transitional.dtd">
 <html xmlns="http://www.w3.org/1999/xhtml">
