@@ -181,7 +181,7 @@ Public Class QKSystem_LeaveInfo
     ''' 返回删除连接
     ''' </summary>
     Public Function GetTravelDellLink(ByVal Id As Long) As String
-        Return BuildLink("TravelInfo_Add.aspx?XUID=" + Server.UrlEncode(Request.QueryString("XUID")) + "&EditType=DellTravel&Id=" + CStr(Id) + "&Date=" + Server.UrlEncode(Me.DateInput.Value) + "&Type=" + Server.UrlEncode(Request.QueryString("Type")), "[删除]")
+        Return BuildLink("LeaveInfo.aspx?XUID=" + Server.UrlEncode(Request.QueryString("XUID")) + "&EditType=DellTravel&Id=" + CStr(Id) + "&Date=" + Server.UrlEncode(Me.DateInput.Value) + "&Type=" + Server.UrlEncode(Request.QueryString("Type")), "[删除]")
     End Function
 
     Public Function WorkTime(ByVal Id As Long) As String

@@ -39,3 +39,5 @@ INSERT INTO filetemplates (Suffix, Description) VALUES ('.txt', '文本'), ('.ht
 -- (200: 200 overtime, 230 annual leave); 271's month report counts 51, 53, 55, 200 and 230.
 INSERT INTO KQJia (Jia, JiaName, Category) VALUES (50, '正常', 50), (51, '补休', 50), (53, '调休', 50), (55, '倒休', 50),
     (200, '加班', 200), (210, '事假', 200), (220, '病假', 200), (230, '年假', 200);
+-- The hours of a working day (271's month report counts days by them).
+INSERT INTO SysPara (SysPara, SysValue, Description) VALUES ('DWhours', '8', '每日工时');

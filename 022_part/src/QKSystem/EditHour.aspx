@@ -1,4 +1,4 @@
-<%@ Page Language="C#" Inherits="QKSystem_EditHour" %>
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="QKSystem_EditHour" %>
 <html>
 <head id="Head1" runat="server">
     <meta http-equiv="Content-Type" content="text/html; charset=utf-8" />

@@ -1,4 +1,4 @@
-<%@ Page Language="C#" Inherits="QKSystem_LeaveInfo_add" %>
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="QKSystem_LeaveInfo_add" %>
 <html>
 <head>
     <meta http-equiv="Content-Type" content="text/html; charset=utf-8" />

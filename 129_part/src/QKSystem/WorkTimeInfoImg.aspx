@@ -1,4 +1,4 @@
-<%@ Page Language="C#" Inherits="QKSystem_WorkTimeInfoImgPage" %>
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="QKSystem_WorkTimeInfoImgPage" %>
 <html>
 <head>
     <meta http-equiv="Content-Type" content="text/html; charset=utf-8" />

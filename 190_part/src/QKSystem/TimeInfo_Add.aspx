@@ -1,4 +1,4 @@
-<%@ Page Language="C#" Inherits="QKSystem_TimeInfo_Add" %>
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="QKSystem_TimeInfo_Add" %>
 
 
 <!DOCTYPE html PUBLIC "-//W3C//DTD XHTML 1.0 Transitional//EN" "http://www.w3.org/TR/xhtml1/DTD/xhtml1-transitional.dtd">
