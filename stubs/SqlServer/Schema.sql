@@ -270,3 +270,25 @@ CREATE TABLE IF NOT EXISTS GeogMapPoint (
 CREATE TABLE IF NOT EXISTS Geog (
     GeogID VARCHAR(50) NOT NULL PRIMARY KEY, Zone VARCHAR(100), Description VARCHAR(255)
 );
+-- Attendance (003 KQSystem): a user's settings (SL_KQUserInfo: CkAdmin 0 none, 1 all groups, 2 group GP); his plan of a
+-- day (KQWorkTimeInfo, the day row that SL_KQDataInfo gives: Part periods StartTimeN-EndTimeN); his punches
+-- (KQDataInfo, InorOut 1 in, 2 out); the administrators' entries (KQUpdateInfo: N1/N2 a period's time set, 3 the
+-- day's hours, 70 going out).
+CREATE TABLE IF NOT EXISTS KQUserInfo (
+    UID INT NOT NULL PRIMARY KEY, WorkerID VARCHAR(50), CkAdmin TINYINT NOT NULL DEFAULT 0, GP INT, Mac VARCHAR(50),
+    WorkType TINYINT, RuZhiShiJian DATETIME, NianJia TINYINT
+);
+CREATE TABLE IF NOT EXISTS KQWorkTimeInfo (
+    ID INTEGER PRIMARY KEY AUTOINCREMENT, UID INT NOT NULL, WName VARCHAR(50), StartY TINYINT, EndY TINYINT,
+    Part TINYINT NOT NULL DEFAULT 0, StartTime1 DATETIME, EndTime1 DATETIME, StartTime2 DATETIME, EndTime2 DATETIME,
+    StartTime3 DATETIME, EndTime3 DATETIME, StartTime4 DATETIME, EndTime4 DATETIME, Whour FLOAT, Description VARCHAR(500),
+    KQType TINYINT, PlanNo INT, WorkDate DATETIME, PlanHour FLOAT, OHour FLOAT, VHour FLOAT, IsCheck TINYINT
+);
+CREATE TABLE IF NOT EXISTS KQDataInfo (
+    ID INTEGER PRIMARY KEY AUTOINCREMENT, UID INT NOT NULL, WorkDate DATETIME, CheckTime DATETIME, InorOut TINYINT,
+    Mac VARCHAR(50), Description VARCHAR(500)
+);
+CREATE TABLE IF NOT EXISTS KQUpdateInfo (
+    ID INTEGER PRIMARY KEY AUTOINCREMENT, UID INT NOT NULL, WorkDate DATETIME, InorOut SMALLINT, CheckTime DATETIME,
+    Whour FLOAT, PlanHour FLOAT, OHour FLOAT, VHour FLOAT, Description VARCHAR(500), Createtime DATETIME, OperationUid INT
+);

@@ -62,5 +62,127 @@ namespace SqlServerStandIn
                    "from MailTo m join MailTo s on s.CID = m.CID and s.Batch = m.Batch where s.MailID = @MailID order by m.Sequence", ("Id", id));
             c.Select("select * from ProcessModel where PMID = @Id", ("Id", id));
         }
+            // ---- attendance (003 GARRAVEX.KQSystem): a user's settings (KQUserInfo), his day plans (KQWorkTimeInfo, each
+        // day's periods), his punches (KQDataInfo) and the administrators' entries (KQUpdateInfo) ----
+
+        /// <summary>
+        /// Cls_SL_KQUserInfo (003 KQSystem.UserInfo): GetUID user @UID with his details (CName, SZBM, DRZW) and his
+        /// attendance settings (GName the name of group GP); AddUpdate stores @WorkerID, @CkAdmin (NULL: 0), @GP, @Mac,
+        /// @WorkType, @RuZhiShiJian (a date's text), @NianJia as his settings.
+        /// </summary>
+        [Proc("SL_KQUserInfo")]
+        static void SL_KQUserInfo(ProcContext c)
+        {
+            c.CheckUser();
+            if (c.Str("Operation") == "AddUpdate")
+                c.Exec("insert or replace into KQUserInfo (UID, WorkerID, CkAdmin, GP, Mac, WorkType, RuZhiShiJian, NianJia) " +
+                       "values (@UID, @WorkerID, ifnull(@CkAdmin, 0), @GP, @Mac, @WorkType, @Day, @NianJia)", ("Day", TypeInfo.ToDateTime(c["RuZhiShiJian"])));
+            c.Select("select u.UID, u.Name, u.CName, u.SZBM, u.DRZW, k.WorkerID, k.CkAdmin, k.GP, g.CName as GName, k.Mac, k.WorkType, " +
+                     "k.RuZhiShiJian, k.NianJia from Users u left join KQUserInfo k on k.UID = u.UID left join Users g on g.UID = k.GP where u.UID = @UID");
+        }
+
+        /// <summary>
+        /// Cls_SL_KQDataInfo (003 KQSystem.DataInfo), by @Operation. A day row is a user's plan of a day (KQWorkTimeInfo:
+        /// Part periods StartTimeN-EndTimeN, WHour) with his CName and CheckInTimeN/CheckOutTimeN: of his punches of that
+        /// day, the first in (@InorOut 1) nearest each period's start and the last out (2) nearest its end, unless an
+        /// administrator set that time (KQUpdateInfo InorOut N1/N2). Add: a punch of @UID at @CheckTime (@Mac,
+        /// @Description), on a day that has a plan (else nothing is kept), then that day's row; GetUID, GetGUID (the
+        /// members of group @UID), GetAll: the day rows from @WorkDate1 to @WorkDate2; GetID: day row @ID; GetType: the
+        /// day row of @UID on @CheckTime's day, an empty plan (Part 0) made when the day has none.
+        /// </summary>
+        [Proc("SL_KQDataInfo")]
+        static void SL_KQDataInfo(ProcContext c)
+        {
+            c.CheckUser();
+            const string rows = "select w.*, u.CName from KQWorkTimeInfo w join Users u on u.UID = w.UID ";
+            const string days = "date(w.WorkDate) between date(@WorkDate1) and date(@WorkDate2) order by w.WorkDate, u.CName";
+            switch (c.Str("Operation"))
+            {
+                case "Add":
+                    if (c.Scalar("select ID from KQWorkTimeInfo where UID = @UID and date(WorkDate) = date(@CheckTime)") != null)
+                        c.Exec("insert into KQDataInfo (UID, WorkDate, CheckTime, InorOut, Mac, Description) values (@UID, date(@CheckTime), @CheckTime, @InorOut, @Mac, @Description)");
+                    DayRows(c, rows + "where w.UID = @UID and date(w.WorkDate) = date(@CheckTime)"); break;
+                case "GetUID": DayRows(c, rows + "where w.UID = @UID and " + days); break;
+                case "GetGUID": DayRows(c, rows + "where w.UID in (select MemberUID from GroupMembers where GroupUID = @UID) and " + days); break;
+                case "GetAll": DayRows(c, rows + "where " + days); break;
+                case "GetID": DayRows(c, rows + "where w.ID = @ID"); break;
+                case "GetType":
+                    if (c.Scalar("select ID from KQWorkTimeInfo where UID = @UID and date(WorkDate) = date(@CheckTime)") == null)
+                        c.Exec("insert into KQWorkTimeInfo (UID, WorkDate, Part) values (@UID, date(@CheckTime), 0)");
+                    DayRows(c, rows + "where w.UID = @UID and date(w.WorkDate) = date(@CheckTime)"); break;
+                default: throw c.Raise("SL_KQDataInfo: @Operation " + c.Str("Operation"));
+            }
+        }
+
+        static void DayRows(ProcContext c, string sql)
+        {
+            var rs = c.Query(sql);
+            int col(string name) => rs.Columns.FindIndex(x => string.Equals(x.Name, name, System.StringComparison.OrdinalIgnoreCase));
+            int first = rs.Columns.Count;
+            for (int i = 1; i <= 4; i++)
+                foreach (var name in new[] { "CheckInTime", "CheckOutTime" })
+                    rs.Columns.Add(new Column { Name = name + i, Type = TypeInfo.Of(Tds.DateTimeN, 8) });
+            for (int r = 0; r < rs.Rows.Count; r++)
+            {
+                var day = rs.Rows[r];
+                var slots = new object[8];
+                var args = new (string, object)[] { ("U", day[col("UID")]), ("D", day[col("WorkDate")]) };
+                int part = System.Convert.ToInt32(day[col("Part")] ?? 0L);
+                foreach (var p in c.Query("select InorOut, CheckTime from KQDataInfo where UID = @U and date(WorkDate) = date(@D) order by CheckTime", args).Rows)
+                {
+                    var t = TypeInfo.ToDateTime(p[1]).Value;
+                    bool inPunch = System.Convert.ToInt32(p[0]) == 1;
+                    int best = -1;
+                    for (int i = 0; i < part; i++)
+                    {
+                        var edge = TypeInfo.ToDateTime(day[col((inPunch ? "StartTime" : "EndTime") + (i + 1))]);
+                        var bestEdge = best < 0 ? null : TypeInfo.ToDateTime(day[col((inPunch ? "StartTime" : "EndTime") + (best + 1))]);
+                        if (edge != null && (bestEdge == null || System.Math.Abs((t - edge.Value).Ticks) < System.Math.Abs((t - bestEdge.Value).Ticks))) best = i;
+                    }
+                    if (best < 0) continue;
+                    int slot = best * 2 + (inPunch ? 0 : 1);
+                    if (!inPunch || slots[slot] == null) slots[slot] = t;
+                }
+                foreach (var u in c.Query("select InorOut, CheckTime from KQUpdateInfo where UID = @U and date(WorkDate) = date(@D) and InorOut between 11 and 42 and InorOut % 10 in (1, 2) order by ID", args).Rows)
+                {
+                    int code = System.Convert.ToInt32(u[0]);
+                    slots[(code / 10 - 1) * 2 + code % 10 - 1] = TypeInfo.ToDateTime(u[1]);
+                }
+                var row = new object[rs.Columns.Count];
+                System.Array.Copy(day, row, first);
+                System.Array.Copy(slots, 0, row, first, 8);
+                rs.Rows[r] = row;
+            }
+            c.Emit(rs);
+        }
+
+        /// <summary>
+        /// Cls_SL_KQUpdateInfo (003 KQSystem.UpdateInfo; 316 OutInfo.aspx): Add an administrator's entry for @UID on
+        /// @WorkDate's day (@ID a day row: its user and day): @InorOut N1/N2 sets period N's check-in/out time to
+        /// @CheckTime, 3 the day's hours (@Whour), 70 a going out, with @Description; GetUID: the entries of @UID on
+        /// @WorkDate's day, HHMM the time, JiaName what it is.
+        /// </summary>
+        [Proc("SL_KQUpdateInfo")]
+        static void SL_KQUpdateInfo(ProcContext c)
+        {
+            c.CheckUser();
+            if (c.Str("Operation") == "Add")
+            {
+                c.Exec("insert into KQUpdateInfo (UID, WorkDate, InorOut, CheckTime, Whour, PlanHour, OHour, VHour, Description, Createtime, OperationUid) " +
+                       "select ifnull(w.UID, @UID), date(ifnull(w.WorkDate, @WorkDate)), @InorOut, @CheckTime, @Whour, @PlanHour, @OHour, @Vhour, @Description, @Createtime, @OperationUid " +
+                       "from (select 1) left join KQWorkTimeInfo w on w.ID = @ID");
+                if (c.Long("InorOut") == 3) c.Exec("update KQWorkTimeInfo set Whour = @Whour where ID = @ID");
+                return;
+            }
+            c.Select("select ID, UID, WorkDate, InorOut, CheckTime, strftime('%H:%M', CheckTime) as HHMM, case InorOut " + JiaNames + " end as JiaName, " +
+                     "Whour, Description from KQUpdateInfo where UID = @UID and date(WorkDate) = date(@WorkDate) order by CheckTime");
+        }
+
+        /// <summary>The names of KQUpdateInfo's InorOut values, as the attendance pages (048, 104) list them.</summary>
+        const string JiaNames = "when 11 then '第一时段上班' when 12 then '第一时段下班' when 21 then '第二时段上班' when 22 then '第二时段下班' " +
+            "when 31 then '第三时段上班' when 32 then '第三时段下班' when 41 then '第四时段上班' when 42 then '第四时段下班' when 3 then '修正当天工作小时' " +
+            "when 4 then '加班' when 51 then '调班加班' when 52 then '调班补休' when 70 then '外出' when 200 then '休假（补休）' when 201 then '公假' " +
+            "when 202 then '工伤假' when 203 then '事假' when 204 then '有薪病假' when 205 then '长病假' when 220 then '婚嫁' when 221 then '探亲假' " +
+            "when 222 then '丧假' when 223 then '产假' when 224 then '计划生育假' when 225 then '佳节假'";
     }
 }
