@@ -1,4 +1,4 @@
-Partial Class QKSystem_Month
+Partial Public Class QKSystem_Month
     Inherits System.Web.UI.Page
 
     Protected WithEvents Sj As System.Web.UI.WebControls.CheckBox
@@ -6,7 +6,7 @@ Partial Class QKSystem_Month
     Protected WithEvents StartTime As System.Web.UI.HtmlControls.HtmlInputText
     Protected WithEvents EndTime As System.Web.UI.HtmlControls.HtmlInputText
     Protected WithEvents Button1 As System.Web.UI.WebControls.Button
-    Protected WithEvents Title As System.Web.UI.WebControls.Label
+    Protected Title As System.Web.UI.WebControls.Label
     Protected WithEvents DateLabel As System.Web.UI.WebControls.Label
     Protected WithEvents GridView1 As System.Web.UI.WebControls.GridView
     Protected WithEvents form1 As System.Web.UI.HtmlControls.HtmlForm

@@ -83,7 +83,7 @@ namespace SqlServerStandIn
 
         /// <summary>
         /// Cls_SL_KQDataInfo (003 KQSystem.DataInfo), by @Operation. A day row is a user's plan of a day (KQWorkTimeInfo:
-        /// Part periods StartTimeN-EndTimeN, WHour) with his CName and CheckInTimeN/CheckOutTimeN: of his punches of that
+        /// Part periods StartTimeN-EndTimeN, WHour) with his CName, SZBM, WorkerID (271) and CheckInTimeN/CheckOutTimeN: of his punches of that
         /// day, the first in (@InorOut 1) nearest each period's start and the last out (2) nearest its end, unless an
         /// administrator set that time (KQUpdateInfo InorOut N1/N2). Add: a punch of @UID at @CheckTime (@Mac,
         /// @Description), on a day that has a plan (else nothing is kept), then that day's row; GetUID, GetGUID (the
@@ -94,7 +94,7 @@ namespace SqlServerStandIn
         static void SL_KQDataInfo(ProcContext c)
         {
             c.CheckUser();
-            const string rows = "select w.*, u.CName from KQWorkTimeInfo w join Users u on u.UID = w.UID ";
+            const string rows = "select w.*, u.CName, u.SZBM, k.WorkerID from KQWorkTimeInfo w join Users u on u.UID = w.UID left join KQUserInfo k on k.UID = w.UID ";
             const string days = "date(w.WorkDate) between date(@WorkDate1) and date(@WorkDate2) order by w.WorkDate, u.CName";
             switch (c.Str("Operation"))
             {
@@ -110,6 +110,9 @@ namespace SqlServerStandIn
                     if (c.Scalar("select ID from KQWorkTimeInfo where UID = @UID and date(WorkDate) = date(@CheckTime)") == null)
                         c.Exec("insert into KQWorkTimeInfo (UID, WorkDate, Part) values (@UID, date(@CheckTime), 0)");
                     DayRows(c, rows + "where w.UID = @UID and date(w.WorkDate) = date(@CheckTime)"); break;
+                case "GetType7": // 129: the day rows of @UID in @WorkDate1's week (Sunday to Saturday), WWeek the weekday (0 Sunday)
+                    DayRows(c, "select w.*, u.CName, cast(strftime('%w', w.WorkDate) as int) as WWeek from KQWorkTimeInfo w join Users u on u.UID = w.UID where w.UID = @UID and " +
+                               "date(w.WorkDate) between date(@WorkDate1, '-' || strftime('%w', @WorkDate1) || ' days') and date(@WorkDate1, '+' || (6 - strftime('%w', @WorkDate1)) || ' days') order by w.WorkDate"); break;
                 default: throw c.Raise("SL_KQDataInfo: @Operation " + c.Str("Operation"));
             }
         }
@@ -159,7 +162,7 @@ namespace SqlServerStandIn
         /// <summary>
         /// Cls_SL_KQUpdateInfo (003 KQSystem.UpdateInfo; 316 OutInfo.aspx): Add an administrator's entry for @UID on
         /// @WorkDate's day (@ID a day row: its user and day): @InorOut N1/N2 sets period N's check-in/out time to
-        /// @CheckTime, 3 the day's hours (@Whour), 70 a going out, with @Description; GetUID: the entries of @UID on
+        /// @CheckTime, 3 the day's hours (@Whour; 022: @PlanHour, @OHour, @Vhour), 70 a going out, with @Description; GetUID: the entries of @UID on
         /// @WorkDate's day, HHMM the time, JiaName what it is.
         /// </summary>
         [Proc("SL_KQUpdateInfo")]
@@ -171,7 +174,7 @@ namespace SqlServerStandIn
                 c.Exec("insert into KQUpdateInfo (UID, WorkDate, InorOut, CheckTime, Whour, PlanHour, OHour, VHour, Description, Createtime, OperationUid) " +
                        "select ifnull(w.UID, @UID), date(ifnull(w.WorkDate, @WorkDate)), @InorOut, @CheckTime, @Whour, @PlanHour, @OHour, @Vhour, @Description, @Createtime, @OperationUid " +
                        "from (select 1) left join KQWorkTimeInfo w on w.ID = @ID");
-                if (c.Long("InorOut") == 3) c.Exec("update KQWorkTimeInfo set Whour = @Whour where ID = @ID");
+                if (c.Long("InorOut") == 3) c.Exec("update KQWorkTimeInfo set Whour = @Whour, PlanHour = @PlanHour, OHour = @OHour, VHour = @Vhour where ID = @ID");
                 return;
             }
             c.Select("select ID, UID, WorkDate, InorOut, CheckTime, strftime('%H:%M', CheckTime) as HHMM, case InorOut " + JiaNames + " end as JiaName, " +
@@ -214,8 +217,8 @@ namespace SqlServerStandIn
                     c.Select("select * from KQLeaveInfo where PlanNo = @PlanNo order by StartTime");
                     break;
                 case "GetPlanNoList":
-                    c.Select("select PlanNo as Id, PlanNo, max(WName) as WName, max(Category) as Category, (select JiaName from KQJia where Jia = max(l.Category)) as JiaName, " +
-                             "min(StartTime) as StartTime, max(EndTime) as EndTime, sum(WHour) as WHour from KQLeaveInfo l where UID = @UID and " + Overlap + " group by PlanNo order by min(StartTime)");
+                    c.Select("select PlanNo as Id, PlanNo, max(WName) as WName, max(l.Category) as Category, max(j.JiaName) as JiaName, min(StartTime) as StartTime, " +
+                             "max(EndTime) as EndTime, sum(WHour) as WHour from KQLeaveInfo l left join KQJia j on j.Jia = l.Category where l.UID = @UID and " + Overlap + " group by PlanNo order by min(StartTime)");
                     break;
                 case "Add":
                     c.Exec("insert into KQLeaveInfo (UID, WName, StartTime, EndTime, WHour, Category, Description, PlanNo) values (@UID, @WName, @StartTime, @EndTime, @WHour, @Category, @Description, @PlanNo)");
