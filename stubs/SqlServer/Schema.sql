@@ -312,3 +312,38 @@ CREATE TABLE IF NOT EXISTS ProcessTrace (
 CREATE TABLE IF NOT EXISTS FilesDir (
     DID INTEGER PRIMARY KEY AUTOINCREMENT, CID BIGINT NOT NULL, Sequence SMALLINT NOT NULL DEFAULT 0, Suffix VARCHAR(50), FileDir VARCHAR(500)
 );
+-- Attendance (003 KQSystem): a user's settings (SL_KQUserInfo: CkAdmin 0 none, 1 all groups, 2 group GP); his plan of a
+-- day (KQWorkTimeInfo, the day row that SL_KQDataInfo gives: Part periods StartTimeN-EndTimeN); his punches
+-- (KQDataInfo, InorOut 1 in, 2 out); the administrators' entries (KQUpdateInfo: N1/N2 a period's time set, 3 the
+-- day's hours, 70 going out).
+CREATE TABLE IF NOT EXISTS KQUserInfo (
+    UID INT NOT NULL PRIMARY KEY, WorkerID VARCHAR(50), CkAdmin TINYINT NOT NULL DEFAULT 0, GP INT, Mac VARCHAR(50),
+    WorkType TINYINT, RuZhiShiJian DATETIME, NianJia TINYINT
+);
+CREATE TABLE IF NOT EXISTS KQWorkTimeInfo (
+    ID INTEGER PRIMARY KEY AUTOINCREMENT, UID INT NOT NULL, WName VARCHAR(50), StartY TINYINT, EndY TINYINT,
+    Part TINYINT NOT NULL DEFAULT 0, StartTime1 DATETIME, EndTime1 DATETIME, StartTime2 DATETIME, EndTime2 DATETIME,
+    StartTime3 DATETIME, EndTime3 DATETIME, StartTime4 DATETIME, EndTime4 DATETIME, Whour FLOAT, Description VARCHAR(500),
+    KQType TINYINT, PlanNo INT, WorkDate DATETIME, PlanHour FLOAT, OHour FLOAT, VHour FLOAT, IsCheck TINYINT
+);
+CREATE TABLE IF NOT EXISTS KQDataInfo (
+    ID INTEGER PRIMARY KEY AUTOINCREMENT, UID INT NOT NULL, WorkDate DATETIME, CheckTime DATETIME, InorOut TINYINT,
+    Mac VARCHAR(50), Description VARCHAR(500)
+);
+CREATE TABLE IF NOT EXISTS KQUpdateInfo (
+    ID INTEGER PRIMARY KEY AUTOINCREMENT, UID INT NOT NULL, WorkDate DATETIME, InorOut SMALLINT, CheckTime DATETIME,
+    Whour FLOAT, PlanHour FLOAT, OHour FLOAT, VHour FLOAT, Description VARCHAR(500), Createtime DATETIME, OperationUid INT
+);
+-- Attendance (003's KQSystem): the kinds of leave (Category 200) and of work time (50) (SL_KQGetJia, seeded); leave
+-- and business trips, a row a day, the days of one entry sharing a PlanNo (SL_KQLeaveInfo, SL_KQTravelInfo).
+CREATE TABLE IF NOT EXISTS KQJia (
+    Jia INT NOT NULL PRIMARY KEY, JiaName VARCHAR(50), Category TINYINT NOT NULL
+);
+CREATE TABLE IF NOT EXISTS KQLeaveInfo (
+    ID INTEGER PRIMARY KEY AUTOINCREMENT, UID INT NOT NULL, WName VARCHAR(255), StartTime DATETIME, EndTime DATETIME,
+    WHour FLOAT, Category TINYINT, Description VARCHAR(500), PlanNo INT NOT NULL DEFAULT 0
+);
+CREATE TABLE IF NOT EXISTS KQTravelInfo (
+    ID INTEGER PRIMARY KEY AUTOINCREMENT, UID INT NOT NULL, Subject VARCHAR(255), PlanNo INT NOT NULL DEFAULT 0,
+    StartTime DATETIME, EndTime DATETIME, Whour FLOAT, RestDays TINYINT, IsCheck TINYINT
+);

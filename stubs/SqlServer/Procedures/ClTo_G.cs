@@ -39,7 +39,7 @@ namespace SqlServerStandIn
             switch (c.Long("Mode"))
             {
                 case 0: c.Select(from + "where ifnull(@Name, '') = '' or Name = @Name or CName = @Name order by IsMember desc, CName"); break;
-                case 1: c.Select("select " + UserColumns + ", UID as seq, null as WorkerID from Users where IsSysAdmin = 1 order by CName"); break;
+                case 1: c.Select("select " + UserColumns + ", UID as seq, (select WorkerID from KQUserInfo k where k.UID = Users.UID) as WorkerID from Users where IsSysAdmin = 1 order by CName"); break;
                 case 2: c.Select(from + "order by IsMember desc, CName"); break;
                 case 4: c.Select(from + "where IsMember = 1 order by CName"); break;
                 default: c.Select(from + "where UID = @Mode"); break;
