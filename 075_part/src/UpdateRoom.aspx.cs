@@ -118,6 +118,7 @@ public class Chat_UpdateRoom : System.Web.UI.Page, IRequiresSessionState
             aChatRoom=new ChatRoom();
             aChatRoom.Name=Request["tb_Name"].ToString();
             aChatRoom.Desc =Request["tb_Description"].ToString();
+            aChatRoom.News =ChatUtility.Cbyte(Request["tb_Announcement"]);
             aChatRoom.StartTime =Request["tb_StartDate"].ToString();
             aChatRoom.EndTime =Request["tb_EndDate"].ToString();
             aChatRoom.IsEnable =Convert.ToBoolean(cb_Enable.Checked);
@@ -150,6 +151,7 @@ public class Chat_UpdateRoom : System.Web.UI.Page, IRequiresSessionState
 		        aChatRoom=new ChatRoom(Mid);
 		        aChatRoom.Name=Request["tb_Name"].ToString();
 		        aChatRoom.Desc =Request["tb_Description"].ToString();
+		        aChatRoom.News =ChatUtility.Cbyte(Request["tb_Announcement"]);
 		        aChatRoom.StartTime =Request["tb_StartDate"].ToString();
 		        aChatRoom.EndTime =Request["tb_EndDate"].ToString();
 		        aChatRoom.IsEnable =Convert.ToBoolean(cb_Enable.Checked);

@@ -101,7 +101,7 @@ namespace Web.Tests
             return cn;
         }
 
-        static void SetSysPara(string name, string value)
+        internal static void SetSysPara(string name, string value)
         {
             using (SqlConnection cn = Open())
             {

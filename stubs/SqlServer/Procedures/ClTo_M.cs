@@ -72,5 +72,145 @@ namespace SqlServerStandIn
             c.Exec("insert or replace into Files_ExtInfo (ID, Sequence, Subject, Suffix, FileDate) select CID, Sequence, Subject, Suffix, FileDate from Mail_Attach where CID = @CID and Batch = @Batch");
             c.Count(c.Exec("insert or replace into Files_Ext (ID, Sequence, ConTent) select CID, Sequence, ConTent from Mail_Attach where CID = @CID and Batch = @Batch"));
         }
+    
+
+        // ---- the old chat (002 Chat.ChatCls.DbBoxOperate): rooms, their members, records and styles ----
+        const string Room = "select r.*, u.CName as MCName from MRoom r left join Users u on u.UID = r.MUID";
+
+        /// <summary>A date the caller sends as text, kept as SQL Server's datetime would: refused when it is none.</summary>
+        static string ChatDate(ProcContext c, string name)
+        {
+            if (!c.Has(name)) return null;
+            if (!System.DateTime.TryParse(c.Str(name), System.Globalization.CultureInfo.InvariantCulture, System.Globalization.DateTimeStyles.None, out var d)
+                && !System.DateTime.TryParse(c.Str(name), out d)) throw c.Raise("从字符串转换日期和/或时间时，转换失败。");
+            return d.ToString("yyyy-MM-dd HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture);
+        }
+
+        /// <summary>
+        /// Cls_MRoomInfo by @Action: ADD (a room of @MUID; gives it), UPDATE (room @MID; gives it), ONLINE (its
+        /// @OnlineUserCount), DEL (room @MID with its members; gives the room gone), GET: room @MID, else with @MUID the
+        /// rooms @MUID made, else the rooms open (@IsEnable).
+        /// </summary>
+        [Proc("MRoomInfo")]
+        static void MRoomInfo(ProcContext c)
+        {
+            c.CheckUser();
+            System.Func<(string, object)[]> dates = () => new[] { ("Start", (object)ChatDate(c, "StartDate")), ("End", ChatDate(c, "EndDate")) };
+            switch ((c.Str("Action") ?? "").ToUpperInvariant())
+            {
+                case "ADD":
+                    c.Exec("insert into MRoom (CID, MName, MDesc, MNews, StartDate, EndDate, IsEnable, IsSecrets, AllowAnyone, OnlineUserCount, MUID) " +
+                           "values (@CID, @MName, @Description, @MNews, @Start, @End, @IsEnable, @IsSecrets, @AllowAnyOne, 0, @MUID)", dates());
+                    c.Select(Room + " where r.MID = @Id", ("Id", c.LastId()));
+                    break;
+                case "UPDATE":
+                    c.Exec("update MRoom set MName = @MName, MDesc = @Description, MNews = @MNews, StartDate = @Start, EndDate = @End, IsEnable = @IsEnable, " +
+                           "IsSecrets = @IsSecrets, AllowAnyone = @AllowAnyOne, OnlineUserCount = @OnlineUserCount where MID = @MID", dates());
+                    c.Select(Room + " where r.MID = @MID");
+                    break;
+                case "ONLINE":
+                    c.Exec("update MRoom set OnlineUserCount = @OnlineUserCount where MID = @MID");
+                    c.Select(Room + " where r.MID = @MID");
+                    break;
+                case "DEL":
+                    c.Select(Room + " where r.MID = @MID");
+                    c.Exec("delete from MMembers where MID = @MID");
+                    c.Exec("delete from MRoom where MID = @MID");
+                    break;
+                case "GET":
+                    if (c.Long("MID") != 0) c.Select(Room + " where r.MID = @MID");
+                    else if (c.Long("MUID") != 0) c.Select(Room + " where r.MUID = @MUID order by r.MID");
+                    else c.Select(Room + " where r.IsEnable = @IsEnable order by r.MID");
+                    break;
+                default:
+                    throw c.Raise("MRoomInfo: unknown @Action " + c.Str("Action"));
+            }
+        }
+
+        /// <summary>
+        /// Cls_MMembersInfo by @Action: ADD (@MUID into room @MID; gives the row), GET (row @ID, else room @MID's),
+        /// DEL (row @ID, else all of room @MID). A row gives the user's name as MCName.
+        /// </summary>
+        [Proc("MMembersInfo")]
+        static void MMembersInfo(ProcContext c)
+        {
+            c.CheckUser();
+            const string member = "select m.*, u.CName as MCName from MMembers m left join Users u on u.UID = m.MUID";
+            switch ((c.Str("Action") ?? "").ToUpperInvariant())
+            {
+                case "ADD":
+                    c.Exec("insert into MMembers (MID, MUID, Sequence, Description) values (@MID, @MUID, @Sequence, @Description)");
+                    c.Select(member + " where m.ID = @Id", ("Id", c.LastId()));
+                    break;
+                case "GET":
+                    c.Select(member + (c.Long("ID") != 0 ? " where m.ID = @ID" : " where m.MID = @MID order by m.ID"));
+                    break;
+                case "DEL":
+                    c.Count(c.Exec(c.Long("ID") != 0 ? "delete from MMembers where ID = @ID" : "delete from MMembers where MID = @MID"));
+                    break;
+                default:
+                    throw c.Raise("MMembersInfo: unknown @Action " + c.Str("Action"));
+            }
+        }
+
+        /// <summary>
+        /// Cls_MRecordInfo by @Action: ADD (a record of room @MID from @SenderUID to @TargetUID, 0 all; gives it, its
+        /// content written after by WriteFile into MRecord), DEL (record @CRID), GET (room @MID's records, else record
+        /// @CRID), GETNEW (room @MID's after @CRID), GETLAST (room @MID's last). Rows give CRID, the names and Content.
+        /// </summary>
+        [Proc("MRecordInfo")]
+        static void MRecordInfo(ProcContext c)
+        {
+            c.CheckUser();
+            const string record = "select r.ID as CRID, r.MID, r.MName, r.SenderUID, r.TargetUID, s.CName as SenderCName, t.CName as TargetCName, " +
+                                  "r.Suffix, r.CreateDate, r.Description, r.ConTent as Content from MRecord r left join Users s on s.UID = r.SenderUID left join Users t on t.UID = r.TargetUID";
+            switch ((c.Str("Action") ?? "").ToUpperInvariant())
+            {
+                case "ADD":
+                    c.Exec("insert into MRecord (MID, MName, SenderUID, TargetUID, Suffix, CreateDate, Description) values (@MID, @MName, @SenderUID, @TargetUID, @Suffix, getdate(), @Description)");
+                    c.Select(record + " where r.ID = @Id", ("Id", c.LastId()));
+                    break;
+                case "DEL":
+                    c.Count(c.Exec("delete from MRecord where ID = @CRID"));
+                    break;
+                case "GET":
+                    c.Select(record + (c.Long("MID") != 0 ? " where r.MID = @MID order by r.ID" : " where r.ID = @CRID"));
+                    break;
+                case "GETNEW":
+                    c.Select(record + " where r.MID = @MID and r.ID > @CRID order by r.ID");
+                    break;
+                case "GETLAST":
+                    c.Select(record + " where r.MID = @MID order by r.ID desc limit 1");
+                    break;
+                default:
+                    throw c.Raise("MRecordInfo: unknown @Action " + c.Str("Action"));
+            }
+        }
+
+        /// <summary>
+        /// Cls_MRoomStyleInfo by @Action: ADD (a style of room @MID; gives it with its UIStyleID), GET (style
+        /// @UIStyleID, else room @MID's), DEL (style @UIStyleID, else room @MID's).
+        /// </summary>
+        [Proc("MRoomStyleInfo")]
+        static void MRoomStyleInfo(ProcContext c)
+        {
+            c.CheckUser();
+            switch ((c.Str("Action") ?? "").ToUpperInvariant())
+            {
+                case "ADD":
+                    c.Exec("insert into MRoomStyle (UIStyleName, MID, FontName, FontSize, Italic, UderLine, FontColor, Suffix, BackGroundColor) " +
+                           "values (@UIStyleName, @MID, @FontName, @FontSize, @Italic, @UderLine, @FontColor, @Suffix, @BackGroundColor)");
+                    c.Select("select * from MRoomStyle where UIStyleID = @Id", ("Id", c.LastId()));
+                    break;
+                case "GET":
+                    c.Select(c.Long("UIStyleID") != 0 ? "select * from MRoomStyle where UIStyleID = @UIStyleID" : "select * from MRoomStyle where MID = @MID order by UIStyleID");
+                    break;
+                case "DEL":
+                    c.Count(c.Exec(c.Long("UIStyleID") != 0 ? "delete from MRoomStyle where UIStyleID = @UIStyleID" : "delete from MRoomStyle where MID = @MID"));
+                    break;
+                default:
+                    throw c.Raise("MRoomStyleInfo: unknown @Action " + c.Str("Action"));
+            }
+        }
     }
 }

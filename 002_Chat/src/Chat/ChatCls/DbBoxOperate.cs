@@ -247,6 +247,7 @@ namespace Chat.ChatCls
                     break;
                 case "DELMOREMEMBER":
                     cMmIn.MID    = (int)RoomObject;
+                    cMmIn.ID     = 0;
                     cMmIn.Action = "DEL";
                     break;
                 default:
@@ -282,6 +283,7 @@ namespace Chat.ChatCls
                     break;
                 case "GETMOREROOMSTYLE":
                     cMRstyIn.MID             = (int)RoomObject;
+                    cMRstyIn.UIStyleID       = 0;
                     cMRstyIn.Action          = "GET";
                     break;
                 case "DELAROOMSTYLE":
@@ -736,6 +738,7 @@ namespace Chat.ChatCls
             DataTable dt = DB_RoomInfoOperation("ADDAROOM", aChatRoom);
             if (dt != null && dt.Rows.Count > 0)
             {
+                aChatRoom.ID = Convert.ToInt32(dt.Rows[0]["MID"]);
                 return (true);
             }
             return (false);
