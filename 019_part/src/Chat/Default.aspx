@@ -33,13 +33,16 @@
             RoomID = rid; RoomName = name; maxMemberId = 0; membersCount = 0; TargetUID = 0;
             document.getElementById("roomname").innerText = name;
             ask("action=GetLogin&RoomID=" + rid);
-            document.getElementById("chatbuffer").innerHTML = "<ul>" + ask("action=GetLogInMessage&" + room() + "&RoomNAME=" + encodeURIComponent(name)) + "</ul>";
+            var said = ask("action=GetLogInMessage&" + room() + "&RoomNAME=" + encodeURIComponent(name));
+            seen(said);
+            document.getElementById("chatbuffer").innerHTML = "<ul>" + said + "</ul>";
             refresh();
         }
         function leave() { if (RoomID) ask("action=GetLogout&RoomID=" + RoomID); RoomID = 0; }
         function seen(li) {
-            var m = /uid="(\d+)" sid="(-?\d+)"/.exec(li);
-            if (m) ClientMsgID = parseInt(m[1], 10) + parseInt(m[2], 10);
+            // The last message the client has: its sender's UID plus its ID, as the server's GetLastMessage compares.
+            var m, re = /uid="(\d+)" sid="(-?\d+)"/g;
+            while ((m = re.exec(li))) ClientMsgID = parseInt(m[1], 10) + parseInt(m[2], 10);
         }
         function show(li) {
             if (!li) return;
