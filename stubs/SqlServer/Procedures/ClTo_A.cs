@@ -64,8 +64,8 @@ namespace SqlServerStandIn
                 var user = c.Scalar("select UID from Users where Name = @Who and IsMember = 0 and not exists (select 1 from Catalog where GDBH = 'mireMexUser' and Owner = Users.UID)", ("Who", tag.Substring(12)));
                 if (user != null) { gdbh = "mireMexUser"; owner = user; }
             }
-            c.Exec("insert into Catalog (PID, Subject, Suffix, GDBH, Owner, Author, FileDate, Mode, Kind, MjID, Tier, Tier_Sequence, State, BGQX, Rela, QZH, ArchiveNo, GeogID, Description) " +
-                   "values (ifnull(@ToID, 0), @CategoryName, ifnull(nullif(@Categorysuffix, ''), '#Category'), @Gdbh, @Owner, @Author, getdate(), @Mode, @Kind, @MjID, @Tier, @Tier_Sequence, @State, @BGQX, @Rela, @QZH, @ArchiveNo, @GeogID, @Description)",
+            c.Exec("insert into Catalog (PID, Subject, Suffix, GDBH, Owner, Author, FileDate, Mode, Kind, MjID, Tier, Tier_Sequence, State, BGQX, Rela, QZH, ArchiveNo, GeogID, Description, Operation) " +
+                   "values (ifnull(@ToID, 0), @CategoryName, ifnull(nullif(@Categorysuffix, ''), '#Category'), @Gdbh, @Owner, @Author, getdate(), @Mode, @Kind, @MjID, @Tier, @Tier_Sequence, @State, @BGQX, @Rela, @QZH, @ArchiveNo, @GeogID, @Description, @Operation)",
                    ("Gdbh", gdbh), ("Owner", owner));
             c.Select("select * from Catalog where ID = @New", ("New", c.LastId()));
         }
@@ -79,8 +79,8 @@ namespace SqlServerStandIn
         {
             c.CheckUser();
             if (c.Str("Operation") != "新建") throw c.Raise("addfile: unknown @Operation " + c.Str("Operation"));
-            c.Exec("insert into Catalog (PID, Subject, Suffix, GDBH, Owner, Author, FileDate, Size, Mode, Kind, MjID, Tier, Tier_Sequence, State, BGQX, Quantity, Pages, Rela, Emergency, QZH, ArchiveNo, GeogID, ZTC, FLH, Description) " +
-                   "values (@ToFolderID, @Subject, @Suffix, nullif(@Tag, ''), @OperationUid, @Author, @Date, ifnull(@Size, 0), @Mode, @Kind, @MjID, @Tier, @Tier_Sequence, @State, @BGQX, @Quantity, @Pages, @Rela, @Emergency, @QZH, @ArchiveNo, @GeogID, @ZTC, @FLH, @Description)",
+            c.Exec("insert into Catalog (PID, Subject, Suffix, GDBH, Owner, Author, FileDate, Size, Mode, Kind, MjID, Tier, Tier_Sequence, State, BGQX, Quantity, Pages, Rela, Emergency, QZH, ArchiveNo, GeogID, ZTC, FLH, Description, Operation) " +
+                   "values (@ToFolderID, @Subject, @Suffix, nullif(@Tag, ''), @OperationUid, @Author, @Date, ifnull(@Size, 0), @Mode, @Kind, @MjID, @Tier, @Tier_Sequence, @State, @BGQX, @Quantity, @Pages, @Rela, @Emergency, @QZH, @ArchiveNo, @GeogID, @ZTC, @FLH, @Description, @Operation)",
                    ("Date", DateOf(c.Str("FileDate"))));
             c.Select("select * from Catalog where ID = @New", ("New", c.LastId()));
         }
@@ -213,6 +213,29 @@ namespace SqlServerStandIn
             for (long n = 1 + System.Convert.ToInt64(c.Scalar("select count(*) from Papers where CID = @CID")); n <= c.Long("Quantity"); n++)
                 added += c.Exec("insert into Papers (CID, Sequence) values (@CID, @N)", ("N", n));
             c.Count(added);
+        }
+            /// <summary>Cls_AddMailAgent: user @CUID's process mails go to @AUID from @FromTime to @ToTime (the one delegation in force, state 0); refused when it ends before it starts.</summary>
+        [Proc("AddMailAgent")]
+        static void AddMailAgent(ProcContext c)
+        {
+            c.CheckUser();
+            c.Exec("update MailAgent set State = 1 where CUID = @CUID and State = 0");
+            c.Exec("insert into MailAgent (CUID, AUID, Subject, FromTime, ToTime, Description) values (@CUID, @AUID, @Subject, @From, @To, @Description)",
+                   ("From", DateOf(c.Str("FromTime"))), ("To", DateOf(c.Str("ToTime"))));
+            c.Select("select * from MailAgent where ID = last_insert_rowid()");
+        }
+
+        /// <summary>
+        /// Cls_AddProcessTrace: a reminder (@Mode 1 SMS, 2 printed, 3 phone, 4 prompt) by @CNameT to
+        /// @CNameR on the step @MailID (@Batch/@Sequence) of mail @CID. Gives the row.
+        /// </summary>
+        [Proc("AddProcessTrace")]
+        static void AddProcessTrace(ProcContext c)
+        {
+            c.CheckUser();
+            c.Exec("insert into ProcessTrace (CID, MailID, Batch, Sequence, PSDate, Mode, Process, CNameR, CNameT, SMSPhone, Description) " +
+                   "values (@CID, @MailID, @Batch, @Sequence, @At, @Mode, @Process, @CNameR, @CNameT, @SMSPhone, @Description)", ("At", DateOf(c.Str("PSDate"))));
+            c.Select("select * from ProcessTrace where ID = @New", ("New", c.LastId()));
         }
     }
 }
