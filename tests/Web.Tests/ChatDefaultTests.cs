@@ -11,18 +11,10 @@ namespace Web.Tests
         {
             var site = new Site();
             site.LoginAsAdmin();
-            try
-            {
-                ManageTests.SetSysPara("MisAllCtrl", "0");
-                ManageTests.SetSysPara("MisInfoBox", "0");
-                ManageTests.SetSysPara("MisCommune", "1");
+            using (Data.SysPara("MisAllCtrl", "0"))
+            using (Data.SysPara("MisInfoBox", "0"))
+            using (Data.SysPara("MisCommune", "1"))
                 StringAssert.Contains("src=\"../Chat/Default.aspx?SV=127.0.0.1,1433&amp;DB=quatatix&amp;CID=0\"", Site.Text(site.Get("/MisFrame/manage.aspx")));
-            }
-            finally
-            {
-                ManageTests.SetSysPara("MisAllCtrl", "1");
-                ManageTests.SetSysPara("MisCommune", "0");
-            }
             StringAssert.Contains("var ChaterUID = 10001, IsAdmin = true;", Site.Text(site.Get("/Chat/Default.aspx?SV=127.0.0.1,1433&DB=quatatix&CID=0")));
         }
     }

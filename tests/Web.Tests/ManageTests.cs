@@ -101,7 +101,7 @@ namespace Web.Tests
             return cn;
         }
 
-        internal static void SetSysPara(string name, string value)
+        static void SetSysPara(string name, string value)
         {
             using (SqlConnection cn = Open())
             {

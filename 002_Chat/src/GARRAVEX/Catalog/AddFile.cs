@@ -39,6 +39,9 @@ namespace GARRAVEX.Catalog
 		public string Emergency{set{AddFile_Cat.Emergency = value;}}
 		public long WriteFile(System.Web.HttpPostedFile File){return NewFile_InputFile(File);}
 		public long WriteFile(string Str, string Suffix){AddFile_Cat.Suffix = Suffix; return NewFile(Str);}
+		// The form 080 (the online consulting's message) calls: the folder, then the text with the pictures it names.
+		public long ToFolderID{set{AddFile_Cat.ToFolderID = value;}}
+		public long WriteFile(string Str, string Suffix, System.Web.HttpFileCollection Files){AddFile_Cat.Suffix = Suffix; return NewFile_Html(Str, Files);}
 
 		public long Add_Catalog()
 		{
