@@ -219,8 +219,8 @@ StepReturn:
         DB_cn.Close()
     End Sub
 
-    Public Function gGrpMemsYDDH(ByVal uid, ByVal uname, ByVal yddh, _
-                                 ByVal isgm, _
+    Public Function gGrpMemsYDDH(ByVal uid As Object, ByVal uname As Object, ByVal yddh As Object, _
+                                 ByVal isgm As Object, _
                                  ByRef gur As Cls_GetUsers, _
                                  ByRef tempdbcon As SqlConnection) As String
         Dim returnms As String

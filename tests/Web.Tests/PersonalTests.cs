@@ -160,6 +160,13 @@ namespace Web.Tests
             return With(cn => (byte[])new SqlCommand("select ConTent from Mail_Attach where CID = @CID and Batch = 1 and Sequence = @Sequence", cn) { Parameters = { new SqlParameter("@CID", mail), new SqlParameter("@Sequence", sequence) } }.ExecuteScalar());
         }
 
+        /// <summary>The users and groups GetUsers gives as the administrator asks: mode 0 by name, a group's members by its UID and "MemberList".</summary>
+        public static DataTable Users(int mode, string name)
+        {
+            var get = new Cls_GetUsers { OperationUid = Admin, Password = Hash("admin"), Mode = mode, Name = name };
+            return With(cn => get.GetUsers(ref cn));
+        }
+
         /// <summary>Sets a system parameter as the administrator does; the value it had comes back when the result is disposed.</summary>
         public static IDisposable SysPara(string name, string value)
         {

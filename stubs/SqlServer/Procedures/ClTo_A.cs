@@ -214,5 +214,18 @@ namespace SqlServerStandIn
                 added += c.Exec("insert into Papers (CID, Sequence) values (@CID, @N)", ("N", n));
             c.Count(added);
         }
+
+        /// <summary>
+        /// Cls_AddGroupMembers (052, 042): user or group @MemberUid joins group @GroupUid (administrators only); a
+        /// group may not hold itself, nor a group it is in. Gives the row count (0: refused or already a member).
+        /// </summary>
+        [Proc("AddGroupMembers")]
+        static void AddGroupMembers(ProcContext c)
+        {
+            c.CheckUser();
+            bool loop = System.Convert.ToInt64(c.Scalar("with recursive up(UID) as (select @GroupUid union select g.GroupUID from GroupMembers g join up on g.MemberUID = up.UID) " +
+                                                 "select count(*) from up where UID = @MemberUid")) > 0;
+            c.Count(!c.IsSysAdmin() || loop ? 0 : c.Exec("insert or ignore into GroupMembers (GroupUID, MemberUID) values (@GroupUid, @MemberUid)"));
+        }
     }
 }

@@ -29,5 +29,13 @@ namespace SqlServerStandIn
             c.CheckUser();
             c.Count(c.Exec("delete from BGQX where ID = @ID"));
         }
+
+        /// <summary>Cls_ClearGroupMembers (042): @MemberUid leaves group @GroupUid (administrators only); gives the row count.</summary>
+        [Proc("ClearGroupMembers")]
+        static void ClearGroupMembers(ProcContext c)
+        {
+            c.CheckUser();
+            c.Count(c.IsSysAdmin() ? c.Exec("delete from GroupMembers where GroupUID = @GroupUid and MemberUID = @MemberUid") : 0);
+        }
     }
 }

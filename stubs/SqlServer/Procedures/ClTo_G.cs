@@ -23,8 +23,9 @@ namespace SqlServerStandIn
 
         /// <summary>
         /// Cls_GetUsers (@Mode, @Name): Name "MemberList" lists the members of group @Mode; else mode 0
-        /// finds users and groups by login or display name (all when @Name is empty), 1 the system
-        /// administrators, 2 all users and groups, 4 the groups; a larger @Mode is one user's id.
+        /// finds users and groups by login or display name, a LIKE pattern (all when @Name is empty), 1 all users
+        /// and groups with WorkerID (142's tree; no attendance number is kept here), 2 all users and groups, 4 the
+        /// groups; a larger @Mode is one user's id.
         /// </summary>
         [Proc("GetUsers")]
         static void GetUsers(ProcContext c)
@@ -38,8 +39,8 @@ namespace SqlServerStandIn
             }
             switch (c.Long("Mode"))
             {
-                case 0: c.Select(from + "where ifnull(@Name, '') = '' or Name = @Name or CName = @Name order by IsMember desc, CName"); break;
-                case 1: c.Select(from + "where IsSysAdmin = 1 order by CName"); break;
+                case 0: c.Select(from + "where ifnull(@Name, '') = '' or Name like @Name or CName like @Name order by IsMember desc, CName"); break;
+                case 1: c.Select("select " + UserColumns + ", null as WorkerID from Users order by IsMember desc, CName"); break;
                 case 2: c.Select(from + "order by IsMember desc, CName"); break;
                 case 4: c.Select(from + "where IsMember = 1 order by CName"); break;
                 default: c.Select(from + "where UID = @Mode"); break;
@@ -532,5 +533,24 @@ namespace SqlServerStandIn
         /// <summary>Cls_GetGeog: the storage locations (GeogID, Zone, Description).</summary>
         [Proc("GetGeog")]
         static void GetGeog(ProcContext c) => c.Select("select GeogID, Zone, Description from Geog order by GeogID");
+            /// <summary>Cls_GetGroupMembers (085, 017, 138, 003 KQSystem.UserInfo): the members of group @GroupUid (Uid, Name, CName).</summary>
+        [Proc("GetGroupMembers")]
+        static void GetGroupMembers(ProcContext c)
+        {
+            c.CheckUser();
+            c.Select("select UID as Uid, Name, CName, IsMember from Users where UID in (select MemberUID from GroupMembers where GroupUID = @GroupUid) order by CName");
+        }
+
+        /// <summary>
+        /// Cls_GetUserAllRight (195): the rights on catalogue entries of user @UID, his own and those of the groups he is in
+        /// (CID, Subject, RightCode, Holder the user or group that holds the right).
+        /// </summary>
+        [Proc("GetUserAllRight")]
+        static void GetUserAllRight(ProcContext c)
+        {
+            c.CheckUser();
+            c.Select("select r.CID, k.Subject, r.RightCode, u.CName as Holder from CatalogRight r join Catalog k on k.ID = r.CID join Users u on u.UID = r.UID " +
+                     "where r.UID = @UID or r.UID in (select GroupUID from GroupMembers where MemberUID = @UID) order by r.CID, u.CName");
+        }
     }
 }

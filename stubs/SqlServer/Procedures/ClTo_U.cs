@@ -236,5 +236,20 @@ namespace SqlServerStandIn
                            "Officer = @Officer, IsAnswer = @IsAnswer, Days = @Days, Description = @Description, UID = ifnull(@UID, UID), SMS = ifnull(@SMS, SMS), " +
                            "Mphone = @Mphone, ProcessDesc = @ProcessDesc where MailID = @MailID"));
         }
+
+        /// <summary>
+        /// Cls_UpdateUser (052): the details of user or group @Uid that are sent (Name, CName, Address, Zip, Tel, MailBox,
+        /// Email, Description; @UserPslwd a new password hash) are stored; gives its row. A name another has is an error.
+        /// </summary>
+        [Proc("UpdateUser")]
+        static void UpdateUser(ProcContext c)
+        {
+            c.CheckUser();
+            if (System.Convert.ToInt64(c.Scalar("select count(*) from Users where Name = @Name and UID <> @Uid")) > 0) throw c.Raise("用户名已存在: " + c.Str("Name"));
+            c.Exec("update Users set Name = ifnull(@Name, Name), CName = ifnull(@CName, CName), Address = ifnull(@Address, Address), Zip = ifnull(@Zip, Zip), " +
+                   "Tel = ifnull(@Tel, Tel), MailBox = ifnull(@MailBox, MailBox), Email = ifnull(@Email, Email), Description = ifnull(@Description, Description), " +
+                   "Pslwd = ifnull(@UserPslwd, Pslwd) where UID = @Uid");
+            c.Select("select " + ClTo_G.UserColumns + " from Users where UID = @Uid");
+        }
     }
 }
