@@ -223,8 +223,8 @@ namespace SqlServerStandIn
         static void AddGroupMembers(ProcContext c)
         {
             c.CheckUser();
-            bool loop = System.Convert.ToInt64(c.Scalar("with recursive up(UID) as (select @GroupUid union select g.GroupUID from GroupMembers g join up on g.MemberUID = up.UID) " +
-                                                 "select count(*) from up where UID = @MemberUid")) > 0;
+            bool loop = System.Convert.ToInt64(c.Scalar("with recursive up(UID) as (select cast(@GroupUid as integer) union select g.GroupUID from GroupMembers g join up on g.MemberUID = up.UID) " +
+                                                 "select count(*) from up where UID = cast(@MemberUid as integer)")) > 0;
             c.Count(!c.IsSysAdmin() || loop ? 0 : c.Exec("insert or ignore into GroupMembers (GroupUID, MemberUID) values (@GroupUid, @MemberUid)"));
         }
     }
