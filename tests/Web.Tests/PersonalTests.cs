@@ -167,6 +167,13 @@ namespace Web.Tests
             return With(cn => get.GetUsers(ref cn));
         }
 
+        /// <summary>Gives user or group uid the right bits on entry cid, as the rights page does.</summary>
+        public static int AddRight(long cid, int uid, int right)
+        {
+            var add = new Cls_AddUserRight { OperationUid = Admin, Password = Hash("admin"), ID = cid, Uid = uid, Slrole = right };
+            return With(cn => add.AddUserRight(ref cn));
+        }
+
         /// <summary>Sets a system parameter as the administrator does; the value it had comes back when the result is disposed.</summary>
         public static IDisposable SysPara(string name, string value)
         {
