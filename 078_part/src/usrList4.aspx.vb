@@ -5,7 +5,7 @@ Imports ZaltaTro.ClTo_I
 Imports ZaltaTro.ClToMod.ClsAcNew
 Imports Ajax
 
-Partial Class UserManager_usrList4
+Partial Public Class UserManager_usrList4
     Inherits System.Web.UI.Page
 
     Dim users As New Cls_IsUserName

@@ -167,6 +167,13 @@ namespace Web.Tests
             return With(cn => get.GetUsers(ref cn));
         }
 
+        /// <summary>Adds a user (login "t" and a new name, display name cname, telephone tel) as the administrator does; gives his UID.</summary>
+        public static int AddUser(string cname, string tel)
+        {
+            var add = new Cls_AddUser { OperationUid = Admin, Password = Hash("admin"), UidMode = "0", Name = "t" + Guid.NewGuid().ToString("N").Substring(0, 8), CName = cname, Tel = tel };
+            return Convert.ToInt32(With(cn => add.AddUser(ref cn)).Rows[0]["UID"]);
+        }
+
         /// <summary>Gives user or group uid the right bits on entry cid, as the rights page does.</summary>
         public static int AddRight(long cid, int uid, int right)
         {

@@ -533,12 +533,12 @@ namespace SqlServerStandIn
         /// <summary>Cls_GetGeog: the storage locations (GeogID, Zone, Description).</summary>
         [Proc("GetGeog")]
         static void GetGeog(ProcContext c) => c.Select("select GeogID, Zone, Description from Geog order by GeogID");
-            /// <summary>Cls_GetGroupMembers (085, 017, 138, 003 KQSystem.UserInfo): the members of group @GroupUid (Uid, Name, CName).</summary>
+            /// <summary>Cls_GetGroupMembers (085, 017, 138, 003 KQSystem.UserInfo; 077, 078, 175 their Tel): the members of group @GroupUid (Uid, Name, CName, Tel).</summary>
         [Proc("GetGroupMembers")]
         static void GetGroupMembers(ProcContext c)
         {
             c.CheckUser();
-            c.Select("select UID as Uid, Name, CName, IsMember from Users where UID in (select MemberUID from GroupMembers where GroupUID = @GroupUid) order by CName");
+            c.Select("select UID as Uid, Name, CName, IsMember, Tel from Users where UID in (select MemberUID from GroupMembers where GroupUID = @GroupUid) order by CName");
         }
 
         /// <summary>
