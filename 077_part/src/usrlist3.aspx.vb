@@ -148,6 +148,7 @@ Public Class UserManager_usrList3
         Dim i As New ClsPub
         Dim ds As DataTable
         Dim cn As SqlConnection = i.cnQuatatix
+        gUsr.Name = UsrCName
         ds = gUsr.GetUsers(cn)
         Dim kjt As String = ""
         If Not ds Is Nothing Then

@@ -71,6 +71,7 @@ Public Class UserManager_usrList5
         Dim s As String = ""
         Dim cs As New ClsPub
         Dim cn As SqlConnection = cs.cnQuatatix
+        gUsr.Name = UsrCName
         t = gUsr.GetUsers(cn)
         Dim vs As String = ""
         If Not t Is Nothing Then
