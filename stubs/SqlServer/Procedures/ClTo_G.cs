@@ -40,7 +40,7 @@ namespace SqlServerStandIn
             switch (c.Long("Mode"))
             {
                 case 0: c.Select(from + "where ifnull(@Name, '') = '' or Name like @Name or CName like @Name order by IsMember desc, CName"); break;
-                case 1: c.Select("select " + UserColumns + ", null as WorkerID from Users order by IsMember desc, CName"); break;
+                case 1: c.Select("select " + UserColumns + ", UID as seq, null as WorkerID from Users order by IsMember desc, CName"); break;
                 case 2: c.Select(from + "order by IsMember desc, CName"); break;
                 case 4: c.Select(from + "where IsMember = 1 order by CName"); break;
                 default: c.Select(from + "where UID = @Mode"); break;
@@ -174,7 +174,7 @@ namespace SqlServerStandIn
         /// <summary>
         /// Cls_GetDbName: the databases of server @ServerName (this stand-in, under the name the caller
         /// gives it), master aside; @DatabaseName, when given, only that one, each with the description
-        /// ReDescribeDataBase gave it (else empty).
+        /// ReDescribeDataBase gave it (else empty), and Sequence, its number (from 1).
         /// </summary>
         [Proc("getdbname")]
         static void GetDbName(ProcContext c)
@@ -183,9 +183,9 @@ namespace SqlServerStandIn
             string db = c.Str("DatabaseName") ?? "";
             var names = new Store(System.IO.Path.GetDirectoryName(c.Db.DataSource)).Names()
                 .Where(n => !Store.IsMaster(n) && (db == "" || string.Equals(n, db, StringComparison.OrdinalIgnoreCase))).ToList();
-            string sql = "select @ServerName as ServerName, '' as DataBaseName, '' as Description where 0";
+            string sql = "select @ServerName as ServerName, '' as DataBaseName, '' as Description, 0 as Sequence where 0";
             for (int i = 0; i < names.Count; i++)
-                sql += " union all select @ServerName, @n" + i + ", ifnull((select Description from DataBases where ServerName = @ServerName and DataBaseName = @n" + i + "), '')";
+                sql += " union all select @ServerName, @n" + i + ", ifnull((select Description from DataBases where ServerName = @ServerName and DataBaseName = @n" + i + "), ''), " + (i + 1);
             c.Select(sql, names.Select((n, i) => ("n" + i, (object)n)).ToArray());
         }
 
@@ -285,17 +285,18 @@ namespace SqlServerStandIn
             c.Select("select * from Mail_Attach where CID = @CID and Batch = @Batch and (@Sequence = 0 or Sequence = @Sequence) order by Sequence, ID");
         }
 
-        /// <summary>Cls_GetServers (@LocalServerName, @Name): the servers (Name, Description); the stand-in is the one server, @Name or else @LocalServerName, with the description ReDescribeServer gave it.</summary>
+        /// <summary>Cls_GetServers (@LocalServerName, @Name): the servers (ID, Name, Description); the stand-in is the one server, @Name or else @LocalServerName (both empty: this computer's name), with the description ReDescribeServer gave it.</summary>
         [Proc("getservers")]
         static void GetServers(ProcContext c)
         {
             c.CheckUser();
-            c.Select("select coalesce(nullif(@Name, ''), @LocalServerName) as Name, ifnull((select Description from Servers where Name = coalesce(nullif(@Name, ''), @LocalServerName)), '') as Description");
+            const string Name = "coalesce(nullif(@Name, ''), nullif(@LocalServerName, ''), @Self)";
+            c.Select("select 1 as ID, " + Name + " as Name, ifnull((select Description from Servers where Name = " + Name + "), '') as Description", ("Self", Environment.MachineName));
         }
 
-        /// <summary>Cls_GetState (@ID): the states of an entry or a process step (ID, StateName, OFR, PSR).</summary>
+        /// <summary>Cls_GetState (@ID): the states of an entry or a process step (ID, StateName, OFR, PSR, Description).</summary>
         [Proc("GetState")]
-        static void GetState(ProcContext c) => c.Select("select ID, StateName, OFR, PSR from State order by ID");
+        static void GetState(ProcContext c) => c.Select("select ID, StateName, OFR, PSR, Description from State order by ID");
 
         /// <summary>Cls_GetRelaSele (@CID): the categories (ID, Subject) that entry @CID's relation (Rela "prefix#ID*info") can name.</summary>
         [Proc("GetRelaSele")]
@@ -495,7 +496,7 @@ namespace SqlServerStandIn
 
         /// <summary>
         /// Cls_GetProcessModel: process-mail template @PMID, or with @PMID 0 the templates (PMID, Subject, Tag, UID,
-        /// PMUID, Desc, Prop, UIDName who uses it, PMmName its author) that the operator may use (@Para 1: public, his
+        /// PMUID, Desc, Prop, UIDName who uses it, PMmName its author, CreateName the same for 295) that the operator may use (@Para 1: public, his
         /// own, his groups'), with @Para 5 also those he wrote (a system administrator: all).
         /// </summary>
         [Proc("GetProcessModel")]
@@ -505,7 +506,7 @@ namespace SqlServerStandIn
             string which = c.Long("PMID") != 0 ? "m.PMID = @PMID" : c.IsSysAdmin() && c.Long("Para") == 5 ? "1" :
                 "(m.UID in (0, @OperationUid) or m.UID in (select GroupUID from GroupMembers where MemberUID = @OperationUid)" + (c.Long("Para") == 5 ? " or m.PMUID = @OperationUid)" : ")");
             c.Select("select m.PMID, m.Subject, m.Tag, m.UID, m.PMUID, m.Sequence, m.\"Desc\", m.Prop, case when m.UID = 0 then '共享' else ifnull(u.CName, u.Name) end as UIDName, " +
-                     "ifnull(a.CName, a.Name) as PMmName from ProcessModel m left join Users u on u.UID = m.UID left join Users a on a.UID = m.PMUID where " + which + " order by m.Prop, m.PMID");
+                     "ifnull(a.CName, a.Name) as PMmName, ifnull(a.CName, a.Name) as CreateName from ProcessModel m left join Users u on u.UID = m.UID left join Users a on a.UID = m.PMUID where " + which + " order by m.Prop, m.PMID");
         }
 
         /// <summary>
@@ -533,13 +534,50 @@ namespace SqlServerStandIn
         /// <summary>Cls_GetGeog: the storage locations (GeogID, Zone, Description).</summary>
         [Proc("GetGeog")]
         static void GetGeog(ProcContext c) => c.Select("select GeogID, Zone, Description from Geog order by GeogID");
-            /// <summary>Cls_GetGroupMembers (085, 017, 138, 003 KQSystem.UserInfo; 077, 078, 175 their Tel): the members of group @GroupUid (Uid, Name, CName, Tel).</summary>
+            /// <summary>Cls_GetMailAgent (@CUID, @State): user @CUID's delegations in state @State (0: in force), newest first.</summary>
+        [Proc("GetMailAgent")]
+        static void GetMailAgent(ProcContext c)
+        {
+            c.CheckUser();
+            c.Select("select * from MailAgent where CUID = @CUID and State = @State order by ID desc");
+        }
+
+        /// <summary>
+        /// Cls_GetGroupMembers (@GroupUid): the members of group @GroupUid (users and groups, seq their order); 0 the groups
+        /// in no group, -1 the users in no group, 4096 the system administrators, -2 the groups the operator is in.
+        /// </summary>
         [Proc("GetGroupMembers")]
         static void GetGroupMembers(ProcContext c)
         {
             c.CheckUser();
-            c.Select("select UID as Uid, Name, CName, IsMember, Tel from Users where UID in (select MemberUID from GroupMembers where GroupUID = @GroupUid) order by CName");
+            string which;
+            switch (c.Long("GroupUid"))
+            {
+                case -2: which = "UID in (select GroupUID from GroupMembers where MemberUID = @OperationUid)"; break;
+                case 0: which = "IsMember = 1 and UID not in (select MemberUID from GroupMembers)"; break;
+                case -1: which = "IsMember = 0 and UID not in (select MemberUID from GroupMembers)"; break;
+                case 4096: which = "IsSysAdmin = 1"; break;
+                default: which = "UID in (select MemberUID from GroupMembers where GroupUID = @GroupUid)"; break;
+            }
+            c.Select("select " + UserColumns + ", UID as seq from Users where " + which + " order by CName");
         }
+
+        /// <summary>Cls_GetProcessMMailto: the steps of process model @PMID (@PMMID, when not 0, only that one).</summary>
+        [Proc("GetProcessMMailto")]
+        static void GetProcessMMailto(ProcContext c)
+        {
+            c.CheckUser();
+            c.Select("select * from ProcessMMailto where PMID = @PMID and (ifnull(@PMMID, 0) = 0 or PMMID = @PMMID) order by Sequence");
+        }
+
+        /// <summary>Cls_GetProcessTrace: the reminders of mail @CID's batch @Batch (of step @Sequence unless 0), oldest first.</summary>
+        [Proc("GetProcessTrace")]
+        static void GetProcessTrace(ProcContext c) =>
+            c.Select("select * from ProcessTrace where CID = @CID and Batch = @Batch and (@Sequence = 0 or Sequence = @Sequence) order by ID");
+
+        /// <summary>Cls_GetQuatatix_Sys (no operator): the system parameters (InfoName, InfoValue).</summary>
+        [Proc("GetQuatatix_Sys")]
+        static void GetQuatatix_Sys(ProcContext c) => c.Select("select SysPara as InfoName, SysValue as InfoValue from SysPara");
 
         /// <summary>
         /// Cls_GetUserAllRight (195): the rights on catalogue entries of user @UID, his own and those of the groups he is in
