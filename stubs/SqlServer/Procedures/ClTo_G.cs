@@ -24,8 +24,7 @@ namespace SqlServerStandIn
         /// <summary>
         /// Cls_GetUsers (@Mode, @Name): Name "MemberList" lists the members of group @Mode; else mode 0
         /// finds users and groups by login or display name, a LIKE pattern (all when @Name is empty), 1 all users
-        /// and groups with WorkerID (142's tree; no attendance number is kept here), 2 all users and groups, 4 the
-        /// groups; a larger @Mode is one user's id.
+        /// and groups with seq and WorkerID (142's tree, 196's search), 2 all users and groups, 4 the groups; a larger @Mode is one user's id.
         /// </summary>
         [Proc("GetUsers")]
         static void GetUsers(ProcContext c)
@@ -40,7 +39,7 @@ namespace SqlServerStandIn
             switch (c.Long("Mode"))
             {
                 case 0: c.Select(from + "where ifnull(@Name, '') = '' or Name like @Name or CName like @Name order by IsMember desc, CName"); break;
-                case 1: c.Select("select " + UserColumns + ", UID as seq, null as WorkerID from Users order by IsMember desc, CName"); break;
+                case 1: c.Select("select " + UserColumns + ", UID as seq, (select WorkerID from KQUserInfo k where k.UID = Users.UID) as WorkerID from Users order by IsMember desc, CName"); break;
                 case 2: c.Select(from + "order by IsMember desc, CName"); break;
                 case 4: c.Select(from + "where IsMember = 1 order by CName"); break;
                 default: c.Select(from + "where UID = @Mode"); break;
@@ -78,12 +77,14 @@ namespace SqlServerStandIn
         /// <summary>
         /// Cls_GetOrgCategory: the organisation tree, the organisations (Suffix '#OrgCategory', GDBH
         /// mireMexOrg) and the users' info boxes (GDBH mireMexUser, Owner the user), parents first;
-        /// @ID given, only what lies under entry @ID.
+        /// @ID given, only what lies under entry @ID. The desktop version (",###NETCS" after @Pslwd: 307 FileSavePro's
+        /// tree of a database) gets the top entries of the catalogue (PID 0).
         /// </summary>
         [Proc("getorgcategory")]
         static void GetOrgCategory(ProcContext c)
         {
             c.CheckUser();
+            if ((c.Str("Pslwd") ?? "").EndsWith(",###NETCS")) { c.Select("select * from Catalog where PID = 0 order by Tier_Sequence, ID"); return; }
             c.Select((c.Has("ID") ? Tree : "with tree(ID) as (select ID from Catalog) ") +
                      "select * from Catalog where (Suffix = '#OrgCategory' or GDBH in ('mireMexOrg', 'mireMexUser')) and ID in (select ID from tree) and (@ID is null or ID <> @ID) " +
                      "order by PID, Tier_Sequence, ID", ("Node", c["ID"]));
