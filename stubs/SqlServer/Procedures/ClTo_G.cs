@@ -58,7 +58,7 @@ namespace SqlServerStandIn
             long box = Convert.ToInt64(c.Scalar("select ifnull(min(ID), 0) from Catalog where GDBH = 'mireMexUser' and Owner = @UID"));
             var sums = c.Query(Tree + "select count(case when ifnull(Suffix, '') like '#%' then 1 end), count(case when ifnull(Suffix, '') not like '#%' then 1 end), " +
                                "ifnull(sum(case when ifnull(Suffix, '') not like '#%' then Size end), 0) from Catalog where ID in (select ID from tree) and ID <> @Node", ("Node", box)).Rows[0];
-            c.Select("select UID, Name as UserName, CName as UserCName, xingbie, GZDW, SZBM, DRZW, DWDZ, YDDH, Tel, Email, Address, Zip, Description, " +
+            c.Select("select UID, Name as UserName, CName as UserCName, xingbie, GZDW, SZBM, DRZW, DWDZ, YDDH, Tel, Email, Address, Zip, Description, JTDH, BGDH, DWYB, JTDZ, JTYB, SFZ, BirthDay, " +
                      "@Box as CID, @Folders as CategoryCounts, @Files as filecount, @Size as Size, null as AllowSize from Users where UID = @UID",
                      ("Box", box), ("Folders", sums[0]), ("Files", sums[1]), ("Size", sums[2]));
         }

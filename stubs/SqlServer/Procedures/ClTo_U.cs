@@ -251,5 +251,24 @@ namespace SqlServerStandIn
                    "Pslwd = ifnull(@UserPslwd, Pslwd) where UID = @Uid");
             c.Select("select " + ClTo_G.UserColumns + " from Users where UID = @Uid");
         }
+
+        /// <summary>
+        /// Cls_UpdateRegUserInfo (135): the registration details of the user that @Pslwd names after ",#$#" (else the
+        /// operator's own), by himself or a system administrator: display name, phones, employer, department, addresses,
+        /// sex, birthday. Gives his row.
+        /// </summary>
+        [Proc("UpdateUserUseInfo")]
+        static void UpdateUserUseInfo(ProcContext c)
+        {
+            c.CheckUser();
+            string pslwd = c.Str("Pslwd") ?? "";
+            int at = pslwd.IndexOf(",#$#", System.StringComparison.Ordinal);
+            long uid = at < 0 ? c.Long("OperationUid") : long.Parse(pslwd.Substring(at + 4));
+            if (uid != c.Long("OperationUid") && !c.IsSysAdmin()) throw c.Raise("没有修改此用户资料的权限");
+            c.Exec("update Users set CName = @UserCName, Email = @Email, SFZ = @SFZ, BGDH = @BGDH, JTDH = @JTDH, YDDH = @YDDH, GZDW = @GZDW, DWDZ = @DWDZ, " +
+                   "DWYB = @DWYB, SZBM = @SZBM, DRZW = @DRZW, JTDZ = @JTDZ, JTYB = @JTYB, Description = @Description, xingbie = @XingBie, BirthDay = @BirthDay where UID = @Who",
+                   ("Who", uid));
+            c.Select("select " + ClTo_G.UserColumns + " from Users where UID = @Who", ("Who", uid));
+        }
     }
 }
