@@ -5,7 +5,7 @@ Imports ZaltaTro.ClTo_I
 Imports ZaltaTro.ClToMod.ClsAcNew
 Imports Ajax
 
-Partial Class UserManager_usrList4
+Partial Public Class UserManager_usrList4
     Inherits System.Web.UI.Page
 
     Dim users As New Cls_IsUserName
@@ -219,8 +219,8 @@ StepReturn:
         DB_cn.Close()
     End Sub
 
-    Public Function gGrpMemsYDDH(ByVal uid, ByVal uname, ByVal yddh, _
-                                 ByVal isgm, _
+    Public Function gGrpMemsYDDH(ByVal uid As Object, ByVal uname As Object, ByVal yddh As Object, _
+                                 ByVal isgm As Object, _
                                  ByRef gur As Cls_GetUsers, _
                                  ByRef tempdbcon As SqlConnection) As String
         Dim returnms As String

@@ -160,6 +160,27 @@ namespace Web.Tests
             return With(cn => (byte[])new SqlCommand("select ConTent from Mail_Attach where CID = @CID and Batch = 1 and Sequence = @Sequence", cn) { Parameters = { new SqlParameter("@CID", mail), new SqlParameter("@Sequence", sequence) } }.ExecuteScalar());
         }
 
+        /// <summary>The users and groups GetUsers gives as the administrator asks: mode 0 by name, a group's members by its UID and "MemberList".</summary>
+        public static DataTable Users(int mode, string name)
+        {
+            var get = new Cls_GetUsers { OperationUid = Admin, Password = Hash("admin"), Mode = mode, Name = name };
+            return With(cn => get.GetUsers(ref cn));
+        }
+
+        /// <summary>Adds a user (login "t" and a new name, display name cname, telephone tel) as the administrator does; gives his UID.</summary>
+        public static int AddUser(string cname, string tel)
+        {
+            var add = new Cls_AddUser { OperationUid = Admin, Password = Hash("admin"), UidMode = "0", Name = "t" + Guid.NewGuid().ToString("N").Substring(0, 8), CName = cname, Tel = tel };
+            return Convert.ToInt32(With(cn => add.AddUser(ref cn)).Rows[0]["UID"]);
+        }
+
+        /// <summary>Gives user or group uid the right bits on entry cid, as the rights page does.</summary>
+        public static int AddRight(long cid, int uid, int right)
+        {
+            var add = new Cls_AddUserRight { OperationUid = Admin, Password = Hash("admin"), ID = cid, Uid = uid, Slrole = right };
+            return With(cn => add.AddUserRight(ref cn));
+        }
+
         /// <summary>Sets a system parameter as the administrator does; the value it had comes back when the result is disposed.</summary>
         public static IDisposable SysPara(string name, string value)
         {
