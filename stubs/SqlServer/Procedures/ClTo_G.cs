@@ -23,14 +23,14 @@ namespace SqlServerStandIn
 
         /// <summary>
         /// Cls_GetUsers (@Mode, @Name): Name "MemberList" lists the members of group @Mode; else mode 0
-        /// finds users and groups by login or display name, a LIKE pattern (all when @Name is empty), 1 all users
-        /// and groups with seq and WorkerID (142's tree, 196's search), 2 all users and groups, 4 the groups; a larger @Mode is one user's id.
+        /// finds users and groups by login or display name, a LIKE pattern (all when @Name is empty), 1 and 2 all users
+        /// and groups, 4 the groups; a larger @Mode is one user's id. Each row has seq (its order) and the attendance WorkerID (142's tree, 196's search).
         /// </summary>
         [Proc("GetUsers")]
         static void GetUsers(ProcContext c)
         {
             c.CheckUser();
-            string from = "select " + UserColumns + " from Users ";
+            string from = "select " + UserColumns + ", UID as seq, (select WorkerID from KQUserInfo k where k.UID = Users.UID) as WorkerID from Users ";
             if (string.Equals(c.Str("Name"), "MemberList", StringComparison.OrdinalIgnoreCase))
             {
                 c.Select(from + "where UID in (select MemberUID from GroupMembers where GroupUID = @Mode) order by IsMember desc, CName");
@@ -39,7 +39,7 @@ namespace SqlServerStandIn
             switch (c.Long("Mode"))
             {
                 case 0: c.Select(from + "where ifnull(@Name, '') = '' or Name like @Name or CName like @Name order by IsMember desc, CName"); break;
-                case 1: c.Select("select " + UserColumns + ", UID as seq, (select WorkerID from KQUserInfo k where k.UID = Users.UID) as WorkerID from Users order by IsMember desc, CName"); break;
+                case 1:
                 case 2: c.Select(from + "order by IsMember desc, CName"); break;
                 case 4: c.Select(from + "where IsMember = 1 order by CName"); break;
                 default: c.Select(from + "where UID = @Mode"); break;
