@@ -5,6 +5,7 @@ Imports ZaltaTro.ClTo_A
 Imports ZaltaTro
 Imports BraneRa
 
+Namespace ASClass
 Partial Public Class AddFile_Services
 
     Private _SerCon As New ServerCon
@@ -73,3 +74,4 @@ Partial Public Class AddFile_Services
         End If
     End Sub
 End Class
+End Namespace

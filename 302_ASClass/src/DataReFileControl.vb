@@ -1,6 +1,7 @@
 Imports System.Text
 Imports System.Web.UI
 Imports System.Web.UI.HtmlControls
+Namespace ASClass
 ''' <summary>
 ''' 输出文件列表
 ''' </summary>
@@ -128,3 +129,4 @@ Public Class DataReFileControl
         End If
     End Function
 End Class
+End Namespace

@@ -1,3 +1,4 @@
+Namespace ASClass
 Public Class GetPath
     Public Function Get_Path(ByVal CID As Long) As String
         Dim GetP As New ZaltaTro.ClTo_G.Cls_GetAllPath
@@ -26,3 +27,4 @@ Public Class GetPath
         Return strPath
     End Function
 End Class
+End Namespace

@@ -15,6 +15,7 @@ Imports System.Web
 Imports ValviTra.ClassTo_F
 Imports BraneRa.ClassTo_F
 
+Namespace ASClass
 <System.Web.Services.WebService(Namespace:="http://www.archive-service.example/")> _
 <System.Web.Services.WebServiceBinding(ConformsTo:=WsiProfiles.BasicProfile1_1)> _
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
@@ -811,3 +812,4 @@ Public Class SerZaltatro
 #End Region
 
 End Class
+End Namespace

@@ -9,6 +9,7 @@ Imports System.IO
 Imports System.Web.Hosting
 Imports ZaltaTro.ClToMod
 
+Namespace ASClass
 <System.Web.Services.WebService(Namespace:="http://tempuri.org/")> _
 <System.Web.Services.WebServiceBinding(ConformsTo:=WsiProfiles.BasicProfile1_1)> _
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
@@ -133,3 +134,4 @@ Public Class SilverlightService
     End Class
 
 End Class
+End Namespace

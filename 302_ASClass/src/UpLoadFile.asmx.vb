@@ -4,6 +4,7 @@ Imports System.ComponentModel
 Imports System.IO
 Imports System.Web.HttpContext
 
+Namespace ASClass
 <System.Web.Services.WebService(Namespace:="UpLoadClass")> _
 <System.Web.Services.WebServiceBinding(ConformsTo:=WsiProfiles.BasicProfile1_1)> _
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
@@ -193,3 +194,4 @@ Public Class ServerCon
 
     End Function
 End Class
+End Namespace

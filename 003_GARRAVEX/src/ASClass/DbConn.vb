@@ -77,6 +77,18 @@ Public Class DbConn
         Return RV
     End Function
 
+    ''' <summary>
+    ''' The guest's UID in database Db of server Sv (302's GetPath).
+    ''' </summary>
+    Public Shared Function UID(ByVal Sv As String, ByVal Db As String) As Integer
+        Dim userpass As New ClTo_I.Cls_IsUserName
+        userpass.UserName = UserName
+        userpass.Password = UserPsw
+        Dim sqlc As SqlConnection = GetConn(Sv, Db)
+        UID = userpass.IsUserName(sqlc)
+        sqlc.Close()
+    End Function
+
     Private Shared Function GetValue(ByVal ValueName As String) As String
 
         If System.Web.HttpContext.Current.Application(ValueName) = Nothing Then

@@ -7,6 +7,26 @@ Namespace ASClass
 ''' is returned.
 ''' </summary>
 Public Class GetSysPara
+    Private _svName As String
+    Private _dbName As String
+    Public Sub New()
+    End Sub
+    Public Sub New(ByVal sv As String, ByVal db As String)
+        _svName = sv
+        _dbName = db
+    End Sub
+    ''' <summary>
+    ''' A parameter of the database given to New (302's DataReFileControl: an attribute QuatatixSys:name).
+    ''' </summary>
+    Public Function a(ByVal SysPara As String) As String
+        Dim Cls_GetSysPara As New ZaltaTro.ClTo_G.Cls_GetSysPara
+        Cls_GetSysPara.OperationUid = DbConn.UID(_svName, _dbName)
+        Cls_GetSysPara.Password = DbConn.UserPsw
+        Cls_GetSysPara.SysPara = SysPara
+        Dim tmpConn As SqlConnection = DbConn.GetConn(_svName, _dbName)
+        a = Cls_GetSysPara.GetSysPara(tmpConn)
+        tmpConn.Close()
+    End Function
     Public Function GetSysPara(ByVal SysPara As String) As String
         'create class instance.
         Dim Cls_GetSysPara As New ZaltaTro.ClTo_G.Cls_GetSysPara

@@ -237,5 +237,16 @@ namespace SqlServerStandIn
                    "values (@CID, @MailID, @Batch, @Sequence, @At, @Mode, @Process, @CNameR, @CNameT, @SMSPhone, @Description)", ("At", DateOf(c.Str("PSDate"))));
             c.Select("select * from ProcessTrace where ID = @New", ("New", c.LastId()));
         }
+        /// <summary>
+        /// Cls_AddFileTemp (@ID, @Size, @Suffix, @Batch, @Temp): the filetemp row, empty, for the operator, that a file's
+        /// content sent in blocks (SerZaltatro upDataFile) fills; a row left from before goes. Gives the row count.
+        /// </summary>
+        [Proc("AddFileTemp")]
+        static void AddFileTemp(ProcContext c)
+        {
+            c.CheckUser();
+            c.Exec("delete from filetemp where id = @ID and Batch = @Batch");
+            c.Count(c.Exec("insert into filetemp (id, uid, size, Suffix, Batch, Temp, content) values (@ID, @OperationUid, @Size, @Suffix, @Batch, @Temp, x'')"));
+        }
     }
 }

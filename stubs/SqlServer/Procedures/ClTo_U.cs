@@ -236,5 +236,21 @@ namespace SqlServerStandIn
                            "Officer = @Officer, IsAnswer = @IsAnswer, Days = @Days, Description = @Description, UID = ifnull(@UID, UID), SMS = ifnull(@SMS, SMS), " +
                            "Mphone = @Mphone, ProcessDesc = @ProcessDesc where MailID = @MailID"));
         }
+
+        /// <summary>
+        /// Cls_UpdateFileTempContent (@ID, @Suffix, @Batch, @Temp, @block): the block goes on at the end of the content of
+        /// filetemp's row @ID/@Batch (AddFileTemp's). Gives the row count, 0 when there is no such row.
+        /// </summary>
+        [Proc("UpdateFileTempContent")]
+        static void UpdateFileTempContent(ProcContext c)
+        {
+            c.CheckUser();
+            var had = c.Scalar("select content from filetemp where id = @ID and Batch = @Batch") as byte[] ?? new byte[0];
+            var block = c["block"] as byte[] ?? new byte[0];
+            var all = new byte[had.Length + block.Length];
+            had.CopyTo(all, 0);
+            block.CopyTo(all, had.Length);
+            c.Count(c.Exec("update filetemp set content = @All, Suffix = @Suffix, Temp = @Temp where id = @ID and Batch = @Batch", ("All", all)));
+        }
     }
 }
