@@ -153,9 +153,9 @@ namespace SqlServerStandIn
             else c.Select(steps + "where CID = @CID and (@Batch is null or Batch = @Batch) order by Batch, Sequence, MailID");
         }
 
-        /// <summary>Cls_GetSysPara: @sysPara gives @sysValue (NULL when it is not set).</summary>
+        /// <summary>Cls_GetSysPara: @sysPara gives @sysValue ('' when it is not set: ZaltaTro's callers read NULL as that, BraneRa's can't read NULL).</summary>
         [Proc("GetSysPara")]
-        static void GetSysPara(ProcContext c) => c.Out("sysValue", c.Scalar("select SysValue from SysPara where SysPara = @sysPara"));
+        static void GetSysPara(ProcContext c) => c.Out("sysValue", c.Scalar("select ifnull((select SysValue from SysPara where SysPara = @sysPara), '')"));
 
         /// <summary>
         /// Cls_GetRight: @ID (a catalog entry) gives @RightCode, the right bits of the user and of the
