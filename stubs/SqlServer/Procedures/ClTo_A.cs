@@ -250,5 +250,16 @@ namespace SqlServerStandIn
                                                  "select count(*) from up where UID = cast(@MemberUid as integer)")) > 0;
             c.Count(!c.IsSysAdmin() || loop ? 0 : c.Exec("insert or ignore into GroupMembers (GroupUID, MemberUID) values (@GroupUid, @MemberUid)"));
         }
+        /// <summary>
+        /// Cls_AddFileTemp (@ID, @Size, @Suffix, @Batch, @Temp): the filetemp row, empty, for the operator, that a file's
+        /// content sent in blocks (SerZaltatro upDataFile) fills; a row left from before goes. Gives the row count.
+        /// </summary>
+        [Proc("AddFileTemp")]
+        static void AddFileTemp(ProcContext c)
+        {
+            c.CheckUser();
+            c.Exec("delete from filetemp where id = @ID and Batch = @Batch");
+            c.Count(c.Exec("insert into filetemp (id, uid, size, Suffix, Batch, Temp, content) values (@ID, @OperationUid, @Size, @Suffix, @Batch, @Temp, x'')"));
+        }
     }
 }
