@@ -4,9 +4,9 @@ Module ModStart
     '-----------------------------------------------------------------------------------------------
     ' mainModule - Setup program
     '-----------------------------------------------------------------------------------------------
-    Declare  Function ShellExecute Lib "shell32.dll" Alias "ShellExecuteA" (ByVal hwnd As Integer, ByVal lpOperation As String, ByVal lpFile As String, ByVal lpParameters As String, ByVal lpDirectory As String, ByVal nShowCmd As Integer) As Integer
+    Declare  Function ShellExecute Lib "shell32.dll" Alias "ShellExecuteA" (ByVal hwnd As Integer, <System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.LPStr)> ByVal lpOperation As String, <System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.LPStr)> ByVal lpFile As String, <System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.LPStr)> ByVal lpParameters As String, <System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.LPStr)> ByVal lpDirectory As String, ByVal nShowCmd As Integer) As Integer
     Public Const SW_SHOWNORMAL As Short = 1
-    Private Declare Function CreateProcessA Lib "kernel32" (ByVal lpApplicationName As Integer, ByVal lpCommandLine As String, ByVal lpProcessAttributes As Integer, ByVal lpThreadAttributes As Integer, ByVal bInheritHandles As Integer, ByVal dwCreationFlags As Integer, ByVal lpEnvironment As Integer, ByVal lpCurrentDirectory As Integer, ByRef lpStartupInfo As STARTUPINFO, ByRef lpProcessInformation As PROCESS_INFORMATION) As Integer
+    Private Declare Function CreateProcessA Lib "kernel32" (ByVal lpApplicationName As Integer, <System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.LPStr)> ByVal lpCommandLine As String, ByVal lpProcessAttributes As Integer, ByVal lpThreadAttributes As Integer, ByVal bInheritHandles As Integer, ByVal dwCreationFlags As Integer, ByVal lpEnvironment As Integer, ByVal lpCurrentDirectory As Integer, ByRef lpStartupInfo As STARTUPINFO, ByRef lpProcessInformation As PROCESS_INFORMATION) As Integer
 	Public Declare Function MsgWaitForMultipleObjects Lib "user32" (ByVal nCount As Integer, ByRef pHandles As Integer, ByVal fWaitAll As Integer, ByVal dwMilliseconds As Integer, ByVal dwWakeMask As Integer) As Integer
 	Private Declare Function CloseHandle Lib "kernel32" (ByVal hObject As Integer) As Integer
 	Public Declare Sub Sleep Lib "kernel32"  (ByVal dwMilliseconds As Integer)
@@ -25,7 +25,7 @@ Module ModStart
 	Declare  Function IsWindow Lib "user32" (ByVal hwnd As Integer) As Integer
 	Declare  Function OpenProcess Lib "kernel32" (ByVal dwDesiredAccess As Integer, ByVal bInheritHandle As Integer, ByVal dwProcessId As Integer) As Integer
 	Declare  Function WaitForSingleObject Lib "kernel32" (ByVal hHandle As Integer, ByVal dwMilliseconds As Integer) As Integer
-	Declare  Function FindWindow Lib "user32" Alias "FindWindowA" (ByVal lpClassName As String, ByVal lpWindowName As String) As Integer
+	Declare  Function FindWindow Lib "user32" Alias "FindWindowA" (<System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.LPStr)> ByVal lpClassName As String, <System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.LPStr)> ByVal lpWindowName As String) As Integer
 	Public Const NORMAL_PRIORITY_CLASS As Short = &H20
 	Public Structure PROCESS_INFORMATION
 		Dim hProcess As Integer
@@ -98,10 +98,10 @@ Module ModStart
 		ret = CreateProcessA(0, cmdline, 0, 0, 1, NORMAL_PRIORITY_CLASS, 0, 0, start, proc)
 
 		' Wait for the shelled application to finish:
-		Dim Delay As Integer
+		Dim Delay As Integer = 100
 		Dim Timer As Integer = 0
 		Do 
-			' Delay is never assigned, so it stays 0 and each call only polls without blocking.
+			' Each call waits up to Delay milliseconds for the process.
 			' The wake mask is also 0, so only the process handle is tested, and a result of 0
 			' means the process has exited.
 			ret = MsgWaitForMultipleObjects(1, proc.hProcess, 0, Delay, sa Or sd)
@@ -111,8 +111,7 @@ Module ModStart
 			End If
 			' Lets the form keep handling messages between polls.
 			System.Windows.Forms.Application.DoEvents()
-			' Timer counts loop passes, not time. The loop has no sleep, so how long 99999 passes
-			' takes depends on the machine.
+			' Timer counts loop passes: 99999 passes of up to Delay milliseconds.
 			If Timer = 99999 Then
 				' Try to close the process:
 				CloseHandle(proc.hProcess)

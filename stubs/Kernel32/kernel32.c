@@ -1,5 +1,6 @@
 /* Stand-in for the INI-file functions of Windows' kernel32.dll (GetPrivateProfileStringA,
- * WritePrivateProfileStringA), which the program declares with `Declare ... Lib "kernel32"` and
+ * WritePrivateProfileStringA) and the process functions of 263_runInst (CreateProcessA, CloseHandle,
+ * Sleep; see below), which the program declares with `Declare ... Lib "kernel32"` and
  * [DllImport("kernel32")]. Built to libkernel32.so, which Mono loads for "kernel32".
  * Strings are Mono's Ansi marshalling: UTF-8. Paths come with backslashes: '\' is read as '/'.
  * Sections and keys are matched case-insensitively; values are trimmed and lose enclosing quotes.
@@ -207,4 +208,53 @@ done:
     free(path);
     free(text);
     return ok;
+}
+
+/* CreateProcessA, CloseHandle and Sleep, as 263_runInst's ExecCmd calls them: the command line is
+ * split as Windows does (spaces, double quotes group), '\' read as '/', and its program, a path or a
+ * name on the PATH, started (posix_spawnp). The process handle is the child's pid, which user32's
+ * MsgWaitForMultipleObjects waits for. A program not found gives 0 (failure) and no handle. */
+#include <spawn.h>
+#include <unistd.h>
+extern char **environ;
+
+typedef struct { int hProcess, hThread, dwProcessId, dwThreadID; } PROCESS_INFORMATION;
+
+int CreateProcessA(int app, const char *cmdline, int pa, int ta, int inherit, int flags, int env,
+                   int dir, void *startup, PROCESS_INFORMATION *pi)
+{
+    char *line = unix_path(cmdline), *argv[64], *p = line, *out;
+    int argc = 0, quoted;
+    pid_t pid;
+    memset(pi, 0, sizeof *pi);
+    while (*p && argc < 63) {
+        while (*p == ' ' || *p == '\t') p++;
+        if (!*p) break;
+        argv[argc++] = out = p;
+        for (quoted = 0; *p && (quoted || (*p != ' ' && *p != '\t')); p++) {
+            if (*p == '"') quoted = !quoted;
+            else *out++ = *p;
+        }
+        if (*p) p++;
+        *out = 0;
+    }
+    argv[argc] = NULL;
+    if (argc == 0 || posix_spawnp(&pid, argv[0], NULL, NULL, argv, environ) != 0) {
+        free(line);
+        return 0;
+    }
+    free(line);
+    pi->hProcess = pi->dwProcessId = pid;
+    return 1;
+}
+
+int CloseHandle(int handle)
+{
+    (void)handle;
+    return 1;
+}
+
+void Sleep(int ms)
+{
+    usleep((useconds_t)ms * 1000);
 }

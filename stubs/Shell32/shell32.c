@@ -1,4 +1,5 @@
-/* Stand-in for shell32.dll (Windows shell), only the function the program calls: SHGetFileInfoA,
+/* Stand-in for shell32.dll (Windows shell), only the functions the program calls: ShellExecuteA (below,
+ * 263_runInst's first installer) and SHGetFileInfoA,
  * from BraneRa's AToMod.GetIcon (the icon of a file type, shown in DocTo3Hmisweb's list) and ZaltaTro's
  * ClToMod.GetIcon (the file-type icons that the site's lists show, GARRAVEX.ICO.GetCreat).
  * Mono loads it as libshell32.so for the unchanged Declare. There is no Windows shell here, so
@@ -66,4 +67,26 @@ int SHGetFileInfoA(const char *path, unsigned int attributes, SHFILEINFOA *psfi,
     memcpy(low, bmp, n);
     psfi->hIcon = (int)(long)low;
     return 1;
+}
+
+/* ShellExecuteA, as 263_runInst starts its first installer: the file ('\' read as '/') is run
+ * with its parameters (split at spaces); more than 32 when it started, else SE_ERR_FNF (2). */
+#include <spawn.h>
+#include <stdlib.h>
+extern char **environ;
+
+int ShellExecuteA(int hwnd, const char *op, const char *file, const char *params, const char *dir, int show)
+{
+    char *path = strdup(file), *args = strdup(params ? params : ""), *argv[32], *c;
+    int argc = 1, ok;
+    pid_t pid;
+    (void)hwnd; (void)op; (void)dir; (void)show;
+    for (c = path; *c; c++) if (*c == '\\') *c = '/';
+    argv[0] = path;
+    for (c = strtok(args, " "); c && argc < 31; c = strtok(NULL, " ")) argv[argc++] = c;
+    argv[argc] = NULL;
+    ok = posix_spawnp(&pid, path, NULL, NULL, argv, environ) == 0;
+    free(path);
+    free(args);
+    return ok ? 42 : 2;
 }
