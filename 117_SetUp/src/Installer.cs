@@ -71,7 +71,7 @@ namespace SetUp
             WritePrivateProfileStringw("ver", "ProjectsName", tempProjectsName, Initpath);
 
 
-            StreamWriter streamWriter = new StreamWriter(LogicDir + "\\MisRight.bat", false, System.Text.Encoding.GetEncoding("GB2312"));
+            StreamWriter streamWriter = new StreamWriter(Path.Combine(LogicDir, "MisRight.bat"), false, System.Text.Encoding.GetEncoding("GB2312"));
             streamWriter.WriteLine("cscript.exe XCACLS.vbs \"" + LogicDir + "FileTemp\" /E /g Everyone:F /F /S /T");
             streamWriter.WriteLine("cscript.exe XCACLS.vbs \"" + LogicDir + "ErrLog\" /E /g Everyone:F /F /S /T");
             streamWriter.WriteLine("cscript.exe XCACLS.vbs \"" + LogicDir + "MailXML\" /E /g Everyone:F /F /S /T");
@@ -90,10 +90,10 @@ namespace SetUp
             streamWriter.Close();
             //自动运行修改权限及iis所需文件,从安装目录中得到。bat  
             Process p = new Process();//声明进程实例  
-            p = Process.Start(LogicDir + "\\MisRight.bat");
+            p = Process.Start(Path.Combine(LogicDir, "MisRight.bat"));
 
             //创建桌面快捷方式-默认网络版  
-            StreamWriter s2 = new FileInfo(Environment.GetFolderPath(Environment.SpecialFolder.Desktop) + "\\3Hmisweb.url").CreateText();
+            StreamWriter s2 = new FileInfo(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Desktop), "3Hmisweb.url")).CreateText();
             s2.WriteLine("[InternetShortcut]");
             s2.WriteLine("URL=http://localhost/" + VitualDir);
             s2.Flush();
