@@ -33,7 +33,11 @@ Public Class Cert
                 pvData = System.Runtime.InteropServices.Marshal.AllocHGlobal(CInt(pvDataLen))
                 If WIN32.CertGetCertificateContextProperty(iptr, WIN32.CERT_KEY_PROV_INFO_PROP_ID, pvData, pvDataLen) Then
                     keyprov = DirectCast(System.Runtime.InteropServices.Marshal.PtrToStructure(pvData, GetType(WIN32.CRYPT_KEY_PROV_INFO)), WIN32.CRYPT_KEY_PROV_INFO)
-                    Dim cert As X509Certificate = New X509Certificate(iptr)
+                    ' Mono's X509Certificate takes no native handle: the certificate is made from the context's
+                    ' encoded bytes (CERT_CONTEXT pbCertEncoded, cbCertEncoded).
+                    Dim encoded(System.Runtime.InteropServices.Marshal.ReadInt32(iptr, 2 * IntPtr.Size) - 1) As Byte
+                    System.Runtime.InteropServices.Marshal.Copy(System.Runtime.InteropServices.Marshal.ReadIntPtr(iptr, IntPtr.Size), encoded, 0, encoded.Length)
+                    Dim cert As X509Certificate = New X509Certificate(encoded)
                     x509certlist.Add(cert)
                 End If
                 System.Runtime.InteropServices.Marshal.FreeHGlobal(pvData)
