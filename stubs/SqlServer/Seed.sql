@@ -35,3 +35,10 @@ UPDATE State SET OFR = 3 WHERE StateName = '提交';
 INSERT INTO Emergency (ID, Emergency) VALUES (1, '一般'), (2, '急件'), (3, '特急');
 -- The types a new file offers (332; ".txt" chosen first).
 INSERT INTO filetemplates (Suffix, Description) VALUES ('.txt', '文本'), ('.htm', '网页'), ('.doc', 'Word'), ('.xls', 'Excel');
+-- The kinds of attendance (KQJia), named as 104 names them: of a work-time plan (Category 50), of leave (200); 271's
+-- month report counts 51, 53, 55, 200 as time off in lieu and 230 as annual leave.
+INSERT INTO KQJia (Jia, JiaName, Category) VALUES (50, '正常', 50), (51, '调班加班', 50), (52, '调班补休', 50), (53, '调休', 50), (55, '倒休', 50),
+    (200, '休假（补休）', 200), (201, '公假', 200), (202, '工伤假', 200), (203, '事假', 200), (204, '有薪病假', 200), (205, '长病假', 200),
+    (220, '婚嫁', 200), (221, '探亲假', 200), (222, '丧假', 200), (223, '产假', 200), (224, '计划生育假', 200), (225, '佳节假', 200), (230, '年假', 200);
+-- The hours of a working day (271's month report counts days by them).
+INSERT INTO SysPara (SysPara, SysValue, Description) VALUES ('DWhours', '8', '每日工时');

@@ -55,7 +55,7 @@ namespace Web.Tests
             using (var cn = new SqlConnection("Data Source=127.0.0.1,1433;uid=sa;pwd=sa;Initial Catalog=quatatix"))
             {
                 cn.Open();
-                var cmd = new SqlCommand("insert into KQWorkTimeInfo (UID, WorkDate, Part, Whour, StartTime1, EndTime1, StartTime2, EndTime2) values (@UID, @Day, @Part, 8, @S1, @E1, @S2, @E2)", cn);
+                var cmd = new SqlCommand("insert into KQWorkTimeInfo (UID, WorkDate, WName, Part, KQType, Whour, PlanHour, OHour, VHour, StartTime1, EndTime1, StartTime2, EndTime2) values (@UID, @Day, '白班', @Part, 0, 8, 8, 0, 0, @S1, @E1, @S2, @E2)", cn);
                 cmd.Parameters.AddWithValue("@UID", uid);
                 cmd.Parameters.AddWithValue("@Day", times[0].Date);
                 cmd.Parameters.AddWithValue("@Part", times.Length / 2);

@@ -30,7 +30,7 @@ namespace Web.Tests
         public void ADayWithoutAPlanGetsAnEmptyOne()
         {
             int uid = Data.Register("pw", out string name);
-            StringAssert.Contains("当日工时?小时", Site.Text(Admin().Get("/QKSystem/DateInfo_Edit.aspx?XUID=" + uid)));
+            StringAssert.Contains("当日工时0小时", Site.Text(Admin().Get("/QKSystem/DateInfo_Edit.aspx?XUID=" + uid)));
         }
 
         [Test]
