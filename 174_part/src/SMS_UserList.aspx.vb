@@ -18,7 +18,7 @@ Public Class SMS_UserList
         Dim sqlcon As SqlClient.SqlConnection = AuthCon.U_GetSqlDBconn() '打开连接
         Dim TopUid As String
         If Request.QueryString("Type") = "Public" Then
-            TopUid = GARRAVEX.Common.ClsPub.getSysP(sqlcon, "PublicAddressbook")
+            TopUid = ClsPub.getSysP(sqlcon, "PublicAddressbook")
             ' A missing or empty setting makes the tree start at root 0.
             If TopUid = "" Or TopUid Is Nothing Then
                 TopUid = 0
@@ -26,7 +26,7 @@ Public Class SMS_UserList
                 TopUid = CInt(TopUid)
             End If
         Else
-            TopUid = GARRAVEX.Common.ClsPub.getSysP(sqlcon, "gMyTXL" & AuthCon.UserUID)
+            TopUid = ClsPub.getSysP(sqlcon, "gMyTXL" & AuthCon.UserUID)
             If TopUid = "" Or TopUid Is Nothing Then
                 TopUid = 0
             Else

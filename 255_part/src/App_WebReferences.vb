@@ -153,7 +153,7 @@ Public Class TWInfoManagement_SMSSend
         Dim PageHtml As String = String.Empty
         ' '分页
         Dim TW_SMSnew As New TW_SMS_GetPageData
-        Dim pagedata As PageDate = TW_SMSnew.Get_PageData(Status, PageSize, PageIndex)
+        Dim pagedata As ASClass.Struct.PageDate = TW_SMSnew.Get_PageData(Status, PageSize, PageIndex)
         '页面
         Dim SendList As SMSViewManager(Of TWInfoManagement_SMSSendList) = New SMSViewManager(Of TWInfoManagement_SMSSendList)
         Dim SendListU As TWInfoManagement_SMSSendList = SendList.LoadViewControl("~/TWInfoManagement/SMSSendList.ascx")
@@ -236,7 +236,7 @@ End Class
 
 '分页
 Public Class TW_SMS_GetPageData
-    Function Get_PageData(ByVal Status As Integer, ByVal PageSize As Integer, ByVal PageIndex As Integer) As PageDate
+    Function Get_PageData(ByVal Status As Integer, ByVal PageSize As Integer, ByVal PageIndex As Integer) As ASClass.Struct.PageDate
         Dim GARRAVEX As Global.GARRAVEX.UserConn.UserConn = New Global.GARRAVEX.UserConn.UserConn
         Dim conn As SqlClient.SqlConnection
         conn = GARRAVEX.GetSqlDBconn
@@ -257,7 +257,7 @@ Public Class TW_SMS_GetPageData
         Return Get_PageData(newtable, PageSize, PageIndex)
     End Function
 
-    Function Get_PageData(ByVal Dt As Data.DataTable, ByVal PageSize As Integer, ByVal PageIndex As Integer) As PageDate
+    Function Get_PageData(ByVal Dt As Data.DataTable, ByVal PageSize As Integer, ByVal PageIndex As Integer) As ASClass.Struct.PageDate
         Dt = Format(Dt)
         Dim DataCount As Integer = Dt.Rows.Count            '总记录数
         ' PageSize must be positive. For example, 45 rows with size 20 give 2 pages, plus 1 for
@@ -272,7 +272,7 @@ Public Class TW_SMS_GetPageData
         ' Bounds are Short, so Convert.ToInt16 throws once a bound passes 32767.
         Dim FromNO As Short = Get_From(Index_Page, PageSize)
         Dim ToNo As Short = Get_To(Index_Page, PageSize, DataCount)
-        Return New PageDate With {.DataCount = DataCount, .PageCount = PageCount, .Date_Table = Get_PageData(Dt, FromNO, ToNo), .PageIndex = Index_Page}
+        Return New ASClass.Struct.PageDate With {.DataCount = DataCount, .PageCount = PageCount, .Date_Table = Get_PageData(Dt, FromNO, ToNo), .PageIndex = Index_Page}
     End Function
 
     '-----------获取数据
