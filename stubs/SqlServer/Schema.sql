@@ -270,3 +270,13 @@ CREATE TABLE IF NOT EXISTS GeogMapPoint (
 CREATE TABLE IF NOT EXISTS Geog (
     GeogID VARCHAR(50) NOT NULL PRIMARY KEY, Zone VARCHAR(100), Description VARCHAR(255)
 );
+-- The lendings of paper copies (AddBorrow, getborrow: 310 Card_Pa_Borrow.aspx, 172's list jyqd).
+CREATE TABLE IF NOT EXISTS Borrow (
+    ID INTEGER PRIMARY KEY AUTOINCREMENT, CID BIGINT NOT NULL, Sequence SMALLINT, Mode VARCHAR(50), Borrower VARCHAR(50), Bo_Officer VARCHAR(50),
+    Ratifier VARCHAR(50), Address VARCHAR(100), Bo_Time DATETIME, Re_Time DATETIME, Re_Officer VARCHAR(50), Description VARCHAR(255)
+);
+-- The reminders (PromptInfo): Promint1 the kind (9 a lending's return), Promint2 1 also by SMS to PromCHR2.
+CREATE TABLE IF NOT EXISTS PromptInfo (
+    ID INTEGER PRIMARY KEY AUTOINCREMENT, CID BIGINT, OperUID INT, AdminUID INT, Decription VARCHAR(500), StartTime DATETIME, EndTime DATETIME,
+    Status SMALLINT, Promint1 INT, Promint2 INT, Promint3 INT, PromCHR1 VARCHAR(255), PromCHR2 VARCHAR(255), PromCHR3 VARCHAR(255)
+);

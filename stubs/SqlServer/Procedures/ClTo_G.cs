@@ -440,10 +440,10 @@ namespace SqlServerStandIn
             c.Select("select ID, Time, Process, Author, Address, Description from DayBook where CID = @CID" + (notMail ? " and ifnull(MailID, 0) = 0" : "") + " order by Time, ID");
         }
 
-        /// <summary>Cls_GetBorrow: the lendings of entry @CID; none are kept (the lending pages are not built).</summary>
+        /// <summary>Cls_GetBorrow: the lendings of entry @CID (AddBorrow's rows).</summary>
         [Proc("getborrow")]
         static void GetBorrow(ProcContext c) =>
-            c.Select("select 0 as Sequence, '' as Mode, '' as Borrower, '' as Bo_Officer, '' as Ratifier, '' as Address, null as Bo_Time, null as Re_Time, '' as Re_Officer where 0");
+            c.Select("select ID, Sequence, Mode, Borrower, Bo_Officer, Ratifier, Address, Bo_Time, Re_Time, Re_Officer from Borrow where CID = @CID order by ID");
 
         /// <summary>Cls_GetHistory: the change log of entry @CID (Operation, UpdateUser, UpdateTime, Description); none is kept.</summary>
         [Proc("gethistory")]

@@ -53,5 +53,19 @@ namespace SqlServerStandIn
             else if (c.Str("Operation") != "Get") throw c.Raise("ProcessModelFormInfo: unknown @Operation " + c.Str("Operation"));
             c.Select("select PMFID, PMID, Description, Size, Content from ProcessModelForm where PMID = @PMID");
         }
+
+        /// <summary>
+        /// Cls_PromptInfo: @Action ADD files a reminder of entry @CID for @AdminUID (@Decription, @StartTime to @EndTime,
+        /// @Promint1 its kind, 9 a lending; @Promint2 1 also by SMS to @PromCHR2; @Promint3 the lending); gives its ID.
+        /// </summary>
+        [Proc("PromptInfo")]
+        static void PromptInfo(ProcContext c)
+        {
+            c.CheckUser();
+            if (c.Str("Action").ToUpperInvariant() != "ADD") throw c.Raise("PromptInfo: " + c.Str("Action"));
+            c.Exec("insert into PromptInfo (CID, OperUID, AdminUID, Decription, StartTime, EndTime, Status, Promint1, Promint2, Promint3, PromCHR1, PromCHR2, PromCHR3) " +
+                   "values (@CID, @OperUID, @AdminUID, @Decription, @StartTime, @EndTime, @Status, @Promint1, @Promint2, @Promint3, @PromCHR1, @PromCHR2, @PromCHR3)");
+            c.Select("select @ID as ID", ("ID", c.LastId()));
+        }
     }
 }
