@@ -1,0 +1,37 @@
+using System.Collections.Specialized;
+using System.Data.SqlClient;
+using NUnit.Framework;
+using static ZaltaTro.ClTo_A;
+using static ZaltaTro.ClTo_G;
+
+namespace Web.Tests
+{
+    /// <summary>310 Property/Card_Pa_Borrow.aspx?CID=&amp;BorrowID=, the paper copies list's 借阅 (Card_OT): copies lent after a confirmation list.</summary>
+    [TestFixture]
+    public class CardPaBorrowTests
+    {
+        [Test]
+        public void LendsTheCopiesConfirmedAndRefusesOnesLentOrMissing()
+        {
+            var site = new Site();
+            site.LoginAsAdmin();
+            long file = Data.AddFile(0, "档案");
+            var cn = new SqlConnection("Data Source=127.0.0.1,1433;uid=sa;pwd=sa;Initial Catalog=quatatix");
+            cn.Open();
+            new Cls_AddPaper { OperationUid = Data.Admin, Password = Data.Hash("admin"), CID = file, Quantity = 2 }.AddPaper(ref cn);
+            string path = "/Property/Card_Pa_Borrow.aspx?CID=" + file + "&BorrowID=1", page = Site.Text(site.Get(path));
+            var fields = new NameValueCollection { { "Input_BorrowId", "1-3" }, { "Borrower", "张三" }, { "Address", "办公室" } };
+            page = Site.Text(site.PostBack(path, page, "butSubmit", "确定", fields));
+            StringAssert.Contains("借阅确认单", page);
+            StringAssert.Contains("顺序:3(不存在)", page);
+            fields = new NameValueCollection { { "Borrower", "张三" }, { "CheckBoxList1$0", "on" }, { "CheckBoxList1$1", "on" } };
+            StringAssert.Contains("parent.returnValue=" + file, Site.Text(site.PostBack(path, page, "butSubmit", "确定", fields)));
+            var papers = new Cls_GetPapers { OperationUid = Data.Admin, Password = Data.Hash("admin"), CID = file }.GetPapers(ref cn);
+            Assert.AreEqual("张三", papers.Rows[0]["Borrower"]);
+            Assert.AreEqual("张三", papers.Rows[1]["Borrower"]);
+            page = Site.Text(site.PostBack(path, Site.Text(site.Get(path)), "butSubmit", "确定", new NameValueCollection { { "Input_BorrowId", "2" } }));
+            StringAssert.Contains("顺序:2(已经借出)", page);
+            cn.Dispose();
+        }
+    }
+}
