@@ -270,3 +270,10 @@ CREATE TABLE IF NOT EXISTS GeogMapPoint (
 CREATE TABLE IF NOT EXISTS Geog (
     GeogID VARCHAR(50) NOT NULL PRIMARY KEY, Zone VARCHAR(100), Description VARCHAR(255)
 );
+-- The reminders set on files (PromptInfo: 232, 292, 277): to user AdminUID from StartTime to EndTime, Promint1 the
+-- period (1 daily ... 9 once), Promint2 1 with an SMS to PromCHR2, Status 9 done; MailID its step in MailTo (提醒).
+CREATE TABLE IF NOT EXISTS PromptInfo (
+    ID INTEGER PRIMARY KEY AUTOINCREMENT, CID BIGINT NOT NULL, OperUID INT, AdminUID INT, Decription VARCHAR(500),
+    StartTime DATETIME, EndTime DATETIME, Status SMALLINT NOT NULL DEFAULT 0, Promint1 INT, Promint2 INT, Promint3 INT,
+    PromCHR1 VARCHAR(255), PromCHR2 VARCHAR(255), PromCHR3 VARCHAR(255), MailID INT
+);

@@ -53,5 +53,44 @@ namespace SqlServerStandIn
             else if (c.Str("Operation") != "Get") throw c.Raise("ProcessModelFormInfo: unknown @Operation " + c.Str("Operation"));
             c.Select("select PMFID, PMID, Description, Size, Content from ProcessModelForm where PMID = @PMID");
         }
+    
+
+        /// <summary>
+        /// Cls_PromptInfo, a file's reminders (table PromptInfo; 232 PromptInfoSet.aspx, 292 promptset.aspx, 277
+        /// PromptInfoService.aspx). @Action GET: with @ID the reminder of @CID whose ID is @ID, else the one of @CID to
+        /// user @ID (the desktop's link, 258, gives the step's UID); with @ID 0 every reminder of @CID. ADD: a reminder
+        /// of @CID to @AdminUID, with its step in MailTo (Process 提醒) that the desktop lists; UPDATE: reminder @ID;
+        /// OK: reminder @ID's @Status (9 done: its step too). Gives the reminders asked for or changed.
+        /// </summary>
+        [Proc("PromptInfo")]
+        static void PromptInfo(ProcContext c)
+        {
+            c.CheckUser();
+            const string Cols = "select ID, CID, OperUID, AdminUID, Decription, StartTime, EndTime, Status, Promint1, Promint2, Promint3, PromCHR1, PromCHR2, PromCHR3, MailID from PromptInfo ";
+            switch (c.Str("Action"))
+            {
+                case "ADD":
+                    c.Exec("insert into MailTo (CID, UID, Process, MailToTime, Description) values (@CID, @AdminUID, '提醒', @StartTime, @Decription)");
+                    long mail = c.LastId();
+                    c.Exec("insert into PromptInfo (CID, OperUID, AdminUID, Decription, StartTime, EndTime, Status, Promint1, Promint2, Promint3, PromCHR1, PromCHR2, PromCHR3, MailID) " +
+                           "values (@CID, @OperUID, @AdminUID, @Decription, @StartTime, @EndTime, 0, @Promint1, @Promint2, @Promint3, @PromCHR1, @PromCHR2, @PromCHR3, @Mail)", ("Mail", mail));
+                    c.Select(Cols + "where ID = last_insert_rowid()");
+                    return;
+                case "UPDATE":
+                    c.Exec("update PromptInfo set AdminUID = @AdminUID, Decription = @Decription, StartTime = @StartTime, EndTime = @EndTime, Promint1 = @Promint1, Promint2 = @Promint2, PromCHR2 = @PromCHR2 where ID = @ID");
+                    c.Exec("update MailTo set UID = @AdminUID, MailToTime = @StartTime, Description = @Decription where MailID = (select MailID from PromptInfo where ID = @ID)");
+                    break;
+                case "OK":
+                    c.Exec("update PromptInfo set Status = @Status where ID = @ID");
+                    c.Exec("update MailTo set ProcessState = 3 where @Status = 9 and MailID = (select MailID from PromptInfo where ID = @ID)");
+                    break;
+                case "GET":
+                    if (c.Long("ID") == 0) { c.Select(Cols + "where CID = @CID order by ID"); return; }
+                    c.Select(Cols + "where CID = @CID and (ID = @ID or (AdminUID = @ID and not exists (select 1 from PromptInfo where CID = @CID and ID = @ID))) order by ID desc limit 1");
+                    return;
+                default: throw c.Raise("PromptInfo: unknown @Action " + c.Str("Action"));
+            }
+            c.Select(Cols + "where ID = @ID");
+        }
     }
 }

@@ -1,0 +1,2 @@
+Partial Public Class PromptInfo_PromptInfoSet_
+End Class

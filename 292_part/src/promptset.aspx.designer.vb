@@ -1,0 +1,2 @@
+Partial Public Class PromptInfo_PromptSet
+End Class
