@@ -55,17 +55,46 @@ namespace SqlServerStandIn
         }
 
         /// <summary>
-        /// Cls_PromptInfo: @Action ADD files a reminder of entry @CID for @AdminUID (@Decription, @StartTime to @EndTime,
-        /// @Promint1 its kind, 9 a lending; @Promint2 1 also by SMS to @PromCHR2; @Promint3 the lending); gives its ID.
+        /// Cls_PromptInfo, a file's reminders (table PromptInfo; 232 PromptInfoSet.aspx, 292 promptset.aspx, 277
+        /// PromptInfoService.aspx, 310 Card_Pa_Borrow.aspx, 172 Card_OT.aspx). @Action GET: with @ID the reminder of @CID
+        /// whose ID is @ID, else the one of @CID to user @ID (the desktop's link, 258, gives the step's UID); with @ID 0
+        /// every reminder of @CID. GETSQL: those of @CID that @Decription (the caller's condition, e.g. Promint3=lending)
+        /// picks. ADD: a reminder of @CID to @AdminUID (@Promint1 its period, 9 once or a lending's return; @Promint2 1
+        /// also by SMS to @PromCHR2; @Promint3 the lending), with its step in MailTo (Process 提醒) that the desktop
+        /// lists; UPDATE: reminder @ID; OK: reminder @ID's @Status (9 done: its step too). Gives the reminders asked for or changed.
         /// </summary>
         [Proc("PromptInfo")]
         static void PromptInfo(ProcContext c)
         {
             c.CheckUser();
-            if (c.Str("Action").ToUpperInvariant() != "ADD") throw c.Raise("PromptInfo: " + c.Str("Action"));
-            c.Exec("insert into PromptInfo (CID, OperUID, AdminUID, Decription, StartTime, EndTime, Status, Promint1, Promint2, Promint3, PromCHR1, PromCHR2, PromCHR3) " +
-                   "values (@CID, @OperUID, @AdminUID, @Decription, @StartTime, @EndTime, @Status, @Promint1, @Promint2, @Promint3, @PromCHR1, @PromCHR2, @PromCHR3)");
-            c.Select("select @ID as ID", ("ID", c.LastId()));
+            const string Cols = "select ID, CID, OperUID, AdminUID, Decription, StartTime, EndTime, Status, Promint1, Promint2, Promint3, PromCHR1, PromCHR2, PromCHR3, MailID from PromptInfo ";
+            switch (c.Str("Action"))
+            {
+                case "ADD":
+                    c.Exec("insert into MailTo (CID, UID, Process, MailToTime, Description) values (@CID, @AdminUID, '提醒', @StartTime, @Decription)");
+                    long mail = c.LastId();
+                    c.Exec("insert into PromptInfo (CID, OperUID, AdminUID, Decription, StartTime, EndTime, Status, Promint1, Promint2, Promint3, PromCHR1, PromCHR2, PromCHR3, MailID) " +
+                           "values (@CID, @OperUID, @AdminUID, @Decription, @StartTime, @EndTime, @Status, @Promint1, @Promint2, @Promint3, @PromCHR1, @PromCHR2, @PromCHR3, @Mail)", ("Mail", mail));
+                    c.Select(Cols + "where ID = last_insert_rowid()");
+                    return;
+                case "UPDATE":
+                    c.Exec("update PromptInfo set AdminUID = @AdminUID, Decription = @Decription, StartTime = @StartTime, EndTime = @EndTime, Promint1 = @Promint1, Promint2 = @Promint2, PromCHR2 = @PromCHR2 where ID = @ID");
+                    c.Exec("update MailTo set UID = @AdminUID, MailToTime = @StartTime, Description = @Decription where MailID = (select MailID from PromptInfo where ID = @ID)");
+                    break;
+                case "OK":
+                    c.Exec("update PromptInfo set Status = @Status where ID = @ID");
+                    c.Exec("update MailTo set ProcessState = 3 where @Status = 9 and MailID = (select MailID from PromptInfo where ID = @ID)");
+                    break;
+                case "GETSQL":
+                    c.Select(Cols + "where CID = @CID and " + c.Str("Decription"));
+                    return;
+                case "GET":
+                    if (c.Long("ID") == 0) { c.Select(Cols + "where CID = @CID order by ID"); return; }
+                    c.Select(Cols + "where CID = @CID and (ID = @ID or (AdminUID = @ID and not exists (select 1 from PromptInfo where CID = @CID and ID = @ID))) order by ID desc limit 1");
+                    return;
+                default: throw c.Raise("PromptInfo: unknown @Action " + c.Str("Action"));
+            }
+            c.Select(Cols + "where ID = @ID");
         }
     }
 }
