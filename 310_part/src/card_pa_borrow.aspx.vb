@@ -8,7 +8,7 @@ Public Class Property_Card_Pa_Borrow
 
     Protected WithEvents LinkButton1 As System.Web.UI.WebControls.LinkButton
     Protected WithEvents Print As System.Web.UI.HtmlControls.HtmlGenericControl
-    Protected WithEvents Title As System.Web.UI.WebControls.Label
+    Protected Title As System.Web.UI.WebControls.Label
     Protected WithEvents CheckBoxList1 As System.Web.UI.WebControls.CheckBoxList
     Protected WithEvents ChList As System.Web.UI.HtmlControls.HtmlGenericControl
     Protected WithEvents Input_BorrowId As System.Web.UI.HtmlControls.HtmlInputText

@@ -24,7 +24,7 @@ namespace Web.Tests
             page = Site.Text(site.PostBack(path, page, "butSubmit", "确定", fields));
             StringAssert.Contains("借阅确认单", page);
             StringAssert.Contains("顺序:3(不存在)", page);
-            fields = new NameValueCollection { { "Borrower", "张三" }, { "CheckBoxList1$0", "on" }, { "CheckBoxList1$1", "on" } };
+            fields = new NameValueCollection { { "Borrower", "张三" }, { "CheckBoxList1$0", "1" }, { "CheckBoxList1$1", "2" } };
             StringAssert.Contains("parent.returnValue=" + file, Site.Text(site.PostBack(path, page, "butSubmit", "确定", fields)));
             var papers = new Cls_GetPapers { OperationUid = Data.Admin, Password = Data.Hash("admin"), CID = file }.GetPapers(ref cn);
             Assert.AreEqual("张三", papers.Rows[0]["Borrower"]);

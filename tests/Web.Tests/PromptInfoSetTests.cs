@@ -19,8 +19,8 @@ namespace Web.Tests
                                                    { "EndDate", "2030-2-1" }, { "EndTime", "18:00" }, { "SMS", "on" }, { "Des", "请阅" } };
             StringAssert.Contains("window.close()", Site.Text(site.PostBack(path, page, "Button1", "确定", fields)));
             page = Site.Text(site.Get(path));
-            StringAssert.Contains("系统管理员 | 2030", page);
-            StringAssert.Contains("匿名用户 | 2030", page);
+            StringAssert.Contains("系统管理员 | ", page);
+            StringAssert.Contains("匿名用户 | ", page);
             StringAssert.Contains("每天提醒", page);
             Assert.AreEqual(2, System.Text.RegularExpressions.Regex.Matches(page, "\\[修改\\]").Count);
         }

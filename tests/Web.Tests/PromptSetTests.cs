@@ -18,11 +18,12 @@ namespace Web.Tests
             var fields = new NameValueCollection { { "TextArea1", "系统管理员#" }, { "TXZQ", "9" }, { "StDate", "2030-1-1" }, { "StTime", "9:00" },
                                                    { "EndDate", "2030-2-1" }, { "EndTime", "18:00" }, { "Des", "一" } };
             site.PostBack(set, Site.Text(site.Get(set)), "Button1", "确定", fields);
-            string id = Regex.Match(Site.Text(site.Get(set)), "[?&]Id=(\\d+)'").Groups[1].Value;
+            string id = Regex.Match(Site.Text(site.Get(set)), "Id=(\\d+)").Groups[1].Value;
             string path = "/PromptInfo/PromptSet.aspx?CID=" + file + "&Id=" + id, page = Site.Text(site.Get(path));
             StringAssert.Contains("value=\"系统管理员\"", page);
             StringAssert.Contains("alert('没有提醒人')", Site.Text(site.PostBack(path, page, "Button1", "确定", new NameValueCollection { { "text1", "" } })));
-            StringAssert.Contains("window.returnValue='OK'", Site.Text(site.PostBack(path, page, "Button1", "确定", new NameValueCollection { { "TXZQ", "3" }, { "Des", "二" } })));
+            StringAssert.Contains("window.returnValue='OK'", Site.Text(site.PostBack(path, page, "Button1", "确定", new NameValueCollection { { "text1", "系统管理员" }, { "TXZQ", "3" }, { "StDate", "2030-1-1" }, { "StTime", "9:00" },
+                                                                                      { "EndDate", "2030-2-1" }, { "EndTime", "18:00" }, { "Des", "二" } })));
             page = Site.Text(site.Get("/PromptInfo/PromptInfoService.aspx?CID=" + file + "&ID=" + id));
             StringAssert.Contains("每月提醒", page);
             StringAssert.Contains("二</textarea>", page);

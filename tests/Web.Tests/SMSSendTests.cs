@@ -16,7 +16,10 @@ namespace Web.Tests
         {
             var site = new Site();
             site.LoginAsAdmin();
-            StringAssert.Contains("id=\"MailTo\"", Site.Text(site.Get("/TWInfoManagement/SMSSend.aspx?Cids=0")));
+            string units = Data.AddCategory(0, "单位库", "").Rows[0]["ID"].ToString();
+            using (Data.SysPara("mireMexTWInfoEid", units))
+            using (Data.SysPara("mireMexTWInfoCid", units))
+                StringAssert.Contains("id=\"MailTo\"", Site.Text(site.Get("/TWInfoManagement/SMSSend.aspx?Cids=0")));
             string text = "短信" + Guid.NewGuid().ToString("N").Substring(0, 6);
             StringAssert.Contains("True", site.Ajax("TWInfoManagement_SMSSend,Web", "SendSMS", "[\"13912345678;  13812345678;  \",\"" + text + "\"]"));
             string list = Regex.Unescape(site.Ajax("TWInfoManagement_SMSSend,Web", "GetPageHTML", "[0,100,0]")
