@@ -1,7 +1,7 @@
 <%@ Control Language="C#" AutoEventWireup="false" Inherits="Control_UserTree_CatUserTree" %>
 <script type="text/javascript">
     // A tree of the entries under a category (Ajax GetGroup): a category (suffix #...) opens on a click, an entry
-    // runs the control's onclick with obj the entry (Uid its ID, CName its subject); several may be ticked
+    // runs the control's onclick with obj the entry (Uid its ID, CName its subject); several (groups too, _CanGroup) may be ticked
     // (name <control>_Uid) unless one alone is picked. 查找 lists the entries found below (SearchUser).
     if (!window.CatUserTree) window.CatUserTree = {
         rows: function (r) { return r && r.value && r.value.Rows ? r.value.Rows : []; },
@@ -13,7 +13,7 @@
                 var a = document.createElement("span");
                 a.setAttribute("Uid", row.ID); a.setAttribute("CName", row.Subject); a.Uid = row.ID; a.CName = row.Subject;
                 a.style.cursor = "pointer"; a.appendChild(document.createTextNode((isCat ? "+ " : "") + row.Subject));
-                if (!isCat && !c.one) {
+                if ((!isCat || c.group) && !c.one) {
                     var box = document.createElement("input"); box.type = "checkbox"; box.name = c.id + "_Uid"; box.value = row.ID;
                     li.appendChild(box);
                 }
@@ -35,7 +35,7 @@
         }
     };
     window["<%= ClientID %>"] = { id: "<%= ClientID %>", top: <%= _TopUid %>, filter: "<%= _RowFilter.Replace("\"", "\\\"") %>",
-        one: <%= _OneSelect ? "true" : "false" %>, click: "<%= _Onclick.Replace("\"", "\\\"") %>" };
+        one: <%= _OneSelect ? "true" : "false" %>, group: <%= _CanGroup ? "true" : "false" %>, click: "<%= _Onclick.Replace("\"", "\\\"") %>" };
 </script>
 <div id="FindDiv" runat="server">
     <input type="text" id="FindText" runat="server" />
