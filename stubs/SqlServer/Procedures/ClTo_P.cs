@@ -56,8 +56,8 @@ namespace SqlServerStandIn
 
         /// <summary>
         /// Cls_PromptInfo, a file's reminders (table PromptInfo; 232 PromptInfoSet.aspx, 292 promptset.aspx, 277
-        /// PromptInfoService.aspx, 310 Card_Pa_Borrow.aspx, 172 Card_OT.aspx). @Action GET: with @ID the reminder of @CID
-        /// whose ID is @ID, else the one of @CID to user @ID (the desktop's link, 258, gives the step's UID); with @ID 0
+        /// PromptInfoService.aspx, 310 Card_Pa_Borrow.aspx, 172 Card_OT.aspx). @Action GET: the reminder of @CID whose ID
+        /// is @ID (the desktop, 258, links it through its step's UID, which GetUserProcessing gives as this ID); with @ID 0
         /// every reminder of @CID. GETSQL: those of @CID that @Decription (the caller's condition, e.g. Promint3=lending)
         /// picks. ADD: a reminder of @CID to @AdminUID (@Promint1 its period, 9 once or a lending's return; @Promint2 1
         /// also by SMS to @PromCHR2; @Promint3 the lending), with its step in MailTo (Process 提醒) that the desktop
@@ -90,7 +90,7 @@ namespace SqlServerStandIn
                     return;
                 case "GET":
                     if (c.Long("ID") == 0) { c.Select(Cols + "where CID = @CID order by ID"); return; }
-                    c.Select(Cols + "where CID = @CID and (ID = @ID or (AdminUID = @ID and not exists (select 1 from PromptInfo where CID = @CID and ID = @ID))) order by ID desc limit 1");
+                    c.Select(Cols + "where CID = @CID and ID = @ID");
                     return;
                 default: throw c.Raise("PromptInfo: unknown @Action " + c.Str("Action"));
             }
