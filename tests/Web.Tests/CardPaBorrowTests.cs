@@ -1,5 +1,6 @@
 using System.Collections.Specialized;
 using System.Data.SqlClient;
+using System.Text.RegularExpressions;
 using NUnit.Framework;
 using static ZaltaTro.ClTo_A;
 using static ZaltaTro.ClTo_G;
@@ -24,11 +25,16 @@ namespace Web.Tests
             page = Site.Text(site.PostBack(path, page, "butSubmit", "确定", fields));
             StringAssert.Contains("借阅确认单", page);
             StringAssert.Contains("顺序:3(不存在)", page);
-            fields = new NameValueCollection { { "Borrower", "张三" }, { "CheckBoxList1$0", "1" }, { "CheckBoxList1$1", "2" } };
+            fields = new NameValueCollection { { "Borrower", "张三" }, { "CheckBoxList1$0", "1" }, { "CheckBoxList1$1", "2" }, { "cekJB1", "on" } };
             StringAssert.Contains("parent.returnValue=" + file, Site.Text(site.PostBack(path, page, "butSubmit", "确定", fields)));
             var papers = new Cls_GetPapers { OperationUid = Data.Admin, Password = Data.Hash("admin"), CID = file }.GetPapers(ref cn);
             Assert.AreEqual("张三", papers.Rows[0]["Borrower"]);
             Assert.AreEqual("张三", papers.Rows[1]["Borrower"]);
+            // The operator's return reminders (one a copy), which 172's 归还 of a copy ends.
+            string reminders = "/PromptInfo/PromptInfoSet.aspx?CID=" + file, list = "/Property/Card_OT.aspx?CID=" + file + "&Card=fsqd";
+            Assert.AreEqual(2, Regex.Matches(Site.Text(site.Get(reminders)), "系统管理员 \\|.*\\[修改\\]").Count);
+            site.PostBack(list, Site.Text(site.Get(list)), "PSeq", "Ret&" + papers.Rows[0]["borrowid"]).Close();
+            Assert.AreEqual(1, Regex.Matches(Site.Text(site.Get(reminders)), "系统管理员 \\|.*\\[修改\\]").Count);
             page = Site.Text(site.PostBack(path, Site.Text(site.Get(path)), "butSubmit", "确定", new NameValueCollection { { "Input_BorrowId", "2" } }));
             StringAssert.Contains("顺序:2(已经借出)", page);
             cn.Dispose();

@@ -1,29 +1,43 @@
+using System;
 using System.Collections.Specialized;
 using System.Text.RegularExpressions;
+using System.Web;
 using NUnit.Framework;
 
 namespace Web.Tests
 {
-    /// <summary>277 PromptInfo/PromptInfoService.aspx?CID=&amp;ID=: a reminder's details, 不再提醒 ends it (and its desktop step).</summary>
+    /// <summary>
+    /// 277 PromptInfo/PromptInfoService.aspx?CID=&amp;Id=: a reminder's details, reached from its receiver's desktop
+    /// (258's 提醒 link, Id the reminder's), 不再提醒 ends it (and its desktop step).
+    /// </summary>
     [TestFixture]
     public class PromptInfoServiceTests
     {
         [Test]
-        public void ShowsTheReminderAndEndsIt()
+        public void ShowsTheReminderFromTheDesktopAndEndsIt()
         {
             var site = new Site();
             site.LoginAsAdmin();
+            int uid = Data.Register("pw", out string name);
             long file = Data.AddFile(0, "提醒详情");
             string set = "/PromptInfo/PromptInfoSet.aspx?CID=" + file;
-            var fields = new NameValueCollection { { "TextArea1", "系统管理员#" }, { "TXZQ", "9" }, { "StDate", "2030-1-1" }, { "StTime", "9:00" },
-                                                   { "EndDate", "2030-2-1" }, { "EndTime", "18:00" }, { "Des", "归还档案" } };
+            var fields = new NameValueCollection { { "TextArea1", "用户" + name + "#" }, { "TXZQ", "9" }, { "StDate", DateTime.Now.ToString("yyyy-MM-dd") }, { "StTime", "0:00" },
+                                                   { "EndDate", DateTime.Now.AddDays(30).ToString("yyyy-MM-dd") }, { "EndTime", "18:00" }, { "Des", "归还档案" } };
             site.PostBack(set, Site.Text(site.Get(set)), "Button1", "确定", fields).Close();
-            string id = Regex.Match(Site.Text(site.Get(set)), "Id=(\\d+)").Groups[1].Value;
-            string path = "/PromptInfo/PromptInfoService.aspx?CID=" + file + "&ID=" + id, page = Site.Text(site.Get(path));
-            StringAssert.Contains("仅提醒一次", page);
-            StringAssert.Contains("归还档案</textarea>", page);
-            StringAssert.Contains("PromptSet.aspx?CID=" + file + "&amp;Id=" + id, page);
-            StringAssert.Contains("window.close()", Site.Text(site.PostBack(path, page, "Button1", "确定", new NameValueCollection { { "Select1", "3" } })));
+            var user = new Site();
+            user.Login(name, "pw");
+            using (Data.SysPara("MisAllCtrl", "0"))
+            using (Data.SysPara("MisInfoBox", "1"))
+            using (Data.SysPara("MisMailBox", "1"))
+            {
+                string desktop = "/MisFrame/" + HttpUtility.HtmlDecode(Regex.Match(Site.Text(user.Get("/MisFrame/manage.aspx")), "src=\"(personal_In\\.aspx\\?[^\"]*)\"").Groups[1].Value);
+                string path = "/PromptInfo/" + HttpUtility.HtmlDecode(Regex.Match(Site.Text(user.Get(desktop)), "href='../PromptInfo/(PromptInfoService\\.aspx\\?[^']*CID=" + file + "&[^']*)'").Groups[1].Value);
+                string page = Site.Text(user.Get(path));
+                StringAssert.Contains("仅提醒一次", page);
+                StringAssert.Contains("归还档案</textarea>", page);
+                StringAssert.Contains("window.close()", Site.Text(user.PostBack(path, page, "Button1", "确定", new NameValueCollection { { "Select1", "3" } })));
+                StringAssert.DoesNotContain("CID=" + file + "&", Site.Text(user.Get(desktop)));
+            }
             StringAssert.DoesNotContain("[修改]", Site.Text(site.Get(set)));
         }
     }
