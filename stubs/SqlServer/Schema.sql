@@ -365,3 +365,15 @@ CREATE TABLE IF NOT EXISTS MRoomStyle (
     UIStyleID INTEGER PRIMARY KEY AUTOINCREMENT, UIStyleName VARCHAR(100), MID INT, FontName VARCHAR(100), FontSize SMALLINT, Italic TINYINT,
     UderLine TINYINT, FontColor VARCHAR(50), Suffix VARCHAR(50), BackGroundColor VARCHAR(50)
 );
+-- The lendings of paper copies (AddBorrow, getborrow: 310 Card_Pa_Borrow.aspx, 172's list jyqd).
+CREATE TABLE IF NOT EXISTS Borrow (
+    ID INTEGER PRIMARY KEY AUTOINCREMENT, CID BIGINT NOT NULL, Sequence SMALLINT, Mode VARCHAR(50), Borrower VARCHAR(50), Bo_Officer VARCHAR(50),
+    Ratifier VARCHAR(50), Address VARCHAR(100), Bo_Time DATETIME, Re_Time DATETIME, Re_Officer VARCHAR(50), Description VARCHAR(255)
+);
+-- The reminders set on files (PromptInfo: 232, 292, 277, 310's lendings): to user AdminUID from StartTime to EndTime, Promint1 the
+-- period (1 daily ... 9 once or a lending's return, Promint3 the lending), Promint2 1 with an SMS to PromCHR2, Status 9 done; MailID its step in MailTo (提醒).
+CREATE TABLE IF NOT EXISTS PromptInfo (
+    ID INTEGER PRIMARY KEY AUTOINCREMENT, CID BIGINT NOT NULL, OperUID INT, AdminUID INT, Decription VARCHAR(500),
+    StartTime DATETIME, EndTime DATETIME, Status SMALLINT NOT NULL DEFAULT 0, Promint1 INT, Promint2 INT, Promint3 INT,
+    PromCHR1 VARCHAR(255), PromCHR2 VARCHAR(255), PromCHR3 VARCHAR(255), MailID INT
+);
