@@ -3,7 +3,7 @@ Imports System.Web.Mail
 Imports GARRAVEX.UserConn
 Imports GARRAVEX.KQSystem
 
-Partial Class QKSystem_InfoSet
+Partial Public Class QKSystem_InfoSet
     Inherits System.Web.UI.UserControl
 
 #Region " Web 窗体设计器生成的代码 "

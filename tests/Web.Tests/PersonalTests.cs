@@ -110,6 +110,19 @@ namespace Web.Tests
             return Convert.ToInt32(With(cn => reg.AddRegUser(ref cn)).Rows[0]["UID"]);
         }
 
+        /// <summary>Adds a group (login name <paramref name="name"/>) with those members, as the group manager does; gives its UID.</summary>
+        public static int AddGroup(string name, params int[] members)
+        {
+            var add = new Cls_AddUser { OperationUid = Admin, Password = Hash("admin"), UidMode = "50000", Name = name, CName = name };
+            int group = Convert.ToInt32(With(cn => add.AddUser(ref cn)).Rows[0]["UID"]);
+            foreach (int m in members)
+            {
+                var join = new Cls_AddGroupMembers { OperationUid = Admin, Password = Hash("admin"), GroupUid = group, MemberUid = m };
+                With(cn => join.AddGroupMembers(ref cn));
+            }
+            return group;
+        }
+
         public static long BoxOf(int uid, string password)
         {
             var reg = new Cls_GetRegUser { OperationUid = uid, Password = Hash(password), UID = uid };

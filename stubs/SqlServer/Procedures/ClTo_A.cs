@@ -237,5 +237,13 @@ namespace SqlServerStandIn
                    "values (@CID, @MailID, @Batch, @Sequence, @At, @Mode, @Process, @CNameR, @CNameT, @SMSPhone, @Description)", ("At", DateOf(c.Str("PSDate"))));
             c.Select("select * from ProcessTrace where ID = @New", ("New", c.LastId()));
         }
+
+        /// <summary>Cls_AddGroupMembers: user (or group) @MemberUid joins group @GroupUid; gives the count of rows added (0 when already in).</summary>
+        [Proc("AddGroupMembers")]
+        static void AddGroupMembers(ProcContext c)
+        {
+            c.CheckUser();
+            c.Count(c.Exec("insert or ignore into GroupMembers (GroupUID, MemberUID) values (@GroupUid, @MemberUid)"));
+        }
     }
 }
