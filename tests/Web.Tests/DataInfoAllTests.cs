@@ -46,7 +46,7 @@ namespace Web.Tests
         }
 
         /// <summary>Sets user uid's attendance level through 097's dialog (UserType 1 all groups, 2 the group named).</summary>
-        static void SetLevel(Site site, int uid, string level, string group)
+        internal static void SetLevel(Site site, int uid, string level, string group)
         {
             string user = "/QKSystem/UserInfo.aspx?XUID=" + uid;
             site.PostBack(user, Site.Text(site.Get(user)), "Button1", "保存", new NameValueCollection

@@ -24,5 +24,16 @@ namespace Web.Tests
             StringAssert.Contains("<td>&nbsp2日</td>", report);
             StringAssert.Contains("<td>总计</td>", report);
         }
+
+        [Test]
+        public void ADayOpenedForEditingCountsNoHours()
+        {
+            int uid = Data.Register("pw", out string name);
+            var site = new Site();
+            site.LoginAsAdmin();
+            DataInfoAllTests.SetLevel(site, 10001, "1", "");
+            site.Get("/QKSystem/DateInfo_Edit.aspx?XUID=" + uid).Close();
+            StringAssert.Contains("<td>用户" + name + "</td>", Site.Text(site.Get("/QKSystem/Month.aspx")));
+        }
     }
 }

@@ -88,7 +88,7 @@ namespace SqlServerStandIn
         /// administrator set that time (KQUpdateInfo InorOut N1/N2). Add: a punch of @UID at @CheckTime (@Mac,
         /// @Description), on a day that has a plan (else nothing is kept), then that day's row; GetUID, GetGUID (the
         /// members of group @UID), GetAll: the day rows from @WorkDate1 to @WorkDate2; GetID: day row @ID; GetType: the
-        /// day row of @UID on @CheckTime's day, an empty plan (Part 0) made when the day has none.
+        /// day row of @UID on @CheckTime's day, an empty plan (Part 0, 正常, 0 hours) made when the day has none.
         /// </summary>
         [Proc("SL_KQDataInfo")]
         static void SL_KQDataInfo(ProcContext c)
@@ -108,7 +108,7 @@ namespace SqlServerStandIn
                 case "GetID": DayRows(c, rows + "where w.ID = @ID"); break;
                 case "GetType":
                     if (c.Scalar("select ID from KQWorkTimeInfo where UID = @UID and date(WorkDate) = date(@CheckTime)") == null)
-                        c.Exec("insert into KQWorkTimeInfo (UID, WorkDate, Part) values (@UID, date(@CheckTime), 0)");
+                        c.Exec("insert into KQWorkTimeInfo (UID, WorkDate, Part, Whour, KQType, PlanHour) values (@UID, date(@CheckTime), 0, 0, 50, 0)");
                     DayRows(c, rows + "where w.UID = @UID and date(w.WorkDate) = date(@CheckTime)"); break;
                 case "GetType7": // 129: the day rows of @UID in @WorkDate1's week (Sunday to Saturday), WWeek the weekday (0 Sunday)
                     DayRows(c, "select w.*, u.CName, cast(strftime('%w', w.WorkDate) as int) as WWeek from KQWorkTimeInfo w join Users u on u.UID = w.UID where w.UID = @UID and " +
