@@ -22,7 +22,7 @@ for src in "$ROOT"/[0-9][0-9][0-9]_*/src; do
         -o -iname '*.asmx' -o -iname '*.ashx' -o -iname '*.asax' -o -iname '*.master' -o -iname '*.ini' -o -iname '*.xml' \) -print) | publish "$src"
 done
 shopt -s nullglob
-for f in "$ROOT"/web/bin/*/Debug/net48/*.{dll,pdb,so}; do
+for f in "$ROOT"/web/bin/*/Debug/net48/*.{dll,pdb,so,dll.config}; do
     cp "$f" "$SITE/bin/"
 done
 [ -f "$SITE/bin/Web.dll" ] || { echo "site.sh: build first (dotnet build Enterprise.sln)" >&2; exit 1; }

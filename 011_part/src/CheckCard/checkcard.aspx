@@ -12,7 +12,7 @@
             <input type="radio" id="Radio1" runat="server" name="RadioGroup" value="1" />按月
             <select id="Select2" runat="server"></select>
             <select id="Select1" runat="server"><option value="1">1月</option><option value="2">2月</option><option value="3">3月</option><option value="4">4月</option><option value="5">5月</option><option value="6">6月</option><option value="7">7月</option><option value="8">8月</option><option value="9">9月</option><option value="10">10月</option><option value="11">11月</option><option value="12">12月</option></select>
-            <input type="radio" id="Radio2" runat="server" name="RadioGroup" value="2" checked="checked" />按日
+            <input type="radio" id="Radio2" runat="server" name="RadioGroup" value="2" checked="true" />按日
             <input type="text" id="Text1" runat="server" />
             <input type="button" id="Button1" runat="server" value="查询" onserverclick="Button1_ServerClick1" />
         </p>
