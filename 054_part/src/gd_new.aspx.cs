@@ -7,15 +7,10 @@ using System.Web.UI.WebControls;
 using System.Web.UI.WebControls.WebParts;
 using System.Web.UI.HtmlControls;
 using System.Data.SqlClient;
-using Sunlight;
-using ZaltaTroWeb;
 using static ZaltaTro.ClTo_G;
 using static ZaltaTro.ClTo_A;
 using ZaltaTro;
-using GARRAVEX.Public;
 using GARRAVEX.UserConn;
-using _class;
-using GARRAVEX.App;
 using GARRAVEX.Catalog;
 
 public class ChatNew_room_gd_new : System.Web.UI.Page

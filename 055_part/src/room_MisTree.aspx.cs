@@ -11,7 +11,6 @@ using Ajax;
 using GARRAVEX.Catalog;
 using System.Data.SqlClient;
 using ZaltaTro;
-using GARRAVEX.Indexer;
 using System.Text;
 using GARRAVEX.DbFun;
 using static ZaltaTro.ClTo_G;

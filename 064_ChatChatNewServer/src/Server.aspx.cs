@@ -12,7 +12,6 @@ using System.Data.SqlClient;
 using System.IO;
 
 using GARRAVEX.UserConn;
-using ZaltaTro.QueExe;
 using ZaltaTro;
 
 using System.Text.RegularExpressions;

@@ -80,7 +80,7 @@
             <tr id="CategoryPicTR" runat="server"><td colspan="3" style="background:#3a6ea5; color:#fff; height:40px"><b>聊天室</b></td></tr>
             <tr>
                 <td width="160" valign="top">
-                    <b>聊天室列表</b> <a href="#" onclick="rooms(); return false;">刷新</a>
+                    <b>聊天室列表</b> <a href="#" onclick="rooms(); return false;">刷新</a> <a href="../ChatNew/js/Default.aspx" target="_blank">会议室</a>
                     <span id="admin" style="display:none"><a href="admin.aspx" target="_blank">管理</a></span>
                     <div id="roomlist"></div>
                 </td>

@@ -184,6 +184,10 @@ namespace SqlServerStandIn
                     c.Exec("update MRoom set OnlineUserCount = @OnlineUserCount where MID = @MID");
                     c.Select(Room + " where r.MID = @MID");
                     break;
+                case "CLOSE":
+                    c.Exec("update MRoom set IsEnable = 0 where MID = @MID");
+                    c.Select(Room + " where r.MID = @MID");
+                    break;
                 case "DEL":
                     c.Select(Room + " where r.MID = @MID");
                     c.Exec("delete from MMembers where MID = @MID");
@@ -207,7 +211,7 @@ namespace SqlServerStandIn
         static void MMembersInfo(ProcContext c)
         {
             c.CheckUser();
-            const string member = "select m.*, u.CName as MCName from MMembers m left join Users u on u.UID = m.MUID";
+            const string member = "select m.*, m.Description as \"Desc\", u.CName as MCName, u.DRZW as MDRZW from MMembers m left join Users u on u.UID = m.MUID";
             switch ((c.Str("Action") ?? "").ToUpperInvariant())
             {
                 case "ADD":
@@ -215,7 +219,19 @@ namespace SqlServerStandIn
                     c.Select(member + " where m.ID = @Id", ("Id", c.LastId()));
                     break;
                 case "GET":
-                    c.Select(member + (c.Long("ID") != 0 ? " where m.ID = @ID" : " where m.MID = @MID order by m.ID"));
+                    c.Select(member + (c.Long("ID") != 0 ? " where m.ID = @ID" : " where m.MID = @MID" + (c.Long("MUID") != 0 ? " and m.MUID = @MUID" : "") + " order by m.ID"));
+                    break;
+                case "ONLINE1":
+                case "ONLINE0":
+                    c.Exec("update MMembers set IsOnline = @On where MID = @MID and MUID = @MUID", ("On", (object)(c.Str("Action").EndsWith("1") ? 1 : 0)));
+                    c.Select(member + " where m.MID = @MID and m.MUID = @MUID");
+                    break;
+                case "GETONLINE":
+                    c.Select(member + " where m.MID = @MID and m.IsOnline = 1 order by m.ID");
+                    break;
+                case "UPDATE":
+                    c.Exec("update MMembers set MID = @MID, MUID = @MUID, Sequence = @Sequence, Description = @Description where ID = @ID");
+                    c.Select(member + " where m.ID = @ID");
                     break;
                 case "DEL":
                     c.Count(c.Exec(c.Long("ID") != 0 ? "delete from MMembers where ID = @ID" : "delete from MMembers where MID = @MID"));
@@ -254,6 +270,10 @@ namespace SqlServerStandIn
                 case "GETLAST":
                     c.Select(record + " where r.MID = @MID order by r.ID desc limit 1");
                     break;
+                case "GETTJ":
+                    // the new chat's records: @Description is the condition and order the caller builds from numbers
+                    c.Select("select * from (" + record + ") where " + c.Str("Description"));
+                    break;
                 default:
                     throw c.Raise("MRecordInfo: unknown @Action " + c.Str("Action"));
             }
@@ -273,6 +293,11 @@ namespace SqlServerStandIn
                     c.Exec("insert into MRoomStyle (UIStyleName, MID, FontName, FontSize, Italic, UderLine, FontColor, Suffix, BackGroundColor) " +
                            "values (@UIStyleName, @MID, @FontName, @FontSize, @Italic, @UderLine, @FontColor, @Suffix, @BackGroundColor)");
                     c.Select("select * from MRoomStyle where UIStyleID = @Id", ("Id", c.LastId()));
+                    break;
+                case "UPDATE":
+                    c.Exec("update MRoomStyle set UIStyleName = @UIStyleName, MID = @MID, FontName = @FontName, FontSize = @FontSize, Italic = @Italic, " +
+                           "UderLine = @UderLine, FontColor = @FontColor, BackGroundColor = @BackGroundColor where UIStyleID = @UIStyleID");
+                    c.Select("select * from MRoomStyle where UIStyleID = @UIStyleID");
                     break;
                 case "GET":
                     c.Select(c.Long("UIStyleID") != 0 ? "select * from MRoomStyle where UIStyleID = @UIStyleID" : "select * from MRoomStyle where MID = @MID order by UIStyleID");

@@ -17,7 +17,9 @@ namespace SqlServerStandIn
         {
             var name = (c.Str("TableName") ?? "").Split(',');
             var columns = c.Query("select name from pragma_table_info(@Table)", ("Table", name[0].Trim())).Rows.Select(r => (string)r[0]).ToList();
-            if (!columns.Contains("ConTent", StringComparer.OrdinalIgnoreCase)) throw c.Raise("WriteFile: no table " + name[0]);
+            // The new chat's room news (002 ChatNew ChatUtility.WriteContent "MRoom") is MNews of room MID.
+            bool room = name[0].Trim().Equals("MRoom", StringComparison.OrdinalIgnoreCase);
+            if (!room && !columns.Contains("ConTent", StringComparer.OrdinalIgnoreCase)) throw c.Raise("WriteFile: no table " + name[0]);
             // A row with an ID of its own (Mail_Attach's, as AddMail_Attach gives it: its callers send Sequence 0 or the
             // attachment's; its Batch is the mail's) is found by that ID alone.
             bool ownId = Convert.ToString(c.Scalar("select group_concat(name) from pragma_table_info(@Table) where pk > 0", ("Table", name[0].Trim()))) == "ID";
@@ -26,7 +28,8 @@ namespace SqlServerStandIn
             string batch = !ownId && seq == "" && columns.Contains("Batch", StringComparer.OrdinalIgnoreCase) ? " and Batch = @Batch" : "";
             var content = ("Seq", (object)(name.Length > 1 ? long.Parse(name[1]) : 0L));
             const string from = "(select content from filetemp where id = @ID and Batch = @Batch)";
-            if (c.Exec("update " + table + " set ConTent = " + from + " where ID = @ID" + seq + batch, content) == 0)
+            if (room) c.Exec("update MRoom set MNews = " + from + " where MID = @ID");
+            else if (c.Exec("update " + table + " set ConTent = " + from + " where ID = @ID" + seq + batch, content) == 0)
                 c.Exec("insert into " + table + " (ID, " + (seq == "" ? "" : "Sequence, ") + (batch == "" ? "" : "Batch, ") + "ConTent) values (@ID, " +
                        (seq == "" ? "" : "@Seq, ") + (batch == "" ? "" : "@Batch, ") + from + ")", content);
             // Where the table keeps them: the type (Suffix) and the picture's name that rsToBin gives in Temp (ImgID).
