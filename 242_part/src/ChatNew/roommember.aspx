@@ -16,7 +16,7 @@
             for (var i = 0; i < r.length; i++) Chat_roommember.MembersDel(mid, parseInt(r[i], 10));
             location.reload();
         }
-        function addmembers() { window.open("roommember_add.aspx?Mid=" + mid); }
+        function addmembers() { var f = document.getElementById("addframe"); f.src = "roommember_add.aspx?Mid=" + mid; f.style.display = ""; }
     </script>
 </head>
 <body>
@@ -30,6 +30,7 @@
                 <span id="span_prompt" runat="server"><input type="button" id="but_prompt" runat="server" value="提醒" onclick="Chat_roommember.PromptSession(ticked('cb_prompt').join(','))" /></span>
             </td></tr>
         </table>
+        <iframe id="addframe" style="display: none" width="100%" height="330" frameborder="0"></iframe>
     </form>
 </body>
 </html>

@@ -24,7 +24,16 @@
             if (answer == "1") window.open("../Chat.aspx?r=" + el.id + "&u=" + uid, "room" + el.id + "_" + session);
             else alert("你不是会议【" + answer + "】的成员，不能进入！");
         }
-        window.onload = rooms;
+        // A talk someone asks for (GetMsgBox of the system room): accepted, its window (009) opens; else refused.
+        function msgbox() {
+            var box = ask("action=GetMsgBox&r=-1&u=" + uid).split(",");
+            if (box[0] != "1") return;
+            if (confirm("【" + box[2] + "】请求与你交谈！")) {
+                var room = ask("action=AcceptChatPerson&r=-1&t=" + box[1] + "&s=" + uid);
+                window.open("../chatPerson.aspx?r=" + room + "&t=" + box[1] + "&s=" + uid, "person" + box[1]);
+            } else ask("action=RefuseChatPerson&r=-1&t=" + box[1] + "&s=" + uid);
+        }
+        window.onload = function () { rooms(); setInterval(msgbox, 5000); };
     </script>
 </head>
 <body>
