@@ -159,7 +159,7 @@ namespace SqlServerStandIn
         }
 
         /// <summary>
-        /// Cls_MRoomInfo by @Action: ADD (a room of @MUID; gives it), UPDATE (room @MID; gives it), ONLINE (its
+        /// Cls_MRoomInfo by @Action: ADD (a room of @MUID, its dates now when none, as the new chat's system rooms; gives it), UPDATE (room @MID; gives it), ONLINE (its
         /// @OnlineUserCount), DEL (room @MID with its members; gives the room gone), GET: room @MID, else with @MUID the
         /// rooms @MUID made, else the rooms open (@IsEnable).
         /// </summary>
@@ -172,7 +172,7 @@ namespace SqlServerStandIn
             {
                 case "ADD":
                     c.Exec("insert into MRoom (CID, MName, MDesc, MNews, StartDate, EndDate, IsEnable, IsSecrets, AllowAnyone, OnlineUserCount, MUID) " +
-                           "values (@CID, @MName, @Description, @MNews, @Start, @End, @IsEnable, @IsSecrets, @AllowAnyOne, 0, @MUID)", dates());
+                           "values (@CID, @MName, @Description, @MNews, ifnull(@Start, getdate()), ifnull(@End, getdate()), @IsEnable, @IsSecrets, @AllowAnyOne, 0, @MUID)", dates());
                     c.Select(Room + " where r.MID = @Id", ("Id", c.LastId()));
                     break;
                 case "UPDATE":
