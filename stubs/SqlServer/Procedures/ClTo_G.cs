@@ -66,12 +66,13 @@ namespace SqlServerStandIn
         /// <summary>The IDs of catalogue entry @Node and of everything under it (a WITH clause naming them tree).</summary>
         public const string Tree = "with recursive tree(ID) as (select ID from Catalog where ID = @Node union all select Catalog.ID from Catalog join tree on Catalog.PID = tree.ID) ";
 
-        /// <summary>Cls_GetCatalog: catalogue entry @CID (Subject, Owner, Mode, GDBH, Suffix ...), with Mj, its security level's name, and Children, the count of the entries under it.</summary>
+        /// <summary>Cls_GetCatalog: catalogue entry @CID (Subject, Owner, Mode, GDBH, Suffix ...), with Mj, its security level's name, Children, the count of the entries under it,
+        /// and RecycleID, the parent it is kept under while it is not in a recycle bin (the stand-in keeps none: its PID).</summary>
         [Proc("getcatalog")]
         static void GetCatalog(ProcContext c)
         {
             c.CheckUser();
-            c.Select("select *, (select Name from Mj where Mj.MjID = Catalog.MjID) as Mj, (select count(*) from Catalog s where s.PID = Catalog.ID) as Children from Catalog where ID = @CID");
+            c.Select("select *, (select Name from Mj where Mj.MjID = Catalog.MjID) as Mj, (select count(*) from Catalog s where s.PID = Catalog.ID) as Children, PID as RecycleID from Catalog where ID = @CID");
         }
 
         /// <summary>

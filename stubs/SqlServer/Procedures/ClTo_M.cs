@@ -176,7 +176,7 @@ namespace SqlServerStandIn
                     c.Select(Room + " where r.MID = @Id", ("Id", c.LastId()));
                     break;
                 case "UPDATE":
-                    c.Exec("update MRoom set MName = @MName, MDesc = @Description, MNews = @MNews, StartDate = @Start, EndDate = @End, IsEnable = @IsEnable, " +
+                    c.Exec("update MRoom set CID = @CID, MName = @MName, MDesc = @Description, MNews = @MNews, StartDate = @Start, EndDate = @End, IsEnable = @IsEnable, " +
                            "IsSecrets = @IsSecrets, AllowAnyone = @AllowAnyOne, OnlineUserCount = @OnlineUserCount where MID = @MID", dates());
                     c.Select(Room + " where r.MID = @MID");
                     break;
