@@ -4,7 +4,7 @@
     <meta http-equiv="Content-Type" content="text/html; charset=utf-8" />
     <style type="text/css">body, td { font-size: 12px; } .tab { cursor: pointer; display: inline; padding: 0 6px; color: #1a4f9c; }</style>
     <script type="text/javascript">
-        // A room's header in 221's frame: its name and tabs (details 058, members 242, styles 062, records 061, filing 123) showing in the
+        // A room's header in 221's frame: its name and tabs (details 058, members 242, styles 062, records 061, filing 123 and 054) showing in the
         // frame below; 删除 (an ended room) deletes it through the server page (064 DelRoom). r=-1: a new room's details.
         var r = <%= Convert.ToInt32(Request.QueryString["r"]) %>;
         function show(page) { document.getElementById("roomframe").src = page; }
@@ -29,6 +29,7 @@
                     <div id="div_css" runat="server" class="tab" onclick="show('roomstyle_view.aspx?action=show&r=' + r)">样式</div>
                     <a id="a_roomrecord" runat="server" class="tab" href="javascript:void(0)" onclick="show('roomrecord_view.aspx?r=' + r + '&type=group&view=admin')">聊天记录</a>
                     <span class="tab" onclick="show('room_gd.aspx?r=' + r)">归档</span>
+                    <span class="tab" onclick="show('room/gd_new.aspx?r=' + r)">追加归档</span>
 <span id="span_del" runat="server" class="tab" onclick="delroom()">删除</span>
                 </td>
             </tr>

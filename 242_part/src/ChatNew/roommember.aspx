@@ -16,6 +16,13 @@
             for (var i = 0; i < r.length; i++) Chat_roommember.MembersDel(mid, parseInt(r[i], 10));
             location.reload();
         }
+        // 邮件: the ticked members kept for 059's notice, which opens for the room
+        function mail() {
+            var r = ticked("cb_mail");
+            if (r.length == 0) { alert("请选择要通知的成员！"); return; }
+            Chat_roommember.MailSession(r.join(","));
+            window.open("roommail.aspx?r=" + mid);
+        }
         function addmembers() { var f = document.getElementById("addframe"); f.src = "roommember_add.aspx?Mid=" + mid; f.style.display = ""; }
     </script>
 </head>
@@ -26,7 +33,7 @@
             <tr><td id="td_confirm" runat="server">
                 <input type="button" id="but_add" runat="server" value="添加" onclick="addmembers()" />
                 <input type="button" id="but_del" runat="server" value="删除" onclick="delmembers()" />
-                <span id="span_mail" runat="server"><input type="button" id="but_mail" runat="server" value="邮件" onclick="Chat_roommember.MailSession(ticked('cb_mail').join(','))" /></span>
+                <span id="span_mail" runat="server"><input type="button" id="but_mail" runat="server" value="邮件" onclick="mail()" /></span>
                 <span id="span_prompt" runat="server"><input type="button" id="but_prompt" runat="server" value="提醒" onclick="Chat_roommember.PromptSession(ticked('cb_prompt').join(','))" /></span>
             </td></tr>
         </table>
