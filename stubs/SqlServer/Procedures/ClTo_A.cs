@@ -237,5 +237,18 @@ namespace SqlServerStandIn
                    "values (@CID, @MailID, @Batch, @Sequence, @At, @Mode, @Process, @CNameR, @CNameT, @SMSPhone, @Description)", ("At", DateOf(c.Str("PSDate"))));
             c.Select("select * from ProcessTrace where ID = @New", ("New", c.LastId()));
         }
+
+        /// <summary>
+        /// Cls_AddGroupMembers (052, 042): user or group @MemberUid joins group @GroupUid (administrators only); a
+        /// group may not hold itself, nor a group it is in. Gives the row count (0: refused or already a member).
+        /// </summary>
+        [Proc("AddGroupMembers")]
+        static void AddGroupMembers(ProcContext c)
+        {
+            c.CheckUser();
+            bool loop = System.Convert.ToInt64(c.Scalar("with recursive up(UID) as (select cast(@GroupUid as integer) union select g.GroupUID from GroupMembers g join up on g.MemberUID = up.UID) " +
+                                                 "select count(*) from up where UID = cast(@MemberUid as integer)")) > 0;
+            c.Count(!c.IsSysAdmin() || loop ? 0 : c.Exec("insert or ignore into GroupMembers (GroupUID, MemberUID) values (@GroupUid, @MemberUid)"));
+        }
     }
 }

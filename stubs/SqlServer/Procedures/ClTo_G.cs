@@ -23,8 +23,8 @@ namespace SqlServerStandIn
 
         /// <summary>
         /// Cls_GetUsers (@Mode, @Name): Name "MemberList" lists the members of group @Mode; else mode 0
-        /// finds users and groups by login or display name (all when @Name is empty), 1 the system
-        /// administrators, 2 all users and groups, 4 the groups; a larger @Mode is one user's id.
+        /// finds users and groups by login or display name, a LIKE pattern (all when @Name is empty), 1 all users
+        /// and groups with seq and WorkerID (142's tree, 196's search), 2 all users and groups, 4 the groups; a larger @Mode is one user's id.
         /// </summary>
         [Proc("GetUsers")]
         static void GetUsers(ProcContext c)
@@ -38,8 +38,8 @@ namespace SqlServerStandIn
             }
             switch (c.Long("Mode"))
             {
-                case 0: c.Select(from + "where ifnull(@Name, '') = '' or Name = @Name or CName = @Name order by IsMember desc, CName"); break;
-                case 1: c.Select("select " + UserColumns + ", UID as seq, (select WorkerID from KQUserInfo k where k.UID = Users.UID) as WorkerID from Users where IsSysAdmin = 1 order by CName"); break;
+                case 0: c.Select(from + "where ifnull(@Name, '') = '' or Name like @Name or CName like @Name order by IsMember desc, CName"); break;
+                case 1: c.Select("select " + UserColumns + ", UID as seq, (select WorkerID from KQUserInfo k where k.UID = Users.UID) as WorkerID from Users order by IsMember desc, CName"); break;
                 case 2: c.Select(from + "order by IsMember desc, CName"); break;
                 case 4: c.Select(from + "where IsMember = 1 order by CName"); break;
                 default: c.Select(from + "where UID = @Mode"); break;
@@ -58,7 +58,7 @@ namespace SqlServerStandIn
             long box = Convert.ToInt64(c.Scalar("select ifnull(min(ID), 0) from Catalog where GDBH = 'mireMexUser' and Owner = @UID"));
             var sums = c.Query(Tree + "select count(case when ifnull(Suffix, '') like '#%' then 1 end), count(case when ifnull(Suffix, '') not like '#%' then 1 end), " +
                                "ifnull(sum(case when ifnull(Suffix, '') not like '#%' then Size end), 0) from Catalog where ID in (select ID from tree) and ID <> @Node", ("Node", box)).Rows[0];
-            c.Select("select UID, Name as UserName, CName as UserCName, xingbie, GZDW, SZBM, DRZW, DWDZ, YDDH, Tel, Email, Address, Zip, Description, " +
+            c.Select("select UID, Name as UserName, CName as UserCName, xingbie, GZDW, SZBM, DRZW, DWDZ, YDDH, Tel, Email, Address, Zip, Description, JTDH, BGDH, DWYB, JTDZ, JTYB, SFZ, BirthDay, " +
                      "@Box as CID, @Folders as CategoryCounts, @Files as filecount, @Size as Size, null as AllowSize from Users where UID = @UID",
                      ("Box", box), ("Folders", sums[0]), ("Files", sums[1]), ("Size", sums[2]));
         }
@@ -579,5 +579,17 @@ namespace SqlServerStandIn
         /// <summary>Cls_GetQuatatix_Sys (no operator): the system parameters (InfoName, InfoValue).</summary>
         [Proc("GetQuatatix_Sys")]
         static void GetQuatatix_Sys(ProcContext c) => c.Select("select SysPara as InfoName, SysValue as InfoValue from SysPara");
+
+        /// <summary>
+        /// Cls_GetUserAllRight (195): the rights on catalogue entries of user @UID, his own and those of the groups he is in
+        /// (CID, Subject, RightCode, Holder the user or group that holds the right).
+        /// </summary>
+        [Proc("GetUserAllRight")]
+        static void GetUserAllRight(ProcContext c)
+        {
+            c.CheckUser();
+            c.Select("select r.CID, k.Subject, r.RightCode, u.CName as Holder from CatalogRight r join Catalog k on k.ID = r.CID join Users u on u.UID = r.UID " +
+                     "where r.UID = @UID or r.UID in (select GroupUID from GroupMembers where MemberUID = @UID) order by r.CID, u.CName");
+        }
     }
 }

@@ -236,5 +236,39 @@ namespace SqlServerStandIn
                            "Officer = @Officer, IsAnswer = @IsAnswer, Days = @Days, Description = @Description, UID = ifnull(@UID, UID), SMS = ifnull(@SMS, SMS), " +
                            "Mphone = @Mphone, ProcessDesc = @ProcessDesc where MailID = @MailID"));
         }
+
+        /// <summary>
+        /// Cls_UpdateUser (052): the details of user or group @Uid that are sent (Name, CName, Address, Zip, Tel, MailBox,
+        /// Email, Description; @UserPslwd a new password hash) are stored; gives its row. A name another has is an error.
+        /// </summary>
+        [Proc("UpdateUser")]
+        static void UpdateUser(ProcContext c)
+        {
+            c.CheckUser();
+            if (System.Convert.ToInt64(c.Scalar("select count(*) from Users where Name = @Name and UID <> @Uid")) > 0) throw c.Raise("用户名已存在: " + c.Str("Name"));
+            c.Exec("update Users set Name = ifnull(@Name, Name), CName = ifnull(@CName, CName), Address = ifnull(@Address, Address), Zip = ifnull(@Zip, Zip), " +
+                   "Tel = ifnull(@Tel, Tel), MailBox = ifnull(@MailBox, MailBox), Email = ifnull(@Email, Email), Description = ifnull(@Description, Description), " +
+                   "Pslwd = ifnull(@UserPslwd, Pslwd) where UID = @Uid");
+            c.Select("select " + ClTo_G.UserColumns + " from Users where UID = @Uid");
+        }
+
+        /// <summary>
+        /// Cls_UpdateRegUserInfo (135): the registration details of the user that @Pslwd names after ",#$#" (else the
+        /// operator's own), by himself or a system administrator: display name, phones, employer, department, addresses,
+        /// sex, birthday. Gives his row.
+        /// </summary>
+        [Proc("UpdateUserUseInfo")]
+        static void UpdateUserUseInfo(ProcContext c)
+        {
+            c.CheckUser();
+            string pslwd = c.Str("Pslwd") ?? "";
+            int at = pslwd.IndexOf(",#$#", System.StringComparison.Ordinal);
+            long uid = at < 0 ? c.Long("OperationUid") : long.Parse(pslwd.Substring(at + 4));
+            if (uid != c.Long("OperationUid") && !c.IsSysAdmin()) throw c.Raise("没有修改此用户资料的权限");
+            c.Exec("update Users set CName = @UserCName, Email = @Email, SFZ = @SFZ, BGDH = @BGDH, JTDH = @JTDH, YDDH = @YDDH, GZDW = @GZDW, DWDZ = @DWDZ, " +
+                   "DWYB = @DWYB, SZBM = @SZBM, DRZW = @DRZW, JTDZ = @JTDZ, JTYB = @JTYB, Description = @Description, xingbie = @XingBie, BirthDay = @BirthDay where UID = @Who",
+                   ("Who", uid));
+            c.Select("select " + ClTo_G.UserColumns + " from Users where UID = @Who", ("Who", uid));
+        }
     }
 }
