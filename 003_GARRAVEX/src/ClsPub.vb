@@ -398,6 +398,38 @@ Public Class ClsPub
         s.State = state
         Return s.UpdateState(cn)
     End Function
+    ''' <summary>The security levels (Mjid, name).</summary>
+    Public Function getMj(ByVal cn As SqlConnection) As DataTable
+        Return New ClTo_G.Cls_GetMj().GetMj(cn)
+    End Function
+    ''' <summary>The users and groups with rights on entry cid (UID, Name, CName, Rid the right bits, MJid the security level).</summary>
+    Public Function getCIDRight(ByVal cn As SqlConnection, ByVal uid As Integer, ByVal psw As String, ByVal cid As Long) As DataTable
+        Dim r As New ClTo_G.Cls_GetCIDRight
+        r.OperationUid = uid
+        r.Password = psw
+        r.CID = cid
+        Return r.GetCIDRight(cn)
+    End Function
+    ''' <summary>User or group usrId given the rights rightCode with security level secClass on entry cid.</summary>
+    Public Function addCIDright(ByVal cn As SqlConnection, ByVal uid As Integer, ByVal psw As String, ByVal usrId As Integer, ByVal rightCode As Integer, ByVal secClass As Short, ByVal cid As Long) As Integer
+        Dim r As New ClTo_A.Cls_AddUserRight
+        r.OperationUid = uid
+        r.Password = psw
+        r.Uid = usrId
+        r.ID = cid
+        r.Slrole = rightCode
+        r.SlMj = secClass
+        Return r.AddUserRight(cn)
+    End Function
+    ''' <summary>The rights of user or group usrId on entry cid taken away.</summary>
+    Public Function delCIDright(ByVal cn As SqlConnection, ByVal uid As Integer, ByVal psw As String, ByVal usrId As Integer, ByVal cid As Long) As Integer
+        Dim r As New ClTo_C.Cls_ClearUserRight
+        r.OperationUid = uid
+        r.Password = psw
+        r.Uid = usrId
+        r.CID = cid
+        Return r.ClearUserRight(cn)
+    End Function
 #End Region
 
 #Region "Values"
@@ -405,6 +437,11 @@ Public Class ClsPub
     Public Function TrimNullEmpty(ByVal ob1 As Object, ByVal ob2 As Object) As Object
         If ob1 Is Nothing OrElse IsDBNull(ob1) OrElse ob1.ToString() = String.Empty Then Return ob2
         Return ob1
+    End Function
+    ''' <summary>"" where ob1 is Nothing, DBNull or empty; else ob1 between before and after.</summary>
+    Public Function TrimNullEmpty(ByVal ob1 As Object, ByVal before As String, ByVal after As String) As String
+        If ob1 Is Nothing OrElse IsDBNull(ob1) OrElse ob1.ToString() = String.Empty Then Return ""
+        Return before & ob1.ToString() & after
     End Function
     ''' <summary>DES with the given 8-character key (DES.vb); a value that can't be coded comes back as it was.</summary>
     Public Shared Function EncryptDES(ByVal encryptString As String, ByVal encryptKey As String) As String

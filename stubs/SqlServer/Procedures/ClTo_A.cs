@@ -150,12 +150,12 @@ namespace SqlServerStandIn
         static void ArchiveNoFound(ProcContext c) =>
             c.Out("IsFound", c.Scalar("select count(*) from Catalog where ArchiveNo = @ArchiveNo and ifnull(@ArchiveNo, '') <> ''") is long n && n > 0 ? 1 : 0);
 
-        /// <summary>Cls_AddUserRight: user or group @Uid gets the right bits @SlRole on entry @ID (@SlMj, the security level, is not kept).</summary>
+        /// <summary>Cls_AddUserRight: user or group @Uid gets the right bits @SlRole on entry @ID with the security level @SlMj.</summary>
         [Proc("AddUserRight")]
         static void AddUserRight(ProcContext c)
         {
             c.CheckUser();
-            c.Count(c.Exec("insert into CatalogRight (CID, UID, RightCode) values (@ID, @Uid, @SlRole) on conflict (CID, UID) do update set RightCode = excluded.RightCode"));
+            c.Count(c.Exec("insert into CatalogRight (CID, UID, RightCode, SlMj) values (@ID, @Uid, @SlRole, ifnull(@SlMj, 0)) on conflict (CID, UID) do update set RightCode = excluded.RightCode, SlMj = excluded.SlMj"));
         }
 
         /// <summary>
@@ -240,7 +240,8 @@ namespace SqlServerStandIn
 
         /// <summary>
         /// Cls_AddGroupMembers (052, 042): user or group @MemberUid joins group @GroupUid (administrators only); a
-        /// group may not hold itself, nor a group it is in. Gives the row count (0: refused or already a member).
+        /// group may not hold itself, nor a group it is in. Gives the row count (0: refused or already a member). @Seq above 0
+        /// is the member's place (357; a member already in takes it), else he comes last; group 4096 makes him a system administrator (339).
         /// </summary>
         [Proc("AddGroupMembers")]
         static void AddGroupMembers(ProcContext c)
@@ -248,7 +249,22 @@ namespace SqlServerStandIn
             c.CheckUser();
             bool loop = System.Convert.ToInt64(c.Scalar("with recursive up(UID) as (select cast(@GroupUid as integer) union select g.GroupUID from GroupMembers g join up on g.MemberUID = up.UID) " +
                                                  "select count(*) from up where UID = cast(@MemberUid as integer)")) > 0;
-            c.Count(!c.IsSysAdmin() || loop ? 0 : c.Exec("insert or ignore into GroupMembers (GroupUID, MemberUID) values (@GroupUid, @MemberUid)"));
+            if (!c.IsSysAdmin() || loop) { c.Count(0); return; }
+            if (c.Long("GroupUid") == 4096) { c.Count(c.Exec("update Users set IsSysAdmin = 1 where UID = @MemberUid and IsSysAdmin = 0")); return; } // 339: the administrators
+            c.Count(c.Long("Seq") > 0 ? c.Exec("insert into GroupMembers (GroupUID, MemberUID, Seq) values (@GroupUid, @MemberUid, @Seq) on conflict (GroupUID, MemberUID) do update set Seq = excluded.Seq")
+                : c.Exec("insert or ignore into GroupMembers (GroupUID, MemberUID, Seq) values (@GroupUid, @MemberUid, (select ifnull(max(Seq), 0) + 1 from GroupMembers where GroupUID = @GroupUid))"));
+        }
+    
+
+        /// <summary>Cls_AddRole (306): post @Name with right bits @RightID added (@ID 0) or post @ID changed; gives its row.</summary>
+        [Proc("AddRole")]
+        static void AddRole(ProcContext c)
+        {
+            c.CheckUser();
+            long id = c.Long("ID");
+            if (id == 0) { c.Exec("insert into Role (Name, RightID, Description) values (@Name, @RightID, @Description)"); id = c.LastId(); }
+            else c.Exec("update Role set Name = @Name, RightID = @RightID, Description = @Description where ID = @ID");
+            c.Select("select ID, Name, RightID, Description from Role where ID = @Which", ("Which", id));
         }
     }
 }

@@ -51,12 +51,30 @@ namespace SqlServerStandIn
             c.Count(n);
         }
 
-        /// <summary>Cls_ClearGroupMembers (042): @MemberUid leaves group @GroupUid (administrators only); gives the row count.</summary>
+        /// <summary>Cls_ClearGroupMembers (042): @MemberUid leaves group @GroupUid (administrators only; 4096: no longer a system administrator, 339); gives the row count.</summary>
         [Proc("ClearGroupMembers")]
         static void ClearGroupMembers(ProcContext c)
         {
             c.CheckUser();
-            c.Count(c.IsSysAdmin() ? c.Exec("delete from GroupMembers where GroupUID = @GroupUid and MemberUID = @MemberUid") : 0);
+            c.Count(!c.IsSysAdmin() ? 0 : c.Long("GroupUid") == 4096 ? c.Exec("update Users set IsSysAdmin = 0 where UID = @MemberUid and IsSysAdmin = 1")
+                : c.Exec("delete from GroupMembers where GroupUID = @GroupUid and MemberUID = @MemberUid"));
+        }
+    
+
+        /// <summary>Cls_ClearRole (306): post @ID deleted; gives the row count.</summary>
+        [Proc("ClearRole")]
+        static void ClearRole(ProcContext c)
+        {
+            c.CheckUser();
+            c.Count(c.Exec("delete from Role where ID = @ID"));
+        }
+
+        /// <summary>Cls_ClearUserRight (283): the rights of user or group @Uid on entry @CID taken away; gives the row count.</summary>
+        [Proc("ClearUserRight")]
+        static void ClearUserRight(ProcContext c)
+        {
+            c.CheckUser();
+            c.Count(c.Exec("delete from CatalogRight where CID = @CID and UID = @Uid"));
         }
     }
 }

@@ -545,7 +545,8 @@ namespace SqlServerStandIn
 
         /// <summary>
         /// Cls_GetGroupMembers (@GroupUid): the members of group @GroupUid (users and groups, seq their order); 0 the groups
-        /// in no group, -1 the users in no group, 4096 the system administrators, -2 the groups the operator is in.
+        /// in no group, -1 the users in no group, 4096 the system administrators, -2 the groups the operator is in; a group's members
+        /// in their order (GroupMembers.Seq, 357).
         /// </summary>
         [Proc("GetGroupMembers")]
         static void GetGroupMembers(ProcContext c)
@@ -560,7 +561,8 @@ namespace SqlServerStandIn
                 case 4096: which = "IsSysAdmin = 1"; break;
                 default: which = "UID in (select MemberUID from GroupMembers where GroupUID = @GroupUid)"; break;
             }
-            c.Select("select " + UserColumns + ", UID as seq from Users where " + which + " order by CName");
+            string seq = c.Long("GroupUid") > 0 && c.Long("GroupUid") != 4096 ? "(select Seq from GroupMembers g where g.GroupUID = @GroupUid and g.MemberUID = Users.UID)" : "UID";
+            c.Select("select " + UserColumns + ", " + seq + " as seq from Users where " + which + " order by seq, CName");
         }
 
         /// <summary>Cls_GetProcessMMailto: the steps of process model @PMID (@PMMID, when not 0, only that one).</summary>
@@ -590,6 +592,31 @@ namespace SqlServerStandIn
             c.CheckUser();
             c.Select("select r.CID, k.Subject, r.RightCode, u.CName as Holder from CatalogRight r join Catalog k on k.ID = r.CID join Users u on u.UID = r.UID " +
                      "where r.UID = @UID or r.UID in (select GroupUID from GroupMembers where MemberUID = @UID) order by r.CID, u.CName");
+        }
+    
+
+        /// <summary>Cls_GetRole (306, 283): the posts (ID, Name, RightID their right bits, Description); @ID not 0 only that one.</summary>
+        [Proc("GetRole")]
+        static void GetRole(ProcContext c) => c.Select("select ID, Name, RightID, Description from Role where ifnull(@ID, 0) = 0 or ID = @ID order by ID");
+
+        /// <summary>
+        /// Cls_GetCIDRight (283): the users and groups with rights on entry @CID (UID, Name, CName, IsMember, Rid the right bits,
+        /// MJid the security level).
+        /// </summary>
+        [Proc("GetCIDRight")]
+        static void GetCIDRight(ProcContext c)
+        {
+            c.CheckUser();
+            c.Select("select u.UID, u.Name, u.CName, u.IsMember, r.RightCode as Rid, r.SlMj as MJid from CatalogRight r join Users u on u.UID = r.UID where r.CID = @CID order by u.CName");
+        }
+
+        /// <summary>Cls_GetCategoryRight (278): the rights set on entry @ID (UID, Name, CName, RightCode, MjName the security level).</summary>
+        [Proc("GetCategoryRight")]
+        static void GetCategoryRight(ProcContext c)
+        {
+            c.CheckUser();
+            c.Select("select u.UID, u.Name, u.CName, r.RightCode, (select Name from Mj where Mj.MjID = r.SlMj) as MjName from CatalogRight r join Users u on u.UID = r.UID " +
+                     "where r.CID = @ID order by u.CName");
         }
     }
 }

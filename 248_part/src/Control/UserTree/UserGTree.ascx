@@ -1,9 +1,10 @@
 <%@ Control Language="C#" AutoEventWireup="false" Inherits="Control_UserTree_UserGTree" %>
 <script type="text/javascript">
     // The users and groups under a group (GetGroup; IsMember 1 a group, opened by its [+]); a name's click runs the host's
-    // _Onclick with obj, an element holding the row as Uid, CName, BM, ZW, Phone, IsMember. 查找 lists the users found (SearchUser).
+    // _Onclick with obj, an element holding the row as Uid, CName, BM, ZW, Phone, IsMember (a right click _Oncontextmenu). 查找 lists the users found (SearchUser).
     var <%= ClientID %> = {
         Click: function (obj) { <%= _Onclick %> },
+        Menu: function (obj) { <%= _Oncontextmenu %> },
         Show: function (box, r) {
             if (r.error) { box.innerHTML = r.error.Message; return; }
             box.innerHTML = "";
@@ -12,6 +13,7 @@
                 [["Uid", u.UID], ["CName", u.CName], ["BM", u.SZBM], ["ZW", u.DRZW], ["Phone", u.YDDH], ["IsMember", u.IsMember]].forEach(function (p) { a.setAttribute(p[0], p[1] == null ? "" : p[1]); });
                 a.href = "javascript:void(0)"; a.textContent = u.CName;
                 if (!group || <%= _CanGroup ? "true" : "false" %>) a.onclick = function () { <%= ClientID %>.Click(this); };
+                <% if (_Oncontextmenu != "") { %>a.oncontextmenu = function () { <%= ClientID %>.Menu(this); return false; };<% } %>
                 if (group) {
                     var open = document.createElement("a"), sub = document.createElement("div");
                     open.href = "javascript:void(0)"; open.textContent = "[+]"; sub.style.marginLeft = "16px";
