@@ -25,12 +25,13 @@ namespace SqlServerStandIn
         /// Cls_GetUsers (@Mode, @Name): Name "MemberList" lists the members of group @Mode; else mode 0
         /// finds users and groups by login or display name, a LIKE pattern (all when @Name is empty), 1 all users
         /// and groups with seq and WorkerID (142's tree, 196's search), 2 all users and groups, 4 the groups; a larger @Mode is one user's id.
+        /// Each with the WorkerID 142's tree sorts by (283 hands it mode 0's users).
         /// </summary>
         [Proc("GetUsers")]
         static void GetUsers(ProcContext c)
         {
             c.CheckUser();
-            string from = "select " + UserColumns + " from Users ";
+            string from = "select " + UserColumns + ", (select WorkerID from KQUserInfo k where k.UID = Users.UID) as WorkerID from Users ";
             if (string.Equals(c.Str("Name"), "MemberList", StringComparison.OrdinalIgnoreCase))
             {
                 c.Select(from + "where UID in (select MemberUID from GroupMembers where GroupUID = @Mode) order by IsMember desc, CName");

@@ -239,7 +239,7 @@ namespace SqlServerStandIn
 
         /// <summary>
         /// Cls_UpdateUser (052): the details of user or group @Uid that are sent (Name, CName, Address, Zip, Tel, MailBox,
-        /// Email, Description; @UserPslwd a new password hash) are stored; gives its row. A name another has is an error.
+        /// Email, Description; @UserPslwd a new password hash, ********** keeps it, as 081's GARRAVEX_UpDateUser sends) are stored; gives its row. A name another has is an error.
         /// @Address UPDATEPW stores the password alone (215), AllSize (319's quota) nothing.
         /// </summary>
         [Proc("UpdateUser")]
@@ -252,7 +252,7 @@ namespace SqlServerStandIn
             if (System.Convert.ToInt64(c.Scalar("select count(*) from Users where Name = @Name and UID <> @Uid")) > 0) throw c.Raise("用户名已存在: " + c.Str("Name"));
             c.Exec("update Users set Name = ifnull(@Name, Name), CName = ifnull(@CName, CName), Address = ifnull(@Address, Address), Zip = ifnull(@Zip, Zip), " +
                    "Tel = ifnull(@Tel, Tel), MailBox = ifnull(@MailBox, MailBox), Email = ifnull(@Email, Email), Description = ifnull(@Description, Description), " +
-                   "Pslwd = ifnull(@UserPslwd, Pslwd) where UID = @Uid");
+                   "Pslwd = case when ifnull(@UserPslwd, '**********') = '**********' then Pslwd else @UserPslwd end where UID = @Uid");
             c.Select("select " + ClTo_G.UserColumns + " from Users where UID = @Uid");
         }
 
