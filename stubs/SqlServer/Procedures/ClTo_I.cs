@@ -5,14 +5,16 @@ namespace SqlServerStandIn
     {
         /// <summary>
         /// Cls_IsUserName: @UserName, @Pslwd (the MD5 hash, perhaps with ",###LOGIN" after it), @RPW.
-        /// @UserID gives the user's id, -1 for no such user, -2 for a wrong password (GARRAVEX UserConn).
+        /// @UserID gives the user's id, -1 for no such user, -2 for a wrong password (GARRAVEX UserConn); with an empty
+        /// @Pslwd the name is looked for as login or display name, 0 for none (319's check of a new user's names, 096).
         /// An @RPW equal to the system parameter RPW skips the password and gives the stored hash in @UPW.
         /// </summary>
         [Proc("isusername")]
         static void IsUserName(ProcContext c)
         {
-            var user = c.Query("select UID, Pslwd from Users where Name = @UserName and IsMember = 0");
-            if (user.Rows.Count == 0) { c.Out("UserID", -1); return; }
+            bool byName = string.IsNullOrEmpty(c.Str("Pslwd")); // 319, 096: is the name taken (0: no)
+            var user = c.Query("select UID, Pslwd from Users where (Name = @UserName" + (byName ? " or CName = @UserName" : "") + ") and IsMember = 0");
+            if (user.Rows.Count == 0) { c.Out("UserID", byName ? 0 : -1); return; }
             long uid = (long)user.Rows[0][0];
             string stored = (string)user.Rows[0][1];
             var rpw = c.Str("RPW");
