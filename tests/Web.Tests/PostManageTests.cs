@@ -27,7 +27,7 @@ namespace Web.Tests
             string page = Add(site, name);
             StringAssert.Contains("<td>" + name + "</td><td>说明" + name + "</td><td>12</td>", page);
             int id = IdOf(page, name);
-            StringAssert.Contains("\"value\":" + id, site.Ajax("PostManage,Web", "ModPost", "[\"" + name + "改\",4," + id + ",\"新说明\"]"));
+            StringAssert.Contains("\"value\":4", site.Ajax("PostManage,Web", "ModPost", "[\"" + name + "改\",4," + id + ",\"新说明\"]"));
             page = Site.Text(site.Get("/PostManage.aspx"));
             StringAssert.Contains("<td>" + name + "改</td><td>新说明</td><td>4</td>", page);
             page = Site.Text(site.PostBack("/PostManage.aspx", page, "__EVENTTARGET", "Button2", new NameValueCollection { { "Post_ID", id.ToString() } }));

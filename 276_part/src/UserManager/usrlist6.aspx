@@ -7,7 +7,8 @@
     <script type="text/javascript">
         // A user (type=author) or group (type=group) clicked joins the group that the dialog is given as its argument (its Uid).
         function fAdd(group, uid, cname) {
-            var r = UserManager_usrlist6.AddUser(parseInt(group, 10) || 0, parseInt(uid, 10));
+            if (!(parseInt(group, 10) > 0)) { alert("没有指定要加入的组"); return; }
+            var r = UserManager_usrlist6.AddUser(parseInt(group, 10), parseInt(uid, 10));
             alert(r.error ? r.error.Message : r.value == "ok" ? cname + " 已添加" : r.value);
         }
     </script>
