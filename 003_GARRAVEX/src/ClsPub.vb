@@ -398,6 +398,47 @@ Public Class ClsPub
         s.State = state
         Return s.UpdateState(cn)
     End Function
+    ''' <summary>The security levels (MjID, Name) (006 archiveEnter, 283).</summary>
+    Public Function getMj(ByVal cn As SqlConnection) As DataTable
+        Return New ClTo_G.Cls_GetMj().GetMj(cn)
+    End Function
+    ''' <summary>The urgencies (Emergency) (006 archiveEnter).</summary>
+    Public Function getHj(ByVal cn As SqlConnection) As DataTable
+        Return New ClTo_G.Cls_GetEmergency().GetEmergency(cn)
+    End Function
+    ''' <summary>Catalogue entry cid itself (006 archiveEnter).</summary>
+    Public Function getSingleCategory(ByVal cn As SqlConnection, ByVal uid As Integer, ByVal psw As String, ByVal cid As Long) As DataTable
+        Dim c As New ClTo_G.Cls_GetCatalog
+        c.OperationUid = uid
+        c.Password = psw
+        c.CID = cid
+        Return c.GetCatalog(cn)
+    End Function
+    ''' <summary>Server sv taken off the network (021 File_edit).</summary>
+    Public Function delServer(ByVal cn As SqlConnection, ByVal sv As String) As Integer
+        Dim d As New Cls_DropServer
+        d.OperationUid = OperationUid
+        d.Password = Password
+        d.Name = sv
+        Return d.DropServer(cn)
+    End Function
+    ''' <summary>Database db of server sv taken off its server (021 File_edit).</summary>
+    Public Function delDatabase(ByVal cn As SqlConnection, ByVal sv As String, ByVal db As String) As Integer
+        Dim d As New Cls_DropDbName
+        d.OperationUid = OperationUid
+        d.Password = Password
+        d.ServerName = sv
+        d.DatabaseName = db
+        Return d.DropDbName(cn)
+    End Function
+    ''' <summary>Entry cid back out of the recycle bin; the row's first column is the entry it is back under (051 RcyBinOP).</summary>
+    Public Function RestoreRB(ByVal cn As SqlConnection, ByVal uid As Integer, ByVal psw As String, ByVal cid As Integer) As DataTable
+        Dim u As New ClTo_U.Cls_UnDeleteCatalog
+        u.OperationUid = uid
+        u.Password = psw
+        u.ID = cid
+        Return u.UnDeleteCatalog(cn)
+    End Function
 #End Region
 
 #Region "Values"

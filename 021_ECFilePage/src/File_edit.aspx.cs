@@ -9,7 +9,6 @@ namespace EC.File.Page
 	using System.Web.UI.HtmlControls;
 	using System.Web.UI.WebControls;
 	
-	using GARRAVEX.Function;
 	using GARRAVEX.Catalog;
 	/// <summary>
 	/// Summary description for File_edit.
