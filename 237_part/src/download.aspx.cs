@@ -143,9 +143,9 @@ public class Web_Download : System.Web.UI.Page, System.Web.SessionState.IRequire
 			int sendNumber = speed; 
 			if (j == totalSendNum - 1) 
 			{ 
-				sendNumber = (int)(fileSize % speed); 
+				sendNumber = (int)((fileSize - startPosition) % speed); 
 			} 
-			_Response.BinaryWrite(GetCont(cid,sequc,speed*j,sendNumber));
+			_Response.BinaryWrite(GetCont(cid,sequc,(int)startPosition + speed*j,sendNumber));
 			System.Threading.Thread.Sleep(0); 
 		}
 		return true;

@@ -365,3 +365,7 @@ CREATE TABLE IF NOT EXISTS MRoomStyle (
     UIStyleID INTEGER PRIMARY KEY AUTOINCREMENT, UIStyleName VARCHAR(100), MID INT, FontName VARCHAR(100), FontSize SMALLINT, Italic TINYINT,
     UderLine TINYINT, FontColor VARCHAR(50), Suffix VARCHAR(50), BackGroundColor VARCHAR(50)
 );
+-- The folder an entry in a recycle bin was deleted from (DeleteCatalog; UnDeleteCatalog puts it back there).
+CREATE TABLE IF NOT EXISTS RecycleBin (
+    ID BIGINT NOT NULL PRIMARY KEY, PID BIGINT NOT NULL
+);

@@ -58,5 +58,34 @@ namespace SqlServerStandIn
             c.CheckUser();
             c.Count(c.IsSysAdmin() ? c.Exec("delete from GroupMembers where GroupUID = @GroupUid and MemberUID = @MemberUid") : 0);
         }
-    }
+    
+
+        /// <summary>
+        /// Cls_CopyCatalog (@FromServerName, @FromDatabaseName: this database): entry @FromCID, with everything under it,
+        /// its content and extras, copied under folder @ToFolderID. Gives each entry copied (Id) with its copy (NewCid).
+        /// </summary>
+        [Proc("CopyCatalog")]
+        static void CopyCatalog(ProcContext c)
+        {
+            c.CheckUser();
+            var rows = new System.Collections.Generic.List<(string name, object value)[]>();
+            void Copy(object id, object to)
+            {
+                c.Exec("insert into Catalog (PID, Subject, Suffix, GDBH, Owner, Author, FileDate, Size, Mode, Kind, MjID, Tier, Tier_Sequence, State, BGQX, Quantity, Pages, Rela, Emergency, QZH, ArchiveNo, GeogID, ZTC, FLH, Description, Tag, FileNO, Category_No, StartDate, EndDate, Operation) " +
+                       "select @To, Subject, Suffix, GDBH, @OperationUid, Author, FileDate, Size, Mode, Kind, MjID, ifnull((select Tier from Catalog where ID = @To), 0) + 1, Tier_Sequence, State, BGQX, Quantity, Pages, Rela, Emergency, QZH, ArchiveNo, GeogID, ZTC, FLH, Description, Tag, FileNO, Category_No, StartDate, EndDate, Operation from Catalog where ID = @Id", ("Id", id), ("To", to));
+                long copy = c.LastId();
+                c.Exec("insert into Files (ID, ConTent) select @New, ConTent from Files where ID = @Id", ("Id", id), ("New", copy));
+                c.Exec("insert into Files_Ext (ID, Sequence, ConTent) select @New, Sequence, ConTent from Files_Ext where ID = @Id", ("Id", id), ("New", copy));
+                c.Exec("insert into Files_ExtInfo (ID, Sequence, Subject, Suffix, FileDate) select @New, Sequence, Subject, Suffix, FileDate from Files_ExtInfo where ID = @Id", ("Id", id), ("New", copy));
+                rows.Add(new (string, object)[] { ("Id", id), ("NewCid", copy) });
+                foreach (var child in c.Query("select ID from Catalog where PID = @Id order by Tier_Sequence, ID", ("Id", id)).Rows)
+                    Copy(child[0], copy);
+            }
+            if (c.Scalar(ClTo_G.Tree + "select 1 from tree where ID = @ToFolderID", ("Node", c["FromCID"])) != null) throw c.Raise("不能复制到自身或其下级目录中");
+            Copy(c["FromCID"], c["ToFolderID"]);
+            string sql = "select 0 as Id, 0 as NewCid where 0";
+            for (int i = 0; i < rows.Count; i++) sql += " union all select @i" + i + ", @n" + i;
+            c.Select(sql, System.Linq.Enumerable.ToArray(System.Linq.Enumerable.SelectMany(rows, (r, i) => new[] { ("i" + i, r[0].value), ("n" + i, r[1].value) })));
+        }
+}
 }

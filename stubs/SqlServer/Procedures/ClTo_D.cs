@@ -6,7 +6,7 @@ namespace SqlServerStandIn
     {
         /// <summary>
         /// Cls_DeleteCatalog: entry @CID goes into the operator's recycle bin (his folder with Suffix
-        /// '#RecycleBin', made at the top when missing); an entry already in the bin goes for good, with
+        /// '#RecycleBin', made at the top when missing; RecycleBin keeps where it was); an entry already in the bin goes for good, with
         /// everything under it. Gives the entries moved or deleted (ID, FileDir: none is kept on disk).
         /// </summary>
         [Proc("DeleteCatalog")]
@@ -29,6 +29,7 @@ namespace SqlServerStandIn
             }
             else
             {
+                c.Exec("insert or replace into RecycleBin (ID, PID) select ID, PID from Catalog where ID = @CID");
                 c.Exec("update Catalog set PID = @Bin where ID = @CID", ("Bin", bin));
                 c.Select("select ID, null as FileDir from Catalog where ID = @CID");
             }

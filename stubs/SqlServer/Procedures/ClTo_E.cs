@@ -16,5 +16,18 @@ namespace SqlServerStandIn
             if (!(c.Str("XType") ?? "").StartsWith("#")) throw c.Raise("GetExec: unknown @XType " + c.Str("XType"));
             c.Select("select * from Catalog where Suffix = @XType order by ID");
         }
-    }
+    
+
+        /// <summary>Cls_EatCatalog: what lies in recycle bin @RecycleBinID (the operator's) goes for good. Gives the entries deleted (ID, FileDir: none is kept on disk).</summary>
+        [Proc("EatCatalog")]
+        static void EatCatalog(ProcContext c)
+        {
+            c.CheckUser();
+            if (c.Scalar("select 1 from Catalog where ID = @RecycleBinID and Suffix = '#RecycleBin' and Owner = @OperationUid") == null) throw c.Raise("不是回收站");
+            var gone = c.Select(ClTo_G.Tree + "select ID, null as FileDir from tree where ID <> @Node", ("Node", c["RecycleBinID"]));
+            foreach (var row in gone.Rows)
+                foreach (var table in new[] { "Files", "Files_Ext", "Files_ExtInfo", "RecycleBin", "Catalog" })
+                    c.Exec("delete from " + table + " where ID = @Gone", ("Gone", row[0]));
+        }
+}
 }

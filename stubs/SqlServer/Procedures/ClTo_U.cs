@@ -286,5 +286,17 @@ namespace SqlServerStandIn
             block.CopyTo(all, had.Length);
             c.Count(c.Exec("update filetemp set content = @All, Suffix = @Suffix, Temp = @Temp where id = @ID and Batch = @Batch", ("All", all)));
         }
-    }
+    
+
+        /// <summary>Cls_UnDeleteCatalog: entry @ID, in the recycle bin, goes back under the folder it was deleted from (RecycleBin; else the top). Gives that folder's ID.</summary>
+        [Proc("UnDeleteCatalog")]
+        static void UnDeleteCatalog(ProcContext c)
+        {
+            c.CheckUser();
+            var pid = c.Scalar("select PID from RecycleBin where ID = @ID") ?? 0L;
+            c.Exec("update Catalog set PID = @Pid where ID = @ID", ("Pid", pid));
+            c.Exec("delete from RecycleBin where ID = @ID");
+            c.Select("select @Pid as PID", ("Pid", pid));
+        }
+}
 }

@@ -1,0 +1,2 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="PdfTest.getHttpInfo" %>
+<html><body><form id="Form1" runat="server"></form></body></html>
