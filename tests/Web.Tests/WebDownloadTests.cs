@@ -15,7 +15,8 @@ namespace Web.Tests
             var site = new Site();
             site.LoginAsAdmin();
             string path = "/Web/Control/Download.aspx?CID=" + DownloadTests.Stored(Content) + "&Sequence=0&sv=127.0.0.1%2c1433&db=quatatix";
-            CollectionAssert.AreEqual(Content, DownloadTests.Body(DownloadTests.Download(path, site, null)));
+            var whole = DownloadTests.Download(path, site, null);
+            CollectionAssert.AreEqual(Content, DownloadTests.Body(whole));
             var response = DownloadTests.Download(path, site, 15000);
             Assert.AreEqual(206, (int)response.StatusCode);
             CollectionAssert.AreEqual(Content.Skip(15000).ToArray(), DownloadTests.Body(response));

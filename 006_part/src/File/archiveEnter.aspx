@@ -15,7 +15,7 @@
         <tr><td>题名:</td><td colspan="5"><asp:Label ID="lb_subject" runat="server" /></td></tr>
         <tr><td>分类号:</td><td><asp:Label ID="lb_classno" runat="server" /></td><td>主题词:</td><td><asp:Label ID="lb_subjectKey" runat="server" /></td><td>地理代码:</td><td><asp:Label ID="lb_GeogID" runat="server" /></td></tr>
     </table>
-    <asp:DataGrid ID="DataGrid1" runat="server" AutoGenerateColumns="false" DataKeyField="ID" AllowPaging="true" AllowCustomPaging="true" PageSize="10">
+    <asp:DataGrid ID="DataGrid1" runat="server" EnableViewState="false" AutoGenerateColumns="false" DataKeyField="ID" AllowPaging="true" AllowCustomPaging="true" PageSize="10">
         <PagerStyle Visible="false" />
         <Columns>
             <asp:BoundColumn DataField="PieceNum" HeaderText="件号" />
