@@ -20,8 +20,8 @@ namespace Web.Tests
             string page = Site.Text(site.Get(path));
             for (int i = 0; i < 3; i++) page = Site.Text(site.PostBack(path, page, "__EVENTTARGET", "Button2"));
             StringAssert.Contains("文件清单", page);
-            site.Ajax("File_ArchiveEnter,WebCs", "blur_saveEnter", "{\"Rowid\":0,\"FieldName\":\"Subject\",\"FieldValue\":\"第一件\"}");
-            site.Ajax("File_ArchiveEnter,WebCs", "blur_saveEnter", "{\"Rowid\":1,\"FieldName\":\"Subject\",\"FieldValue\":\"第二件\"}");
+            site.Ajax("File_ArchiveEnter,WebCs", "blur_saveEnter", "[0,\"Subject\",\"第一件\"]");
+            site.Ajax("File_ArchiveEnter,WebCs", "blur_saveEnter", "[1,\"Subject\",\"第二件\"]");
             StringAssert.Contains("window.close();", Site.Text(site.PostBack(path, page, "Submit1", "保存")));
             Assert.AreEqual("第一件,第二件,", FileEditTests.Sql("select group_concat(ifnull(Subject, ''), ',') from (select * from Catalog where PID = " + folder + " order by ID)"));
         }

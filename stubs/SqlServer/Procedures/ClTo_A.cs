@@ -71,14 +71,14 @@ namespace SqlServerStandIn
         }
 
         /// <summary>
-        /// Cls_AddFile, @Operation 新建: a new file @Subject (Suffix its extension, @Size bytes, dated
+        /// Cls_AddFile, @Operation 新建 (新建条目: 006's entries typed in): a new file @Subject (Suffix its extension, @Size bytes, dated
         /// @FileDate) in folder @ToFolderID, made by the operator. Gives the new entry's row (ID ...).
         /// </summary>
         [Proc("addfile")]
         static void AddFile(ProcContext c)
         {
             c.CheckUser();
-            if (c.Str("Operation") != "新建") throw c.Raise("addfile: unknown @Operation " + c.Str("Operation"));
+            if (c.Str("Operation") != "新建" && c.Str("Operation") != "新建条目") throw c.Raise("addfile: unknown @Operation " + c.Str("Operation"));
             c.Exec("insert into Catalog (PID, Subject, Suffix, GDBH, Owner, Author, FileDate, Size, Mode, Kind, MjID, Tier, Tier_Sequence, State, BGQX, Quantity, Pages, Rela, Emergency, QZH, ArchiveNo, GeogID, ZTC, FLH, Description, Operation) " +
                    "values (@ToFolderID, @Subject, @Suffix, nullif(@Tag, ''), @OperationUid, @Author, @Date, ifnull(@Size, 0), @Mode, @Kind, @MjID, @Tier, @Tier_Sequence, @State, @BGQX, @Quantity, @Pages, @Rela, @Emergency, @QZH, @ArchiveNo, @GeogID, @ZTC, @FLH, @Description, @Operation)",
                    ("Date", DateOf(c.Str("FileDate"))));
