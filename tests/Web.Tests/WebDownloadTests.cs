@@ -3,7 +3,10 @@ using NUnit.Framework;
 
 namespace Web.Tests
 {
-    /// <summary>237 Web/Control/Download.aspx?CID=&amp;Sequence=&amp;sv=&amp;db=, 231's 点击下载: an entry's content in 10K blocks, from a Range header's start.</summary>
+    /// <summary>
+    /// 237 Web/Control/Download.aspx?CID=&amp;Sequence=&amp;sv=&amp;db=, 231's 点击下载: an entry's content in 10K blocks, from a
+    /// Range header's start; as the guest (ASClass.DbConn), as 231's readfile.aspx is asked.
+    /// </summary>
     [TestFixture]
     public class WebDownloadTests
     {
@@ -12,12 +15,9 @@ namespace Web.Tests
         [Test]
         public void DownloadsTheContentAndResumesFromARange()
         {
-            var site = new Site();
-            site.LoginAsAdmin();
             string path = "/Web/Control/Download.aspx?CID=" + DownloadTests.Stored(Content) + "&Sequence=0&sv=127.0.0.1%2c1433&db=quatatix";
-            var whole = DownloadTests.Download(path, site, null);
-            CollectionAssert.AreEqual(Content, DownloadTests.Body(whole));
-            var response = DownloadTests.Download(path, site, 15000);
+            CollectionAssert.AreEqual(Content, DownloadTests.Body(new Site().Get(path)));
+            var response = DownloadTests.Download(path, null, 15000);
             Assert.AreEqual(206, (int)response.StatusCode);
             CollectionAssert.AreEqual(Content.Skip(15000).ToArray(), DownloadTests.Body(response));
         }
