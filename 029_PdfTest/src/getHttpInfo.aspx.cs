@@ -38,7 +38,7 @@ namespace PdfTest
                 Login("http://www.thesiteyouwanttovisit/theloginpage.asp", "Action=&USERID=&Password=");  //毋须改动
             }
             string NET = getPage("http://www.thesiteyouwanttovisit/theloginpage.asp", "Action=&data=");//登录以后要获取的页面
-            FileStream fs = new FileStream(@"c:\save.htm", FileMode.Create); //保存成文件       
+            FileStream fs = new FileStream(Path.Combine(Path.GetTempPath(), "save.htm"), FileMode.Create); //保存成文件       
             StreamWriter sw = new StreamWriter(fs);
             sw.Write(NET);
             sw.Close();

@@ -1,0 +1,23 @@
+using System.Collections.Specialized;
+using NUnit.Framework;
+
+namespace Web.Tests
+{
+    /// <summary>030 Exam/GetPageHtml.aspx, a test page: the HTML of the address typed (here a page of this site), or its text without tags; only http(s).</summary>
+    [TestFixture]
+    public class GetPageHtmlTests
+    {
+        [Test]
+        public void ShowsThePageOfTheAddressTyped()
+        {
+            var site = new Site();
+            site.LoginAsAdmin();
+            string path = "/Exam/GetPageHtml.aspx", page = Site.Text(site.Get(path));
+            var url = new NameValueCollection { { "UrlText", Site.Root + "/MisFrame/err.aspx" } };
+            StringAssert.Contains("&lt;html", Site.Text(site.PostBack(path, page, "WebRequestButton", "WebRequest", url)));
+            StringAssert.DoesNotContain("&lt;html", Site.Text(site.PostBack(path, page, "GetText", "GetText", url)));
+            var ftp = new NameValueCollection { { "UrlText", "ftp://127.0.0.1/x" } };
+            StringAssert.Contains("Only http and https addresses are supported.", Site.Text(site.PostBack(path, page, "GetText", "GetText", ftp)));
+        }
+    }
+}
