@@ -1,4 +1,4 @@
-Partial Class Text_Default
+Partial Public Class Text_Default
     Inherits System.Web.UI.Page
 
     ''' <summary>
