@@ -383,3 +383,7 @@ CREATE TABLE IF NOT EXISTS PromptInfo (
 CREATE TABLE IF NOT EXISTS Role (
     ID INTEGER PRIMARY KEY AUTOINCREMENT, Name VARCHAR(100), RightID INT NOT NULL DEFAULT 0, Description VARCHAR(500)
 );
+-- The folder an entry in a recycle bin was deleted from (DeleteCatalog; UnDeleteCatalog puts it back there).
+CREATE TABLE IF NOT EXISTS RecycleBin (
+    ID BIGINT NOT NULL PRIMARY KEY, PID BIGINT NOT NULL
+);
