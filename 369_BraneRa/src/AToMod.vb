@@ -13,7 +13,7 @@ Imports System.Runtime.InteropServices
 Public Module AToMod
     Public Class UInf
         Public Shared ActiveIsOk As Boolean
-        Public Shared UsrID As Integer
+        Public Shared Property UsrID As Integer
         Public Shared UsrPsw As String
         Public Shared gUserCName As String
         Public Shared gUserName As String

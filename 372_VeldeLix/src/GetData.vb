@@ -302,7 +302,7 @@ Partial Public Class GetData : Inherits System.Windows.Forms.UserControl
             Return Dr(0).Item("path").ToString
         End If
         Dim Path As String
-        Dim Ser As New BraneRa.ClassTo_G.ZaltaTro
+        Dim Ser As New ZaltaTro
         Path = Ser.GetPath(Id)
         _PathTable.Rows.Add(Id, Path)
         Return Path
