@@ -1,0 +1,122 @@
+' Stand-in for the browser, the host of 372_VeldeLix's ActiveX controls (no browser runs them here). It does what
+' the host and the pages' script do: logs in to the running site as a desktop tool (183's login.aspx?lgt=MM, with
+' ActiveX on), reads the top bar's page (072 MisFrame/Top.aspx) and runs its script (the object of the ProgId it
+' names, SetSerConnect, SetLogin); then creates GetData as a page does (SetSerSV, SetSerDB, SetUsrId, SetUserPsw,
+' SetSerConnect, SetCatId), lists its first page (GetColumns, GetIds, GetAllCatData, reDate) in a window, with
+' buttons for the next page, AllSearch (ShowSearch) and SetCol (ShowSetCol).
+'   VeldeLixHost [site root] [CID] [/auto]    (default http://127.0.0.1:8080, CID 0: the organisations)
+' /auto prints what the window and the two dialogs show (opened without waiting for a click) and closes.
+Imports System.Net
+Imports System.Text.RegularExpressions
+
+Module Host
+    Const SV As String = "127.0.0.1,1433", DB As String = "quatatix"
+    ReadOnly Cookies As New CookieContainer
+
+    Function GetPage(ByVal url As String) As String
+        Dim rq As HttpWebRequest = CType(WebRequest.Create(url), HttpWebRequest)
+        rq.CookieContainer = Cookies
+        Using rs As WebResponse = rq.GetResponse(), rd As New IO.StreamReader(rs.GetResponseStream())
+            Return rd.ReadToEnd()
+        End Using
+    End Function
+    ''' <summary>The top bar's script run: the object its ProgId names, with the calls and arguments the script makes.</summary>
+    Function RunTopBarScript(ByVal root As String) As Object
+        GetPage(root & "/MisFrame/login.aspx?lgt=MM&svn=" & SV & "&dbn=" & DB & "&rolusr=sa&rolpsw=sa&x1=admin&x2=admin&act=true")
+        Dim topUrl As String = root & "/MisFrame/Top.aspx"
+        Dim m As Match = Regex.Match(GetPage(topUrl), "new ActiveXObject\('([^']*)'\);fso\.SetSerConnect\(document\.location\.href,(\d+)\);fso\.SetLogin\('([^']*)','([^']*)','([^']*)'\)")
+        If Not m.Success Then Throw New InvalidOperationException("the top bar creates no control")
+        Dim progId As String = m.Groups(1).Value
+        Dim type As Type = GetType(VeldeLix.GetData).Assembly.GetTypes().First(Function(t) t.GetCustomAttributes(GetType(Runtime.InteropServices.ProgIdAttribute), False).Cast(Of Runtime.InteropServices.ProgIdAttribute)().Any(Function(a) a.Value = progId))
+        Dim fso As Object = Activator.CreateInstance(type)
+        fso.SetSerConnect(topUrl, CInt(m.Groups(2).Value))
+        fso.SetLogin(m.Groups(3).Value, m.Groups(4).Value, m.Groups(5).Value)
+        Console.WriteLine("top bar: {0} SetSerConnect({1}, {2}) SetLogin({3}, {4}, {5})", progId, topUrl, m.Groups(2).Value, m.Groups(3).Value, m.Groups(4).Value, m.Groups(5).Value)
+        Return fso
+    End Function
+
+    ''' <summary>GetData made as a page makes it, on the service of the site and the login the top bar set.</summary>
+    Function NewGetData(ByVal root As String, ByVal cid As Integer) As VeldeLix.GetData
+        Dim g As New VeldeLix.GetData With {.Dock = DockStyle.Top}
+        g.SetSerSV(SV)
+        g.SetSerDB(DB)
+        g.SetUsrId(BraneRa.AToMod.UInf.UsrID)
+        g.SetUserPsw(BraneRa.AToMod.UInf.UsrPsw)
+        g.SetSerConnect(root & "/SerZaltatro.asmx")
+        g.SetCatId(cid)
+        Return g
+    End Function
+
+    ''' <summary>A page of the list: the columns and, for each ID of the page, its fields (reDate, asked again until
+    ''' the control's download thread has them).</summary>
+    Sub ListPage(ByVal g As VeldeLix.GetData, ByVal list As ListView, ByVal page As Integer)
+        list.Clear()
+        For Each c As String In CStr(g.GetColumns()).Split(","c)
+            list.Columns.Add(c, 160)
+        Next
+        Dim ids As String = g.GetIds(page)
+        g.GetAllCatData()
+        For Each id As String In ids.Split(New Char() {","c}, StringSplitOptions.RemoveEmptyEntries)
+            Dim row As String = ""
+            For i As Integer = 1 To 100
+                row = g.reDate(CInt(id))
+                If row <> "" Then Exit For
+                Threading.Thread.Sleep(100)
+                Application.DoEvents()
+            Next
+            list.Items.Add(New ListViewItem(Regex.Replace(row, "<[^>]*>", "").Replace("&nbsp;", "").Split(New String() {"#$%"}, StringSplitOptions.None)))
+        Next
+    End Sub
+
+    Function Main(ByVal args() As String) As Integer
+        Dim root As String = If(args.Length > 0 AndAlso args(0).StartsWith("http"), args(0), "http://127.0.0.1:8080")
+        Dim cid As Integer = args.Where(Function(a) IsNumeric(a)).Select(Function(a) CInt(a)).FirstOrDefault()
+        Dim auto As Boolean = args.Contains("/auto")
+        RunTopBarScript(root)
+
+        Dim form As New Form With {.Text = "VeldeLix", .ClientSize = New Size(700, 420)}
+        Dim g As VeldeLix.GetData = NewGetData(root, cid)
+        Dim list As New ListView With {.Dock = DockStyle.Fill, .View = View.Details}
+        Dim bar As New FlowLayoutPanel With {.Dock = DockStyle.Bottom, .Height = 32}
+        Dim page As Integer = 0
+        Dim butNext As New Button With {.Text = "下页"}, butSearch As New Button With {.Text = "查询"}, butCol As New Button With {.Text = "列"}
+        AddHandler butNext.Click, Sub()
+                                      page += 1
+                                      ListPage(g, list, page)
+                                  End Sub
+        AddHandler butSearch.Click, Sub()
+                                        If g.ShowSearch() Then ListPage(g, list, 0)
+                                    End Sub
+        AddHandler butCol.Click, Sub()
+                                     If Not g.ShowSetCol() Then Exit Sub
+                                     form.Controls.Remove(g)
+                                     g = NewGetData(root, cid)
+                                     form.Controls.Add(g)
+                                     ListPage(g, list, 0)
+                                 End Sub
+        bar.Controls.AddRange(New Control() {butNext, butSearch, butCol})
+        form.Controls.Add(list)
+        form.Controls.Add(bar)
+        form.Controls.Add(g)
+        AddHandler form.Shown, Sub()
+                                   ListPage(g, list, 0)
+                                   If Not auto Then Exit Sub
+                                   Console.WriteLine("GetData: {0} rows, {1} pages; columns {2}", g.GetDataCount(), g.GetPageCount(), g.GetColumns())
+                                   For Each it As ListViewItem In list.Items
+                                       Console.WriteLine("  " & String.Join(" | ", it.SubItems.Cast(Of ListViewItem.ListViewSubItem)().Select(Function(x) x.Text)))
+                                   Next
+                                   Dim search As New VeldeLix.AllSearch With {.CatID = cid}
+                                   search.Show(form)
+                                   Console.WriteLine("AllSearch: path {0}", search.Controls.Find("Path", True)(0).Text)
+                                   Dim col As New VeldeLix.SetCol With {.CatID = cid}
+                                   col.Show(form)
+                                   CType(col.Controls.Find("ComboBox1", True)(0), ComboBox).SelectedIndex = 5
+                                   Console.WriteLine("SetCol: shown {0}; offered {1}", String.Join(",", CType(col.Controls.Find("ListBox1", True)(0), ListBox).Items.Cast(Of Object)()), String.Join(",", CType(col.Controls.Find("ListBox2", True)(0), ListBox).Items.Cast(Of Object)()))
+                                   Dim t As New Timer With {.Interval = 2000}
+                                   AddHandler t.Tick, Sub() form.Close()
+                                   t.Start()
+                               End Sub
+        Application.Run(form)
+        Return 0
+    End Function
+End Module
