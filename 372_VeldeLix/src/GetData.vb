@@ -563,7 +563,7 @@ Partial Public Class GetData : Inherits System.Windows.Forms.UserControl
     End Function
 #Region "得到目录表列信息"
     Public Function GetTableCon(ByVal Id As Integer) As Boolean
-        Dim SavePath As String = Environment.GetFolderPath(Environment.SpecialFolder.Templates) + "\"
+        Dim SavePath As String = Environment.GetFolderPath(Environment.SpecialFolder.Templates) + IO.Path.DirectorySeparatorChar
 
         '获取列的数据
         Dim Ds As New DataSet

@@ -10,9 +10,9 @@ Public Class SetCol
     Private TableCon_all As DataTable
 
     ''' <summary>
-    ''' The trailing backslash lets file names be appended directly.
+    ''' The trailing separator lets file names be appended directly.
     ''' </summary>
-    Private path As String = Environment.GetFolderPath(Environment.SpecialFolder.Templates) & "\"
+    Private path As String = Environment.GetFolderPath(Environment.SpecialFolder.Templates) & IO.Path.DirectorySeparatorChar
 
     Private Sub OK_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OK_Button.Click
         Try

@@ -68,6 +68,11 @@ Module Host
         Next
     End Sub
 
+    ''' <summary>A control of a dialog (its designer's Friend field), to print what it shows.</summary>
+    Function Field(ByVal form As Form, ByVal name As String) As Control
+        Return CType(form.GetType().GetProperty(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(form), Control)
+    End Function
+
     Function Main(ByVal args() As String) As Integer
         Dim root As String = If(args.Length > 0 AndAlso args(0).StartsWith("http"), args(0), "http://127.0.0.1:8080")
         Dim cid As Integer = args.Where(Function(a) IsNumeric(a)).Select(Function(a) CInt(a)).FirstOrDefault()
@@ -107,11 +112,11 @@ Module Host
                                    Next
                                    Dim search As New VeldeLix.AllSearch With {.CatID = cid}
                                    search.Show(form)
-                                   Console.WriteLine("AllSearch: path {0}", search.Controls.Find("Path", True)(0).Text)
+                                   Console.WriteLine("AllSearch: path {0}", Field(search, "Path").Text)
                                    Dim col As New VeldeLix.SetCol With {.CatID = cid}
                                    col.Show(form)
-                                   CType(col.Controls.Find("ComboBox1", True)(0), ComboBox).SelectedIndex = 5
-                                   Console.WriteLine("SetCol: shown {0}; offered {1}", String.Join(",", CType(col.Controls.Find("ListBox1", True)(0), ListBox).Items.Cast(Of Object)()), String.Join(",", CType(col.Controls.Find("ListBox2", True)(0), ListBox).Items.Cast(Of Object)()))
+                                   CType(Field(col, "ComboBox1"), ComboBox).SelectedIndex = 5
+                                   Console.WriteLine("SetCol: shown {0}; offered {1}", String.Join(",", CType(Field(col, "ListBox1"), ListBox).Items.Cast(Of Object)()), String.Join(",", CType(Field(col, "ListBox2"), ListBox).Items.Cast(Of Object)()))
                                    Dim t As New Timer With {.Interval = 2000}
                                    AddHandler t.Tick, Sub() form.Close()
                                    t.Start()

@@ -1,0 +1,122 @@
+Imports System.Data.SqlClient
+Imports System.IO
+Imports System.Reflection
+Imports VeldeLix
+
+''' <summary>
+''' 372's controls as a page's script drives them, on the running site's SerZaltatro.asmx (test.sh starts the site and
+''' Xvfb): GetData's pages of a folder's entries, SetCol's column choice, a print template designed on the Excel
+''' stand-in, saved and read back.
+''' </summary>
+<TestFixture, Apartment(Threading.ApartmentState.STA)>
+Public Class VeldeLixTests
+    Const SV As String = "127.0.0.1,1433", DB As String = "quatatix", Admin As Integer = 10001
+    Private Shared ReadOnly Psw As String = Web.Security.FormsAuthentication.HashPasswordForStoringInConfigFile("admin", "MD5")
+    Private Folder As Long
+
+    Private Shared Function Sql(Of T)(ByVal job As Func(Of SqlConnection, T)) As T
+        Using cn As New SqlConnection("Data Source=" & SV & ";uid=sa;pwd=sa;Initial Catalog=" & DB)
+            cn.Open()
+            Return job(cn)
+        End Using
+    End Function
+
+    ''' <summary>A designer's control (its Friend field).</summary>
+    Private Shared Function Field(ByVal form As Object, ByVal name As String) As Object
+        Return form.GetType().GetProperty(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(form)
+    End Function
+
+    ''' <summary>A folder with three entries, and GetData on it as a page sets it up.</summary>
+    Private Function NewGetData() As GetData
+        Dim g As New GetData
+        g.SetSerSV(SV)
+        g.SetSerDB(DB)
+        g.SetUsrId(Admin)
+        g.SetUserPsw(Psw)
+        g.SetSerConnect("http://127.0.0.1:8080/SerZaltatro.asmx")
+        g.SetCatId(CInt(Folder))
+        Return g
+    End Function
+
+    <OneTimeSetUp>
+    Public Sub MakeFolder()
+        Dim cat As New Global.ZaltaTro.ClTo_A.Cls_AddCategory With {.OperationUid = Admin, .Password = Psw, .Operation = "新建类型", .CategoryName = "控件" & Guid.NewGuid().ToString("N"), .CategoryTag = "", .ToID = 0, .CategorySuffix = "#Category", .Mode = 1, .Tier = 1, .Author = "test", .Kind = 0}
+        Folder = CLng(Sql(Function(cn) cat.AddCategory(cn)).Rows(0)("ID"))
+        For Each subject As String In {"甲", "乙", "丙"}
+            Dim f As New Global.ZaltaTro.ClTo_A.Cls_AddFile With {.OperationUid = Admin, .Password = Psw, .Operation = "新建", .ToFolderID = Folder, .Subject = subject, .Suffix = ".html", .Author = "test", .FileDate = Now.ToString()}
+            Sql(Function(cn) f.AddFile(cn))
+        Next
+    End Sub
+
+    <Test>
+    Public Sub GetDataPagesAFoldersEntries()
+        Dim g As GetData = NewGetData()
+        g.SetRowsNum(2)
+        g.GetColumns()
+        Dim first() As String = g.GetIds(0).Split(New Char() {","c}, StringSplitOptions.RemoveEmptyEntries)
+        Assert.AreEqual("3", g.GetDataCount())
+        Assert.AreEqual("2", g.GetPageCount())
+        Assert.AreEqual(2, first.Length)
+        Assert.AreEqual(1, g.GetIds(1).Split(New Char() {","c}, StringSplitOptions.RemoveEmptyEntries).Length)
+        g.GetAllCatData()
+        Dim row As String = ""
+        For i As Integer = 1 To 100
+            row = g.reDate(CInt(first(0)))
+            If row <> "" Then Exit For
+            Threading.Thread.Sleep(100)
+        Next
+        StringAssert.Contains("甲", Net.WebUtility.HtmlDecode(row))
+    End Sub
+
+    <Test>
+    Public Sub SetColsChoiceIsKeptForTheFolder()
+        Directory.CreateDirectory(Environment.GetFolderPath(Environment.SpecialFolder.Templates)) ' the user's Templates folder, where the choices are kept
+        Dim col As New SetCol With {.CatID = CInt(Folder)}
+        col.Show()
+        CType(Field(col, "ComboBox1"), ComboBox).SelectedIndex = 5
+        Dim offered As ListBox = CType(Field(col, "ListBox2"), ListBox)
+        offered.SelectedIndex = offered.Items.IndexOf("Quantity[中文名称]")
+        col.GetType().GetMethod("ListBox2_DoubleClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(col, {offered, EventArgs.Empty})
+        CType(Field(col, "OK_Button"), Button).PerformClick()
+        Try
+            StringAssert.EndsWith(",Quantity[中文名称]", CStr(NewGetData().GetColumns()))
+        Finally
+            File.Delete(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Templates), "Catalog_" & Folder & ".xml"))
+        End Try
+    End Sub
+
+    <Test>
+    Public Sub APrintTemplateDesignedIsSavedAndReadBack()
+        Dim file As String = Path.Combine(Path.GetTempPath(), "tempprint" & Guid.NewGuid().ToString("N") & ".xls")
+        Dim app As New Excel.ApplicationClass
+        Dim wb As Excel.Workbook = app.Workbooks.Add
+        wb.SaveAs(file)
+        Dim ws As Excel.Worksheet = wb.Worksheets.Item(1)
+        ws.Range("A1:H40").Name = "范围"
+        Dim tool As New FormPTool
+        tool.GetType().GetField("ExcelWS", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(tool, ws)
+        tool.Show()
+        ' 定义: the layout dialog, filled in and confirmed as a user does
+        Dim t As New Timer With {.Interval = 200}
+        AddHandler t.Tick, Sub()
+                               t.Stop()
+                               Dim f As Form = Application.OpenForms.OfType(Of FormRPmst)().First()
+                               CType(Field(f, "radio2"), RadioButton).Checked = True
+                               CType(Field(f, "cmdTabN"), ComboBox).SelectedIndex = 1
+                               CType(Field(f, "txtRowCount"), TextBox).Text = "15"
+                               CType(Field(f, "cmdDuiXian"), ComboBox).SelectedIndex = 1
+                               CType(Field(f, "butSubmit"), Button).PerformClick()
+                           End Sub
+        t.Start()
+        CType(Field(tool, "butDinYi"), Button).PerformClick()
+        wb.Save()
+        tool.Close()
+
+        Dim again As New FormPTool
+        again.GetType().GetField("ExcelWS", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(again, New Excel.ApplicationClass().Workbooks.Open(file).Worksheets.Item(1))
+        again.Show()
+        Assert.AreEqual({"表格", "邮送清单", "15", "人员"}, {"Lab_0", "Lab_3", "Lab_10", "Lab_9"}.Select(Function(n) CType(Field(again, n), Label).Text).ToArray())
+        again.Close()
+        IO.File.Delete(file)
+    End Sub
+End Class
