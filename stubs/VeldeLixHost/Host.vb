@@ -5,7 +5,7 @@
 ' SetSerConnect, SetCatId), lists its first page (GetColumns, GetIds, GetAllCatData, reDate) in a window, with
 ' buttons for the next page, AllSearch (ShowSearch) and SetCol (ShowSetCol).
 '   VeldeLixHost [site root] [CID] [/auto]    (default http://127.0.0.1:8080, CID 0: the organisations)
-' /auto prints what the window and the two dialogs show (opened without waiting for a click) and closes.
+' /auto prints what the window and the two dialogs show (opened without waiting for a click), searches 乙, and closes.
 Imports System.Net
 Imports System.Text.RegularExpressions
 
@@ -64,7 +64,7 @@ Module Host
                 Threading.Thread.Sleep(100)
                 Application.DoEvents()
             Next
-            list.Items.Add(New ListViewItem(Regex.Replace(row, "<[^>]*>", "").Replace("&nbsp;", "").Split(New String() {"#$%"}, StringSplitOptions.None)))
+            list.Items.Add(New ListViewItem(Regex.Replace(WebUtility.HtmlDecode(row), "<[^>]*>", "").Replace("&nbsp;", "").Split(New String() {"#$%"}, StringSplitOptions.None)))
         Next
     End Sub
 
@@ -113,6 +113,10 @@ Module Host
                                    Dim search As New VeldeLix.AllSearch With {.CatID = cid}
                                    search.Show(form)
                                    Console.WriteLine("AllSearch: path {0}", Field(search, "Path").Text)
+                                   Field(search, "AllFindText").Text = "乙"
+                                   CType(Field(search, "AllFindTo"), DateTimePicker).Value = Now.AddDays(1) ' up to tomorrow: the search asks up to the date's midnight
+                                   CType(Field(search, "OK_Button"), Button).PerformClick()
+                                   Console.WriteLine("AllSearch 乙: {0} found", search.DataTag.Rows.Count)
                                    Dim col As New VeldeLix.SetCol With {.CatID = cid}
                                    col.Show(form)
                                    CType(Field(col, "ComboBox1"), ComboBox).SelectedIndex = 5
