@@ -302,7 +302,7 @@ Partial Public Class GetData : Inherits System.Windows.Forms.UserControl
             Return Dr(0).Item("path").ToString
         End If
         Dim Path As String
-        Dim Ser As New BraneRa.ClassTo_G.ZaltaTro
+        Dim Ser As New ZaltaTro
         Path = Ser.GetPath(Id)
         _PathTable.Rows.Add(Id, Path)
         Return Path
@@ -563,7 +563,7 @@ Partial Public Class GetData : Inherits System.Windows.Forms.UserControl
     End Function
 #Region "得到目录表列信息"
     Public Function GetTableCon(ByVal Id As Integer) As Boolean
-        Dim SavePath As String = Environment.GetFolderPath(Environment.SpecialFolder.Templates) + "\"
+        Dim SavePath As String = Environment.GetFolderPath(Environment.SpecialFolder.Templates) + IO.Path.DirectorySeparatorChar
 
         '获取列的数据
         Dim Ds As New DataSet
