@@ -20,16 +20,18 @@ namespace Web.Tests
             string entry = Site.Text(site.Get("/ChatNew/js/Default.aspx"));
             string uid = Regex.Match(entry, "var uid = \"(\\d+)\"").Groups[1].Value;
             string rooms = Site.Text(site.Get("/ChatNew/Server.aspx?action=RoomShowList&u=" + uid));
-            string mid = Regex.Match(rooms, "<div id=(\\d+) class=\"roomentran\"").Groups[1].Value;
-            StringAssert.Contains("天天咖啡室", rooms);
+            // The first room: on a first start the engine's own 天天咖啡室, else one the old chat made.
+            Match room = Regex.Match(rooms, "<div id=(\\d+) class=\"roomentran\"[^>]*><div class=\"mlo_div\"></div><div class=\"mn_div\">([^<]+)</div>");
+            Assert.IsTrue(room.Success, rooms);
+            string mid = room.Groups[1].Value, name = room.Groups[2].Value;
             Assert.AreEqual("1", Site.Text(site.Get("/ChatNew/Server.aspx?action=LoginRoom&r=" + mid + "&uid=" + uid + "&ucname=admin")));
-            StringAssert.Contains("天天咖啡室", Site.Text(site.Get("/ChatNew/Chat.aspx?r=" + mid + "&u=" + uid)));
+            StringAssert.Contains(name, Site.Text(site.Get("/ChatNew/Chat.aspx?r=" + mid + "&u=" + uid)));
             site.Get("/ChatNew/Server.aspx?action=PostMsg&r=" + mid + "&u=" + uid + "&rn=x&t=%25E4%25BD%25A0%25E5%25A5%25BD&ran=1").Close();
             StringAssert.Contains("你好", Site.Text(site.Get("/ChatNew/Server.aspx?action=GetMsg&r=" + mid + "&u=" + uid + "&chatCount=0")));
             // nothing said, nothing recorded
             Assert.AreEqual("", Site.Text(site.Get("/ChatNew/Server.aspx?action=PostMsg&r=" + mid + "&u=" + uid + "&rn=x&t=&ran=2")));
             // 221's room list of their maker, 242's members (the one who entered)
-            StringAssert.Contains("天天咖啡室", Site.Text(site.Get("/ChatNew/RoomList.aspx")));
+            StringAssert.Contains(name, Site.Text(site.Get("/ChatNew/RoomList.aspx")));
             StringAssert.Contains("系统管理员", Site.Text(site.Get("/ChatNew/roommember.aspx?Mid=" + mid)));
             // the room's records (GETTJ)
             StringAssert.Contains("你好</div>", Site.Text(site.Get("/ChatNew/Server.aspx?action=GetRecord&r=" + mid + "&pageId=0&type=group&view=general")));
