@@ -28,6 +28,10 @@ start_services() {
     if [ -f "$modem_root/stubs/Modem/bin/libmodemlines.so" ]; then
         export LD_PRELOAD="$modem_root/stubs/Modem/bin/libmodemlines.so${LD_PRELOAD:+:$LD_PRELOAD}"
     fi
+    # Mail server stand-in (stubs/Mail): SMTP and POP3 on 127.0.0.1 (25, 110, the ports the mail pages use), boxes in data/mail.
+    mkdir -p "$root/data/mail"
+    python3 "$root/stubs/Mail/mail.py" --host 127.0.0.1 --dir "$root/data/mail" >"$root/data/mail.log" 2>&1 &
+    SERVICE_PIDS+=($!)
     :
 }
 stop_services() {
