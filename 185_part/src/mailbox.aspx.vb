@@ -441,7 +441,6 @@ Partial Class ProcessMail_InterNetMail_MailBox
             Response.Write("<script defer>alert('" & scID.Split(","c).Length & "个文件成功复制!');</script>")
         Else
             Dim MailListDs As New DataSet
-            MailAddress = CStr(Session("MailAddress"))
             MailListDs.ReadXml(Request.PhysicalApplicationPath & "MailXML/" & Me.MailAddress.Replace(".", "_") & ".XML")
             Bind_MailList(MailListDs, CInt(PageID.Text))
             Response.Write("<script defer>alert('你没有选中文件!');</script>")

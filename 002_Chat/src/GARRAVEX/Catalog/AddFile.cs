@@ -153,6 +153,16 @@ namespace GARRAVEX.Catalog
 			SqlConn=null;
 			return nID;
 		}
+		// The form 185 (the Internet mailbox's 移动/复制) calls: a mail's attachment (its name and bytes) added to entry CID.
+		public void WriteFile_Ext(long CID, string FileName, byte[] Bytes, int Index)
+		{
+			Cls_AddFile_Ext Ext = new Cls_AddFile_Ext { CID = CID, Subject = Path.GetFileNameWithoutExtension(FileName), Suffix = Path.GetExtension(FileName),
+				FileDate = DateTime.Now.ToShortDateString(), Size = Bytes.Length, OperationUid = this.UserUID, Password = this.UserPsw };
+			SqlConnection SqlConn = this.GetSqlDBconn();
+			DataTable dt = Ext.AddFile_Ext(ref SqlConn);
+			ZaltaTro.ClToMod.rsToBin(ref Bytes, CID, this.UserUID, Ext.Suffix, "Files_Ext," + dt.Rows[0]["Sequence"], SqlConn, string.Empty, 0);
+			SqlConn.Close();
+		}
 		public long NewFile_Stream(Stream stream)
 		{	
 			long nID = Add_Catalog();
