@@ -54,6 +54,7 @@ Partial Public Class Client_Management_CMSearch
                 uc.SerSVName = DES.DecryptDES(Request.Cookies("CardLogin").Item("SerSVName"), "CardLogin")
                 uc.UserName = DES.DecryptDES(Request.Cookies("CardLogin").Item("UserName"), "CardLogin")
                 uc.UserPsw = DES.DecryptDES(Request.Cookies("CardLogin").Item("UserPsw"), "CardLogin")
+                uc.UserPsw = System.Web.Security.FormsAuthentication.HashPasswordForStoringInConfigFile(uc.UserPsw, "MD5")
                 uc.curSV = uc.SerSVName
                 uc.curDB = uc.SerDBName
                 uc.ReSet(uc.SerSVName, uc.SerDBName)

@@ -1,6 +1,6 @@
 Imports System.IO
 Imports System.Web.ui.HtmlControls
-Partial Class Client_Management_CMAddFile
+Partial Public Class Client_Management_CMAddFile
     Inherits System.Web.UI.Page
 
 #Region " Web 窗体设计器生成的代码 "

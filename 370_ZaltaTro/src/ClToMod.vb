@@ -967,6 +967,11 @@ Public Module ClToMod
 
     End Class
 
+    ''' <summary>The label mode of Cls_ProName.GetTName (153's column headers): EachOther, its default 0.</summary>
+    Public Enum ProName_FType
+        EachOther
+    End Enum
+
     Public Class Cls_ProName '属性名替换 
         Private HsPName As New Hashtable
         Public Function GetTName(ByVal FieldName As String, Optional ByVal Notnbsp As Int16 = 0) As String

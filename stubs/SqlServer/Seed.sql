@@ -45,3 +45,7 @@ INSERT INTO KQJia (Jia, JiaName, Category) VALUES (50, '正常', 50), (51, '调�
     (220, '婚嫁', 200), (221, '探亲假', 200), (222, '丧假', 200), (223, '产假', 200), (224, '计划生育假', 200), (225, '佳节假', 200), (230, '年假', 200);
 -- The hours of a working day (271's month report counts days by them).
 INSERT INTO SysPara (SysPara, SysValue, Description) VALUES ('DWhours', '8', '每日工时');
+-- The client files' folder (mireMexCMid: 072's top bar, 041, 126 and 003's CMTreeView read it; no page sets it), off
+-- until MisClientManage is turned on (269's settings).
+INSERT INTO Catalog (PID, Subject, Suffix, Author, FileDate) VALUES (0, '客户资料', '#Category', '系统管理员', getdate());
+INSERT INTO SysPara (SysPara, SysValue, Description) VALUES ('mireMexCMid', last_insert_rowid(), '客户资料');

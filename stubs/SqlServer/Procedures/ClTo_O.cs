@@ -7,14 +7,14 @@ namespace SqlServerStandIn
         /// <summary>
         /// Cls_OpenCategory: the entries directly under @CID, folders first, then in their order
         /// (Tier_Sequence) and as they came; @ToSeq above 0, only the @FromSeq-th to the @ToSeq-th
-        /// (counted from 1). @FromSeq -999 gives their count (quantity), -888 their IDs.
+        /// (counted from 1), each with Children, the count of entries under it (120's list). @FromSeq -999 gives their count (quantity), -888 their IDs.
         /// @StrOrder ("column [asc|desc]", a column of Catalog) orders them instead.
         /// </summary>
         [Proc("opencategory")]
         static void OpenCategory(ProcContext c)
         {
             c.CheckUser();
-            const string Under = " from Catalog where PID = @CID";
+            const string Under = " from Catalog where PID = @CID", Entries = "select *, (select count(*) from Catalog k where k.PID = Catalog.ID) as Children";
             string Order = OrderBy(c, " order by case when ifnull(Suffix, '') like '#%' then 0 else 1 end, Tier_Sequence, ID");
             switch (c.Long("FromSeq"))
             {
@@ -22,9 +22,9 @@ namespace SqlServerStandIn
                 case -888: c.Select("select ID" + Under + Order); break;
                 default:
                     if (c.Long("ToSeq") > 0)
-                        c.Select("select *" + Under + Order + " limit @Count offset @Skip",
+                        c.Select(Entries + Under + Order + " limit @Count offset @Skip",
                                  ("Count", System.Math.Max(0, c.Long("ToSeq") - System.Math.Max(1, c.Long("FromSeq")) + 1)), ("Skip", System.Math.Max(1, c.Long("FromSeq")) - 1));
-                    else c.Select("select *" + Under + Order);
+                    else c.Select(Entries + Under + Order);
                     break;
             }
         }

@@ -1,0 +1,27 @@
+using System;
+using System.Collections.Specialized;
+using System.Text.RegularExpressions;
+using NUnit.Framework;
+
+namespace Web.Tests
+{
+    /// <summary>087 Client_Management/CMADDTelFile.aspx?ID=&amp;PID=, a phone call logged as an .htm file of the client, its caller and number taken from the client.</summary>
+    [TestFixture]
+    public class CMAddTelFileTests
+    {
+        [Test]
+        public void LogsACallUnderTheClient()
+        {
+            var site = new Site();
+            site.LoginAsAdmin();
+            long client = Convert.ToInt64(Data.AddCategory(0, "庚公司", "mireMexCM").Rows[0]["ID"]);
+            string path = "/Client_Management/CMADDTelFile.aspx?ID=" + client + "&PID=" + client;
+            string page = Site.Text(site.Get(path));
+            StringAssert.Contains("value=\"庚公司\"", page);
+            string answer = Site.Text(site.PostBack(path, page, "__EVENTTARGET", "ImageButton1", new NameValueCollection { { "Subject", "来电咨询" }, { "content", "询价" } }));
+            long file = Convert.ToInt64(Regex.Match(answer, "returnValue='(\\d+)'").Groups[1].Value);
+            Assert.AreEqual("来电咨询", Data.Entry(file)["Subject"]);
+            Assert.AreEqual(client, Convert.ToInt64(Data.Entry(file)["PID"]));
+        }
+    }
+}

@@ -1,0 +1,30 @@
+using System;
+using System.Web;
+using NUnit.Framework;
+
+namespace Web.Tests
+{
+    /// <summary>126 Client_Management/CMMessage.aspx, the clients (GDBH mireMexCM) of a category or found by a key.</summary>
+    [TestFixture]
+    public class CMMessageTests
+    {
+        [Test]
+        public void ListsTheClientsOfACategoryAndThoseAKeyFinds()
+        {
+            var site = new Site();
+            site.LoginAsAdmin();
+            long folder = Convert.ToInt64(Data.AddCategory(0, "客户类", null).Rows[0]["ID"]);
+            string key = "K" + Guid.NewGuid().ToString("N").Substring(0, 6);
+            Data.AddCategory(folder, "甲" + key, "mireMexCM");
+            Data.AddCategory(folder, "乙公司", "mireMexCM");
+            Data.AddCategory(folder, "丁" + key, null);
+            string list = Site.Text(site.Get("/Client_Management/CMMessage.aspx?CID=" + folder));
+            StringAssert.Contains("乙公司", list);
+            StringAssert.Contains("添加客户", list);
+            string found = Site.Text(site.Get("/Client_Management/CMMessage.aspx?Key=" + HttpUtility.UrlEncode(key)));
+            StringAssert.Contains("甲" + key, found);
+            StringAssert.DoesNotContain("乙公司", found);
+            StringAssert.DoesNotContain("丁" + key, found);
+        }
+    }
+}

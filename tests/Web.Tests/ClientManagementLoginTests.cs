@@ -1,0 +1,32 @@
+using System.Collections.Specialized;
+using NUnit.Framework;
+
+namespace Web.Tests
+{
+    /// <summary>148 Client_Management/Login.aspx, the client module's own login: its DES-coded CardLogin cookie, then CMSearch.aspx.</summary>
+    [TestFixture]
+    public class ClientManagementLoginTests
+    {
+        static System.Net.HttpWebResponse LogIn(Site site, string password)
+        {
+            string page = Site.Text(site.Get("/Client_Management/Login.aspx"));
+            return site.PostBack("/Client_Management/Login.aspx", page, "__EVENTTARGET", "Button1", new NameValueCollection { { "Text1", "admin" }, { "Text2", password } });
+        }
+
+        [Test]
+        public void TheRightPasswordSetsTheCookieAndOpensTheSearch()
+        {
+            var site = new Site();
+            Assert.AreEqual("/Client_Management/CMSearch.aspx", Site.Follow("/Client_Management/Login.aspx", LogIn(site, "admin")));
+            Assert.IsNotNull(site.Cookie("CardLogin"));
+        }
+
+        [Test]
+        public void AWrongPasswordIsRefused()
+        {
+            var site = new Site();
+            StringAssert.Contains("alert('登录失败')", Site.Text(LogIn(site, "wrong")));
+            Assert.IsNull(site.Cookie("CardLogin"));
+        }
+    }
+}
