@@ -383,3 +383,8 @@ CREATE TABLE IF NOT EXISTS PromptInfo (
 CREATE TABLE IF NOT EXISTS Role (
     ID INTEGER PRIMARY KEY AUTOINCREMENT, Name VARCHAR(100), RightID INT NOT NULL DEFAULT 0, Description VARCHAR(500)
 );
+-- Goods taken in and given out of an entry (108's addgoodsin, addgoodsout; getgoodsin, getgoodsout): GoodsUser, whom they were given to, is NULL for goods taken in.
+CREATE TABLE IF NOT EXISTS GoodsInOut (
+    ID INTEGER PRIMARY KEY AUTOINCREMENT, CID BIGINT NOT NULL, Quantity SMALLINT NOT NULL DEFAULT 0, InOutDate DATETIME,
+    Officer VARCHAR(50), Description VARCHAR(500), GoodsUser VARCHAR(50)
+);

@@ -293,5 +293,21 @@ namespace SqlServerStandIn
             c.Exec("update Papers set Borrower = @Borrower, borrowid = @ID, Frequency = Frequency + 1 where CID = @CID and Sequence = @Sequence", ("ID", id));
             c.Select("select @ID as ID", ("ID", id));
         }
+
+        /// <summary>Cls_AddGoodsIn (no operator, 108): @Quantity of entry @CID taken in on @InDate by @Officer; the entry's Quantity grows by it.</summary>
+        [Proc("addgoodsin")]
+        static void AddGoodsIn(ProcContext c)
+        {
+            c.Exec("insert into GoodsInOut (CID, Quantity, InOutDate, Officer, Description) values (@CID, @Quantity, @Date, @Officer, @Description)", ("Date", DateOf(c.Str("InDate"))));
+            c.Count(c.Exec("update Catalog set Quantity = ifnull(Quantity, 0) + @Quantity where ID = @CID"));
+        }
+
+        /// <summary>Cls_AddGoodsOut (no operator, 108): @Quantity of entry @CID given out to @GoodsUser on @OutDate by @Officer; the entry's Pages (the count given out) grows by it.</summary>
+        [Proc("addgoodsout")]
+        static void AddGoodsOut(ProcContext c)
+        {
+            c.Exec("insert into GoodsInOut (CID, Quantity, InOutDate, Officer, Description, GoodsUser) values (@CID, @Quantity, @Date, @Officer, @Description, ifnull(@GoodsUser, ''))", ("Date", DateOf(c.Str("OutDate"))));
+            c.Count(c.Exec("update Catalog set Pages = ifnull(Pages, 0) + @Quantity where ID = @CID"));
+        }
     }
 }

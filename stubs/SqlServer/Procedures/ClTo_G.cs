@@ -455,12 +455,12 @@ namespace SqlServerStandIn
         static void GetHistory(ProcContext c) =>
             c.Select("select '' as Operation, '' as UpdateUser, null as UpdateTime, '' as Description where 0");
 
-        /// <summary>Cls_GetGoodsIn, Cls_GetGoodsOut: the goods taken in and given out of entry @CID; none are kept (GoodInOut.aspx is not built).</summary>
+        /// <summary>Cls_GetGoodsIn, Cls_GetGoodsOut: the goods taken in and given out of entry @CID (108's GoodInOut.aspx, table GoodsInOut).</summary>
         [Proc("getgoodsin")]
-        static void GetGoodsIn(ProcContext c) => c.Select("select '' as officer, null as indate, 0 as quantity, '' as Description where 0");
+        static void GetGoodsIn(ProcContext c) => c.Select("select Officer as officer, InOutDate as indate, Quantity as quantity, Description from GoodsInOut where CID = @CID and GoodsUser is null order by ID");
 
         [Proc("getgoodsout")]
-        static void GetGoodsOut(ProcContext c) => c.Select("select '' as goodsuser, null as outdate, 0 as quantity, '' as officer, '' as Description where 0");
+        static void GetGoodsOut(ProcContext c) => c.Select("select GoodsUser as goodsuser, InOutDate as outdate, Quantity as quantity, Officer as officer, Description from GoodsInOut where CID = @CID and GoodsUser is not null order by ID");
 
         /// <summary>
         /// Cls_GetRelaInfo (no operator): the entries related to entry @CID (ID, Subject, Suffix, FileDate): those whose relation
