@@ -387,3 +387,8 @@ CREATE TABLE IF NOT EXISTS Role (
 CREATE TABLE IF NOT EXISTS RecycleBin (
     ID BIGINT NOT NULL PRIMARY KEY, PID BIGINT NOT NULL
 );
+-- Goods taken in and given out of an entry (108's addgoodsin, addgoodsout; getgoodsin, getgoodsout): GoodsUser, whom they were given to, is NULL for goods taken in.
+CREATE TABLE IF NOT EXISTS GoodsInOut (
+    ID INTEGER PRIMARY KEY AUTOINCREMENT, CID BIGINT NOT NULL, Quantity SMALLINT NOT NULL DEFAULT 0, InOutDate DATETIME,
+    Officer VARCHAR(50), Description VARCHAR(500), GoodsUser VARCHAR(50)
+);
