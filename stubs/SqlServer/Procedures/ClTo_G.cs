@@ -592,5 +592,16 @@ namespace SqlServerStandIn
             c.Select("select r.CID, k.Subject, r.RightCode, u.CName as Holder from CatalogRight r join Catalog k on k.ID = r.CID join Users u on u.UID = r.UID " +
                      "where r.UID = @UID or r.UID in (select GroupUID from GroupMembers where MemberUID = @UID) order by r.CID, u.CName");
         }
+
+        /// <summary>
+        /// Cls_GetCategoryRight (088's organisation, 003's NewMail): the users and groups holding a right on entry @ID
+        /// (UID, RID their right code, UserName, UserCName, RightBZ), by name.
+        /// </summary>
+        [Proc("GetCategoryRight")]
+        static void GetCategoryRight(ProcContext c)
+        {
+            c.CheckUser();
+            c.Select("select r.UID, r.RightCode as RID, u.Name as UserName, u.CName as UserCName, '' as RightBZ from CatalogRight r join Users u on u.UID = r.UID where r.CID = @ID order by u.Name");
+        }
     }
 }

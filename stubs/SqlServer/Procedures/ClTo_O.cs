@@ -8,13 +8,15 @@ namespace SqlServerStandIn
         /// Cls_OpenCategory: the entries directly under @CID, folders first, then in their order
         /// (Tier_Sequence) and as they came; @ToSeq above 0, only the @FromSeq-th to the @ToSeq-th
         /// (counted from 1). @FromSeq -999 gives their count (quantity), -888 their IDs.
-        /// @StrOrder ("column [asc|desc]", a column of Catalog) orders them instead.
+        /// @StrOrder ("column [asc|desc]", a column of Catalog) orders them instead. Each row with Children, the count under it.
         /// </summary>
         [Proc("opencategory")]
         static void OpenCategory(ProcContext c)
         {
             c.CheckUser();
             const string Under = " from Catalog where PID = @CID";
+            // Each row's count of entries under it, as getcatalog gives (002's F_OpenCateGory_htm reads it).
+            const string Children = ", (select count(*) from Catalog s where s.PID = Catalog.ID) as Children";
             string Order = OrderBy(c, " order by case when ifnull(Suffix, '') like '#%' then 0 else 1 end, Tier_Sequence, ID");
             switch (c.Long("FromSeq"))
             {
@@ -22,9 +24,9 @@ namespace SqlServerStandIn
                 case -888: c.Select("select ID" + Under + Order); break;
                 default:
                     if (c.Long("ToSeq") > 0)
-                        c.Select("select *" + Under + Order + " limit @Count offset @Skip",
+                        c.Select("select *" + Children + Under + Order + " limit @Count offset @Skip",
                                  ("Count", System.Math.Max(0, c.Long("ToSeq") - System.Math.Max(1, c.Long("FromSeq")) + 1)), ("Skip", System.Math.Max(1, c.Long("FromSeq")) - 1));
-                    else c.Select("select *" + Under + Order);
+                    else c.Select("select *" + Children + Under + Order);
                     break;
             }
         }
