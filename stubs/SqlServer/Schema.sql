@@ -377,3 +377,10 @@ CREATE TABLE IF NOT EXISTS PromptInfo (
     StartTime DATETIME, EndTime DATETIME, Status SMALLINT NOT NULL DEFAULT 0, Promint1 INT, Promint2 INT, Promint3 INT,
     PromCHR1 VARCHAR(255), PromCHR2 VARCHAR(255), PromCHR3 VARCHAR(255), MailID INT
 );
+
+-- The public site's name registrations (MingChengInfo; database MingCheng, 093 CheckName, 096 ActionPage).
+CREATE TABLE IF NOT EXISTS MingChengInfo (
+    ID INTEGER PRIMARY KEY AUTOINCREMENT, MingCheng VARCHAR(10) NOT NULL, XingMing CHAR(10), ShuoMing VARCHAR(255), NianLing TINYINT,
+    XingBie VARCHAR(2), ZhiYe VARCHAR(20), WenHuaChengDu VARCHAR(10), SuoZaiShengFen VARCHAR(10), LianXiDiZhi VARCHAR(50),
+    YouZhengBianMa CHAR(6), LianXiDianHua VARCHAR(50), DianZiYouXiang VARCHAR(50), TiJiaoIP VARCHAR(50), Time DATETIME DEFAULT CURRENT_TIMESTAMP
+);

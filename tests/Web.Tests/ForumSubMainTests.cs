@@ -32,6 +32,26 @@ namespace Web.Tests
             StringAssert.Contains(">唯一主题</a>", Site.Text(site.Get("/Forum/Forum_SubMain.aspx?CID=" + board + "&PageNo=9")));
         }
 
+        [Test]
+        public void TheHeadsSearchListsTheForumsTopicsWithTheKey()
+        {
+            var site = new Site();
+            site.LoginAsAdmin();
+            long forum = Board("论坛");
+            long board = Convert.ToInt64(Data.AddCategory(forum, "技术板块", "").Rows[0]["ID"]);
+            NewTopic(site, board, "数据库备份问题", "x");
+            NewTopic(site, board, "打印机", "x");
+            using (Data.SysPara("gBbsID", forum.ToString()))
+            {
+                string path = "/Forum/Forum_SubMain.aspx?CID=" + board;
+                var answer = site.PostBack(path, Site.Text(site.Get(path)), "__EVENTTARGET", "Forum_Head1$Find1$Search", new NameValueCollection { { "Forum_Head1$Find1$Key", "备份" } });
+                StringAssert.Contains("/Forum/Forum_SubMain.aspx?SV=", answer.Headers["Location"]);
+                string page = Site.Text(site.Get("/Forum/Forum_SubMain.aspx"));
+                StringAssert.Contains(">数据库备份问题</a>", page);
+                StringAssert.DoesNotContain(">打印机</a>", page);
+            }
+        }
+
         public static long Board(string name) { return Convert.ToInt64(Data.AddCategory(0, name, "").Rows[0]["ID"]); }
 
         /// <summary>发表 on 266's page: the topic's subject and its text (Hidden1).</summary>

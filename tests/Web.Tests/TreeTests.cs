@@ -36,7 +36,8 @@ namespace Web.Tests
             Data.AddFile(top, "报告" + name);
             var site = LoggedIn();
             string page = Site.Text(site.Get("/MisFrame/tree.aspx"));
-            StringAssert.Contains(Node(-2, "整个网络") + "<ul><li>" + Node(-1, "127.0.0.1,1433") + "<ul><li>" + Node(0, "quatatix") + "<ul>", page);
+            StringAssert.Contains(Node(-2, "整个网络") + "<ul><li>" + Node(-1, "127.0.0.1,1433") + "<ul><li>", page);
+            StringAssert.Contains("</li><li>" + Node(0, "quatatix") + "<ul>", page); // after the public site's database, mingcheng
             StringAssert.Contains(Node(top, "档案" + name) + "<ul style=\"display:none\"><li>" + Node(year, "年度" + name) + "</li></ul>", page);
             StringAssert.DoesNotContain("报告" + name, page);
             using (HttpWebResponse r = site.Get("/MisFrame/RightPage.aspx?Id=" + year + "&SV=127.0.0.1%2c1433&DB=quatatix"))
