@@ -392,3 +392,10 @@ CREATE TABLE IF NOT EXISTS GoodsInOut (
     ID INTEGER PRIMARY KEY AUTOINCREMENT, CID BIGINT NOT NULL, Quantity SMALLINT NOT NULL DEFAULT 0, InOutDate DATETIME,
     Officer VARCHAR(50), Description VARCHAR(500), GoodsUser VARCHAR(50)
 );
+
+-- The public site's name registrations (MingChengInfo; database MingCheng, 093 CheckName, 096 ActionPage).
+CREATE TABLE IF NOT EXISTS MingChengInfo (
+    ID INTEGER PRIMARY KEY AUTOINCREMENT, MingCheng VARCHAR(10) NOT NULL, XingMing CHAR(10), ShuoMing VARCHAR(255), NianLing TINYINT,
+    XingBie VARCHAR(2), ZhiYe VARCHAR(20), WenHuaChengDu VARCHAR(10), SuoZaiShengFen VARCHAR(10), LianXiDiZhi VARCHAR(50),
+    YouZhengBianMa CHAR(6), LianXiDianHua VARCHAR(50), DianZiYouXiang VARCHAR(50), TiJiaoIP VARCHAR(50), Time DATETIME DEFAULT CURRENT_TIMESTAMP
+);

@@ -489,12 +489,12 @@ namespace SqlServerStandIn
             c.Select("select t.ID, " + suffix + " as Suffix, t.ConTent as Content from \"" + name + "\" t left join Catalog k on k.ID = t.ID where t.ID = @CID");
         }
 
-        /// <summary>Cls_GetDayBookFile (@DayBookID): the text (Content) of daybook entry @DayBookID of mail @CID (DAYBOOKFILES).</summary>
+        /// <summary>Cls_GetDayBookFile (@DayBookID): the text (Content) of daybook entry @DayBookID of mail @CID, or with @CID 0 (a forum reply) of any entry (DAYBOOKFILES); the text third, where 028 and 003 read it.</summary>
         [Proc("getdaybookfile")]
         static void GetDayBookFile(ProcContext c)
         {
             c.CheckUser();
-            c.Select("select f.ID, f.ConTent as Content from DAYBOOKFILES f join DayBook d on d.ID = f.ID where f.ID = @DayBookID and d.CID = @CID");
+            c.Select("select f.ID, d.CID, f.ConTent as Content from DAYBOOKFILES f join DayBook d on d.ID = f.ID where f.ID = @DayBookID and (@CID = 0 or d.CID = @CID)");
         }
 
         /// <summary>
@@ -612,13 +612,16 @@ namespace SqlServerStandIn
             c.Select("select u.UID, u.Name, u.CName, u.IsMember, r.RightCode as Rid, r.SlMj as MJid from CatalogRight r join Users u on u.UID = r.UID where r.CID = @CID order by u.CName");
         }
 
-        /// <summary>Cls_GetCategoryRight (278): the rights set on entry @ID (UID, Name, CName, RightCode, MjName the security level).</summary>
+        /// <summary>
+        /// Cls_GetCategoryRight (278, 088's organisation, 003's NewMail): the users and groups holding a right on entry @ID (UID, Name, CName,
+        /// RightCode, MjName the security level; also as RID, UserName, UserCName, RightBZ).
+        /// </summary>
         [Proc("GetCategoryRight")]
         static void GetCategoryRight(ProcContext c)
         {
             c.CheckUser();
-            c.Select("select u.UID, u.Name, u.CName, r.RightCode, (select Name from Mj where Mj.MjID = r.SlMj) as MjName from CatalogRight r join Users u on u.UID = r.UID " +
-                     "where r.CID = @ID order by u.CName");
+            c.Select("select u.UID, u.Name, u.CName, r.RightCode, (select Name from Mj where Mj.MjID = r.SlMj) as MjName, r.RightCode as RID, u.Name as UserName, " +
+                     "u.CName as UserCName, '' as RightBZ from CatalogRight r join Users u on u.UID = r.UID where r.CID = @ID order by u.CName");
         }
     }
 }
