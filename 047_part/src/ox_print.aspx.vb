@@ -1,6 +1,6 @@
 Imports GARRAVEX.Catalog
 Imports System.Data
-Partial Class PropertyTest_oX_Print
+Partial Public Class PropertyTest_oX_Print
     Inherits System.Web.UI.Page
     Implements System.Web.SessionState.IRequiresSessionState
 

@@ -41,27 +41,3 @@ Public Class MisFrame_LPEtotalControl
     End Function
 
 End Class
-
-Public Class ViewManager(Of T As UserControl)
-    Private m_pageHolder As Page
-    Public Sub New()
-    End Sub
-    Public Function LoadViewControl(ByVal path As String) As T
-        m_pageHolder = New Page()
-        Dim control As T = CType(m_pageHolder.LoadControl(path), T)
-        Return control
-    End Function
-
-    ''' <summary>
-    ''' Call LoadViewControl first, because it creates the holder page that this adds the control
-    ''' to.
-    ''' </summary>
-    Public Function RenderView(ByVal control As T) As String
-        Dim writer = New System.IO.StringWriter()
-        m_pageHolder.Controls.Add(control)
-        ' Server.Execute runs the holder page's lifecycle so the control renders into the writer;
-        ' this works only inside a live request.
-        System.Web.HttpContext.Current.Server.Execute(m_pageHolder, writer, False)
-        Return writer.ToString()
-    End Function
-End Class

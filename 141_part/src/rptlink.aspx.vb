@@ -1,6 +1,6 @@
 Imports System.Web.UI.WebControls
 
-Partial Class File_RptLink
+Partial Public Class File_RptLink
     Inherits System.Web.UI.Page
     Public path As String = ""
     Dim Rptdt As DataTable = Nothing

@@ -2,7 +2,7 @@ Imports ZaltaTro.ClTo_G
 Imports System.Data.SqlClient
 Imports System.Web.UI
 
-Public Class MisFrame_LPEtotal
+Public Class MisFrame_LPEtotal_All
     Inherits System.Web.UI.UserControl
 
     Protected WithEvents DmTbody As Global.System.Web.UI.HtmlControls.HtmlGenericControl

@@ -377,3 +377,10 @@ CREATE TABLE IF NOT EXISTS PromptInfo (
     StartTime DATETIME, EndTime DATETIME, Status SMALLINT NOT NULL DEFAULT 0, Promint1 INT, Promint2 INT, Promint3 INT,
     PromCHR1 VARCHAR(255), PromCHR2 VARCHAR(255), PromCHR3 VARCHAR(255), MailID INT
 );
+-- The purposes and effects a login is asked for (049 PETotal; LoginLog's LPurpose, LEffect; 299's statistics).
+CREATE TABLE IF NOT EXISTS LPurpose (LPID INTEGER PRIMARY KEY, LPName VARCHAR(50));
+CREATE TABLE IF NOT EXISTS LEffect (LEID INTEGER PRIMARY KEY, LEName VARCHAR(50));
+-- Report templates (entries of #RptTpls) linked to an entry and those below it (141 rptlink, 158 tbprint).
+CREATE TABLE IF NOT EXISTS Rpt (
+    IDx INTEGER PRIMARY KEY AUTOINCREMENT, CID BIGINT NOT NULL, RptCID BIGINT, RptName VARCHAR(255), Sx INT, Tag VARCHAR(50), Description VARCHAR(500)
+);

@@ -45,3 +45,6 @@ INSERT INTO KQJia (Jia, JiaName, Category) VALUES (50, '正常', 50), (51, '调�
     (220, '婚嫁', 200), (221, '探亲假', 200), (222, '丧假', 200), (223, '产假', 200), (224, '计划生育假', 200), (225, '佳节假', 200), (230, '年假', 200);
 -- The hours of a working day (271's month report counts days by them).
 INSERT INTO SysPara (SysPara, SysValue, Description) VALUES ('DWhours', '8', '每日工时');
+-- The purposes and effects of use (049 PETotal; "其他" last: its text is asked for).
+INSERT INTO LPurpose (LPID, LPName) VALUES (1, '查阅资料'), (2, '工作参考'), (3, '编史修志'), (4, '其他');
+INSERT INTO LEffect (LEID, LEName) VALUES (1, '满意'), (2, '基本满意'), (3, '不满意'), (4, '其他');

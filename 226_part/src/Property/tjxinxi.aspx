@@ -10,6 +10,13 @@
             document.getElementById("Text2").disabled = off;
             document.getElementById("Text3").disabled = off;
         }
+        // 打印: the choices above, as 047's print page (PropertyTest/oX_Print.aspx) reads them.
+        function PrintTotal() {
+            var v = function (id) { return encodeURIComponent(document.getElementById(id).value); };
+            window.open("../PropertyTest/oX_Print.aspx" + location.search + "&TP=" + (document.getElementById("RadioButton1").checked ? "RadioButton1" : "RadioButton2") +
+                "&TM=" + (document.getElementById("RadioButton3").checked ? "RadioButton3" : document.getElementById("RadioButton4").checked ? "RadioButton4" : "RadioButton5") +
+                "&TextBox1=" + v("TextBox1") + "&Text2=" + v("Text2") + "&Text3=" + v("Text3"));
+        }
     </script>
 </head>
 <body onload="Setdisabled()">
@@ -37,6 +44,7 @@
         <div>创建者 <asp:TextBox ID="TextBox1" runat="server" />
             日期 <input type="text" id="Text2" runat="server" /> 至 <input type="text" id="Text3" runat="server" />
             <asp:Button ID="Button1" runat="server" Text="统计" />
+            <input type="button" value="打印" onclick="PrintTotal()" />
         </div>
         <h4><asp:Label ID="Label1" runat="server" /></h4>
         <asp:DataGrid ID="DataGrid1" runat="server">

@@ -76,5 +76,13 @@ namespace SqlServerStandIn
             c.CheckUser();
             c.Count(c.Exec("delete from MailTo where CID = @CID and Batch = @Batch and Sequence = @Sequence and (@MailID = 0 or MailID = @MailID)"));
         }
+
+        /// <summary>Cls_DelRpt (141 rptlink): report link @RptID (its IDx) deleted.</summary>
+        [Proc("DelRpt")]
+        static void DelRpt(ProcContext c)
+        {
+            c.CheckUser();
+            c.Count(c.Exec("delete from Rpt where IDx = @RptID"));
+        }
     }
 }

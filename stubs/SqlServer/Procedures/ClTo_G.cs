@@ -592,5 +592,26 @@ namespace SqlServerStandIn
             c.Select("select r.CID, k.Subject, r.RightCode, u.CName as Holder from CatalogRight r join Catalog k on k.ID = r.CID join Users u on u.UID = r.UID " +
                      "where r.UID = @UID or r.UID in (select GroupUID from GroupMembers where MemberUID = @UID) order by r.CID, u.CName");
         }
+
+        /// <summary>Cls_GetLPurpose: the purposes of use (LPID, LPName; @LPID, when not 0, only that one), Quantity the logins that gave it.</summary>
+        [Proc("GetLPurpose")]
+        static void GetLPurpose(ProcContext c) =>
+            c.Select("select LPID, LPName, (select count(*) from LoginLog where LPurpose = LPID) as Quantity from LPurpose where ifnull(@LPID, 0) = 0 or LPID = @LPID order by LPID");
+
+        /// <summary>Cls_GetLEffect: the effects of use (LEID, LEName; @LEID, when not 0, only that one), Quantity the logins that gave it.</summary>
+        [Proc("GetLEffect")]
+        static void GetLEffect(ProcContext c) =>
+            c.Select("select LEID, LEName, (select count(*) from LoginLog where LEffect = LEID) as Quantity from LEffect where ifnull(@LEID, 0) = 0 or LEID = @LEID order by LEID");
+
+        /// <summary>
+        /// Cls_GetRpt: the report templates linked to entry @CID or an entry above it (141 rptlink, 158 tbprint): IDx the link,
+        /// CID where it was made, RptCID the template, RptName, Sx, Tag, Description; @IDx, when not 0, only that link; @Tag, when not empty, only that tag.
+        /// </summary>
+        [Proc("GetRpt")]
+        static void GetRpt(ProcContext c)
+        {
+            c.CheckUser();
+            c.Select(Up + "select r.* from Rpt r join up on up.ID = r.CID where (ifnull(@IDx, 0) = 0 or r.IDx = @IDx) and (ifnull(@Tag, '') = '' or r.Tag = @Tag) order by up.Depth, r.Sx, r.IDx");
+        }
     }
 }

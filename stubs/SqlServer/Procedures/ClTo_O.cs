@@ -21,10 +21,12 @@ namespace SqlServerStandIn
                 case -999: c.Select("select count(*) as quantity" + Under); break;
                 case -888: c.Select("select ID" + Under + Order); break;
                 default:
+                    // Children: the entries under each (141's template list reads it, as getcatalog gives it).
+                    const string All = "select *, (select count(*) from Catalog s where s.PID = Catalog.ID) as Children";
                     if (c.Long("ToSeq") > 0)
-                        c.Select("select *" + Under + Order + " limit @Count offset @Skip",
+                        c.Select(All + Under + Order + " limit @Count offset @Skip",
                                  ("Count", System.Math.Max(0, c.Long("ToSeq") - System.Math.Max(1, c.Long("FromSeq")) + 1)), ("Skip", System.Math.Max(1, c.Long("FromSeq")) - 1));
-                    else c.Select("select *" + Under + Order);
+                    else c.Select(All + Under + Order);
                     break;
             }
         }

@@ -286,5 +286,19 @@ namespace SqlServerStandIn
             block.CopyTo(all, had.Length);
             c.Count(c.Exec("update filetemp set content = @All, Suffix = @Suffix, Temp = @Temp where id = @ID and Batch = @Batch", ("All", all)));
         }
+
+        /// <summary>
+        /// Cls_UpdateRpt (141 rptlink): with @CID, template @RptID linked to entry @CID (连接); with @CID 0, link @RptID's
+        /// name, order, tag and description changed (修改).
+        /// </summary>
+        [Proc("UpdateRpt")]
+        static void UpdateRpt(ProcContext c)
+        {
+            c.CheckUser();
+            if (c.Long("CID") != 0)
+                c.Count(c.Exec("insert into Rpt (CID, RptCID, RptName, Sx, Tag, Description) values (@CID, @RptID, @RptName, @Sx, @Tag, @Description)"));
+            else
+                c.Count(c.Exec("update Rpt set RptName = @RptName, Sx = @Sx, Tag = @Tag, Description = @Description where IDx = @RptID"));
+        }
     }
 }

@@ -1,0 +1,45 @@
+using System;
+using System.Collections.Specialized;
+using System.Text.RegularExpressions;
+using NUnit.Framework;
+
+namespace Web.Tests
+{
+    /// <summary>141 File/RptLink.aspx?CID=, an entry's report templates linked, changed, deleted; 158 Print/TbPrint.aspx?PID= offers them.</summary>
+    [TestFixture]
+    public class RptLinkTests
+    {
+        [Test]
+        public void ATemplateIsLinkedChangedOfferedAndDeleted()
+        {
+            var site = new Site();
+            site.LoginAsAdmin();
+            long tpls = Convert.ToInt64(Data.AddCategory(0, "报表模板", "", suffix: "#RptTpls").Rows[0]["ID"]);
+            long tpl = Convert.ToInt64(Data.AddCategory(tpls, "借阅表", "", suffix: "#Tpls").Rows[0]["ID"]);
+            long cid = Convert.ToInt64(Data.AddCategory(0, "报表" + Guid.NewGuid().ToString("N").Substring(0, 6), "").Rows[0]["ID"]);
+            long child = Convert.ToInt64(Data.AddCategory(cid, "下级", "").Rows[0]["ID"]);
+            string path = "/File/RptLink.aspx?CID=" + cid;
+            string page = Site.Text(site.Get(path));
+            page = Site.Text(site.PostBack(path, page, "Button4", "", new NameValueCollection { { "RtpID", tpl.ToString() } }));
+            StringAssert.Contains("alert('连接成功!')", page);
+            string idx = Regex.Match(page, @"借阅表</td><td>(\d+)</td>").Groups[1].Value;
+            Assert.IsNotEmpty(idx, page);
+
+            page = Site.Text(site.PostBack(path, page, "Button1", "修改", new NameValueCollection { { "RtpID2", idx }, { "Text1", "借阅统计表" }, { "Text2", "" }, { "Text3", "每月" }, { "Text4", "x" } }));
+            StringAssert.Contains("alert('修改失败!')", page);
+            page = Site.Text(site.PostBack(path, page, "Button1", "修改", new NameValueCollection { { "RtpID2", idx }, { "Text1", "借阅统计表" }, { "Text2", "" }, { "Text3", "每月" }, { "Text4", "1" } }));
+            StringAssert.Contains("alert('修改成功!')", page);
+            StringAssert.Contains("借阅统计表</td><td>" + idx + "</td>", page);
+
+            // The entry below offers the link made above it: the print dialog, and its own list (with the path it was made at).
+            string print = Site.Text(site.Get("/Print/TbPrint.aspx?PID=" + child));
+            StringAssert.Contains("借阅统计表", print);
+            StringAssert.Contains("selclick(" + idx + ")", print);
+            StringAssert.Contains("该表格连接在[", Site.Text(site.Get("/File/RptLink.aspx?CID=" + child)));
+
+            page = Site.Text(site.PostBack(path, page, "Button2", "", new NameValueCollection { { "RtpID", idx } }));
+            StringAssert.Contains("alert('删除成功!')", page);
+            StringAssert.DoesNotContain("借阅统计表", Site.Text(site.Get("/Print/TbPrint.aspx?PID=" + child)));
+        }
+    }
+}
