@@ -3,7 +3,7 @@ Imports System.Web.Security
 Imports System.Web.UI
 Imports System.Web.UI.WebControls
 
-Partial Class Web_Control_CatalogName
+Partial Public Class Web_Control_CatalogName
     Inherits System.Web.UI.UserControl
 
     

@@ -1,0 +1,2 @@
+<%@ Control Language="C#" AutoEventWireup="false" Inherits="Web_Control_OrgCatalog" %>
+<asp:Label ID="OrgCat" runat="server" />
