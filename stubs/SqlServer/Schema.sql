@@ -399,3 +399,10 @@ CREATE TABLE IF NOT EXISTS MingChengInfo (
     XingBie VARCHAR(2), ZhiYe VARCHAR(20), WenHuaChengDu VARCHAR(10), SuoZaiShengFen VARCHAR(10), LianXiDiZhi VARCHAR(50),
     YouZhengBianMa CHAR(6), LianXiDianHua VARCHAR(50), DianZiYouXiang VARCHAR(50), TiJiaoIP VARCHAR(50), Time DATETIME DEFAULT CURRENT_TIMESTAMP
 );
+-- The purposes and effects a login is asked for (049 PETotal; LoginLog's LPurpose, LEffect; 299's statistics).
+CREATE TABLE IF NOT EXISTS LPurpose (LPID INTEGER PRIMARY KEY, LPName VARCHAR(50));
+CREATE TABLE IF NOT EXISTS LEffect (LEID INTEGER PRIMARY KEY, LEName VARCHAR(50));
+-- Report templates (entries of #RptTpls) linked to an entry and those below it (141 rptlink, 158 tbprint).
+CREATE TABLE IF NOT EXISTS Rpt (
+    IDx INTEGER PRIMARY KEY AUTOINCREMENT, CID BIGINT NOT NULL, RptCID BIGINT, RptName VARCHAR(255), Sx INT, Tag VARCHAR(50), Description VARCHAR(500)
+);

@@ -49,3 +49,6 @@ INSERT INTO SysPara (SysPara, SysValue, Description) VALUES ('DWhours', '8', '�
 -- until MisClientManage is turned on (269's settings).
 INSERT INTO Catalog (PID, Subject, Suffix, Author, FileDate) VALUES (0, '客户资料', '#Category', '系统管理员', getdate());
 INSERT INTO SysPara (SysPara, SysValue, Description) VALUES ('mireMexCMid', last_insert_rowid(), '客户资料');
+-- The purposes and effects of use (049 PETotal; "其他" last: its text is asked for).
+INSERT INTO LPurpose (LPID, LPName) VALUES (1, '查阅资料'), (2, '工作参考'), (3, '编史修志'), (4, '其他');
+INSERT INTO LEffect (LEID, LEName) VALUES (1, '满意'), (2, '基本满意'), (3, '不满意'), (4, '其他');

@@ -302,5 +302,19 @@ namespace SqlServerStandIn
             c.Exec("delete from RecycleBin where ID = @ID");
             c.Select("select @Pid as PID", ("Pid", pid));
         }
-}
+
+        /// <summary>
+        /// Cls_UpdateRpt (141 rptlink): with @CID, template @RptID linked to entry @CID (连接); with @CID 0, link @RptID's
+        /// name, order, tag and description changed (修改).
+        /// </summary>
+        [Proc("UpdateRpt")]
+        static void UpdateRpt(ProcContext c)
+        {
+            c.CheckUser();
+            if (c.Long("CID") != 0)
+                c.Count(c.Exec("insert into Rpt (CID, RptCID, RptName, Sx, Tag, Description) values (@CID, @RptID, @RptName, @Sx, @Tag, @Description)"));
+            else
+                c.Count(c.Exec("update Rpt set RptName = @RptName, Sx = @Sx, Tag = @Tag, Description = @Description where IDx = @RptID"));
+        }
+    }
 }
