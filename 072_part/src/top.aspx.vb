@@ -207,7 +207,7 @@ Public Class MisFrame_Top
             ''允许自动刷新
             Dim RefreshUrl As String = ConfigurationManager.AppSettings("RefreshUrl").ToString() & "?SessionID=" & Session.SessionID
             Dim RefreshTime As Integer = ConfigurationManager.AppSettings("RefreshTime")
-            Dim RefreshAble As Boolean = Boolean.Parse(ConfigurationManager.AppSettings("RefreshAble"))
+            Dim RefreshAble As Boolean = ConfigurationManager.AppSettings("RefreshAble") = "1"
             ''生成对应客户端谁的自动刷新脚本
             If RefreshAble Then
                 ''refreshstr是刷新方法，其属性确定是否刷新，等于"0"时不刷新，等于"1"时刷新

@@ -25,7 +25,7 @@ Public Class Chpara
     Protected Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         Dim cp As New ClsPub
         '更新密保问题为输入项
-        If NParaQ.Value <> "" And NparaA.Value <> "" And YPSW.Value = CType(cp.Gca, ZaltaTro.ClToMod.ClsAcNew).Password Then
+        If NParaQ.Value <> "" And NparaA.Value <> "" And System.Web.Security.FormsAuthentication.HashPasswordForStoringInConfigFile(YPSW.Value, "MD5") = CType(cp.Gca, ZaltaTro.ClToMod.ClsAcNew).Password Then
             Dim cn As System.Data.SqlClient.SqlConnection
             Dim ds As New ZaltaTro.ClTo_U.Cls_UpdateUserMQ
             With ds

@@ -377,3 +377,7 @@ CREATE TABLE IF NOT EXISTS PromptInfo (
     StartTime DATETIME, EndTime DATETIME, Status SMALLINT NOT NULL DEFAULT 0, Promint1 INT, Promint2 INT, Promint3 INT,
     PromCHR1 VARCHAR(255), PromCHR2 VARCHAR(255), PromCHR3 VARCHAR(255), MailID INT
 );
+-- Each user's password-recovery question (Para1) and answer (Para2): updateusermq (274 chpara.aspx), getusermm.
+CREATE TABLE IF NOT EXISTS UserMQ (
+    UID INT NOT NULL PRIMARY KEY, Para1 VARCHAR(255), Para2 VARCHAR(255)
+);

@@ -114,6 +114,8 @@ namespace _mireMexSMS
             {
 
                 recvT.Abort();
+                // The aborted loop's finally still sends to the modem (AT+CMGD): the port is closed after it.
+                recvT.Join();
             }
             if (sendT != null)
             {

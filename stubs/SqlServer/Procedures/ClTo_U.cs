@@ -286,5 +286,14 @@ namespace SqlServerStandIn
             block.CopyTo(all, had.Length);
             c.Count(c.Exec("update filetemp set content = @All, Suffix = @Suffix, Temp = @Temp where id = @ID and Batch = @Batch", ("All", all)));
         }
+
+        /// <summary>Cls_UpdateUserMQ (274): the operator's password-recovery question @Para1 and answer @Para2; gives his row of them.</summary>
+        [Proc("updateusermq")]
+        static void UpdateUserMQ(ProcContext c)
+        {
+            c.CheckUser();
+            c.Exec("insert or replace into UserMQ (UID, Para1, Para2) values (@OperationUid, @Para1, @Para2)");
+            c.Select("select UID, Para1, Para2 from UserMQ where UID = @OperationUid");
+        }
     }
 }
