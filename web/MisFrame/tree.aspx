@@ -70,6 +70,9 @@
             // 移动 (284) of an entry.
             if (id <= 0) h += "<div><a href='javascript:void(0)' onclick='MenuClick(\"Desc\"," + id + ")'>修改描述</a></div>";
             if (id == 0) h += "<div><a href='javascript:void(0)' onclick='MenuClick(\"ReTier\"," + id + ")'>数据整理</a></div>";
+            // 添加服务器 (252) of the network, 添加数据库 (366) of a server.
+            if (id == -2) h += "<div><a href='javascript:void(0)' onclick='MenuClick(\"AddServer\"," + id + ")'>添加服务器</a></div>";
+            if (id == -1) h += "<div><a href='javascript:void(0)' onclick='MenuClick(\"AddDatabase\"," + id + ")'>添加数据库</a></div>";
             if (id > 0) h += "<div><a href='javascript:void(0)' onclick='MenuClick(\"Move\"," + id + ")'>移动</a></div>";
             m.innerHTML = h;
             m.style.left = event.clientX + "px";
@@ -95,6 +98,9 @@
                 showModalDialog("redescription.aspx?SV=" + (id < -1 ? "" : encodeURIComponent(sv)) + "&DB=" + (id < 0 ? "" : encodeURIComponent(db)), top.right, "dialogWidth:420px;dialogHeight:220px");
             }
             if (no == "ReTier") showModalDialog("../File/Retier.aspx", window, "dialogWidth:360px;dialogHeight:160px");
+            // AddServer, AddDatabase: their dialogs, which add the new node here (AddTreeNode) and show it in the right frame.
+            if (no == "AddServer") showModalDialog("addserver.aspx", window, "dialogWidth:360px;dialogHeight:200px");
+            if (no == "AddDatabase") showModalDialog("AddDatabase.aspx?SV=" + encodeURIComponent(sv), window, "dialogWidth:360px;dialogHeight:200px");
             // Move: 284's dialog, which submits its argument's form and reads the tree again at the node's old place.
             if (no == "Move") showModalDialog("../File/moveto.aspx?CID=" + id, top.right, "dialogWidth:420px;dialogHeight:420px");
             // 39 预归档箱 (312), 107 发送箱 (351), 40 自动排序 (335), 41 修改档号 (336): their dialogs on the node.

@@ -276,5 +276,21 @@ namespace SqlServerStandIn
             c.Exec("update Papers set Borrower = @Borrower, borrowid = @ID, Frequency = Frequency + 1 where CID = @CID and Sequence = @Sequence", ("ID", id));
             c.Select("select @ID as ID", ("ID", id));
         }
+
+        /// <summary>Cls_AddServer (252): server @Name with its description (and the SQL login @RoleName/@RolePslwd, not kept) in table Servers; gives the row count.</summary>
+        [Proc("AddServer")]
+        static void AddServer(ProcContext c)
+        {
+            c.CheckUser();
+            c.Count(c.Exec("insert or replace into Servers (Name, Description) values (@Name, @Description)"));
+        }
+
+        /// <summary>Cls_AddDbname (366): database @DatabaseName of server @ServerName with its description in table DataBases (@Status not kept); gives the row count.</summary>
+        [Proc("AddDbname")]
+        static void AddDbname(ProcContext c)
+        {
+            c.CheckUser();
+            c.Count(c.Exec("insert or replace into DataBases (ServerName, DataBaseName, Description) values (@ServerName, @DatabaseName, @Description)"));
+        }
     }
 }
