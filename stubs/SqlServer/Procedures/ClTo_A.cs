@@ -309,5 +309,21 @@ namespace SqlServerStandIn
             c.Exec("insert into GoodsInOut (CID, Quantity, InOutDate, Officer, Description, GoodsUser) values (@CID, @Quantity, @Date, @Officer, @Description, ifnull(@GoodsUser, ''))", ("Date", DateOf(c.Str("OutDate"))));
             c.Count(c.Exec("update Catalog set Pages = ifnull(Pages, 0) + @Quantity where ID = @CID"));
         }
+
+        /// <summary>Cls_AddServer (252): server @Name with its description (and the SQL login @RoleName/@RolePslwd, not kept) in table Servers; gives the row count.</summary>
+        [Proc("AddServer")]
+        static void AddServer(ProcContext c)
+        {
+            c.CheckUser();
+            c.Count(c.Exec("insert or replace into Servers (Name, Description) values (@Name, @Description)"));
+        }
+
+        /// <summary>Cls_AddDbname (366): database @DatabaseName of server @ServerName with its description in table DataBases (@Status not kept); gives the row count.</summary>
+        [Proc("AddDbname")]
+        static void AddDbname(ProcContext c)
+        {
+            c.CheckUser();
+            c.Count(c.Exec("insert or replace into DataBases (ServerName, DataBaseName, Description) values (@ServerName, @DatabaseName, @Description)"));
+        }
     }
 }

@@ -316,5 +316,14 @@ namespace SqlServerStandIn
             else
                 c.Count(c.Exec("update Rpt set RptName = @RptName, Sx = @Sx, Tag = @Tag, Description = @Description where IDx = @RptID"));
         }
+
+        /// <summary>Cls_UpdateUserMQ (274): the operator's password-recovery question @Para1 and answer @Para2; gives his row of them.</summary>
+        [Proc("updateusermq")]
+        static void UpdateUserMQ(ProcContext c)
+        {
+            c.CheckUser();
+            c.Exec("insert or replace into UserMQ (UID, Para1, Para2) values (@OperationUid, @Para1, @Para2)");
+            c.Select("select UID, Para1, Para2 from UserMQ where UID = @OperationUid");
+        }
     }
 }
