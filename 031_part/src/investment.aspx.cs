@@ -1,13 +1,10 @@
 using System;
 using System.Data;
 using System.Data.SqlClient;
-using GARRAVEX.Web.UI;
-using GARRAVEX.Web;
 using System.Web.UI;
 using System.Web.UI.HtmlControls;
 using static ZaltaTro.ClTo_D;
 using static ZaltaTro.ClTo_C;
-using ZaltaTro.ClrCCommp;
 using static ZaltaTro.ClTo_G;
 
 public partial class TWInfoManagement_investment : System.Web.UI.Page

@@ -136,13 +136,20 @@ namespace SqlServerStandIn
 
         /// <summary>
         /// Cls_UpdateOtherField: extra field @OldSequence of entry @CID moves to @Sequence (@Name '9999####'), or takes
-        /// @Sequence, @Name, @OfType, @SubItems and @Value; with @OldSequence NULL a new field @Sequence. Gives the row count.
+        /// @Sequence, @Name, @OfType, @SubItems and @Value; with @OldSequence NULL a new field @Sequence; with both NULL
+        /// (the TW pages) the field named @Name takes @OfType, @SubItems and @Value, or is added after the last. Gives the row count.
         /// </summary>
         [Proc("UpdateOtherField")]
         static void UpdateOtherField(ProcContext c)
         {
             c.CheckUser();
-            if (!c.Has("OldSequence"))
+            if (!c.Has("Sequence") && !c.Has("OldSequence"))
+            {
+                int n = c.Exec("update OtherField set OfType = @OfType, SubItems = @SubItems, Value = @Value where CID = @CID and Name = @Name");
+                c.Count(n > 0 ? n : c.Exec("insert into OtherField (CID, Sequence, Name, OfType, SubItems, Value) " +
+                                           "select @CID, ifnull(max(Sequence), 0) + 1, @Name, @OfType, @SubItems, @Value from OtherField where CID = @CID"));
+            }
+            else if (!c.Has("OldSequence"))
                 c.Count(c.Exec("insert or replace into OtherField (CID, Sequence, Name, OfType, SubItems, Value) values (@CID, @Sequence, @Name, @OfType, @SubItems, @Value)"));
             else if (c.Str("Name") == "9999####")
                 c.Count(c.Exec("update OtherField set Sequence = @Sequence where CID = @CID and Sequence = @OldSequence"));
