@@ -21,7 +21,7 @@ public partial class TWInfoManagement_investment : System.Web.UI.Page
         }
     }
 
-    [Ajax.AjaxMethod()]
+    [Ajax.AjaxMethod(Ajax.HttpSessionStateRequirement.Read)]
     public DataTable DTTzInfo(long CID)
     {
         cnn = uc.GetSqlDBconn();

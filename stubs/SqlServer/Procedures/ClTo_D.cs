@@ -76,5 +76,30 @@ namespace SqlServerStandIn
             c.CheckUser();
             c.Count(c.Exec("delete from MailTo where CID = @CID and Batch = @Batch and Sequence = @Sequence and (@MailID = 0 or MailID = @MailID)"));
         }
+
+        /// <summary>
+        /// Cls_DwtzInfo (031 investment, 032 investmentOpr): the investments of enterprise entry @CID by @Operation:
+        /// GetCID its rows by Seq, GetID row @ID, Update row @Seq of @CID takes the values sent (added when it has none),
+        /// DelID row @ID goes, DelCID all of @CID go.
+        /// </summary>
+        [Proc("DwtzInfo")]
+        static void DwtzInfo(ProcContext c)
+        {
+            c.CheckUser();
+            switch (c.Str("Operation"))
+            {
+                case "GetCID": c.Select("select * from Dwtz where CID = @CID order by Seq"); break;
+                case "GetID": c.Select("select * from Dwtz where ID = @ID"); break;
+                case "DelID": c.Count(c.Exec("delete from Dwtz where ID = @ID")); break;
+                case "DelCID": c.Count(c.Exec("delete from Dwtz where CID = @CID")); break;
+                case "Update":
+                    const string values = "TzDate = @TzDate, TzXM = @TzXM, TzDw = @TzDw, TzJe1 = @TzJe1, TzJe2 = @TzJe2, TzJe3 = @TzJe3, TzJe4 = @TzJe4, " +
+                                          "TzJe5 = @TzJe5, TzJe6 = @TzJe6, TzJe7 = @TzJe7, TzJe8 = @TzJe8, Desc1 = @Desc1, Desc2 = @Desc2, Desc3 = @Desc3";
+                    int n = c.Exec("update Dwtz set " + values + " where CID = @CID and Seq = @Seq");
+                    c.Count(n > 0 ? n : c.Exec("insert into Dwtz (CID, Seq, TzDate, TzXM, TzDw, TzJe1, TzJe2, TzJe3, TzJe4, TzJe5, TzJe6, TzJe7, TzJe8, Desc1, Desc2, Desc3) " +
+                                               "values (@CID, @Seq, @TzDate, @TzXM, @TzDw, @TzJe1, @TzJe2, @TzJe3, @TzJe4, @TzJe5, @TzJe6, @TzJe7, @TzJe8, @Desc1, @Desc2, @Desc3)"));
+                    break;
+            }
+        }
     }
 }
