@@ -67,12 +67,17 @@ namespace SqlServerStandIn
         public const string Tree = "with recursive tree(ID) as (select ID from Catalog where ID = @Node union all select Catalog.ID from Catalog join tree on Catalog.PID = tree.ID) ";
 
         /// <summary>Cls_GetCatalog: catalogue entry @CID (Subject, Owner, Mode, GDBH, Suffix ...), with Mj, its security level's name, Children, the count of the entries under it,
-        /// and RecycleID, the parent it is kept under while it is not in a recycle bin (the stand-in keeps none: its PID).</summary>
+        /// and RecycleID, the parent it is kept under while it is not in a recycle bin (the stand-in keeps none: its PID);
+        /// then each of its extra fields (OtherField) as a column of the field's name (the TW pages read them so), unless a column has that name.</summary>
         [Proc("getcatalog")]
         static void GetCatalog(ProcContext c)
         {
             c.CheckUser();
-            c.Select("select *, (select Name from Mj where Mj.MjID = Catalog.MjID) as Mj, (select count(*) from Catalog s where s.PID = Catalog.ID) as Children, PID as RecycleID from Catalog where ID = @CID");
+            var taken = new System.Collections.Generic.HashSet<string>(c.Query("select * from Catalog where 0").Columns.Select(k => k.Name), StringComparer.OrdinalIgnoreCase) { "Mj", "Children", "RecycleID" };
+            var fields = c.Query("select distinct Name from OtherField where CID = @CID and Name is not null").Rows.Select(r => (string)r[0]).Where(taken.Add).ToList();
+            c.Select("select *, (select Name from Mj where Mj.MjID = Catalog.MjID) as Mj, (select count(*) from Catalog s where s.PID = Catalog.ID) as Children, PID as RecycleID" +
+                     string.Concat(fields.Select((f, i) => ", (select Value from OtherField o where o.CID = Catalog.ID and o.Name = @F" + i + ") as \"" + f.Replace("\"", "\"\"") + "\"")) +
+                     " from Catalog where ID = @CID", fields.Select((f, i) => ("F" + i, (object)f)).ToArray());
         }
 
         /// <summary>
