@@ -80,7 +80,7 @@ Partial Class TWInfoManagement_EMailAtt
             ' The "0%" format multiplies by 100, so 0.25 gives "25%".
             progress = (p.BytesRead / p.ContentLength).ToString("0%")
             reVal = New String() {"ReceivingData", lenth.ToString, sizerecevid.ToString, move, time.TotalSeconds.ToString("0.0") + "s", progress}
-        ElseIf p.State = UpLoad_IHttpModule.UploadState.Completed Then
+        ElseIf p.State = UpLoad_IHttpModule.UploadState.Complete Then
             reVal = New String() {"completed"}
         Else
             reVal = New String() {"error"}

@@ -23,7 +23,7 @@ namespace Web.Tests
                 done = Site.Text(site.PostBack(page, Site.Text(site.Get(page)), "Button1", "登记", new NameValueCollection
                 {
                     { "txt_subject", "欠薪" }, { "txt_fileDate", "2020-01-02" }, { "sel_area", "台中" }, { "radio_TSorTB", "台商" },
-                    { "sel_caseSource", "来信" }, { "sel_caseKind", "经济" }, { "sel_caseProperty", "投诉" }, { "ta_caseCause", "工资未付" },
+                    { "sel_caseSource", "来信" }, { "sel_caseKind", "涉诉案件" }, { "sel_caseProperty", "民事案件" }, { "ta_caseCause", "工资未付" },
                 }));
             string cid = Regex.Match(done, @"registerFinish\((\d+)\)").Groups[1].Value;
             Assert.IsNotEmpty(cid, done);

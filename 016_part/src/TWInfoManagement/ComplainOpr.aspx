@@ -31,8 +31,8 @@
             <p>所属地区 <select name="sel_area"><option>台北</option><option>台中</option><option>高雄</option><option>其他</option></select>
                <input type="radio" name="radio_TSorTB" value="台商" checked="checked" />台商 <input type="radio" name="radio_TSorTB" value="台胞" />台胞</p>
             <p>案件来源 <select name="sel_caseSource"><option>来信</option><option>来访</option><option>来电</option></select>
-               案件种类 <select name="sel_caseKind"><option>经济</option><option>民事</option><option>其他</option></select>
-               案件性质 <select name="sel_caseProperty"><option>投诉</option><option>求助</option></select></p>
+               案件种类 <select name="sel_caseKind"><option>涉诉案件</option><option>非涉诉案件</option><option>排忧解难</option></select>
+               案件性质 <select name="sel_caseProperty"><option>民事案件</option><option>刑事案件</option><option>行政案件</option><option>仲裁案件</option><option>其它案件</option></select></p>
             <p>案件来由 <textarea id="ta_caseCause" runat="server"></textarea></p>
             <% if (Request.QueryString["action"] == "RegisterS") { %>
             <asp:Button ID="Button1" runat="server" Text="登记" OnClick="Register" />

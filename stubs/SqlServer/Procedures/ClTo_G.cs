@@ -494,12 +494,12 @@ namespace SqlServerStandIn
             c.Select("select t.ID, " + suffix + " as Suffix, t.ConTent as Content from \"" + name + "\" t left join Catalog k on k.ID = t.ID where t.ID = @CID");
         }
 
-        /// <summary>Cls_GetDayBookFile (@DayBookID): the text (Content) of daybook entry @DayBookID of mail @CID (DAYBOOKFILES).</summary>
+        /// <summary>Cls_GetDayBookFile (@DayBookID): the text (Content) of daybook entry @DayBookID of mail @CID (DAYBOOKFILES); @CID 0 (not given: 069, 122) any entry's.</summary>
         [Proc("getdaybookfile")]
         static void GetDayBookFile(ProcContext c)
         {
             c.CheckUser();
-            c.Select("select f.ID, f.ConTent as Content from DAYBOOKFILES f join DayBook d on d.ID = f.ID where f.ID = @DayBookID and d.CID = @CID");
+            c.Select("select f.ID, f.ConTent as Content from DAYBOOKFILES f join DayBook d on d.ID = f.ID where f.ID = @DayBookID and (@CID = 0 or d.CID = @CID)");
         }
 
         /// <summary>

@@ -1,0 +1,25 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="TWInfoManagement_Print_TaiBanRpt004" %>
+<html>
+<head>
+    <meta http-equiv="Content-Type" content="text/html; charset=utf-8" />
+    <title>台办案件结案表</title>
+</head>
+<body>
+    <%-- ?CID= a complaint case (016 ComplainOpr): its register and handling steps and its closing, to print. --%>
+    <form id="form1" runat="server">
+        <h3>台办案件结案表</h3>
+        <table border="1" cellspacing="0">
+            <tr><td>台商或台胞</td><td id="td01" runat="server">&nbsp;</td><td>案件名称</td><td id="td02" runat="server">&nbsp;</td></tr>
+            <tr><td>登记人</td><td id="td03" runat="server">&nbsp;</td><td>案件号</td><td id="td04" runat="server">&nbsp;</td></tr>
+            <tr><td>地理</td><td id="td05" runat="server" colspan="3">&nbsp;</td></tr>
+            <tr><td>案件种类</td><td id="td06" runat="server" colspan="3">&nbsp;</td></tr>
+            <tr><td>案件性质</td><td id="td07" runat="server" colspan="3">&nbsp;</td></tr>
+            <tr><td>案件来由</td><td id="td08" runat="server" colspan="3">&nbsp;</td></tr>
+            <tr><td>处理过程</td><td id="td09" runat="server" colspan="3">&nbsp;</td></tr>
+            <tr><td>处理结果</td><td id="td10" runat="server" colspan="3">&nbsp;</td></tr>
+            <tr><td>是否结案</td><td id="td11" runat="server">&nbsp;</td><td>结案日期</td><td id="td12" runat="server">&nbsp;</td></tr>
+            <tr><td>领导结案批示</td><td id="td13" runat="server" colspan="3">&nbsp;</td></tr>
+        </table>
+    </form>
+</body>
+</html>
