@@ -1,4 +1,4 @@
-<%@ Page Language="C#" AutoEventWireup="false" Inherits="TWInfoManagement_Recount_SaveExcel" %>
+<%@ Page Language="C#" AutoEventWireup="false" ValidateRequest="false" Inherits="TWInfoManagement_Recount_SaveExcel" %>
 <html>
 <head>
     <meta http-equiv="Content-Type" content="text/html; charset=utf-8" />
