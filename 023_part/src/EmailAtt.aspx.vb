@@ -1,6 +1,6 @@
 Imports System.IO
 
-Partial Class TWInfoManagement_EMailAtt
+Partial Public Class TWInfoManagement_EMailAtt
     Inherits System.Web.UI.Page
 
     Protected WithEvents Head1 As Global.System.Web.UI.HtmlControls.HtmlHead
