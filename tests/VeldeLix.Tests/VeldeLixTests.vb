@@ -13,6 +13,7 @@ Public Class VeldeLixTests
     Const SV As String = "127.0.0.1,1433", DB As String = "quatatix", Admin As Integer = 10001
     Private Shared ReadOnly Psw As String = Web.Security.FormsAuthentication.HashPasswordForStoringInConfigFile("admin", "MD5")
     Private Folder As Long
+    Private Entries As New List(Of Long) ' 甲, 乙, 丙
 
     Private Shared Function Sql(Of T)(ByVal job As Func(Of SqlConnection, T)) As T
         Using cn As New SqlConnection("Data Source=" & SV & ";uid=sa;pwd=sa;Initial Catalog=" & DB)
@@ -44,8 +45,37 @@ Public Class VeldeLixTests
         Folder = CLng(Sql(Function(cn) cat.AddCategory(cn)).Rows(0)("ID"))
         For Each subject As String In {"甲", "乙", "丙"}
             Dim f As New Global.ZaltaTro.ClTo_A.Cls_AddFile With {.OperationUid = Admin, .Password = Psw, .Operation = "新建", .ToFolderID = Folder, .Subject = subject, .Suffix = ".html", .Author = "test", .FileDate = Now.ToString()}
-            Sql(Function(cn) f.AddFile(cn))
+            Entries.Add(CLng(Sql(Function(cn) f.AddFile(cn)).Rows(0)("ID")))
         Next
+    End Sub
+
+    ''' <summary>Entry <paramref name="cid"/>'s stored content.</summary>
+    Private Shared Function Content(ByVal cid As Long) As String
+        Return Sql(Function(cn) Text.Encoding.UTF8.GetString(CType(New SqlCommand("select ConTent from Files where ID = " & cid, cn).ExecuteScalar(), Byte())))
+    End Function
+
+    ''' <summary>Entry <paramref name="cid"/> given a content of its own.</summary>
+    Private Shared Sub SetContent(ByVal cid As Long, ByVal value As String)
+        Sql(Function(cn)
+                Dim cm As New SqlCommand("insert into Files (ID, ConTent) values (" & cid & ", @C)", cn)
+                cm.Parameters.AddWithValue("@C", Text.Encoding.UTF8.GetBytes(value))
+                Return cm.ExecuteNonQuery()
+            End Function)
+    End Sub
+
+    <Test>
+    Public Sub FormWait2DownloadsAnEntrysContentAndUploadsItsChange()
+        SetContent(Entries(2), "<p>旧</p>")
+        Call New ThridHandler().SetSerConnect("http://127.0.0.1:8080/MisFrame/top.aspx", 1)
+        Dim w As New FormWait2 With {.SV = SV, .DB = DB, .UID = Admin, .Psw = Psw, .CID = Entries(2), .Seq = 0, .HowDo = "1"}
+        w.ShowDialog()
+        Assert.AreEqual({"", "True"}, {w.ErrDesc, CStr(w.Dook)})
+        Assert.AreEqual("<p>旧</p>", File.ReadAllText(w.FullName))
+        File.WriteAllText(w.FullName, "<p>新</p>")
+        w.HowDo = "2"
+        w.ShowDialog()
+        Assert.AreEqual({"", "True", "<p>新</p>"}, {w.ErrDesc, CStr(w.Dook), Content(Entries(2))})
+        Directory.Delete(Path.GetDirectoryName(w.FullName), True)
     End Sub
 
     <Test>
