@@ -79,6 +79,33 @@ Public Class VeldeLixTests
     End Sub
 
     <Test>
+    Public Sub PanelWorkersQueueDownloadsAndUploadsEntries()
+        SetContent(Entries(1), "<p>乙</p>")
+        Call New ThridHandler().SetSerConnect("http://127.0.0.1:8080/MisFrame/top.aspx", 1)
+        Dim host As New Form, panel As New PanelWorker With {.Dock = DockStyle.Fill}
+        host.Controls.Add(panel)
+        host.Show()
+        Dim down As New FileInfo(Path.Combine(Path.GetTempPath(), "down" & Guid.NewGuid().ToString("N") & ".html"))
+        Dim up As New FileInfo(Path.Combine(Path.GetTempPath(), "up" & Guid.NewGuid().ToString("N") & ".html"))
+        File.WriteAllText(up.FullName, "<p>甲新</p>")
+        Dim jobs() As WorkerItem = {
+            New WorkerItem With {.wkdo = UserClass.workDo.Down, .SV = SV, .DB = DB, .UID = Admin, .PSW = Psw, .CID = CInt(Entries(1)), .Subject = "乙", .Finfo = down},
+            New WorkerItem With {.wkdo = UserClass.workDo.upData, .SV = SV, .DB = DB, .UID = Admin, .PSW = Psw, .CID = CInt(Entries(0)), .Subject = "甲", .Finfo = up, .muchWrite = True}}
+        For Each job As WorkerItem In jobs
+            panel.AddWork(job)
+        Next
+        Dim until As Date = Now.AddSeconds(30)
+        Do While Now < until AndAlso Not jobs.All(Function(j) j.IsDisposed) ' a job done leaves the panel
+            Application.DoEvents()
+            Threading.Thread.Sleep(50)
+        Loop
+        host.Close()
+        Assert.AreEqual({"<p>乙</p>", "<p>甲新</p>"}, {File.ReadAllText(down.FullName), Content(Entries(0))})
+        down.Delete()
+        up.Delete()
+    End Sub
+
+    <Test>
     Public Sub GetDataPagesAFoldersEntries()
         Dim g As GetData = NewGetData()
         g.SetRowsNum(2)
