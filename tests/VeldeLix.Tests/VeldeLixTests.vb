@@ -106,6 +106,21 @@ Public Class VeldeLixTests
     End Sub
 
     <Test>
+    Public Sub FormDrawPenKeepsASignatureDrawn()
+        Dim pen As New FormDrawPen
+        pen.Show()
+        Dim box As PictureBox = CType(Field(pen, "PicBox"), PictureBox)
+        Dim mouse As Func(Of String, Integer, Integer, Object) = Function(name, x, y) GetType(Control).GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(box, {New MouseEventArgs(MouseButtons.Left, 1, x, y, 0)})
+        mouse("OnMouseDown", 10, 10) ' one stroke, then a move with the button up
+        mouse("OnMouseMove", 20, 15)
+        mouse("OnMouseMove", 30, 12)
+        mouse("OnMouseUp", 30, 12)
+        mouse("OnMouseMove", 40, 40)
+        CType(Field(pen, "Button2"), Button).PerformClick() ' 确定
+        Assert.AreEqual({"True", "1", "10,10 20,15 30,12", "Color [Red]"}, {CStr(pen.isOK), CStr(pen.Sdb.Tables.Count), String.Join(" ", pen.Sdb.Tables(0).Rows.Cast(Of DataRow).Select(Function(r) r("X") & "," & r("Y"))), pen.ArrayColor(0).ToString()})
+    End Sub
+
+    <Test>
     Public Sub GetDataPagesAFoldersEntries()
         Dim g As GetData = NewGetData()
         g.SetRowsNum(2)
