@@ -6,7 +6,8 @@ Imports VeldeLix
 ''' <summary>
 ''' 372's controls as a page's script drives them, on the running site's SerZaltatro.asmx (test.sh starts the site and
 ''' Xvfb): GetData's pages of a folder's entries, SetCol's column choice, a print template designed on the Excel
-''' stand-in, saved and read back.
+''' stand-in, saved and read back; FormWait2's and PanelWorker's downloads and uploads of an entry's content, FormDrawPen's
+''' signature, FormDrawPanel's closing.
 ''' </summary>
 <TestFixture, Apartment(Threading.ApartmentState.STA)>
 Public Class VeldeLixTests
@@ -118,6 +119,14 @@ Public Class VeldeLixTests
         mouse("OnMouseMove", 40, 40)
         CType(Field(pen, "Button2"), Button).PerformClick() ' 确定
         Assert.AreEqual({"True", "1", "10,10 20,15 30,12", "Color [Red]"}, {CStr(pen.isOK), CStr(pen.Sdb.Tables.Count), String.Join(" ", pen.Sdb.Tables(0).Rows.Cast(Of DataRow).Select(Function(r) r("X") & "," & r("Y"))), pen.ArrayColor(0).ToString()})
+    End Sub
+
+    <Test>
+    Public Sub FormDrawPanelsButtonClosesIt()
+        Dim panel As New FormDrawPanel
+        panel.Show()
+        CType(Field(panel, "Button1"), Button).PerformClick()
+        Assert.IsTrue(panel.IsDisposed)
     End Sub
 
     <Test>
