@@ -6,13 +6,15 @@ Imports VeldeLix
 ''' <summary>
 ''' 372's controls as a page's script drives them, on the running site's SerZaltatro.asmx (test.sh starts the site and
 ''' Xvfb): GetData's pages of a folder's entries, SetCol's column choice, a print template designed on the Excel
-''' stand-in, saved and read back.
+''' stand-in, saved and read back; FormWait2's and PanelWorker's downloads and uploads of an entry's content, FormDrawPen's
+''' signature, FormDrawPanel's closing.
 ''' </summary>
 <TestFixture, Apartment(Threading.ApartmentState.STA)>
 Public Class VeldeLixTests
     Const SV As String = "127.0.0.1,1433", DB As String = "quatatix", Admin As Integer = 10001
     Private Shared ReadOnly Psw As String = Web.Security.FormsAuthentication.HashPasswordForStoringInConfigFile("admin", "MD5")
     Private Folder As Long
+    Private Entries As New List(Of Long) ' 甲, 乙, 丙
 
     Private Shared Function Sql(Of T)(ByVal job As Func(Of SqlConnection, T)) As T
         Using cn As New SqlConnection("Data Source=" & SV & ";uid=sa;pwd=sa;Initial Catalog=" & DB)
@@ -44,8 +46,87 @@ Public Class VeldeLixTests
         Folder = CLng(Sql(Function(cn) cat.AddCategory(cn)).Rows(0)("ID"))
         For Each subject As String In {"甲", "乙", "丙"}
             Dim f As New Global.ZaltaTro.ClTo_A.Cls_AddFile With {.OperationUid = Admin, .Password = Psw, .Operation = "新建", .ToFolderID = Folder, .Subject = subject, .Suffix = ".html", .Author = "test", .FileDate = Now.ToString()}
-            Sql(Function(cn) f.AddFile(cn))
+            Entries.Add(CLng(Sql(Function(cn) f.AddFile(cn)).Rows(0)("ID")))
         Next
+    End Sub
+
+    ''' <summary>Entry <paramref name="cid"/>'s stored content.</summary>
+    Private Shared Function Content(ByVal cid As Long) As String
+        Return Sql(Function(cn) Text.Encoding.UTF8.GetString(CType(New SqlCommand("select ConTent from Files where ID = " & cid, cn).ExecuteScalar(), Byte())))
+    End Function
+
+    ''' <summary>Entry <paramref name="cid"/> given a content of its own.</summary>
+    Private Shared Sub SetContent(ByVal cid As Long, ByVal value As String)
+        Sql(Function(cn)
+                Dim cm As New SqlCommand("insert into Files (ID, ConTent) values (" & cid & ", @C)", cn)
+                cm.Parameters.AddWithValue("@C", Text.Encoding.UTF8.GetBytes(value))
+                Return cm.ExecuteNonQuery()
+            End Function)
+    End Sub
+
+    <Test>
+    Public Sub FormWait2DownloadsAnEntrysContentAndUploadsItsChange()
+        SetContent(Entries(2), "<p>旧</p>")
+        Call New ThridHandler().SetSerConnect("http://127.0.0.1:8080/MisFrame/top.aspx", 1)
+        Dim w As New FormWait2 With {.SV = SV, .DB = DB, .UID = Admin, .Psw = Psw, .CID = Entries(2), .Seq = 0, .HowDo = "1"}
+        w.ShowDialog()
+        Assert.AreEqual({"", "True"}, {w.ErrDesc, CStr(w.Dook)})
+        Assert.AreEqual("<p>旧</p>", File.ReadAllText(w.FullName))
+        File.WriteAllText(w.FullName, "<p>新</p>")
+        w.HowDo = "2"
+        w.ShowDialog()
+        Assert.AreEqual({"", "True", "<p>新</p>"}, {w.ErrDesc, CStr(w.Dook), Content(Entries(2))})
+        Directory.Delete(Path.GetDirectoryName(w.FullName), True)
+    End Sub
+
+    <Test>
+    Public Sub PanelWorkersQueueDownloadsAndUploadsEntries()
+        SetContent(Entries(1), "<p>乙</p>")
+        Call New ThridHandler().SetSerConnect("http://127.0.0.1:8080/MisFrame/top.aspx", 1)
+        Dim host As New Form, panel As New PanelWorker With {.Dock = DockStyle.Fill}
+        host.Controls.Add(panel)
+        host.Show()
+        Dim down As New FileInfo(Path.Combine(Path.GetTempPath(), "down" & Guid.NewGuid().ToString("N") & ".html"))
+        Dim up As New FileInfo(Path.Combine(Path.GetTempPath(), "up" & Guid.NewGuid().ToString("N") & ".html"))
+        File.WriteAllText(up.FullName, "<p>甲新</p>")
+        Dim jobs() As WorkerItem = {
+            New WorkerItem With {.wkdo = UserClass.workDo.Down, .SV = SV, .DB = DB, .UID = Admin, .PSW = Psw, .CID = CInt(Entries(1)), .Subject = "乙", .Finfo = down},
+            New WorkerItem With {.wkdo = UserClass.workDo.upData, .SV = SV, .DB = DB, .UID = Admin, .PSW = Psw, .CID = CInt(Entries(0)), .Subject = "甲", .Finfo = up, .muchWrite = True}}
+        For Each job As WorkerItem In jobs
+            panel.AddWork(job)
+        Next
+        Dim until As Date = Now.AddSeconds(30)
+        Do While Now < until AndAlso Not jobs.All(Function(j) j.IsDisposed) ' a job done leaves the panel
+            Application.DoEvents()
+            Threading.Thread.Sleep(50)
+        Loop
+        host.Close()
+        Assert.AreEqual({"<p>乙</p>", "<p>甲新</p>"}, {File.ReadAllText(down.FullName), Content(Entries(0))})
+        down.Delete()
+        up.Delete()
+    End Sub
+
+    <Test>
+    Public Sub FormDrawPenKeepsASignatureDrawn()
+        Dim pen As New FormDrawPen
+        pen.Show()
+        Dim box As PictureBox = CType(Field(pen, "PicBox"), PictureBox)
+        Dim mouse As Func(Of String, Integer, Integer, Object) = Function(name, x, y) GetType(Control).GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(box, {New MouseEventArgs(MouseButtons.Left, 1, x, y, 0)})
+        mouse("OnMouseDown", 10, 10) ' one stroke, then a move with the button up
+        mouse("OnMouseMove", 20, 15)
+        mouse("OnMouseMove", 30, 12)
+        mouse("OnMouseUp", 30, 12)
+        mouse("OnMouseMove", 40, 40)
+        CType(Field(pen, "Button2"), Button).PerformClick() ' 确定
+        Assert.AreEqual({"True", "1", "10,10 20,15 30,12", "Color [Red]"}, {CStr(pen.isOK), CStr(pen.Sdb.Tables.Count), String.Join(" ", pen.Sdb.Tables(0).Rows.Cast(Of DataRow).Select(Function(r) r("X") & "," & r("Y"))), pen.ArrayColor(0).ToString()})
+    End Sub
+
+    <Test>
+    Public Sub FormDrawPanelsButtonClosesIt()
+        Dim panel As New FormDrawPanel
+        panel.Show()
+        CType(Field(panel, "Button1"), Button).PerformClick()
+        Assert.IsTrue(panel.IsDisposed)
     End Sub
 
     <Test>
