@@ -110,5 +110,32 @@ namespace SqlServerStandIn
                     break;
             }
         }
+
+        /// <summary>
+        /// Cls_DwtzTj_TWXztz (273's XZTZ.ascx, 新增投资): the investments (Dwtz, 031/032) of year @NianDu of the enterprise
+        /// entries under @CID, by month and unit: enterprises, investments and the sums of their four amounts; then 合计.
+        /// </summary>
+        [Proc("DwtzTj_TWXztz")]
+        static void DwtzTj_TWXztz(ProcContext c)
+        {
+            c.CheckUser();
+            const string sums = "count(distinct d.CID) as 企业数, count(*) as 项目数, sum(d.TzJe1) as 金额1, sum(d.TzJe2) as 金额2, sum(d.TzJe3) as 金额3, sum(d.TzJe4) as 金额4 ";
+            const string year = "from Dwtz d where d.CID in (select ID from tree) and cast(strftime('%Y', d.TzDate) as integer) = @NianDu ";
+            c.Select(ClTo_G.Tree + "select cast(strftime('%m', d.TzDate) as integer) as 月份, d.TzDw as 单位, " + sums + year + "group by 1, 2 " +
+                     "union all select '合计', d.TzDw, " + sums + year + "group by d.TzDw order by 1, 2", ("Node", c["CID"]));
+        }
+
+        /// <summary>
+        /// Cls_DwtzTj_TWDqy (273's TZXM.ascx, 投资项目): each enterprise entry under @CID with investments (Dwtz) in year @NianDu,
+        /// by unit, the largest first: its investments and the sums of their four amounts.
+        /// </summary>
+        [Proc("DwtzTj_TWDqy")]
+        static void DwtzTj_TWDqy(ProcContext c)
+        {
+            c.CheckUser();
+            c.Select(ClTo_G.Tree + "select k.Subject as 企业, d.TzDw as 单位, count(*) as 项目数, sum(d.TzJe1) as 金额1, sum(d.TzJe2) as 金额2, sum(d.TzJe3) as 金额3, " +
+                     "sum(d.TzJe4) as 金额4 from Dwtz d join Catalog k on k.ID = d.CID where d.CID in (select ID from tree) " +
+                     "and cast(strftime('%Y', d.TzDate) as integer) = @NianDu group by d.CID, d.TzDw order by sum(d.TzJe1) desc, k.Subject", ("Node", c["CID"]));
+        }
     }
 }
