@@ -1,7 +1,8 @@
 // Stand-in for Excel's automation objects (the COM server of ProgId Excel.Application, namespace Excel), the
 // members that 372_VeldeLix's print templates call (FormPTool, Cls_SetRpt, Cls_QuatatixRpt). No COM, no window:
 // a workbook is one sheet of cells (value, formula, comment), its names and page breaks, kept in memory and
-// saved as XML under the file name given (SaveAs, Save), read back by Workbooks.Open.
+// saved as XML under the file name given (SaveAs, Save), read back by Workbooks.Open. The printer: PrintOut
+// appends the sheet's values to the file <workbook>.prn, a row a line (cells by tab), a form feed after each copy.
 using System;
 using System.Collections.Generic;
 using System.Globalization;
@@ -124,8 +125,15 @@ namespace Excel
         public Range Rows => new Range(this, 1, 1, 65536, 256, Excel.Range.Kind.Rows);
         /// <summary>The range copied last, at the cell selected.</summary>
         public void Paste() { Application.ActiveCell.PasteSpecial(); }
-        /// <summary>No printer here: nothing is printed.</summary>
-        public void PrintOut(object Copies = null, object Collate = null) { }
+        /// <summary>The sheet's values, as the header comment says.</summary>
+        public void PrintOut(object Copies = null, object Collate = null)
+        {
+            var rows = CellMap.Where(c => c.Value.Value != null).GroupBy(c => c.Key.Item1).OrderBy(g => g.Key)
+                .Select(g => string.Join("\t", Enumerable.Range(1, g.Max(c => c.Key.Item2)).Select(col =>
+                    CellMap.TryGetValue(Tuple.Create(g.Key, col), out var d) ? Convert.ToString(d.Value, CultureInfo.InvariantCulture) : "")));
+            for (int i = 0; i < Convert.ToInt32(Copies ?? 1); i++)
+                System.IO.File.AppendAllText(Book.FullName + ".prn", string.Join("\n", rows) + "\n\f");
+        }
     }
 
     public class HPageBreaks

@@ -40,14 +40,23 @@ Public Class VeldeLixTests
         Return g
     End Function
 
+    ''' <summary>A new folder, and in it an entry for each subject given.</summary>
+    Private Shared Function NewFolder(ByVal entries As List(Of Long), ByVal ParamArray subjects() As String) As Long
+        Dim cat As New Global.ZaltaTro.ClTo_A.Cls_AddCategory With {.OperationUid = Admin, .Password = Psw, .Operation = "新建类型", .CategoryName = "控件" & Guid.NewGuid().ToString("N"), .CategoryTag = "", .ToID = 0, .CategorySuffix = "#Category", .Mode = 1, .Tier = 1, .Author = "test", .Kind = 0}
+        Dim id As Long = CLng(Sql(Function(cn) cat.AddCategory(cn)).Rows(0)("ID"))
+        For Each subject As String In subjects
+            Dim f As New Global.ZaltaTro.ClTo_A.Cls_AddFile With {.OperationUid = Admin, .Password = Psw, .Operation = "新建", .ToFolderID = id, .Subject = subject, .Suffix = ".html", .Author = "test", .FileDate = Now.ToString()}
+            entries.Add(CLng(Sql(Function(cn) f.AddFile(cn)).Rows(0)("ID")))
+        Next
+        Return id
+    End Function
+
     <OneTimeSetUp>
     Public Sub MakeFolder()
-        Dim cat As New Global.ZaltaTro.ClTo_A.Cls_AddCategory With {.OperationUid = Admin, .Password = Psw, .Operation = "新建类型", .CategoryName = "控件" & Guid.NewGuid().ToString("N"), .CategoryTag = "", .ToID = 0, .CategorySuffix = "#Category", .Mode = 1, .Tier = 1, .Author = "test", .Kind = 0}
-        Folder = CLng(Sql(Function(cn) cat.AddCategory(cn)).Rows(0)("ID"))
-        For Each subject As String In {"甲", "乙", "丙"}
-            Dim f As New Global.ZaltaTro.ClTo_A.Cls_AddFile With {.OperationUid = Admin, .Password = Psw, .Operation = "新建", .ToFolderID = Folder, .Subject = subject, .Suffix = ".html", .Author = "test", .FileDate = Now.ToString()}
-            Entries.Add(CLng(Sql(Function(cn) f.AddFile(cn)).Rows(0)("ID")))
-        Next
+        Folder = NewFolder(Entries, "甲", "乙", "丙")
+        NewFolder(Entries, "打印模板") ' Entries(3), out of GetData's folder
+        Call New ThridHandler().SetSerConnect("http://127.0.0.1:8080/MisFrame/top.aspx", 1)
+        Call New ThridHandler().SetLogin(CStr(Admin), Psw, "admin")
     End Sub
 
     ''' <summary>Entry <paramref name="cid"/>'s stored content.</summary>
@@ -58,6 +67,7 @@ Public Class VeldeLixTests
     ''' <summary>Entry <paramref name="cid"/> given a content of its own.</summary>
     Private Shared Sub SetContent(ByVal cid As Long, ByVal value As String)
         Sql(Function(cn)
+                Call New SqlCommand("delete from Files where ID = " & cid, cn).ExecuteNonQuery()
                 Dim cm As New SqlCommand("insert into Files (ID, ConTent) values (" & cid & ", @C)", cn)
                 cm.Parameters.AddWithValue("@C", Text.Encoding.UTF8.GetBytes(value))
                 Return cm.ExecuteNonQuery()
@@ -67,7 +77,6 @@ Public Class VeldeLixTests
     <Test>
     Public Sub FormWait2DownloadsAnEntrysContentAndUploadsItsChange()
         SetContent(Entries(2), "<p>旧</p>")
-        Call New ThridHandler().SetSerConnect("http://127.0.0.1:8080/MisFrame/top.aspx", 1)
         Dim w As New FormWait2 With {.SV = SV, .DB = DB, .UID = Admin, .Psw = Psw, .CID = Entries(2), .Seq = 0, .HowDo = "1"}
         w.ShowDialog()
         Assert.AreEqual({"", "True"}, {w.ErrDesc, CStr(w.Dook)})
@@ -79,31 +88,80 @@ Public Class VeldeLixTests
         Directory.Delete(Path.GetDirectoryName(w.FullName), True)
     End Sub
 
-    <Test>
-    Public Sub PanelWorkersQueueDownloadsAndUploadsEntries()
-        SetContent(Entries(1), "<p>乙</p>")
-        Call New ThridHandler().SetSerConnect("http://127.0.0.1:8080/MisFrame/top.aspx", 1)
+    ''' <summary>The jobs queued on a PanelWorker in a window, until each is done (leaves the panel); <paramref name="meanwhile"/> each turn.</summary>
+    Private Shared Sub RunQueue(ByVal jobs() As WorkerItem, Optional ByVal meanwhile As Action = Nothing)
         Dim host As New Form, panel As New PanelWorker With {.Dock = DockStyle.Fill}
         host.Controls.Add(panel)
         host.Show()
-        Dim down As New FileInfo(Path.Combine(Path.GetTempPath(), "down" & Guid.NewGuid().ToString("N") & ".html"))
-        Dim up As New FileInfo(Path.Combine(Path.GetTempPath(), "up" & Guid.NewGuid().ToString("N") & ".html"))
-        File.WriteAllText(up.FullName, "<p>甲新</p>")
-        Dim jobs() As WorkerItem = {
-            New WorkerItem With {.wkdo = UserClass.workDo.Down, .SV = SV, .DB = DB, .UID = Admin, .PSW = Psw, .CID = CInt(Entries(1)), .Subject = "乙", .Finfo = down},
-            New WorkerItem With {.wkdo = UserClass.workDo.upData, .SV = SV, .DB = DB, .UID = Admin, .PSW = Psw, .CID = CInt(Entries(0)), .Subject = "甲", .Finfo = up, .muchWrite = True}}
         For Each job As WorkerItem In jobs
             panel.AddWork(job)
         Next
         Dim until As Date = Now.AddSeconds(30)
-        Do While Now < until AndAlso Not jobs.All(Function(j) j.IsDisposed) ' a job done leaves the panel
+        Do While Now < until AndAlso Not jobs.All(Function(j) j.IsDisposed)
             Application.DoEvents()
             Threading.Thread.Sleep(50)
+            If meanwhile IsNot Nothing Then meanwhile()
         Loop
         host.Close()
+    End Sub
+
+    <Test>
+    Public Sub PanelWorkersQueueDownloadsAndUploadsEntries()
+        SetContent(Entries(1), "<p>乙</p>")
+        Dim down As New FileInfo(Path.Combine(Path.GetTempPath(), "down" & Guid.NewGuid().ToString("N") & ".html"))
+        Dim up As New FileInfo(Path.Combine(Path.GetTempPath(), "up" & Guid.NewGuid().ToString("N") & ".html"))
+        File.WriteAllText(up.FullName, "<p>甲新</p>")
+        RunQueue({
+            New WorkerItem With {.wkdo = UserClass.workDo.Down, .SV = SV, .DB = DB, .UID = Admin, .PSW = Psw, .CID = CInt(Entries(1)), .Subject = "乙", .Finfo = down},
+            New WorkerItem With {.wkdo = UserClass.workDo.upData, .SV = SV, .DB = DB, .UID = Admin, .PSW = Psw, .CID = CInt(Entries(0)), .Subject = "甲", .Finfo = up, .muchWrite = True}})
         Assert.AreEqual({"<p>乙</p>", "<p>甲新</p>"}, {File.ReadAllText(down.FullName), Content(Entries(0))})
         down.Delete()
         up.Delete()
+    End Sub
+
+    <Test>
+    Public Sub PanelWorkersPrintFillsTheTemplateForEachRecordAndPrintsIt()
+        Dim tpl As String = Path.Combine(Path.GetTempPath(), "tpl" & Guid.NewGuid().ToString("N") & ".xls")
+        Dim wb As Excel.Workbook = New Excel.ApplicationClass().Workbooks.Add
+        wb.SaveAs(tpl) ' a card template: 范围, its description note, B2 bound to the subject
+        Dim ws As Excel.Worksheet = wb.Worksheets.Item(1)
+        ws.Range("A1:D4").Name = "范围"
+        ws.Range("A1").AddComment("0,0,CATALOG,CATALOG,,,,0,,0,0")
+        ws.Range("B2").AddComment("CDSubject")
+        wb.Save()
+        SetContent(Entries(3), File.ReadAllText(tpl))
+        Dim records As New DataTable
+        records.Columns.Add("ID", GetType(Integer))
+        records.Rows.Add(Entries(0))
+        records.Rows.Add(Entries(1))
+        Dim printed As New FileInfo(Path.Combine(Path.GetTempPath(), "print" & Guid.NewGuid().ToString("N") & ".xls"))
+        RunQueue({New WorkerItem With {.wkdo = UserClass.workDo.PrintIng, .SV = SV, .DB = DB, .UID = Admin, .PSW = Psw, .CID = CInt(Entries(3)), .Subject = "打印模板", .Finfo = printed, .Hasopen = "主从表", .Tag = records}},
+                 Sub() ' 是: print the blocks one after another
+                     For Each f As Form In Application.OpenForms.OfType(Of Form).Where(Function(x) x.Text = "打印提示").ToArray()
+                         f.Invoke(Sub() f.DialogResult = DialogResult.Yes)
+                     Next
+                 End Sub)
+        Assert.AreEqual(vbTab & "甲" & vbLf & vbFormFeed & vbTab & "乙" & vbLf & vbFormFeed, File.ReadAllText(printed.FullName & ".prn"))
+        File.Delete(tpl)
+        File.Delete(printed.FullName & ".prn")
+        printed.Delete()
+    End Sub
+
+    <Test>
+    Public Sub PanelWorkersTemplateEditUploadsOnceReleased()
+        SetContent(Entries(3), "旧")
+        Dim edited As New FileInfo(Path.Combine(Path.GetTempPath(), "edit" & Guid.NewGuid().ToString("N") & ".xls"))
+        File.WriteAllText(edited.FullName, "新")
+        Dim job As New WorkerItem With {.wkdo = UserClass.workDo.writePrint, .SV = SV, .DB = DB, .UID = Admin, .PSW = Psw, .CID = CInt(Entries(3)), .Subject = "打印模板", .Finfo = edited, .muchWrite = True}
+        Dim released As Date = Now.AddSeconds(3), before As String = Nothing
+        RunQueue({job}, Sub()
+                            If before Is Nothing AndAlso Now > released Then ' the editing over
+                                before = Content(Entries(3))
+                                job.NextPaused()
+                            End If
+                        End Sub)
+        Assert.AreEqual({"旧", "新"}, {before, Content(Entries(3))})
+        edited.Delete()
     End Sub
 
     <Test>
