@@ -5,7 +5,10 @@
    (by the UTF-8 title, _NET_WM_NAME or WM_NAME; a handle is the X window's id), SetWindowPos (its
    topmost order: there is no Windows window manager here) does nothing and succeeds, and
    MsgWaitForMultipleObjects waits for the processes kernel32's CreateProcessA started (a handle is
-   a pid): the index of one that has ended, WAIT_TIMEOUT, or WAIT_FAILED for no handle. */
+   a pid): the index of one that has ended, WAIT_TIMEOUT, or WAIT_FAILED for no handle.
+   And what BraneRa's AToMod declares for 372_VeldeLix's window search (PubFun.FindHwnd): FindWindowExA (the X
+   window's children, 0 the root, after the one given, by title when one is given) and GetWindowTextA (the
+   UTF-8 title, cut to the buffer). */
 #include <X11/Xatom.h>
 #include <X11/Xlib.h>
 #include <X11/Xutil.h>
@@ -72,6 +75,46 @@ int FindWindowA(const char *className, const char *windowName)
 {
     (void)className;
     return windowName ? find_window(windowName, 0) : 0;
+}
+
+int FindWindowExA(int parent, int after, const char *className, const char *windowName)
+{
+    Display *d = XOpenDisplay(NULL);
+    Window root, up, *kids = NULL, hit = 0;
+    unsigned int n, i = 0;
+    (void)className;
+    if (!d) return 0;
+    if (XQueryTree(d, parent ? (Window)(unsigned int)parent : DefaultRootWindow(d), &root, &up, &kids, &n)) {
+        if (after) while (i < n && kids[i++] != (Window)(unsigned int)after) ;
+        for (; i < n && !hit; i++) if (!windowName || title_is(d, kids[i], windowName)) hit = kids[i];
+        if (kids) XFree(kids);
+    }
+    XCloseDisplay(d);
+    return (int)hit;
+}
+
+int GetWindowTextA(int hwnd, char *text, int size)
+{
+    Display *d = XOpenDisplay(NULL);
+    Atom type;
+    int format, len = 0;
+    unsigned long items, after;
+    unsigned char *data = NULL;
+    char *name = NULL;
+    if (size > 0) text[0] = 0;
+    if (!d || size <= 0) { if (d) XCloseDisplay(d); return 0; }
+    if (XGetWindowProperty(d, (Window)(unsigned int)hwnd, XInternAtom(d, "_NET_WM_NAME", False), 0, 1024, False,
+                           XInternAtom(d, "UTF8_STRING", False), &type, &format, &items, &after, &data) == Success && data)
+        name = (char *)data;
+    else if (XFetchName(d, (Window)(unsigned int)hwnd, &name) == 0) name = NULL;
+    if (name) {
+        len = strlen(name) < (size_t)size - 1 ? (int)strlen(name) : size - 1;
+        memcpy(text, name, len);
+        text[len] = 0;
+        XFree(name);
+    }
+    XCloseDisplay(d);
+    return len;
 }
 
 int IsWindow(int hwnd)

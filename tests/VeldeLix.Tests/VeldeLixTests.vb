@@ -120,6 +120,21 @@ Public Class VeldeLixTests
     End Sub
 
     <Test>
+    Public Sub PanelWorkersOpenEditsAnEntryInItsProgramAndUploadsItClosed()
+        SetContent(Entries(2), "old")
+        Dim editor As String = Path.Combine(Path.GetTempPath(), "editor" & Guid.NewGuid().ToString("N"))
+        File.WriteAllText(editor, "#!/usr/bin/env wish" & vbLf & "wm title . [file tail [lindex $argv 0]]" & vbLf & "after 2000 {set f [open [lindex $argv 0] a]; puts -nonewline $f +new; close $f; exit}")
+        Process.Start("chmod", "+x " & editor).WaitForExit()
+        BraneRa.AToMod.SetRegExtPath(".txt", editor) ' the user's program for the extension: edits the file as it closes its window
+        Dim opened As New FileInfo(Path.Combine(Path.GetTempPath(), "open" & Guid.NewGuid().ToString("N") & ".txt"))
+        RunQueue({New WorkerItem With {.wkdo = UserClass.workDo.Open, .SV = SV, .DB = DB, .UID = Admin, .PSW = Psw, .CID = CInt(Entries(2)), .Subject = "丙", .Finfo = opened, .muchWrite = True}}) ' written back as it closes (Mono: an edit is not seen by its times)
+        Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\Valmenix\mireMexWeb\Extension", True).DeleteValue(".txt")
+        Assert.AreEqual("old+new", Content(Entries(2)))
+        File.Delete(editor)
+        opened.Delete()
+    End Sub
+
+    <Test>
     Public Sub PanelWorkersPrintFillsTheTemplateForEachRecordAndPrintsIt()
         Dim tpl As String = Path.Combine(Path.GetTempPath(), "tpl" & Guid.NewGuid().ToString("N") & ".xls")
         Dim wb As Excel.Workbook = New Excel.ApplicationClass().Workbooks.Add
