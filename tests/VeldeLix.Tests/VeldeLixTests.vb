@@ -240,6 +240,35 @@ Public Class VeldeLixTests
     End Sub
 
     <Test>
+    Public Sub FormPToolBindsAFieldOfTheRecordToTheActiveCell()
+        Dim ws As Excel.Worksheet = New Excel.ApplicationClass().Workbooks.Add.Worksheets.Item(1)
+        ws.Range("A1:H40").Name = "范围"
+        ws.Range("A1").AddComment("0,0,CATALOG,CATALOG,,,,0,,0,0") ' a card on the main record
+        Dim record As New DataTable
+        record.Columns.Add("Subject")
+        record.Rows.Add("甲")
+        Dim tool As New FormPTool
+        tool.GetType().GetField("ExcelWS", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(tool, ws)
+        tool.GetType().GetField("mRs", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(tool, record)
+        PublicVar.AppPath = AppDomain.CurrentDomain.BaseDirectory ' the tool's folder, as PubFun.ReshToPo reads it
+        tool.Show()
+        ws.Range("B2").Select()
+        Dim t As New Timer With {.Interval = 200} ' the field list: a double click on Subject
+        AddHandler t.Tick, Sub()
+                               t.Stop()
+                               Dim f As Form = Application.OpenForms.OfType(Of FormRPSF)().First()
+                               Dim list As ListView = CType(Field(f, "ListField"), ListView)
+                               list.Items.Cast(Of ListViewItem).First(Function(i) i.Text = "Subject").Selected = True
+                               f.GetType().GetMethod("ListField_DoubleClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, {list, EventArgs.Empty})
+                               f.Close()
+                           End Sub
+        t.Start()
+        CType(Field(tool, "butGeDbd"), Button).PerformClick()
+        tool.Close()
+        Assert.AreEqual({"CDSubject", "甲"}, {ws.Range("B2").Comment.Text(), CStr(ws.Range("B2").Value)})
+    End Sub
+
+    <Test>
     Public Sub APrintTemplateDesignedIsSavedAndReadBack()
         Dim file As String = Path.Combine(Path.GetTempPath(), "tempprint" & Guid.NewGuid().ToString("N") & ".xls")
         Dim app As New Excel.ApplicationClass
