@@ -6,8 +6,8 @@ Imports VeldeLix
 ''' <summary>
 ''' 372's controls as a page's script drives them, on the running site's SerZaltatro.asmx (test.sh starts the site and
 ''' Xvfb): GetData's pages of a folder's entries, SetCol's column choice, a print template designed on the Excel
-''' stand-in, saved and read back; FormWait2's and PanelWorker's downloads and uploads of an entry's content, FormDrawPen's
-''' signature, FormDrawPanel's closing.
+''' stand-in, saved and read back, a field bound; FormWait2's and PanelWorker's downloads and uploads of an entry's content,
+''' the queue's open, print and template-edit jobs; FormDrawPen's signature, FormDrawPanel's closing.
 ''' </summary>
 <TestFixture, Apartment(Threading.ApartmentState.STA)>
 Public Class VeldeLixTests
