@@ -1,5 +1,7 @@
 // Stands in for SQL Server: the stored procedures that ZaltaTro's module ClTo_D calls (deleting
-// catalogue entries).
+// catalogue entries) and the TW investment statistics.
+using System.Linq;
+
 namespace SqlServerStandIn
 {
     static class ClTo_D
@@ -109,6 +111,56 @@ namespace SqlServerStandIn
                                                "values (@CID, @Seq, @TzDate, @TzXM, @TzDw, @TzJe1, @TzJe2, @TzJe3, @TzJe4, @TzJe5, @TzJe6, @TzJe7, @TzJe8, @Desc1, @Desc2, @Desc3)"));
                     break;
             }
+        }
+    
+
+        /// <summary>
+        /// The investments (Dwtz, 031/032) of the enterprise entries under @Node (024), a WITH clause naming them d, each with y, its
+        /// year, and n, its enterprise's 台企性质; TzJe1 is read as the agreed investment, TzJe2 the Taiwan capital agreed, TzJe3 that put
+        /// in (万); an enterprise's first investment (Seq 1) founds it, a later one adds capital (增资).
+        /// </summary>
+        const string Investments = ClTo_G.Tree + ", d as (select Dwtz.*, cast(strftime('%Y', TzDate) as integer) as y, " +
+                                   "(select Value from OtherField o where o.CID = Dwtz.CID and o.Name = '台企性质') as n from Dwtz where CID in (select ID from tree)) ";
+
+        /// <summary>Cls_DwtzTj_TWtztjb (074 TSTZ): the investments under @CID of year @NianDu by agreed amount, Seq 1 below 1000万,
+        /// 2 up to 5000万, 3 up to 1亿, 4 above, 5 all: 宗数 and the sums.</summary>
+        [Proc("DwtzTj_TWtztjb")]
+        static void DwtzTj_TWtztjb(ProcContext c)
+        {
+            c.CheckUser();
+            c.Select(Investments + ", b(Seq, Lo, Hi) as (values (1, null, 1000), (2, 1000, 5000), (3, 5000, 10000), (4, 10000, null), (5, null, null)) " +
+                     "select b.Seq, count(d.ID) as 宗数, total(d.TzJe1) as 协议投资额, total(d.TzJe2) as 协议利用台资额, total(d.TzJe3) as 实际投入台资额 from b left join d " +
+                     "on d.y = @NianDu and (b.Lo is null or ifnull(d.TzJe1, 0) >= b.Lo) and (b.Hi is null or ifnull(d.TzJe1, 0) < b.Hi) group by b.Seq order by b.Seq",
+                     ("Node", c.Long("CID")));
+        }
+
+        /// <summary>Cls_DwtzTj_GDtzqytjb (095 TZQY): the investments under @CID of year @NianDu (xm '01年') and up to it ('02累计'):
+        /// the founding ones by the enterprise's 台企性质 (独资, 合资, 合作), those adding capital (增资), the enterprises and the sums.</summary>
+        [Proc("DwtzTj_GDtzqytjb")]
+        static void DwtzTj_GDtzqytjb(ProcContext c)
+        {
+            c.CheckUser();
+            string Of(string when, string name, params string[] sums) => "count(case when " + when + " then 1 end) as " + name + "宗数" +
+                string.Concat(sums.Select((s, i) => ", total(case when " + when + " then d.TzJe" + (i + 1) + " end) as " + name + s));
+            c.Select(Investments + ", p(xm, op) as (values ('01年', 0), ('02累计', 1)) select p.xm, " + Of("d.Seq = 1 and d.n = '独资'", "独资", "投资额") + ", " +
+                     string.Join(", ", new[] { "合资", "合作" }.Select(n => Of("d.Seq = 1 and d.n = '" + n + "'", n, "协议投资额", "协议利用台资额"))) + ", " +
+                     Of("d.Seq > 1", "增资", "协议投资额", "协议利用台资额") + ", count(distinct d.CID) as 企业总数, total(d.TzJe1) as 协议投资总额, " +
+                     "total(d.TzJe2) as 协议利用台资总额, total(d.TzJe3) as 实际投入总额 from p left join d on d.y = @NianDu or (p.op = 1 and d.y < @NianDu) group by p.xm order by p.xm",
+                     ("Node", c.Long("CID")));
+        }
+
+        /// <summary>Cls_DwtzTj_TWZztz (261 ZZQY): the enterprises under @CID that added capital (an investment after their first) in year
+        /// @NianDu, by 所属地区 (ID, Subject, Suffix, HuiYuan 1 for a member, 增资宗数 and the sums), then the total (Suffix '#合计').</summary>
+        [Proc("DwtzTj_TWZztz")]
+        static void DwtzTj_TWZztz(ProcContext c)
+        {
+            c.CheckUser();
+            const string sums = "total(TzJe1) as 协议投资额, total(TzJe2) as 协议利用台资额, total(TzJe3) as 实际投入台资额";
+            c.Select(Investments + ", e as (select CID, count(*) as 增资宗数, " + sums + " from d where Seq > 1 and y = @NianDu group by CID) " +
+                     "select * from (select k.ID, k.Subject, k.Suffix, (select Value from OtherField o where o.CID = k.ID and o.Name = '所属地区') as 所属地区, " +
+                     "(select count(*) from OtherField o where o.CID = k.ID and o.Name = '是否会员' and o.Value = '是') as HuiYuan, e.增资宗数, e.协议投资额, e.协议利用台资额, e.实际投入台资额 " +
+                     "from e join Catalog k on k.ID = e.CID union all select null, '合计', '#合计', null, null, ifnull(sum(增资宗数), 0), total(协议投资额), total(协议利用台资额), " +
+                     "total(实际投入台资额) from e) order by Suffix like '#%', 所属地区, Subject", ("Node", c.Long("CID")));
         }
     }
 }
