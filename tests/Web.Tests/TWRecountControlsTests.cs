@@ -25,7 +25,7 @@ namespace Web.Tests
             long e = Convert.ToInt64(Data.AddCategory(0, "单位库", "").Rows[0]["ID"]), t = Convert.ToInt64(Data.AddCategory(0, "投诉库", "").Rows[0]["ID"]);
             enterprises = Data.SysPara("mireMexTWInfoEid", e.ToString());
             cases = Data.SysPara("mireMexTWInfoTid", t.ToString());
-            long one = Enterprise(Area(e, "台中"), "一厂", "合资", "是"), two = Enterprise(Area(e, "台北"), "二厂", "独资", "否");
+            long one = Enterprise(e, "台中", "一厂", "合资", "是"), two = Enterprise(e, "台北", "二厂", "独资", "否");
             Invest(one, "2020-03-01", "6000");
             Invest(one, "2020-05-01", "100");
             Invest(two, "2020-06-01", "20000");
@@ -48,12 +48,12 @@ namespace Web.Tests
 
         static long Area(long root, string name) { return Convert.ToInt64(Data.AddCategory(root, name, "").Rows[0]["ID"]); }
 
-        long Enterprise(long area, string name, string kind, string member)
+        long Enterprise(long root, string area, string name, string kind, string member)
         {
-            string page = "/TWInfoManagement/EnterpriseInfo.aspx?CID=" + area;
+            string page = "/TWInfoManagement/EnterpriseInfo.aspx?CID=" + Area(root, area);
             string added = Site.Text(site.PostBack(page, Site.Text(site.Get(page)), "Button1", "新建", new NameValueCollection
             {
-                { "txt_subject", name }, { "txt_fileDate", "2020-01-02" }, { "sel_area", "台中" }, { "sel_enterpriseProperty", kind }, { "radio_anAssociator", member },
+                { "txt_subject", name }, { "txt_fileDate", "2020-01-02" }, { "sel_area", area }, { "sel_enterpriseProperty", kind }, { "radio_anAssociator", member },
             }));
             return long.Parse(Regex.Match(added, @"addFinish\((\d+)\)").Groups[1].Value);
         }
