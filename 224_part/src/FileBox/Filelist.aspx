@@ -21,7 +21,7 @@
                 var r = list.Rows[i], folder = String(r.Suffix).charAt(0) == "#";
                 html += "<tr><td><input type='checkbox' name='Cid' value='" + r.ID + "'></td><td><a href='" +
                     (folder ? "#' onclick='AllLoad_1(" + r.ID + ");return false;'" : "../File/readfile.aspx?CID=" + r.ID + "' target='_blank'") +
-                    ">" + Html(r.Subject) + "</a></td><td>" + Html(folder ? "" : r.Suffix) + "</td><td>" + (r.FileDate ? r.FileDate.toLocaleDateString() : "") +
+                    ">" + Html(r.Subject) + "</a></td><td>" + Html(folder ? "" : r.Suffix) + "</td><td>" + (r.HtmlDate || (r.FileDate ? r.FileDate.toLocaleDateString() : "")) +
                     "</td><td>" + (folder ? "" : "<a href='Download.aspx?CID=" + r.ID + "&Sequence=0&Login=" + LoginStr() + "'>下载</a>") + "</td></tr>";
             }
             getElById("List").innerHTML = "<table>" + html + "</table>";
@@ -39,8 +39,11 @@
             var id = Number(FileBox_Filelist.Goback(CurId, ListType).value);
             if (id == -1) alert("已是最上层"); else AllLoad_1(id);
         }
+        // CatFind gives the IDs found; GetCatlog their rows.
         function Find() {
-            Show(FileBox_Filelist.CatFind(CurId, getElById("FindStr").value, "", PageMode).value);
+            var found = FileBox_Filelist.CatFind(CurId, getElById("FindStr").value, "", PageMode).value.Rows, ids = [];
+            for (var i = 0; i < found.length; i++) ids.push(found[i].ID);
+            Show(ids.length ? FileBox_Filelist.GetCatlog(ids.join(","), ["Subject"]).value : { Rows: [] });
             ListType = "Search";
         }
         function Del() { FileBox_Filelist.DelFile(Checked()); AllLoad_1(CurId); }
