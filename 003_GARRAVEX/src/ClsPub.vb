@@ -496,4 +496,46 @@ Public Class ClsPub
         End Try
     End Function
 #End Region
+
+#Region "Skin login"
+    ''' <summary>
+    ''' The login of an html skin's form (198 Web/DotNetPage/Default.aspx, posted with PageName=login): the posted
+    ''' UserName and UserPsw, checked as 036's password login checks them; a wrong pair is refused with its alert,
+    ''' a right one logs the user in and goes on to the main frame.
+    ''' </summary>
+    Public Shared Sub Qy12345Login(ByVal page As System.Web.UI.Page)
+        SV = gIniInfo("login", "ServerName")
+        DB = gIniInfo("login", "DataBaseName")
+        RoleUsr = gIniInfo("login", "RoleName")
+        RolePwd = gIniInfo("login", "RolePassword")
+        sUserVer = gIniInfo("login", "SysVerName")
+        curSV = SV
+        curDB = DB
+        Dim name As String = Trim(page.Request.Form("UserName"))
+        Dim psw As String = System.Web.Security.FormsAuthentication.HashPasswordForStoringInConfigFile(page.Request.Form("UserPsw") & "", "MD5")
+        Dim pub As New ClsPub
+        Dim cn As SqlConnection = pub.cnQuatatix
+        Dim isName As New ClTo_I.Cls_IsUserName
+        isName.UserName = name
+        isName.Password = psw & ",###LOGIN"
+        Dim uid As Integer = isName.IsUserName(cn)
+        Dim isUser As New ClTo_I.Cls_IsUser
+        isUser.OperationUid = uid
+        isUser.Password = psw
+        If isUser.IsUser(cn) = 0 Then
+            cn.Close()
+            page.Response.Write("<script>alert(""用户名或密码错误"");history.back();</script>")
+            page.Response.End()
+        End If
+        Dim menu As DataTable = pub.getRightMenu(cn, uid, isName.Password, "DB,1", 999, False)
+        If Not menu Is Nothing AndAlso menu.Rows.Count > 0 Then nUserVer = CShort(menu.Rows(0).Item("Sequence"))
+        cn.Close()
+        curName = name
+        curCName = name
+        OperationUid = uid
+        curUID = uid
+        Password = psw
+        page.Response.Redirect(page.ResolveUrl("~/MisFrame/manage.aspx"))
+    End Sub
+#End Region
 End Class

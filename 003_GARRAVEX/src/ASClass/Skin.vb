@@ -35,6 +35,7 @@ Public Class Skin
     End Function
 
     Public Function GetXmlDocument(ByVal oPath As String) As XmlDocument
+        oPath = oPath.Replace("\"c, Path.DirectorySeparatorChar)
         ' A path that already contains the physical application path is used as is. Any other path
         ' is taken as relative to the application root.
         If oPath.IndexOf(HttpContext.Current.Request.PhysicalApplicationPath) = -1 Then
@@ -57,9 +58,9 @@ Public Class Skin
         End If
     End Function
     Public Sub AddControl(ByRef oPage As Page, ByVal Var As String, ByVal PageName As String)
-        ' For example, skin path "skins/blue" and PageName "Home" load "web\skins/blue/Home.xml".
+        ' For example, skin path "skins/blue" and PageName "Home" load "Web\skins/blue/Home.xml".
         Dim path As String = GetSkinPath(Var) & "/" & PageName & ".xml"
-        Dim Xml As XmlDocument = GetXmlDocument("web\" & path)
+        Dim Xml As XmlDocument = GetXmlDocument("Web\" & path)
         If Xml Is Nothing Then
             Exit Sub
         End If

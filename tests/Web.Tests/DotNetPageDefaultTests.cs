@@ -1,0 +1,41 @@
+using System;
+using NUnit.Framework;
+
+namespace Web.Tests
+{
+    /// <summary>
+    /// 198 Web/DotNetPage/Default.aspx, the portal page: the skin of SysInitVal.ini's [ver] ProjectsName (Web/Skin.xml,
+    /// web/Web/Portal) gives its template and places the portal controls (103, 308, 347, 352, 365), which read the
+    /// catalogue as the guest.
+    /// </summary>
+    [TestFixture]
+    public class DotNetPageDefaultTests
+    {
+        [Test]
+        public void TheHomePlacesTheControlsWithAFoldersSections()
+        {
+            string name = Guid.NewGuid().ToString("N").Substring(0, 8);
+            long folder = Convert.ToInt64(Data.AddCategory(0, "门户" + name, "").Rows[0]["ID"]);
+            long section = Convert.ToInt64(Data.AddCategory(folder, "栏目" + name, "").Rows[0]["ID"]);
+            Data.AddFile(section, "文章" + name);
+            var site = new Site();
+            site.LoginAsAdmin();
+            string page = Site.Text(site.Get("/Web/DotNetPage/Default.aspx?CID=" + folder));
+            StringAssert.Contains("当前位置:\\门户" + name + "</span>", page);
+            StringAssert.Contains("_CatName\">门户" + name + "</span>", page);
+            StringAssert.Contains("<a href='Archiverad.ashx?Url=&CID=1' target='_self'>客户资料</a>", page);
+            StringAssert.Contains("?CID=" + section + "' TARGET=_self title='栏目" + name + "'>栏目" + name + "</a>", page);
+            StringAssert.Contains("&CID=" + section + "&Url=' title='浏览更多' target='_self' >栏目" + name + "</a>", page);
+            StringAssert.Contains("title='文章" + name + "'>文章" + name + "</a>", page);
+        }
+
+        [Test]
+        public void AnUnknownPageNameAnswersItsErrorText()
+        {
+            var site = new Site();
+            site.LoginAsAdmin();
+            Assert.That(Site.Text(site.Get("/Web/DotNetPage/Default.aspx?PageName=Nope")),
+                Does.StartWith("Error:未找到指定的文件!<br>文件路径:/").And.EndWith("/site/Web/Portal/Nope"));
+        }
+    }
+}
