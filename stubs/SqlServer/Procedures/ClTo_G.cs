@@ -649,5 +649,10 @@ namespace SqlServerStandIn
             c.CheckUser();
             c.Select(Up + "select r.* from Rpt r join up on up.ID = r.CID where (ifnull(@IDx, 0) = 0 or r.IDx = @IDx) and (ifnull(@Tag, '') = '' or r.Tag = @Tag) order by up.Depth, r.Sx, r.IDx");
         }
+
+        /// <summary>Cls_GetUpCategoryID (no operator): the entry above @CID (ID, Subject; 354 GazDefl's Mid, the folder of the newest issue).</summary>
+        [Proc("getupcategoryid")]
+        static void GetUpCategoryID(ProcContext c) =>
+            c.Select("select ID, Subject from Catalog where ID = (select PID from Catalog where ID = @CID)");
     }
 }
