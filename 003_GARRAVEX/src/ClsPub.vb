@@ -499,7 +499,7 @@ Public Class ClsPub
 
 #Region "Skin login"
     ''' <summary>
-    ''' The login of an html skin's form (198 Web/DotNetPage/Default.aspx, posted with PageName=login): the posted
+    ''' The login of an html skin's form (198 web/Default.aspx, posted with PageName=login): the posted
     ''' UserName and UserPsw, checked as 036's password login checks them; a wrong pair is refused with its alert,
     ''' a right one logs the user in and goes on to the main frame.
     ''' </summary>

@@ -4,9 +4,9 @@ using NUnit.Framework;
 namespace Web.Tests
 {
     /// <summary>
-    /// 198 Web/DotNetPage/Default.aspx, the portal page: the skin of SysInitVal.ini's [ver] ProjectsName (Web/Skin.xml,
-    /// web/Web/Portal) gives its template and places the portal controls (103, 308, 347, 352, 365), which read the
-    /// catalogue as the guest.
+    /// 198 web/Default.aspx, the portal page, which 003's ASClass.Handler runs for web/NAME.ashx (PageName NAME): the
+    /// skin of SysInitVal.ini's [ver] ProjectsName (Web/Skin.xml, web/Web/Portal) gives its template and places the
+    /// portal controls (103, 308, 347, 352, 365), which read the catalogue as the guest.
     /// </summary>
     [TestFixture]
     public class DotNetPageDefaultTests
@@ -20,7 +20,7 @@ namespace Web.Tests
             Data.AddFile(section, "文章" + name);
             var site = new Site();
             site.LoginAsAdmin();
-            string page = Site.Text(site.Get("/Web/DotNetPage/Default.aspx?CID=" + folder));
+            string page = Site.Text(site.Get("/web/Default.aspx?CID=" + folder));
             StringAssert.Contains("当前位置:\\门户" + name + "</span>", page);
             StringAssert.Contains("_CatName\">门户" + name + "</span>", page);
             StringAssert.Contains("<a href='Archiverad.ashx?Url=&CID=1' target='_self'>客户资料</a>", page);
@@ -30,11 +30,28 @@ namespace Web.Tests
         }
 
         [Test]
+        public void TheControlsArchiveradLinkShowsTheEntry()
+        {
+            string name = Guid.NewGuid().ToString("N").Substring(0, 8);
+            long folder = Convert.ToInt64(Data.AddCategory(0, "门户" + name, "").Rows[0]["ID"]);
+            long section = Convert.ToInt64(Data.AddCategory(folder, "栏目" + name, "").Rows[0]["ID"]);
+            Data.AddFile(section, "文章" + name);
+            var site = new Site();
+            site.LoginAsAdmin();
+            string page = Site.Text(site.Get("/web/Archiverad.ashx?Url=&CID=" + folder));
+            StringAssert.Contains("<title>档案</title>", page);
+            StringAssert.Contains("当前位置:\\门户" + name + "</span>", page);
+            StringAssert.Contains("_CatName\">门户" + name + "</span>", page);
+            StringAssert.Contains("<a href='/web/Archiverad.ashx?MID=" + folder + "&CID=" + section + "&Url=' title='浏览更多' target='_self' >栏目" + name + "</a>", page);
+            StringAssert.Contains("title='文章" + name + "'>文章" + name + "</a>", page);
+        }
+
+        [Test]
         public void AnUnknownPageNameAnswersItsErrorText()
         {
             var site = new Site();
             site.LoginAsAdmin();
-            Assert.That(Site.Text(site.Get("/Web/DotNetPage/Default.aspx?PageName=Nope")),
+            Assert.That(Site.Text(site.Get("/web/Default.aspx?PageName=Nope")),
                 Does.StartWith("Error:未找到指定的文件!<br>文件路径:/").And.EndWith("/site/Web/Portal/Nope"));
         }
     }
