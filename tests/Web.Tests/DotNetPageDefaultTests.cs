@@ -11,16 +11,22 @@ namespace Web.Tests
     [TestFixture]
     public class DotNetPageDefaultTests
     {
-        [Test]
-        public void TheHomePlacesTheControlsWithAFoldersSections()
+        /// <summary>A folder with a section holding an entry, and the page of the address given (with the folder's CID), as the administrator.</summary>
+        static string PortalPage(string address, out string name, out long folder, out long section)
         {
-            string name = Guid.NewGuid().ToString("N").Substring(0, 8);
-            long folder = Convert.ToInt64(Data.AddCategory(0, "门户" + name, "").Rows[0]["ID"]);
-            long section = Convert.ToInt64(Data.AddCategory(folder, "栏目" + name, "").Rows[0]["ID"]);
+            name = Guid.NewGuid().ToString("N").Substring(0, 8);
+            folder = Convert.ToInt64(Data.AddCategory(0, "门户" + name, "").Rows[0]["ID"]);
+            section = Convert.ToInt64(Data.AddCategory(folder, "栏目" + name, "").Rows[0]["ID"]);
             Data.AddFile(section, "文章" + name);
             var site = new Site();
             site.LoginAsAdmin();
-            string page = Site.Text(site.Get("/web/Default.aspx?CID=" + folder));
+            return Site.Text(site.Get(address + folder));
+        }
+
+        [Test]
+        public void TheHomePlacesTheControlsWithAFoldersSections()
+        {
+            string page = PortalPage("/web/Default.aspx?CID=", out string name, out long folder, out long section);
             StringAssert.Contains("当前位置:\\门户" + name + "</span>", page);
             StringAssert.Contains("_CatName\">门户" + name + "</span>", page);
             StringAssert.Contains("<a href='Archiverad.ashx?Url=&CID=1' target='_self'>客户资料</a>", page);
@@ -32,13 +38,7 @@ namespace Web.Tests
         [Test]
         public void TheControlsArchiveradLinkShowsTheEntry()
         {
-            string name = Guid.NewGuid().ToString("N").Substring(0, 8);
-            long folder = Convert.ToInt64(Data.AddCategory(0, "门户" + name, "").Rows[0]["ID"]);
-            long section = Convert.ToInt64(Data.AddCategory(folder, "栏目" + name, "").Rows[0]["ID"]);
-            Data.AddFile(section, "文章" + name);
-            var site = new Site();
-            site.LoginAsAdmin();
-            string page = Site.Text(site.Get("/web/Archiverad.ashx?Url=&CID=" + folder));
+            string page = PortalPage("/web/Archiverad.ashx?Url=&CID=", out string name, out long folder, out long section);
             StringAssert.Contains("<title>档案</title>", page);
             StringAssert.Contains("当前位置:\\门户" + name + "</span>", page);
             StringAssert.Contains("_CatName\">门户" + name + "</span>", page);

@@ -3,65 +3,8 @@ Imports System.Data
 ''' Written for 273's recount.aspx, which loads it (no part holds it): the case register (TW_Tsajdjb) of the dates in the region Area under the TW root mireMexTWInfoTid.
 ''' </summary>
 Public Class TWInfoManagement_Recount_TZDJ
-    Inherits System.Web.UI.UserControl
-    Protected WithEvents DataGrid1 As System.Web.UI.WebControls.DataGrid
-    Private _StTime As Date
-    Private _EnTime As Date
-    Private _Year As Integer
-    Private _Area As String
+    Inherits TWInfoManagement_Recount_CountControl
     Private _OrgName As String = "mireMexTWInfoTid"
-    Public Property StTime() As String
-        Get
-            Return _StTime.ToShortDateString
-        End Get
-        Set(ByVal Value As String)
-            Try
-                _StTime = CDate(Value)
-            Catch ex As Exception
-                _StTime = CDate("1990-1-1")
-            End Try
-        End Set
-    End Property
-    Public Property EnTime() As String
-        Get
-            Return _EnTime.ToShortDateString
-        End Get
-        Set(ByVal Value As String)
-            Try
-                _EnTime = CDate(Value)
-            Catch ex As Exception
-                _EnTime = Now
-            End Try
-        End Set
-    End Property
-    Public Property Year() As String
-        Get
-            Return _Year.ToString
-        End Get
-        Set(ByVal Value As String)
-            Try
-                _Year = CInt(Value)
-            Catch ex As Exception
-                _Year = Now.Year
-            End Try
-        End Set
-    End Property
-    Public Property Area() As String
-        Get
-            Return _Area
-        End Get
-        Set(ByVal Value As String)
-            _Area = Value
-        End Set
-    End Property
-    Public Function GetCID(ByVal Area As String, ByVal OrgName As String) As Long
-        Dim Sys As New GARRAVEX.System.GetQuatatix_Sys
-        Dim RootId As Long = CLng(Sys.GetSysPara(OrgName))
-        Dim Dt As DataTable = New GARRAVEX.Catalog.CatalogBase().OpenCategory(RootId, 0, "")
-        Dim Drs As DataRow() = Dt.Select("Subject='" & Replace(Area & "", "'", "''") & "'")
-        If Drs.Length > 0 Then RootId = CLng(Drs(0)("Id"))
-        Return RootId
-    End Function
     Protected Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim Rec As New ZaltaTro.ClTo_T.Cls_TW_Tsajdjb
         Dim user As New GARRAVEX.UserConn.UserConn
@@ -76,7 +19,6 @@ Public Class TWInfoManagement_Recount_TZDJ
         Rec.CID = GetCID(_Area, _OrgName)
         Dim Dt As DataTable = Rec.TW_Tsajdjb(sqlx)
         sqlx.Close()
-        DataGrid1.DataSource = New DataView(Dt, "", "", DataViewRowState.CurrentRows)
-        DataGrid1.DataBind()
+        Bind(Dt)
     End Sub
 End Class
