@@ -15,7 +15,9 @@ if ! dotnet build Enterprise.sln -nologo -clp:ErrorsOnly -p:WarningLevel=0; then
     exit 1
 fi
 
-# Stand-ins and the site that the tests talk to (see README).
+# Stand-ins and the site that the tests talk to (see README), on data of their own that each run starts afresh.
+export DATA=$ROOT/data/test
+rm -rf "$DATA"
 . "$ROOT/scripts/services.sh"
 trap stop_services EXIT
 start_services

@@ -1,6 +1,7 @@
 // Stands in for SQL Server, which can't be had here: listens on 127.0.0.1 for TDS clients and keeps
-// each database as a SQLite file. Usage: dotnet SqlServer.dll [settings.json]
-// (default: stubs/SqlServer/appsettings.json under the current folder, else beside the program).
+// each database as a SQLite file. Usage: dotnet SqlServer.dll [settings.json [data folder]]
+// (default: stubs/SqlServer/appsettings.json under the current folder, else beside the program; the data
+// folder the settings' DataFolder).
 using System;
 using System.IO;
 using System.Net;
@@ -20,7 +21,7 @@ namespace SqlServerStandIn
             if (!File.Exists(settings)) settings = Path.Combine(AppContext.BaseDirectory, "appsettings.json");
             var json = JsonDocument.Parse(File.ReadAllText(settings), new JsonDocumentOptions { CommentHandling = JsonCommentHandling.Skip }).RootElement;
             int port = json.GetProperty("Port").GetInt32();
-            string folder = Path.GetFullPath(Path.Combine(Path.GetDirectoryName(Path.GetFullPath(settings)), json.GetProperty("DataFolder").GetString()));
+            string folder = args.Length > 1 ? Path.GetFullPath(args[1]) : Path.GetFullPath(Path.Combine(Path.GetDirectoryName(Path.GetFullPath(settings)), json.GetProperty("DataFolder").GetString()));
             var store = new Store(folder);
             foreach (var db in json.GetProperty("Databases").EnumerateArray()) store.Prepare(db.GetString());
 

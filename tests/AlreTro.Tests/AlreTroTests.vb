@@ -157,7 +157,7 @@ Public Class AlreTroTests
         Dim shown As List(Of String) = Drive(AddressOf Star.FormFenLiSun)
         StringAssert.Contains("分离完成", shown.Last(), String.Join(" | ", shown))
         Assert.That(Listed(), Has.None.EqualTo(DbC))
-        Dim mdf As String = Path.GetFullPath(Path.Combine(GetType(AlreTroTests).Assembly.Location, "../../../../../../data/sqlserver/" & DbC & "_data.mdf"))
+        Dim mdf As String = Path.GetFullPath(Path.Combine(GetType(AlreTroTests).Assembly.Location, "../../../../../../data/test/sqlserver/" & DbC & "_data.mdf"))
         Assert.IsTrue(File.Exists(mdf), mdf)
 
         Dim fujia As Form = DefaultForm("FormFujia")

@@ -13,13 +13,13 @@ namespace Web.Tests
 {
     /// <summary>
     /// 262 SMS/doSend.aspx: sends one short message through the site's modem (the stand-in on
-    /// /tmp/ttyGSM0 that test.sh starts, keeping what it sends in data/modem/sent.pdu) and answers
+    /// /tmp/ttyGSM0 that test.sh starts, keeping what it sends in data/test/modem/sent.pdu) and answers
     /// with the count of messages sent and failed.
     /// </summary>
     [TestFixture, NonParallelizable]
     public class DoSendTests
     {
-        static readonly string SentFile = Path.Combine(TestContext.CurrentContext.TestDirectory, "../../../../../data/modem/sent.pdu");
+        static readonly string SentFile = Path.Combine(TestContext.CurrentContext.TestDirectory, "../../../../../data/test/modem/sent.pdu");
 
         static string[] Sent() { return File.Exists(SentFile) ? File.ReadAllLines(SentFile) : new string[0]; }
 

@@ -8,14 +8,14 @@ namespace Web.Tests
 {
     /// <summary>
     /// 288 ProcessMail/InterNetMail/NewMail.aspx: a letter filed in the user's send box (gSend&lt;uid&gt;) with its
-    /// receivers and attachment, and sent through his SMTP server (the mail server stand-in: data/mail/&lt;name&gt;/).
+    /// receivers and attachment, and sent through his SMTP server (the mail server stand-in: data/test/mail/&lt;name&gt;/).
     /// </summary>
     [TestFixture]
     public class NewMailTests
     {
         const string Page = "/ProcessMail/InterNetMail/NewMail.aspx";
 
-        static string Box(string name) { return Path.Combine(TestContext.CurrentContext.TestDirectory, "../../../../../data/mail", name); }
+        static string Box(string name) { return Path.Combine(TestContext.CurrentContext.TestDirectory, "../../../../../data/test/mail", name); }
 
         [Test]
         public void TheLetterIsFiledAndSentToEachReceiver()
