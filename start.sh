@@ -15,4 +15,4 @@ export MONO_IOMAP=all
 start_services
 start_site || { stop_services; exit 1; }
 echo "${SERVICE_PIDS[@]}" > "$PIDS"
-echo "The site is at http://127.0.0.1:8080/ (./start.sh stop ends it)"
+echo "The site is at http://127.0.0.1:8080/3Hmisweb/ (./start.sh stop ends it)"

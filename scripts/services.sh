@@ -51,13 +51,13 @@ start_site() {
     # Mono caches the configuration of 100 of the site's paths by default; the site has more (site.log then warns
     # that the LRUcache evictions count reached its max size).
     MONO_ASPNET_WEBCONFIG_CACHESIZE=2000 MONO_IOMAP=all LD_LIBRARY_PATH="$root/site/bin${LD_LIBRARY_PATH:+:$LD_LIBRARY_PATH}" \
-        fastcgi-mono-server4 /applications=/:"$root/site" /socket=tcp:127.0.0.1:9000 >"$DATA/site.log" 2>&1 &
+        fastcgi-mono-server4 /applications=/3Hmisweb:"$root/site" /socket=tcp:127.0.0.1:9000 >"$DATA/site.log" 2>&1 &
     SERVICE_PIDS+=($!)
     nginx -c "$DATA/nginx/nginx.conf" >"$DATA/nginx.log" 2>&1 &
     SERVICE_PIDS+=($!)
     for _ in $(seq 100); do (exec 3<>/dev/tcp/127.0.0.1/8080) 2>/dev/null && break; sleep 0.1; done
     for _ in $(seq 60); do
-        curl -s -o /dev/null -m 120 -w '%{http_code}' http://127.0.0.1:8080/MisFrame/err.aspx | grep -q '^[1-4]' && return 0
+        curl -s -o /dev/null -m 120 -w '%{http_code}' http://127.0.0.1:8080/3Hmisweb/MisFrame/err.aspx | grep -q '^[1-4]' && return 0
         sleep 1
     done
     echo "the site did not start: see $DATA/site.log" >&2; return 1

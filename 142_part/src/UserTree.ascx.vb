@@ -88,7 +88,7 @@ Public Class Control_UserTree_UserTree
             Dim dv As DataView = New DataView(Dt, _RowFilter, "SZBM,WorkerID,CName Asc", DataViewRowState.CurrentRows)
             Dim OutStr As String = String.Empty
             Dim TempStr As String = String.Empty
-            Dim ProjStr As String = System.Web.HttpContext.Current.Request.ApplicationPath.TrimEnd("/"c)
+            Dim ProjStr As String = System.Web.HttpContext.Current.Request.ApplicationPath
             Dim ViewNext As Boolean = 0
             If dv.Count <= 14 Then ViewNext = 1
             For i As Integer = 0 To dv.Count - 1
@@ -144,7 +144,7 @@ Public Class Control_UserTree_UserTree
             Dim dv As DataView = New DataView(Dt, _RowFilter, "SZBM,WorkerID,CName Asc", DataViewRowState.CurrentRows)
             Dim OutStr As String = String.Empty
             Dim TempStr As String = String.Empty
-            Dim ProjStr As String = System.Web.HttpContext.Current.Request.ApplicationPath.TrimEnd("/"c)
+            Dim ProjStr As String = System.Web.HttpContext.Current.Request.ApplicationPath
             Dim ViewNext As Boolean = 0
             If dv.Count <= 14 Then ViewNext = 1
             For i As Integer = 0 To dv.Count - 1

@@ -169,7 +169,7 @@ Partial Public Class CardEdit
             CS = CS.Substring(0, CS.IndexOf(">") + 1)
             Dim SInnerHtml As HtmlControls.HtmlGenericControl = CType(e.Item.Cells(1).FindControl("Suffix"), HtmlControls.HtmlGenericControl)
             SInnerHtml.InnerHtml = "<a href ='" & _
-            Request.ApplicationPath.TrimEnd("/"c) & "/file/ReadFile.aspx?sv=" & DBCF.SerSVName & "&db=" & DBCF.SerDBName & "&CID=" & CIDint & "&Sequence=" & e.Item.Cells(7).Text & _
+            Request.ApplicationPath & "/file/ReadFile.aspx?sv=" & DBCF.SerSVName & "&db=" & DBCF.SerDBName & "&CID=" & CIDint & "&Sequence=" & e.Item.Cells(7).Text & _
              "' target='_blank' border='0'>" & CS & "</a>"
         End If
         If e.Item.ItemType = ListItemType.Item Or e.Item.ItemType = ListItemType.AlternatingItem Then

@@ -4,7 +4,7 @@
 ' names, SetSerConnect, SetLogin); then creates GetData as a page does (SetSerSV, SetSerDB, SetUsrId, SetUserPsw,
 ' SetSerConnect, SetCatId), lists its first page (GetColumns, GetIds, GetAllCatData, reDate) in a window, with
 ' buttons for the next page, AllSearch (ShowSearch) and SetCol (ShowSetCol).
-'   VeldeLixHost [site root] [CID] [/auto]    (default http://127.0.0.1:8080, CID 0: the organisations)
+'   VeldeLixHost [site root] [CID] [/auto]    (default http://127.0.0.1:8080/3Hmisweb, CID 0: the organisations)
 ' /auto prints what the window and the two dialogs show (opened without waiting for a click), searches 乙, and closes.
 Imports System.Net
 Imports System.Text.RegularExpressions
@@ -74,7 +74,7 @@ Module Host
     End Function
 
     Function Main(ByVal args() As String) As Integer
-        Dim root As String = If(args.Length > 0 AndAlso args(0).StartsWith("http"), args(0), "http://127.0.0.1:8080")
+        Dim root As String = If(args.Length > 0 AndAlso args(0).StartsWith("http"), args(0), "http://127.0.0.1:8080/3Hmisweb")
         Dim cid As Integer = args.Where(Function(a) IsNumeric(a)).Select(Function(a) CInt(a)).FirstOrDefault()
         Dim auto As Boolean = args.Contains("/auto")
         RunTopBarScript(root)

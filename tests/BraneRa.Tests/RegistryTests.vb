@@ -60,7 +60,7 @@ Public Class RegistryTests
 
     <Test>
     Public Sub WebService_AddressIsTheLinkUrlSetting()
-        SetRegUrl("http://127.0.0.1:8080/SerZaltatro.asmx")
-        Assert.AreEqual("http://127.0.0.1:8080/SerZaltatro.asmx", New ClsTo_Zot().SerConnect.Url)
+        SetRegUrl("http://127.0.0.1:8080/3Hmisweb/SerZaltatro.asmx")
+        Assert.AreEqual("http://127.0.0.1:8080/3Hmisweb/SerZaltatro.asmx", New ClsTo_Zot().SerConnect.Url)
     End Sub
 End Class

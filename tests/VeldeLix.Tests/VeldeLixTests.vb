@@ -35,7 +35,7 @@ Public Class VeldeLixTests
         g.SetSerDB(DB)
         g.SetUsrId(Admin)
         g.SetUserPsw(Psw)
-        g.SetSerConnect("http://127.0.0.1:8080/SerZaltatro.asmx")
+        g.SetSerConnect("http://127.0.0.1:8080/3Hmisweb/SerZaltatro.asmx")
         g.SetCatId(CInt(Folder))
         Return g
     End Function
@@ -55,7 +55,7 @@ Public Class VeldeLixTests
     Public Sub MakeFolder()
         Folder = NewFolder(Entries, "甲", "乙", "丙")
         NewFolder(Entries, "打印模板") ' Entries(3), out of GetData's folder
-        Call New ThridHandler().SetSerConnect("http://127.0.0.1:8080/MisFrame/top.aspx", 1)
+        Call New ThridHandler().SetSerConnect("http://127.0.0.1:8080/3Hmisweb/MisFrame/top.aspx", 1)
         Call New ThridHandler().SetLogin(CStr(Admin), Psw, "admin")
     End Sub
 

@@ -21,7 +21,7 @@ namespace Web.Tests
             StringAssert.Contains("value=\"附件二\"", page);
             // 保存 with the first attachment moved behind the second, and renamed.
             var fields = new NameValueCollection { { "Subject", "改过" }, { "Author", "作者" }, { "FileDate", "2023-01-02" }, { "DataGrid1$ctl01$Seq", "3" }, { "DataGrid1$ctl01$Subject", "附件甲" } };
-            using (var r = site.PostBack(path, page, "__EVENTTARGET", "Ext_OK", fields)) Assert.AreEqual("/BankCard/CardExt.aspx?CID=" + file, r.Headers["Location"]);
+            using (var r = site.PostBack(path, page, "__EVENTTARGET", "Ext_OK", fields)) Assert.AreEqual(Site.Dir + "/BankCard/CardExt.aspx?CID=" + file, r.Headers["Location"]);
             Assert.AreEqual("改过:作者:2023-01-02", ProImageTests.Sql("select Subject || ':' || Author || ':' || substr(FileDate, 1, 10) from Catalog where ID = " + file));
             Assert.AreEqual("1:附件二,2:附件甲", Attachments(file));
             // A date that is none is refused; 删除 takes the first attachment away.

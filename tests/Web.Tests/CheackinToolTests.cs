@@ -13,7 +13,7 @@ namespace Web.Tests
             Site site = Attendance.NewUser(out int uid);
             Attendance.Plan(uid, DateTime.Today, DateTime.Today.AddDays(1).AddSeconds(-1));
             using (var r = site.Get("/QKSystem/cheackin_tool.aspx?InOrOut=2&txtMACAddr=00-11-22-33-44-55"))
-                Assert.AreEqual("/QKSystem/CheckinMain.aspx?XUID=" + uid, r.Headers["Location"]);
+                Assert.AreEqual(Site.Dir + "/QKSystem/CheckinMain.aspx?XUID=" + uid, r.Headers["Location"]);
             StringAssert.Contains("<td>未打卡,早退</td>", Attendance.Day(site));
         }
     }

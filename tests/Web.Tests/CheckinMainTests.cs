@@ -26,8 +26,8 @@ namespace Web.Tests
             site.LoginAsAdmin();
             const string path = "/QKSystem/CheckinMain.aspx?XUID=10001";
             string page = Site.Text(site.Get(path));
-            using (var r = site.PostBack(path, page, "__EVENTTARGET", "Button1")) Assert.AreEqual("/QKSystem/CheckIn.aspx?InOrOut=1", r.Headers["Location"]);
-            using (var r = site.PostBack(path, page, "__EVENTTARGET", "Button2")) Assert.AreEqual("/QKSystem/CheckIn.aspx?InOrOut=2", r.Headers["Location"]);
+            using (var r = site.PostBack(path, page, "__EVENTTARGET", "Button1")) Assert.AreEqual(Site.Dir + "/QKSystem/CheckIn.aspx?InOrOut=1", r.Headers["Location"]);
+            using (var r = site.PostBack(path, page, "__EVENTTARGET", "Button2")) Assert.AreEqual(Site.Dir + "/QKSystem/CheckIn.aspx?InOrOut=2", r.Headers["Location"]);
         }
     }
 }

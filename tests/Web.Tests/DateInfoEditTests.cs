@@ -40,13 +40,13 @@ namespace Web.Tests
             var site = Admin();
             string path = "/QKSystem/DateInfo_Edit.aspx?XUID=" + uid;
             using (var r = site.PostBack(path, Site.Text(site.Get(path)), "__EVENTTARGET", "LinkButton1"))
-                Assert.AreEqual("DateInfo_Edit.aspx?DateTime=" + DateTime.Today.AddDays(-1).ToShortDateString() + "&XUID=" + uid, r.Headers["Location"].Substring("/QKSystem/".Length));
+                Assert.AreEqual("DateInfo_Edit.aspx?DateTime=" + DateTime.Today.AddDays(-1).ToShortDateString() + "&XUID=" + uid, r.Headers["Location"].Substring((Site.Dir + "/QKSystem/").Length));
         }
 
         [Test]
         public void WithoutAUserItGoesToTheList()
         {
-            using (var r = Admin().Get("/QKSystem/DateInfo_Edit.aspx?XUID=0")) Assert.AreEqual("/QKSystem/ViewAll.aspx?XUID=0", r.Headers["Location"]);
+            using (var r = Admin().Get("/QKSystem/DateInfo_Edit.aspx?XUID=0")) Assert.AreEqual(Site.Dir + "/QKSystem/ViewAll.aspx?XUID=0", r.Headers["Location"]);
         }
     }
 }

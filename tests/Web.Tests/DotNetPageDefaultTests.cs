@@ -42,7 +42,7 @@ namespace Web.Tests
             StringAssert.Contains("<title>档案</title>", page);
             StringAssert.Contains("当前位置:\\门户" + name + "</span>", page);
             StringAssert.Contains("_CatName\">门户" + name + "</span>", page);
-            StringAssert.Contains("<a href='/web/Archiverad.ashx?MID=" + folder + "&CID=" + section + "&Url=' title='浏览更多' target='_self' >栏目" + name + "</a>", page);
+            StringAssert.Contains("<a href='" + Site.Dir + "/web/Archiverad.ashx?MID=" + folder + "&CID=" + section + "&Url=' title='浏览更多' target='_self' >栏目" + name + "</a>", page);
             StringAssert.Contains("title='文章" + name + "'>文章" + name + "</a>", page);
         }
 

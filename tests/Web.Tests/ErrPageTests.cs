@@ -30,7 +30,7 @@ namespace Web.Tests
             string page = Site.Text(site.Get(Page + "?err=9"));
             HttpWebResponse r = site.PostBack(Page + "?err=9", page, "Button2", "返回");
             Assert.AreEqual(HttpStatusCode.Found, r.StatusCode);
-            Assert.AreEqual("/MisFrame/login.aspx", r.Headers["Location"]);
+            Assert.AreEqual(Site.Dir + "/MisFrame/login.aspx", r.Headers["Location"]);
         }
     }
 }

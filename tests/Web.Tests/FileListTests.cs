@@ -31,7 +31,7 @@ namespace Web.Tests
             StringAssert.Contains("\"value\":\"档案", Ajax(site, "GetCatName", "\"\"", "\"" + folder + "\""));
             Assert.AreEqual(b + "," + a, Ids(Value(Ajax(site, "openCatlog", folder.ToString(), "\"Subject desc\""))));
             string rows = Ajax(site, "GetCatlog", "\"" + a + "," + b + "\"", "[\"Subject\",\"Author\"]");
-            StringAssert.IsMatch("\"SuffImg\":\"/Resources/images/Suffix/HTML32.png\".*\"ID\":\"" + a + "\".*\"Subject\":\"A文件\".*\"ID\":\"" + b + "\".*\"Subject\":\"B文件\"", rows);
+            StringAssert.IsMatch("\"SuffImg\":\"" + Site.Dir + "/Resources/images/Suffix/HTML32.png\".*\"ID\":\"" + a + "\".*\"Subject\":\"A文件\".*\"ID\":\"" + b + "\".*\"Subject\":\"B文件\"", rows);
             StringAssert.Contains("\"value\":\"FileList.aspx?SV=127.0.0.1,1433&DB=quatatix&CID=" + parent + "&Type=&Kind=0\"", Ajax(site, "Goback", folder.ToString(), "\"\""));
             StringAssert.Contains("{\"id\":\"45\",\"mText\":\"新建目录\",\"mImg\":\"\",\"mBold\":\"0\",\"mEnable\":\"1\",\"mVisible\":\"1\"", Ajax(site, "MenuBar", folder.ToString(), "\"DB,1\""));
         }

@@ -5,7 +5,7 @@ using NUnit.Framework;
 namespace Web.Tests
 {
     /// <summary>
-    /// The login path: the site's root, 183 MisFrame/login.aspx (which sends to the login page of the
+    /// The login path: the server's root (on to the site's virtual directory), the site's root, 183 MisFrame/login.aspx (which sends to the login page of the
     /// cookie's LoginType), 036 UsbKey/PassWLogin.aspx (password and check code), 289 validate.aspx
     /// (the check-code image and its cookie), 202 UsbKey/USBKeyLogin.aspx, on to the main frame.
     /// </summary>
@@ -15,6 +15,9 @@ namespace Web.Tests
         [Test]
         public void TheSiteOpensOnTheLoginPage()
         {
+            var root = (HttpWebRequest)WebRequest.Create(Site.Root.Substring(0, Site.Root.Length - Site.Dir.Length) + "/");
+            root.AllowAutoRedirect = false;
+            using (var r = (HttpWebResponse)root.GetResponse()) Assert.AreEqual(Site.Root + "/", r.Headers["Location"]);
             var site = new Site();
             StringAssert.Contains("url=MisFrame/login.aspx", Site.Text(site.Get("/")));
             string path = Site.Follow("/MisFrame/login.aspx", site.Get("/MisFrame/login.aspx"));

@@ -87,7 +87,7 @@ namespace Web.Tests
             using (HttpWebResponse r = new Site().Get("/MisFrame/RightPage.aspx?SV=127.0.0.1,1433&DB=quatatix&Id=5"))
             {
                 Assert.AreEqual(HttpStatusCode.Found, r.StatusCode);
-                Assert.AreEqual("/File/Filelist.aspx?SV=127.0.0.1,1433&DB=quatatix&CID=5", r.Headers["Location"]);
+                Assert.AreEqual(Site.Dir + "/File/Filelist.aspx?SV=127.0.0.1,1433&DB=quatatix&CID=5", r.Headers["Location"]);
             }
         }
 

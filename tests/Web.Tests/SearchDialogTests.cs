@@ -66,7 +66,7 @@ namespace Web.Tests
         [Test]
         public void TheSearchFormOffersTheSecretLevelsAndKeepsTheSearch()
         {
-            StringAssert.Contains("<script src=\"/ajax/Search_Mfind,Web.ashx\"", Site.Text(site.Get("/Search/Mfind.aspx?CID=" + folder)));
+            StringAssert.Contains("<script src=\"" + Site.Dir + "/ajax/Search_Mfind,Web.ashx\"", Site.Text(site.Get("/Search/Mfind.aspx?CID=" + folder)));
             StringAssert.Contains("\\u003cOPTION value='2'>秘密\\u003c/OPTION>", Ajax("GetMj", "[\"等于\"]"));
             StringAssert.Contains("\\u003c/SELECT>至\\u003cSELECT>\\u003cOPTION value='1'>永久", Ajax("GetBGQX", "[\"间于\"]"));
             Assert.AreEqual("{\"value\":null,\"error\":null}", Ajax("AJAXFind", "[\"MjID = '2'\",\"合同\",false,true,false,false,true,true,\"1/1/2020\",\"\"]"));

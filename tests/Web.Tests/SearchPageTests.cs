@@ -22,7 +22,7 @@ namespace Web.Tests
             string top = Site.Text(site.Get("/MisFrame/Top.aspx"));
             string link = Regex.Match(top, "InfoSearch: \"([^\"]*)\"").Groups[1].Value + "SV=127.0.0.1%2C1433&DB=quatatix";
             string path = new System.Uri(new System.Uri(Site.Root + "/MisFrame/Top.aspx"), link).PathAndQuery;
-            Assert.AreEqual("/Search/Default.aspx?SV=127.0.0.1%2C1433&DB=quatatix", path);
+            Assert.AreEqual(Site.Dir + "/Search/Default.aspx?SV=127.0.0.1%2C1433&DB=quatatix", path);
             string page = Site.Text(site.Get(path));
             StringAssert.Contains("<span id=\"LoginBar1_CName\">系统管理员</span>", page);
             StringAssert.Contains("[重新登录]", page);

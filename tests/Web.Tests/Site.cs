@@ -7,10 +7,14 @@ using System.Web;
 
 namespace Web.Tests
 {
-    /// <summary>A browser's requests to the running site (http://127.0.0.1:8080/), with its cookies.</summary>
+    /// <summary>
+    /// A browser's requests to the running site (http://127.0.0.1:8080/3Hmisweb/, its virtual directory), with its cookies.
+    /// Paths are the site's own ("/MisFrame/login.aspx"); one that already starts with the virtual directory is taken as it is.
+    /// </summary>
     public class Site
     {
-        public const string Root = "http://127.0.0.1:8080";
+        public const string Dir = "/3Hmisweb";
+        public const string Root = "http://127.0.0.1:8080" + Dir;
         readonly CookieContainer cookies = new CookieContainer();
 
         // A response that a test leaves undisposed keeps its connection; with the default two a host, the next request waits for ever.
@@ -89,7 +93,13 @@ namespace Web.Tests
             using (redirect) return Follow(path, redirect.Headers["Location"]);
         }
 
-        static string Follow(string path, string link) { return new System.Uri(new System.Uri(Root + path), link).PathAndQuery; }
+        static string Follow(string path, string link)
+        {
+            string to = new System.Uri(new System.Uri(Root + path), link).PathAndQuery;
+            return to.StartsWith(Dir + "/") ? to.Substring(Dir.Length) : to;
+        }
+
+        static string Url(string path) { return (path.StartsWith(Dir + "/") ? Root.Substring(0, Root.Length - Dir.Length) : Root) + path; }
 
         /// <summary>The value of the site's cookie of that name, null when there is none.</summary>
         public string Cookie(string name) { return cookies.GetCookies(new System.Uri(Root))[name]?.Value; }
@@ -133,7 +143,7 @@ namespace Web.Tests
 
         HttpWebResponse Request(string path, byte[] data, string contentType)
         {
-            var request = (HttpWebRequest)WebRequest.Create(Root + path);
+            var request = (HttpWebRequest)WebRequest.Create(Url(path));
             request.CookieContainer = cookies;
             request.AllowAutoRedirect = false;
             request.Timeout = 120000;

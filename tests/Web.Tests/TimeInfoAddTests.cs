@@ -26,6 +26,8 @@ namespace Web.Tests
         {
             var site = new Site();
             site.LoginAsAdmin();
+            // Its markup names no charset: the header does, else a browser posts the Chinese name as character references (a 500).
+            using (var page = site.Get("/QKSystem/TimeInfo_Add.aspx?XUID=10001&Date=2030-05-06&Type=Add")) Assert.AreEqual("text/html; charset=utf-8", page.ContentType);
             var answer = Plan(site, "早班", "2030-05-06", "2030-05-07");
             Assert.AreEqual("/QKSystem/TimeInfo_Info.aspx?XUID=10001&Date=2030-05-06", Site.Follow("/QKSystem/TimeInfo_Add.aspx", answer));
             string days = Site.Text(site.Get("/QKSystem/LeaveInfo.aspx?XUID=10001&Date=2030-05-06&Type=TimeInfo"));

@@ -23,7 +23,7 @@ namespace Web.Tests
 
         static string Node(long id, string text, string cls = "")
         {
-            return "<a id=\"" + id + "\" " + Where + cls + " target=\"right\" href=\"/MisFrame/RightPage.aspx?Id=" + id +
+            return "<a id=\"" + id + "\" " + Where + cls + " target=\"right\" href=\"" + Site.Dir + "/MisFrame/RightPage.aspx?Id=" + id +
                    "&amp;SV=127.0.0.1%2c1433&amp;DB=quatatix\" onclick=\"MisTree_Click(this);\" oncontextmenu=\"return MisTreeView1_Menu(this);\">" + text + "</a>";
         }
 
@@ -41,7 +41,7 @@ namespace Web.Tests
             StringAssert.Contains(Node(top, "档案" + name) + "<ul style=\"display:none\"><li>" + Node(year, "年度" + name) + "</li></ul>", page);
             StringAssert.DoesNotContain("报告" + name, page);
             using (HttpWebResponse r = site.Get("/MisFrame/RightPage.aspx?Id=" + year + "&SV=127.0.0.1%2c1433&DB=quatatix"))
-                Assert.AreEqual("/File/Filelist.aspx?SV=127.0.0.1,1433&DB=quatatix&CID=" + year, r.Headers["Location"]);
+                Assert.AreEqual(Site.Dir + "/File/Filelist.aspx?SV=127.0.0.1,1433&DB=quatatix&CID=" + year, r.Headers["Location"]);
         }
 
         [Test]

@@ -22,7 +22,7 @@ namespace Web.Tests
             long cid = Data.AddFile(0, "图文");
             string editor = Site.Text(site.Get(HtmlFileTests.Path(cid)));
             string dialog = Regex.Match(editor, "window.open\\('([^']+)'").Groups[1].Value;
-            Assert.AreEqual("/HtmlEdit/UpLoadImg.aspx?Id=EditControl1_content", dialog);
+            Assert.AreEqual(Site.Dir + "/HtmlEdit/UpLoadImg.aspx?Id=EditControl1_content", dialog);
             string path = Site.Follow(dialog, site.Get(dialog));
             StringAssert.Contains("&UploadID=", path);
             string page = Site.Text(site.Get(path)), body = "";

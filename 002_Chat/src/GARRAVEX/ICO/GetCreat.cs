@@ -26,7 +26,7 @@ namespace GARRAVEX.ICO
         public GetCreat()
         {
             ImagePath = HttpContext.Current.Request.PhysicalApplicationPath + "/Resources/images/Suffix/";
-            ImageAppPath = HttpContext.Current.Request.ApplicationPath.TrimEnd('/') + "/Resources/images/Suffix/";
+            ImageAppPath = HttpContext.Current.Request.ApplicationPath + "/Resources/images/Suffix/";
         }
         /// <summary>
         /// 绑定16位图标
