@@ -22,12 +22,15 @@
                 "&keyword=" + e("text_keyword") + "&sdate=" + e("text_sdate") + "&edate=" + e("text_edate");
         }
         function hide_record(el) { }
-        function click_div_a(div) { var cb = div.getElementsByTagName("input")[0]; if (cb) cb.checked = !cb.checked; }
+        // A record clicked ticks its box; a click on the box itself has ticked it already.
+        function click_div_a(div) { var cb = div.getElementsByTagName("input")[0]; if (cb && event.target != cb) cb.checked = !cb.checked; }
         function click_div_g(div) { }
         function delrecords() {
             var divs = document.getElementById("record").getElementsByTagName("div");
             for (var i = 0; i < divs.length; i++) { var cb = divs[i].firstChild; if (cb && cb.type == "checkbox" && cb.checked) ChatNew_roomrecord_view.RecordDel(parseInt(divs[i].id, 10)); }
-            load();
+            // The page shown again on the same page of the pager, with no count kept: 061 reads the records afresh into the session.
+            document.getElementById("hid_RecordCount").value = "";
+            PagesControl_go(<%= pageindex %>);
         }
         window.onload = load;
     </script>
