@@ -24,7 +24,11 @@ namespace Web.Tests
             var fields = new NameValueCollection { { "Txet_StartDate", "2020-01-01" }, { "Txet_EndDate", "2099-01-01" }, { "Text_PID", "" } };
             StringAssert.Contains("未选择归档目录！", Site.Text(site.PostBack(path, page, "but_confirmgd", "归档", fields)));
             fields["Text_PID"] = archive.ToString();
-            StringAssert.Contains("归档成功！", Site.Text(site.PostBack(path, page, "but_confirmgd", "归档", fields)));
+            string filed = Site.Text(site.PostBack(path, page, "but_confirmgd", "归档", fields));
+            StringAssert.Contains("<script>alert('归档成功！');exitGD();", filed);
+            // exitGD(): the page asked afresh by its address (a GET), not its form posted again (which files the room again)
+            StringAssert.Contains("function exitGD() { location.replace(location.pathname + location.search); }", filed);
+            StringAssert.DoesNotContain("归档成功！", Site.Text(site.Get(path)));
             // filed: the room's details (058) show the entry under the category
             StringAssert.IsMatch("<span id=\"span_filepath\">[^<]*会议档案[^<]*</span>", Site.Text(site.Get("/ChatNew/roominfo_view.aspx?r=" + mid)));
         }

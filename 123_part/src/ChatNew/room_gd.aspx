@@ -8,7 +8,8 @@
         // those between the two dates; a room filed before: its entry deleted (1) or kept (2) first. 057's 归档 tab.
         function $(id) { return document.getElementById(id); }
         function browse() { $("div_MisTree").style.display = ""; }
-        function exitGD() { location.reload(); }
+        // Filed: the page asked afresh (a GET: a reload would post the filing again), showing the room's entry.
+        function exitGD() { location.replace(location.pathname + location.search); }
     </script>
 </head>
 <body>
