@@ -7,7 +7,8 @@
     <script type="text/javascript">
         // The room's users (left: one picked, to remove: UsrId, CName) and everyone (right: ticked, to add: their boxes
         // ckb and, in the same order, their names in CName).
-        function setUid(tr) { document.getElementById("UsrId").value = tr.Uid; document.getElementById("CName").value = tr.CName; }
+        // The rows (142) carry the user as their attributes Uid and CName.
+        function setUid(tr) { document.getElementById("UsrId").value = tr.getAttribute("Uid"); document.getElementById("CName").value = tr.getAttribute("CName"); }
         function setName(tr) {
             setTimeout(function () {
                 var names = [], boxes = document.getElementsByName("ckb");
@@ -20,7 +21,7 @@
             var rows = tr.parentNode.getElementsByTagName("tr");
             for (var i = 0; i < rows.length; i++) if (rows[i] != tr && !rows[i].querySelector("input:checked")) rows[i].style.backgroundColor = "";
             tr.style.backgroundColor = "#C6D7F3";
-            document.getElementById("USR_Alt").value = tr.CName;
+            document.getElementById("USR_Alt").value = tr.getAttribute("CName");
         }
     </script>
 </head>
