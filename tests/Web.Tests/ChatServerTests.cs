@@ -7,7 +7,7 @@ namespace Web.Tests
     [TestFixture]
     public class ChatServerTests
     {
-        static string Say(Site site, int room, string text) => Site.Text(site.Post("/Chat/Server.aspx?action=AddGeneralMessage", new NameValueCollection
+        internal static string Say(Site site, int room, string text) => Site.Text(site.Post("/Chat/Server.aspx?action=AddGeneralMessage", new NameValueCollection
             { { "RoomID", room.ToString() }, { "RoomName", "r" }, { "TargetUID", "0" }, { "IsWhisper", "false" }, { "Message", text } }));
 
         [Test]

@@ -12,7 +12,7 @@
     <script type="text/javascript">
         // The old chat's client: it asks Server.aspx (065) as its actions name them.
         var ChaterUID = <%= ChaterUID %>, IsAdmin = <%= IsAdmin ? "true" : "false" %>;
-        var RoomID = <%= RoomID %>, RoomName = "", TargetUID = 0, ClientMsgID = 0, maxMemberId = 0, membersCount = 0;
+        var RoomID = <%= RoomID %>, RoomName = "", TargetUID = 0, shown = 0, maxMemberId = 0, membersCount = 0;
         function ask(query, body) {
             var x = new XMLHttpRequest();
             x.open(body ? "POST" : "GET", "Server.aspx?" + query + "&r=" + Math.random(), false);
@@ -33,20 +33,13 @@
             RoomID = rid; RoomName = name; maxMemberId = 0; membersCount = 0; TargetUID = 0;
             document.getElementById("roomname").innerText = name;
             ask("action=GetLogin&RoomID=" + rid);
-            var said = ask("action=GetLogInMessage&" + room() + "&RoomNAME=" + encodeURIComponent(name));
-            seen(said);
-            document.getElementById("chatbuffer").innerHTML = "<ul>" + said + "</ul>";
+            shown = 0;
+            document.getElementById("chatbuffer").innerHTML = "<ul></ul>";
             refresh();
         }
         function leave() { if (RoomID) ask("action=GetLogout&RoomID=" + RoomID); RoomID = 0; }
-        function seen(li) {
-            // The last message the client has: its sender's UID plus its ID, as the server's GetLastMessage compares.
-            var m, re = /uid="(\d+)" sid="(-?\d+)"/g;
-            while ((m = re.exec(li))) ClientMsgID = parseInt(m[1], 10) + parseInt(m[2], 10);
-        }
         function show(li) {
             if (!li) return;
-            seen(li);
             var box = document.getElementById("chatbuffer");
             box.innerHTML = box.innerHTML.replace(/<\/ul>$/i, "") + li + "</ul>";
             box.scrollTop = box.scrollHeight;
@@ -55,13 +48,17 @@
             var text = document.getElementById("msg").value;
             if (!RoomID) { alert("请先选择一个聊天室！"); return; }
             if (text == "") { alert("请输入要说的话！"); return; }
-            show(ask("action=AddGeneralMessage", "RoomID=" + RoomID + "&RoomName=" + encodeURIComponent(RoomName) + "&TargetUID=" + TargetUID +
-                "&IsWhisper=false&Message=" + encodeURIComponent(text)));
+            ask("action=AddGeneralMessage", "RoomID=" + RoomID + "&RoomName=" + encodeURIComponent(RoomName) + "&TargetUID=" + TargetUID +
+                "&IsWhisper=false&Message=" + encodeURIComponent(text));
             document.getElementById("msg").value = "";
+            refresh();
         }
         function refresh() {
             if (!RoomID) return;
-            show(ask("action=GetLastMessage&" + room() + "&TargetUID=" + TargetUID + "&IsWhisper=false&ClientMsgID=" + ClientMsgID));
+            // The room's message wall (every line since the room was last empty): the lines after those shown so far.
+            var wall = ask("action=GetLogInMessage&" + room() + "&RoomNAME=" + encodeURIComponent(RoomName)).match(/<li[\s\S]*?(?=<li |$)/g) || [];
+            show(wall.slice(shown).join(""));
+            shown = wall.length;
             var list = ask("action=GetUserList1&" + room() + "&maxMemberId=" + maxMemberId + "&membersCount=" + membersCount);
             if (list) {
                 document.getElementById("userlist").innerHTML = "<ul>" + list + "</ul>";
