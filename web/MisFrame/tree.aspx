@@ -23,9 +23,10 @@
             var el = document.getElementById(CID);
             if (el) MisTree_Show(el); else subHide(CID, SV, DB);
         }
-        // 116, 284, 335, 336: the categories under PID changed: the tree is read again, PID shown open.
+        // 116, 284, 335, 336: the categories under PID changed: the tree is read again, PID shown open. Its own path:
+        // a dialog under /File/ that calls it would have a bare "tree.aspx" taken against its own folder.
         function subHide(PID, SV, DB) {
-            location.replace("tree.aspx?ShowCat=" + PID);
+            location.replace(location.pathname + "?ShowCat=" + PID);
         }
         // 252 addserver (-2, the new server, DB, -2), 366 AddDatabase (-1, SV, the new database, -1): a
         // new server under the network, a new database under server SV.
