@@ -36,7 +36,7 @@
             cols = F.GetXml(cid || 0, kind).value.Rows;
             var bar = F.MenuBar(cid || 0, "DB,1").value.Rows, h = "";
             for (var i = 0; i < bar.length; i++)
-                if (bar[i].mVisible == "1") h += "<input type='button' value='" + text(bar[i].mText) + "'" + (bar[i].mEnable == "1" ? "" : " disabled") + (bar[i].id == "1" ? " onclick='list()'" : "") + " /> ";
+                if (bar[i].mVisible == "1") h += "<input type='button' value='" + text(bar[i].mText) + "'" + (bar[i].mEnable == "1" ? "" : " disabled") + " onclick='menu(" + bar[i].id + ")' /> ";
             document.getElementById("MenuBar").innerHTML = h;
             list();
         }
@@ -46,6 +46,16 @@
             ids = r.value ? r.value.Rows : [];
             document.getElementById("RecordCount").value = ids.length;
             show(0);
+        }
+        // The menu bar's items, as the tree's menu has them on this folder: 1 刷新; 45 新建目录, 208's dialog; 46 新建文件,
+        // 332's, whose answer opens the new entry's card (086); each then lists again. 102 上传文件: 325's dialog, which
+        // sets AddFlag and submits this form.
+        function menu(no) {
+            var id = cid || 0;
+            if (no == 45) showModalDialog("../File/mireMexAddCategory.aspx?PID=" + id + "&suf=" + (id > 0 ? "Category" : "OrgCategory"), window, "dialogWidth:560px;dialogHeight:420px");
+            if (no == 46) { var r = showModalDialog("../File/mireMexAddFile.aspx?CID=" + id, window, "dialogWidth:420px;dialogHeight:260px"); if (r) window.open("../Property/mireMexCards.aspx?ItemID=" + r + "&ISTV=false"); }
+            if (no == 102) showModalDialog("../File/updatafile.aspx?CID=" + id, window, "dialogWidth:460px;dialogHeight:360px");
+            else list();
         }
         function sort(field) { order = order == field + " asc" ? field + " desc" : field + " asc"; list(); }
         function show(page) {
