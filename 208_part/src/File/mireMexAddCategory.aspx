@@ -58,7 +58,9 @@
                 </td>
             </tr>
         </table>
-        <asp:Label ID="Js" runat="server" />
     </form>
+    <%-- The duplicate number's confirm clicks the button once the form and the hidden fields and scripts after it are
+         written; shown for that answer only. --%>
+    <asp:Label ID="Js" runat="server" EnableViewState="false" />
 </body>
 </html>

@@ -14,7 +14,9 @@
         <asp:Button ID="Button2" runat="server" Text="确定" />
         <asp:Button ID="Button1" runat="server" Text="继续" style="display:none" />
         <input type="button" value="取消" onclick="window.close()" />
-        <asp:Label ID="Js" runat="server" />
     </form>
+    <%-- The duplicate number's confirm clicks the button once the form and the hidden fields and scripts after it are
+         written; shown for that answer only. --%>
+    <asp:Label ID="Js" runat="server" EnableViewState="false" />
 </body>
 </html>
