@@ -1,4 +1,9 @@
 <%@ Page Language="C#" AutoEventWireup="false" Inherits="Property_Card_TZH" %>
+<script runat="server">
+    // Written without indents: Mono writes a multi-line box's text after a line break and the indent of its place
+    // in the table, which the browser keeps in the text and posts back (two tabs more on every save).
+    protected override HtmlTextWriter CreateHtmlTextWriter(System.IO.TextWriter tw) { return new HtmlTextWriter(tw, ""); }
+</script>
 <html>
 <head>
     <meta http-equiv="Content-Type" content="text/html; charset=utf-8" />
