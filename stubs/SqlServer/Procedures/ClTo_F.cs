@@ -1,4 +1,4 @@
-// Stands in for SQL Server: the stored procedures that ZaltaTro's module ClTo_F calls (a body-text template applied; where a file's content lies on the file server).
+// Stands in for SQL Server: the stored procedures that ZaltaTro's module ClTo_F calls (a body-text template applied; where a file's content lies on the file server; the search by author and states).
 namespace SqlServerStandIn
 {
     static class ClTo_F
@@ -38,6 +38,32 @@ namespace SqlServerStandIn
                 case "UPDATE": c.Count(c.Exec("update FilesDir set FileDir = @FileDir, Suffix = @Suffix where DID = @DID")); break;
                 default: throw c.Raise("FilesDirInfo: no operation " + c.Str("Operation"));
             }
+        }
+
+        /// <summary>
+        /// Cls_FindCL (Search_processStates, 282's 按责任者查找): the entries under @CID (all when 0) whose author holds @CName,
+        /// made from the start date up to the end date that @Pslwd carries after ",###" ("start,end"); folders when @Jyed's
+        /// tens are set, files when @Jying's are; @Jyed's units 1 only those ever lent (已借阅), @Jying's units 1 only those
+        /// lent out now (借阅中), either when both; @Pzed 1 only those whose process steps are all done (已批准), @Pzing 1
+        /// only those with a step still to do (审批中). Newest first; @XML -888 gives only ID and Suffix.
+        /// </summary>
+        [Proc("FindCL")]
+        static void FindCL(ProcContext c)
+        {
+            c.CheckUser();
+            string pslwd = c.Str("Pslwd") ?? "";
+            string[] dates = pslwd.Substring(pslwd.IndexOf(",###", System.StringComparison.Ordinal) + 4).Split(',');
+            const string Steps = "select 1 from MailTo m where m.CID = k.ID", ToDo = Steps + " and m.ProcessState in (0, 11)";
+            c.Select((c.Long("CID") == 0 ? "with tree(ID) as (select ID from Catalog) " : ClTo_G.Tree) +
+                     "select " + (c.Long("XML") == -888 ? "ID, Suffix" : "*") + " from Catalog k where ID in (select ID from tree) and ID <> @Node " +
+                     "and ifnull(Author, '') like @Name and CreateDate >= @From and CreateDate < @To " +
+                     "and (case when ifnull(Suffix, '') like '#%' then @Jyed / 10 else @Jying / 10 end) <> 0 " +
+                     "and (@Jyed % 10 = 0 and @Jying % 10 = 0 or @Jyed % 10 = 1 and exists (select 1 from Borrow b where b.CID = k.ID) " +
+                     "or @Jying % 10 = 1 and exists (select 1 from Borrow b where b.CID = k.ID and b.Re_Time is null)) " +
+                     "and (@Pzed = 0 or exists (" + Steps + ") and not exists (" + ToDo + ")) and (@Pzing = 0 or exists (" + ToDo + ")) " +
+                     "order by CreateDate desc, ID desc",
+                     ("Node", c.Long("CID")), ("Name", "%" + (c.Str("CName") ?? "") + "%"),
+                     ("From", ClTo_A.DateOf(dates[0])), ("To", ClTo_A.DateOf(dates.Length > 1 ? dates[1] : "")));
         }
     }
 }

@@ -5,12 +5,12 @@
     <title>按责任者查找</title>
     <base target="_self" />
     <script type="text/javascript">
-        // The start date of the last "days" days up to the end date (0: no start).
+        // The start date of the last "days" days up to the end date (0: no limit, the earliest date the server keeps).
         function lastDays(days) {
             var d = new Date(document.getElementById("enddate").value);
             if (isNaN(d)) d = new Date();
             d.setDate(d.getDate() - days);
-            document.getElementById("startdate").value = days == 0 ? "" : (d.getMonth() + 1) + "/" + d.getDate() + "/" + d.getFullYear();
+            document.getElementById("startdate").value = days == 0 ? "1/1/1900" : (d.getMonth() + 1) + "/" + d.getDate() + "/" + d.getFullYear();
         }
     </script>
 </head>
@@ -18,14 +18,14 @@
     <form id="form1" runat="server">
         <div>查找范围：<asp:Label ID="Path" runat="server" /></div>
         <div>责任者：<input type="text" id="writer" runat="server" /></div>
-        <div>从<input type="text" id="startdate" size="10" runat="server" />到<input type="text" id="enddate" size="10" runat="server" /></div>
+        <div>从<input type="text" id="startdate" size="10" value="1/1/1900" runat="server" />到<input type="text" id="enddate" size="10" runat="server" /></div>
         <div>
             <input type="radio" id="el1" name="el" runat="server" onclick="lastDays(7)" />一周
             <input type="radio" id="el2" name="el" runat="server" onclick="lastDays(31)" />一月
             <input type="radio" id="el3" name="el" runat="server" onclick="lastDays(92)" />三月
             <input type="radio" id="el4" name="el" runat="server" onclick="lastDays(183)" />半年
             <input type="radio" id="el5" name="el" runat="server" onclick="lastDays(365)" />一年
-            <input type="radio" id="el6" name="el" runat="server" onclick="lastDays(0)" />不限
+            <input type="radio" id="el6" name="el" checked runat="server" onclick="lastDays(0)" />不限
         </div>
         <div><input type="checkbox" id="Category" checked runat="server" />分类
             <input type="checkbox" id="Entry" checked runat="server" />条目</div>
