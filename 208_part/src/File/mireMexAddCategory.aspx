@@ -1,4 +1,9 @@
 <%@ Page Language="C#" AutoEventWireup="false" Inherits="File_mireMexAddCategory" %>
+<script runat="server">
+    // The kinds are disabled but the one the dialog is opened for (SetValue, on the first load only): set here, where the
+    // view state keeps them, so that the page written again (an empty or a duplicate number) still posts the kind chosen.
+    protected override void OnInit(EventArgs e) { base.OnInit(e); if (!IsPostBack) Radio1.Disabled = Radio2.Disabled = Radio3.Disabled = Radio4.Disabled = true; }
+</script>
 <html>
 <head>
     <meta http-equiv="Content-Type" content="text/html; charset=utf-8" />
@@ -12,10 +17,10 @@
             <tr>
                 <td>类别</td>
                 <td>
-                    <input type="radio" id="Radio1" name="Suffix" value="#OrgCategory" runat="server" disabled="true" />大类
-                    <input type="radio" id="Radio2" name="Suffix" value="#Category" runat="server" disabled="true" />类
-                    <input type="radio" id="Radio3" name="Suffix" value="#Folder" runat="server" disabled="true" />文件夹
-                    <input type="radio" id="Radio4" name="Suffix" value="#Archive" runat="server" disabled="true" />档案
+                    <input type="radio" id="Radio1" name="Suffix" value="#OrgCategory" runat="server" />大类
+                    <input type="radio" id="Radio2" name="Suffix" value="#Category" runat="server" />类
+                    <input type="radio" id="Radio3" name="Suffix" value="#Folder" runat="server" />文件夹
+                    <input type="radio" id="Radio4" name="Suffix" value="#Archive" runat="server" />档案
                 </td>
             </tr>
             <tr>
