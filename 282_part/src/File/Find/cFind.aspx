@@ -15,7 +15,8 @@
     </script>
 </head>
 <body>
-    <form id="form1" runat="server">
+    <%-- A start left empty is no limit, as 不限. --%>
+    <form id="form1" runat="server" onsubmit="if (!this.startdate.value) lastDays(0);">
         <div>查找范围：<asp:Label ID="Path" runat="server" /></div>
         <div>责任者：<input type="text" id="writer" runat="server" /></div>
         <div>从<input type="text" id="startdate" size="10" value="1/1/1900" runat="server" />到<input type="text" id="enddate" size="10" runat="server" /></div>
