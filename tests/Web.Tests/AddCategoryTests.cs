@@ -43,8 +43,14 @@ namespace Web.Tests
             string page = Add(site, 0, "Archive", "档案2", fields);
             StringAssert.Contains("if(confirm(\"档号重复，是否继续？\")){document.getElementById(\"LinkButton1\").click();}", page);
             StringAssert.DoesNotContain("ItemID=", page);
-            long second = NewId(Site.Text(site.PostBack(Dialog(0, "Archive"), page, "__EVENTTARGET", "LinkButton1", Form("Archive", "档案2", fields))));
+            // The confirm clicks 继续 once the whole form is written, whose kind (档案) is still there to be posted.
+            Assert.Greater(page.IndexOf("if(confirm(", StringComparison.Ordinal), page.IndexOf("</form>", StringComparison.Ordinal));
+            StringAssert.Contains("<input value=\"#Archive\" id=\"Radio4\" type=\"radio\" name=\"Suffix\" checked=\"checked\" />", page);
+            string answer = Site.Text(site.PostBack(Dialog(0, "Archive"), page, "__EVENTTARGET", "LinkButton1", Form("Archive", "档案2", fields)));
+            long second = NewId(answer);
             Assert.Greater(second, first);
+            Assert.AreEqual(number, Data.Entry(second)["ArchiveNo"]);
+            StringAssert.DoesNotContain("confirm(", answer);
         }
 
         static string Dialog(long pid, string suf) { return "/File/mireMexAddCategory.aspx?PID=" + pid + "&suf=" + suf; }

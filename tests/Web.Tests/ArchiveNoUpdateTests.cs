@@ -23,7 +23,10 @@ namespace Web.Tests
             site.LoginAsAdmin();
             StringAssert.Contains("top.left.frames[0].subHide(" + first + ",'127.0.0.1,1433','quatatix');", Post(site, first, "Button2", "WS" + name));
             StringAssert.Contains("<span id=\"ArchiveNO\">WS" + name + "</span>", Site.Text(site.Get("/File/ArchiveNoUpdate.aspx?CID=" + first)));
-            StringAssert.Contains("if(confirm(\"档号重复，是否继续？\")){document.getElementById(\"Button1\").click();}", Post(site, second, "Button2", "WS" + name));
+            string page = Post(site, second, "Button2", "WS" + name);
+            StringAssert.Contains("if(confirm(\"档号重复，是否继续？\")){document.getElementById(\"Button1\").click();}", page);
+            // It clicks 继续 once the whole form is written.
+            Assert.Greater(page.IndexOf("if(confirm(", StringComparison.Ordinal), page.IndexOf("</form>", StringComparison.Ordinal));
             Assert.AreEqual("", Data.Entry(second)["ArchiveNo"].ToString());
             Post(site, second, "Button1", "WS" + name);
             Assert.AreEqual("WS" + name, Data.Entry(second)["ArchiveNo"]);

@@ -17,6 +17,8 @@ namespace Web.Tests
             StringAssert.Contains("<Script>window.parent.isClose++</Script>", Save(site, path, page, "报告", "张三"));
             page = Site.Text(site.Get(path));
             StringAssert.Contains("value=\"张三\" name=\"txtAuthor\"", page);
+            // The subject's box holds it as it is (a browser drops the line break after the tag), to be saved again unchanged.
+            StringAssert.Contains(">\r\n报告</textarea>", page);
             StringAssert.Contains("<option selected=\"selected\" value=\"2\">秘密</option>", page);
         }
 

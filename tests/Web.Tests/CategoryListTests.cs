@@ -54,6 +54,21 @@ namespace Web.Tests
         }
 
         [Test]
+        public void TheFilesTypeIconsLoadFromTheSitesVirtualDirectory()
+        {
+            var site = new Site();
+            site.LoginAsAdmin();
+            string page = Open(site, Category(Unique("图标文件")), out _);
+            string icon = Regex.Match(page, "src=['\"](/[^'\"]*/Resources/images/Suffix/[^'\"]+)['\"]").Groups[1].Value;
+            Assert.AreEqual(Site.Dir + "/Resources/images/Suffix/HTML16.Gif", icon);
+            using (HttpWebResponse r = site.Get(icon))
+            {
+                Assert.AreEqual(HttpStatusCode.OK, r.StatusCode);
+                Assert.Greater(DownloadTests.Body(r).Length, 0);
+            }
+        }
+
+        [Test]
         public void ASubjectHeaderClickSortsTheListDescending()
         {
             string a = Unique("A文件"), b = Unique("B文件");

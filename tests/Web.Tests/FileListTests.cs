@@ -4,6 +4,7 @@ using System.Linq;
 using System.Net;
 using System.Text;
 using System.Text.RegularExpressions;
+using System.Web;
 using NUnit.Framework;
 
 namespace Web.Tests
@@ -34,6 +35,40 @@ namespace Web.Tests
             StringAssert.IsMatch("\"SuffImg\":\"" + Site.Dir + "/Resources/images/Suffix/HTML32.png\".*\"ID\":\"" + a + "\".*\"Subject\":\"A文件\".*\"ID\":\"" + b + "\".*\"Subject\":\"B文件\"", rows);
             StringAssert.Contains("\"value\":\"FileList.aspx?SV=127.0.0.1,1433&DB=quatatix&CID=" + parent + "&Type=&Kind=0\"", Ajax(site, "Goback", folder.ToString(), "\"\""));
             StringAssert.Contains("{\"id\":\"45\",\"mText\":\"新建目录\",\"mImg\":\"\",\"mBold\":\"0\",\"mEnable\":\"1\",\"mVisible\":\"1\"", Ajax(site, "MenuBar", folder.ToString(), "\"DB,1\""));
+        }
+
+        [Test]
+        public void TheMenuBarsNewFolderNewFileAndUploadOpenTheirDialogsOnTheFolder()
+        {
+            string name = "档案" + Guid.NewGuid().ToString("N").Substring(0, 8);
+            long folder = Convert.ToInt64(Data.AddCategory(0, name, "").Rows[0]["ID"]);
+            var site = new Site();
+            site.LoginAsAdmin();
+            string page = Site.Text(site.Get("/FileList/FileList.aspx?" + Db + "&CID=" + folder));
+            StringAssert.Contains("onclick='menu(\" + bar[i].id + \")'", page);
+            var add = Regex.Match(page, "if \\(no == 45\\) showModalDialog\\(\"([^\"]+)\" \\+ id \\+ \"&suf=\" \\+ \\(id > 0 \\? \"(\\w+)\"").Groups;
+            StringAssert.Contains("<span id=\"Path\">\\" + name + "</span>", Site.Text(site.Get("/FileList/" + add[1].Value + folder + "&suf=" + add[2].Value)));
+            string file = Regex.Match(page, "if \\(no == 46\\) \\{ var r = showModalDialog\\(\"([^\"]+)\" \\+ id,").Groups[1].Value;
+            StringAssert.Contains("\\" + name + "</td>", Site.Text(site.Get("/FileList/" + file + folder)));
+            string upload = "/FileList/" + Regex.Match(page, "if \\(no == 102\\) showModalDialog\\(\"([^\"]+)\" \\+ id, window").Groups[1].Value + folder;
+            StringAssert.Contains("<span id=\"Path\">\\" + name + "</span>", Site.Text(site.Get(Site.Follow(upload, site.Get(upload)))));
+        }
+
+        [Test]
+        public void AFilesDetailsLinkItsDownloadInTheLinksOwnSpelling()
+        {
+            byte[] content = Encoding.UTF8.GetBytes("下载的内容");
+            long id = DownloadTests.Stored(content);
+            var site = new Site();
+            site.LoginAsAdmin();
+            string link = Regex.Match(Ajax(site, "GetMeg", id.ToString()), "href=\\\\\"(\\.\\./file/Download\\.aspx\\?Cid=" + id + "[^\\\\]*)\\\\\">下载").Groups[1].Value;
+            string path = new Uri(new Uri(Site.Root + "/FileList/FileList.aspx"), HttpUtility.HtmlDecode(link)).PathAndQuery;
+            StringAssert.StartsWith(Site.Dir + "/file/Download.aspx?Cid=" + id + "&Sequence=0", path);
+            using (HttpWebResponse r = site.Get(path))
+            {
+                Assert.AreEqual(HttpStatusCode.OK, r.StatusCode);
+                CollectionAssert.AreEqual(content, DownloadTests.Body(r));
+            }
         }
 
         [Test]

@@ -2,7 +2,9 @@ using System;
 using System.Collections.Specialized;
 using System.IO;
 using System.Net;
+using System.Linq;
 using System.Text;
+using System.Text.RegularExpressions;
 using NUnit.Framework;
 
 namespace Web.Tests
@@ -51,6 +53,36 @@ namespace Web.Tests
                 { "writer", "系统管理员" }, { "startdate", "1/1/2024" }, { "enddate", "" }, { "Category", "on" }, { "R1", "1" },
             });
             StringAssert.StartsWith("<script>window.dialogArguments.top.right.location.href='../../Filelist/FileList.aspx?SV=127.0.0.1,1433&DB=quatatix&Type=SearchSP&CID=" + folder + "';window.close();</script>", answer);
+        }
+
+        [Test]
+        public void TheAuthorSearchWithoutLimitListsTheAuthorsEntriesUnderTheFolder()
+        {
+            string author = "张" + Guid.NewGuid().ToString("N").Substring(0, 6);
+            long a = Data.AddFile(folder, "甲", author: author), b = Data.AddFile(folder, "乙", author: author);
+            Data.AddFile(folder, "丙");
+            Data.AddFile(0, "丁", author: author);
+            Assert.AreEqual(b + "," + a, AuthorSearch(author));
+            Assert.AreEqual("", AuthorSearch("无此人" + author));
+        }
+
+        /// <summary>
+        /// 282's dialog posted as a browser does, for 不限 (its default; lastDays(0), also for a start left empty) and
+        /// the author given; then the IDs that the file list (131) is given for the search, comma-separated.
+        /// </summary>
+        string AuthorSearch(string author)
+        {
+            string path = "/File/Find/cFind.aspx?CID=" + folder, page = Site.Text(site.Get(path));
+            string start = Regex.Match(page, "id=\"startdate\"[^>]* value=\"([^\"]*)\"").Groups[1].Value;
+            StringAssert.Contains("days == 0 ? \"" + start + "\" :", page);
+            string end = Regex.Match(page, "id=\"enddate\"[^>]* value=\"([^\"]*)\"").Groups[1].Value;
+            StringAssert.Contains("onsubmit=\"if (!this.startdate.value) lastDays(0);\"", page);
+            string answer = Site.Text(site.PostBack(path, page, "Button1", "查找", new NameValueCollection
+            {
+                { "writer", author }, { "startdate", start }, { "enddate", end }, { "el", "el6" }, { "Category", "on" }, { "Entry", "on" }, { "R1", "NoPz" },
+            }));
+            StringAssert.Contains("Type=SearchSP&CID=" + folder + "';window.close();", answer);
+            return string.Join(",", Regex.Matches(site.Ajax("File_FileList_FileList,Web", "SearchSP", "[]"), "\\{\"ID\":(\\d+)").Cast<Match>().Select(m => m.Groups[1].Value));
         }
 
         [Test]

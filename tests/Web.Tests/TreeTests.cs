@@ -52,6 +52,8 @@ namespace Web.Tests
             long year = Convert.ToInt64(Data.AddCategory(top, "年度" + name, "").Rows[0]["ID"]);
             string page = Site.Text(LoggedIn().Get("/MisFrame/tree.aspx?ShowCat=" + year));
             StringAssert.Contains(Node(top, "档案" + name) + "<ul><li>" + Node(year, "年度" + name, " class=\"sel\"") + "</li></ul>", page);
+            // The dialogs under /File/ (284, 335, 336, 116) call subHide: it asks for the tree at its own path, not against their folder.
+            StringAssert.Contains("location.replace(location.pathname + \"?ShowCat=\" + PID);", page);
         }
 
         [Test]
