@@ -3,7 +3,7 @@ using NUnit.Framework;
 
 namespace Web.Tests
 {
-    /// <summary>093 Web/ValmenixWeb/CheckName.aspx?Name=, whether a name is still free; 096 Web/ActionPage.aspx, ActionType=ZMhuodong, the event signup that takes one.</summary>
+    /// <summary>093 Web/ValmenixWeb/CheckName.aspx?Name=, whether a name is still free; 096 Web/ActionPage.aspx, ActionType=ZMhuodong, the event signup that takes one, and the requests it files as pages of its templates (web/ActionModel).</summary>
     [TestFixture]
     public class CheckNameTests
     {
@@ -44,6 +44,49 @@ namespace Web.Tests
             var site = new Site();
             site.LoginAsAdmin();
             StringAssert.Contains("[技术支持]王五", Site.Text(site.Get("/File/Filelist.aspx?CID=" + folder)));
+        }
+
+        [Test]
+        public void FeedbackIsFiledAsItsTemplateFilledIn()
+        {
+            long folder = Convert.ToInt64(Data.AddCategory(0, "意见箱", "").Rows[0]["ID"]);
+            using var settings = Settings(folder);
+            var form = new System.Collections.Specialized.NameValueCollection {
+                { "ActionType", "Jianyiandfankui" }, { "textfield", "张三" }, { "radio", "男" }, { "textfield2", "甲&乙公司" }, { "textfield3", "制造" },
+                { "textfield4", "经理" }, { "textfield5", "010-1234" }, { "textfield6", "z@a.cn" }, { "textfield7", "北京路1号" }, { "textarea", "希望增加导出功能" } };
+            StringAssert.Contains("你的申请已提交！", Site.Text(new Site().Post("/Web/ActionPage.aspx", form)));
+            string filed = Filed(folder, "[意见反馈][IP:");
+            foreach (string value in new[] { "<td>张三</td>", "<td>男</td>", "甲&amp;乙公司", "<td>制造</td>", "<td>经理</td>", "010-1234", "z@a.cn", "北京路1号", "希望增加导出功能" })
+                StringAssert.Contains(value, filed);
+            StringAssert.DoesNotContain("{", filed);
+        }
+
+        [Test]
+        public void APurchaseIsFiledOnceItsFieldsAreThere()
+        {
+            long folder = Convert.ToInt64(Data.AddCategory(0, "销售箱", "").Rows[0]["ID"]);
+            using var settings = Settings(folder);
+            var form = new System.Collections.Specialized.NameValueCollection {
+                { "ActionType", "OnlineBuy" }, { "textfield", "王五" }, { "textfield2", "乙公司" }, { "select", "档案系统" }, { "textfield4", "" }, { "textfield5", "021-5678" } };
+            StringAssert.Contains("请填写好相关信息！", Site.Text(new Site().Post("/Web/ActionPage.aspx", form)));
+            form["textfield4"] = "3";
+            form.Add("textarea", "请尽快发货");
+            StringAssert.Contains("你的申请已提交！", Site.Text(new Site().Post("/Web/ActionPage.aspx", form)));
+            string filed = Filed(folder, "[在线购买]档案系统（3套）[IP:");
+            foreach (string value in new[] { "<td>王五</td>", "乙公司", "<td>档案系统</td>", "<td>3</td>", "021-5678", "请尽快发货" })
+                StringAssert.Contains(value, filed);
+        }
+
+        /// <summary>As the administrator: the one entry of the folder (its subject starting so), as its page gives it (the .htm body, kept in GB2312).</summary>
+        static string Filed(long folder, string subject)
+        {
+            var site = new Site();
+            site.LoginAsAdmin();
+            var entries = System.Text.RegularExpressions.Regex.Matches(Site.Text(site.Get("/File/Filelist.aspx?CID=" + folder)), "<b cid='(\\d+)'[^>]*>([^<]*)</b>");
+            Assert.AreEqual(1, entries.Count);
+            StringAssert.StartsWith(subject, entries[0].Groups[2].Value);
+            using (var r = site.Get("/File/readfile.aspx?CID=" + entries[0].Groups[1].Value))
+            using (var reader = new System.IO.StreamReader(r.GetResponseStream(), System.Text.Encoding.GetEncoding("gb2312"))) return reader.ReadToEnd();
         }
 
         /// <summary>The system parameters the page reads: the management database and its folders and users (the administrator).</summary>
