@@ -49,6 +49,8 @@ INSERT INTO SysPara (SysPara, SysValue, Description) VALUES ('DWhours', '8', '�
 -- until MisClientManage is turned on (269's settings).
 INSERT INTO Catalog (PID, Subject, Suffix, Author, FileDate) VALUES (0, '客户资料', '#Category', '系统管理员', getdate());
 INSERT INTO SysPara (SysPara, SysValue, Description) VALUES ('mireMexCMid', last_insert_rowid(), '客户资料');
+-- The portal's gazette (354 GazDefl, on the skin's page Gazette: web/Web/Portal/Gazette.xml names it, CatId 2): its issues, 第…期, go under it.
+INSERT INTO Catalog (ID, PID, Subject, Suffix, Author, FileDate) VALUES (2, 0, '期刊', '#Category', '系统管理员', getdate());
 -- The purposes and effects of use (049 PETotal; "其他" last: its text is asked for).
 INSERT INTO LPurpose (LPID, LPName) VALUES (1, '查阅资料'), (2, '工作参考'), (3, '编史修志'), (4, '其他');
 INSERT INTO LEffect (LEID, LEName) VALUES (1, '满意'), (2, '基本满意'), (3, '不满意'), (4, '其他');

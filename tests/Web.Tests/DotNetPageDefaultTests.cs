@@ -6,7 +6,7 @@ namespace Web.Tests
     /// <summary>
     /// 198 web/Default.aspx, the portal page, which 003's ASClass.Handler runs for web/NAME.ashx (PageName NAME): the
     /// skin of SysInitVal.ini's [ver] ProjectsName (Web/Skin.xml, web/Web/Portal) gives its template and places the
-    /// portal controls (103, 308, 347, 352, 365), which read the catalogue as the guest.
+    /// portal controls (103, 308, 347, 352, 365; 354 on the page Gazette), which read the catalogue as the guest.
     /// </summary>
     [TestFixture]
     public class DotNetPageDefaultTests
@@ -44,6 +44,18 @@ namespace Web.Tests
             StringAssert.Contains("_CatName\">门户" + name + "</span>", page);
             StringAssert.Contains("<a href='" + Site.Dir + "/web/Archiverad.ashx?MID=" + folder + "&CID=" + section + "&Url=' title='浏览更多' target='_self' >栏目" + name + "</a>", page);
             StringAssert.Contains("title='文章" + name + "'>文章" + name + "</a>", page);
+        }
+
+        [Test]
+        public void TheGazettePageGoesOnToTheNewestIssueAsTheGuest()
+        {
+            const long gazette = 2; // the folder 期刊 of a first start, that the skin's Gazette.xml names (CatId)
+            long older = Data.AddFile(gazette, "第1期", date: DateTime.Now.AddDays(-7)), newer = Data.AddFile(gazette, "第2期");
+            Data.AddFile(gazette, "目录", date: DateTime.Now.AddDays(1)); // not an issue: not 第…期
+            var guest = new Site();
+            string issue = Site.Follow("/web/Default.aspx", guest.Get("/web/Default.aspx?PageName=Gazette"));
+            Assert.AreEqual("/web/Archiverad.ashx?CID=" + newer + "&Mid=" + gazette, issue);
+            StringAssert.Contains("当前位置:\\期刊\\第2期</span>", Site.Text(guest.Get(issue)));
         }
 
         [Test]

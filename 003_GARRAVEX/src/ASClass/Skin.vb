@@ -126,8 +126,8 @@ Public Class Skin
 
     End Sub
     ''' <summary>
-    ''' Each child element names a public field or property in "key" and gives a string "value". The
-    ''' member must accept a String. If both a field and a property have that name, both are set.
+    ''' Each child element names a public field or property in "key" and gives its "value", converted
+    ''' to the member's type. If both a field and a property have that name, both are set.
     ''' </summary>
     Public Sub SetProperty(ByRef c2 As Control, ByRef XmlNodes As XmlNodeList)
         For Each Xml As XmlElement In XmlNodes
@@ -135,10 +135,10 @@ Public Class Skin
             Dim Property_ As PropertyInfo = c2.GetType.GetProperty(Xml.Attributes("key").InnerXml)
 
             If Not Field Is Nothing Then
-                Field.SetValue(c2, Xml.Attributes("value").InnerXml)
+                Field.SetValue(c2, Convert.ChangeType(Xml.Attributes("value").InnerXml, Field.FieldType))
             End If
             If Not Property_ Is Nothing Then
-                Property_.SetValue(c2, Xml.Attributes("value").InnerXml, Nothing)
+                Property_.SetValue(c2, Convert.ChangeType(Xml.Attributes("value").InnerXml, Property_.PropertyType), Nothing)
             End If
         Next
     End Sub

@@ -128,7 +128,7 @@ namespace SqlServerStandIn
         }
 
         /// <summary>
-        /// Cls_AllFind (Search_Super): the entries under @CID (all when 0) made from @T1 to @T2 whose
+        /// Cls_AllFind (Search_Super): the entries under @CID (all when 0) made from day @T1 through day @T2 (today's date: until now) whose
         /// subject is like @KeyX, its part before a condition (###, the program's SQL on the entry's columns, 126's), wrapped in % when it has none (with @OtherField also author, keywords, class number or description),
         /// folders when @CateGory is set and files when @Catalog is; after ",#$#" a condition on the entry's extra fields
         /// (OtherField's Name, Value: 033, 340, 043). Ordered as @StrOrder asks (opencategory), else newest first.
@@ -145,7 +145,7 @@ namespace SqlServerStandIn
             if (otherAt >= 0) condition += " and ID in (select CID from OtherField where " + keyX.Substring(otherAt + 4) + ")";
             string fields = c.Long("OtherField") != 0 ? "Subject || ' ' || ifnull(Author, '') || ' ' || ifnull(ZTC, '') || ' ' || ifnull(FLH, '') || ' ' || ifnull(Description, '')" : "Subject";
             c.Select((c.Long("CID") == 0 ? "with tree(ID) as (select ID from Catalog) " : ClTo_G.Tree) + "select " + (c.Long("XML") == -888 ? "ID, Suffix" : "*") + " from Catalog where ID in (select ID from tree) and ID <> @Node " +
-                     "and " + fields + " like @Key and CreateDate between @From and @To " +
+                     "and " + fields + " like @Key and date(CreateDate) between date(@From) and date(@To) " +
                      "and (case when ifnull(Suffix, '') like '#%' then @CateGory else @Catalog end) <> 0" + condition + ClTo_O.OrderBy(c, " order by CreateDate desc, ID desc"),
                      ("Node", c.Long("CID")), ("Key", key.Contains('%') ? key : "%" + key + "%"), ("From", DateOf(c.Str("T1"))), ("To", DateOf(c.Str("T2"))));
         }

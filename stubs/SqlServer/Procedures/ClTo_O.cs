@@ -31,12 +31,12 @@ namespace SqlServerStandIn
             }
         }
 
-        /// <summary>The order @StrOrder asks for ("column [asc|desc]", a column of Catalog), else <paramref name="fallback"/>.</summary>
+        /// <summary>The order @StrOrder asks for ("column [asc|desc]", a column of Catalog; ties by ID the same way), else <paramref name="fallback"/>.</summary>
         public static string OrderBy(ProcContext c, string fallback)
         {
             var m = System.Text.RegularExpressions.Regex.Match(c.Str("StrOrder") ?? "", @"^\s*(\w+)(\s+(asc|desc))?\s*$", System.Text.RegularExpressions.RegexOptions.IgnoreCase);
             if (!m.Success || c.Scalar("select name from pragma_table_info('Catalog') where name = @Column collate nocase", ("Column", m.Groups[1].Value)) is not string column) return fallback;
-            return " order by " + column + (m.Groups[3].Success ? " " + m.Groups[3].Value : "") + ", ID";
+            return " order by " + column + (m.Groups[3].Success ? " " + m.Groups[3].Value + ", ID " + m.Groups[3].Value : ", ID");
         }
     }
 }
