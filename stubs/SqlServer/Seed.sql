@@ -14,6 +14,8 @@ INSERT INTO Menu (No, Name, Kind, NeedRight) VALUES (1, '刷新', 'DB', 0), (45,
 -- The folder as the default pre-archive box (312; administrators), as the user's send box (351); a category's entries
 -- renumbered (335), an entry's archive number (336): by the write right on the node.
 INSERT INTO Menu (No, Name, Kind, AdminOnly, NeedRight) VALUES (39, '设为默认预归档箱', 'DB', 1, 0), (107, '设为默认发送箱', 'DB', 0, 0), (40, '自动排序', 'DB', 0, 256), (41, '修改档号', 'DB', 0, 256);
+-- The folder as the notice box (gAID, which 258's desktop and 106's 发布公告 read; administrators).
+INSERT INTO Menu (No, Name, Kind, AdminOnly, NeedRight) VALUES (38, '设为公告箱', 'DB', 1, 0);
 -- The main frame's own layout: the main frameset shown (MisAllCtrl), the optional home pages off.
 INSERT INTO SysPara (SysPara, SysValue, Description) VALUES
     ('MisAllCtrl', '1', '主框架'),

@@ -45,7 +45,7 @@
             ul.appendChild(li);
         }
         // 312 defarcprebox, 351 defsendbox: the folder CID becomes the default pre-archive box (STATE 39) or the
-        // user's send box (107), through 067's setstate.aspx.
+        // user's send box (107), through 067's setstate.aspx; the tree's item 38 makes it the notice box (gAID).
         function setState(SV, DB, CID, STATE) {
             var x = new XMLHttpRequest();
             x.open("GET", "../File/setstate.aspx?SV=" + encodeURIComponent(SV) + "&DB=" + encodeURIComponent(DB) + "&CID=" + CID + "&STATE=" + STATE, false);
@@ -106,6 +106,8 @@
             // 39 预归档箱 (312), 107 发送箱 (351), 40 自动排序 (335), 41 修改档号 (336): their dialogs on the node.
             var dialog = { 39: "../File/defarcprebox.aspx", 107: "../File/defsendbox.aspx", 40: "../File/autotier_sequence.aspx", 41: "../File/ArchiveNoUpdate.aspx" }[no];
             if (dialog) showModalDialog(dialog + "?CID=" + id, window, "dialogWidth:420px;dialogHeight:240px");
+            // 38 设为公告箱: no dialog, the folder becomes the notice box once confirmed.
+            if (no == 38 && confirm("设为公告箱?")) setState(sv, db, id, 38);
         }
     </script>
 </head>
