@@ -35,9 +35,9 @@ namespace PdfTest
             }
             else
             {
-                Login("http://www.thesiteyouwanttovisit/theloginpage.asp", "Action=&USERID=&Password=");  //毋须改动
+                Login(System.Configuration.ConfigurationManager.AppSettings["SiteUrl"] + "MisFrame/login.aspx", "Action=&USERID=&Password=");  //毋须改动
             }
-            string NET = getPage("http://www.thesiteyouwanttovisit/theloginpage.asp", "Action=&data=");//登录以后要获取的页面
+            string NET = getPage(System.Configuration.ConfigurationManager.AppSettings["SiteUrl"] + "MisFrame/login.aspx", "Action=&data=");//登录以后要获取的页面
             FileStream fs = new FileStream(Path.Combine(Path.GetTempPath(), "save.htm"), FileMode.Create); //保存成文件       
             StreamWriter sw = new StreamWriter(fs);
             sw.Write(NET);

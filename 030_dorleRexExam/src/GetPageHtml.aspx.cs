@@ -61,7 +61,7 @@ namespace dorleRex.Exam
             cc = new CookieContainer();
             #region 登录网站后进行cookie存储(登录成功将验证通过的COOKIE加入到了URLNow中)
             string UrlNow = UrlText.Text;
-            string entryUrl = "http://portal.example/frame/manage.aspx";
+            string entryUrl = System.Configuration.ConfigurationManager.AppSettings["SiteUrl"] + "MisFrame/manage.aspx";
             // 提交的地址1
             Response.Write(entryUrl);
             HttpWebRequest webrequest = (HttpWebRequest)WebRequest.Create(entryUrl);

@@ -2,16 +2,16 @@ using NUnit.Framework;
 
 namespace Web.Tests
 {
-    /// <summary>029 PdfTest/getHttpInfo.aspx, a test page: logs into a site named in its code and shows a page of it (saved in the temporary folder); that site can't be reached from here: it shows the exception instead.</summary>
+    /// <summary>029 PdfTest/getHttpInfo.aspx, a test page: posts to the login page of this site (the setting SiteUrl of Web.config) and shows the page it answers (saved in the temporary folder).</summary>
     [TestFixture]
     public class GetHttpInfoTests
     {
         [Test]
-        public void ShowsWhyThePageCouldNotBeHad()
+        public void ShowsTheLoginPageOfThisSite()
         {
             var site = new Site();
             site.LoginAsAdmin();
-            StringAssert.IsMatch("^System\\.\\w+Exception", Site.Text(site.Get("/PdfTest/getHttpInfo.aspx")));
+            StringAssert.Contains("<title>用户登录</title>", Site.Text(site.Get("/PdfTest/getHttpInfo.aspx")));
         }
     }
 }

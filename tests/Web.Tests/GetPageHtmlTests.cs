@@ -3,7 +3,7 @@ using NUnit.Framework;
 
 namespace Web.Tests
 {
-    /// <summary>030 Exam/GetPageHtml.aspx, a test page: the HTML of the address typed (here a page of this site), or its text without tags; only http(s).</summary>
+    /// <summary>030 Exam/GetPageHtml.aspx, a test page: the HTML of the address typed (here a page of this site), or its text without tags; only http(s). Its WebClient button first asks this site's main frame (the setting SiteUrl).</summary>
     [TestFixture]
     public class GetPageHtmlTests
     {
@@ -18,6 +18,21 @@ namespace Web.Tests
             StringAssert.DoesNotContain("&lt;html", Site.Text(site.PostBack(path, page, "GetText", "GetText", url)));
             var ftp = new NameValueCollection { { "UrlText", "ftp://127.0.0.1/x" } };
             StringAssert.Contains("Only http and https addresses are supported.", Site.Text(site.PostBack(path, page, "GetText", "GetText", ftp)));
+        }
+
+        [Test]
+        public void TheWebClientButtonFirstAsksThisSitesMainFrame()
+        {
+            var site = new Site();
+            site.LoginAsAdmin();
+            string path = "/Exam/GetPageHtml.aspx";
+            var url = new NameValueCollection { { "UrlText", Site.Root + "/MisFrame/err.aspx" } };
+            string answer = Site.Text(site.PostBack(path, Site.Text(site.Get(path)), "WebClientButton", "WebClient", url));
+            StringAssert.StartsWith(Site.Root + "/MisFrame/manage.aspx", answer);
+            StringAssert.Contains("&lt;html", answer);
+            // Clicked again, the form sends back the HTML the box shows.
+            url.Add("ContentHtml", "<html><body>err</body></html>");
+            StringAssert.Contains("&lt;html", Site.Text(site.PostBack(path, answer, "WebRequestButton", "WebRequest", url)));
         }
     }
 }

@@ -1,4 +1,4 @@
-<%@ Page Language="C#" AutoEventWireup="false" Inherits="dorleRex.Exam.GetPageHtml" %>
+<%@ Page Language="C#" AutoEventWireup="false" ValidateRequest="false" Inherits="dorleRex.Exam.GetPageHtml" %>
 <html><body><form id="aspNetBuffer" runat="server">
 <asp:TextBox ID="UrlText" runat="server" Columns="60" />
 <asp:Button ID="WebClientButton" runat="server" Text="WebClient" OnClick="WebClientButton_Click1" />
