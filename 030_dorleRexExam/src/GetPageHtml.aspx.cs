@@ -76,6 +76,7 @@ namespace dorleRex.Exam
             StreamReader sReader = new StreamReader(StreamRes, EncodingRes);
             //读取响应
             string webpagecontent = sReader.ReadToEnd();
+            webResponse.Close(); // its connection back to the pool: left open, the next click waited for it
             // 保存Cookie
             cookies = cc.GetCookies(new Uri(Request.Url.AbsoluteUri));
             #endregion

@@ -30,9 +30,9 @@ namespace Web.Tests
             string answer = Site.Text(site.PostBack(path, Site.Text(site.Get(path)), "WebClientButton", "WebClient", url));
             StringAssert.StartsWith(Site.Root + "/MisFrame/manage.aspx", answer);
             StringAssert.Contains("&lt;html", answer);
-            // Clicked again, the form sends back the HTML the box shows.
+            // Clicked again, the form sends back the HTML the box shows; the first click's connections are free again.
             url.Add("ContentHtml", "<html><body>err</body></html>");
-            StringAssert.Contains("&lt;html", Site.Text(site.PostBack(path, answer, "WebRequestButton", "WebRequest", url)));
+            StringAssert.Contains("&lt;html", Site.Text(site.PostBack(path, answer, "WebClientButton", "WebClient", url)));
         }
     }
 }
