@@ -14,6 +14,8 @@ INSERT INTO Menu (No, Name, Kind, NeedRight) VALUES (1, '刷新', 'DB', 0), (45,
 -- The folder as the default pre-archive box (312; administrators), as the user's send box (351); a category's entries
 -- renumbered (335), an entry's archive number (336): by the write right on the node.
 INSERT INTO Menu (No, Name, Kind, AdminOnly, NeedRight) VALUES (39, '设为默认预归档箱', 'DB', 1, 0), (107, '设为默认发送箱', 'DB', 0, 0), (40, '自动排序', 'DB', 0, 256), (41, '修改档号', 'DB', 0, 256);
+-- The folder as the notice box (gAID, which 258's desktop and 106's 发布公告 read; administrators).
+INSERT INTO Menu (No, Name, Kind, AdminOnly, NeedRight) VALUES (38, '设为公告箱', 'DB', 1, 0);
 -- The main frame's own layout: the main frameset shown (MisAllCtrl), the optional home pages off.
 INSERT INTO SysPara (SysPara, SysValue, Description) VALUES
     ('MisAllCtrl', '1', '主框架'),
@@ -49,6 +51,8 @@ INSERT INTO SysPara (SysPara, SysValue, Description) VALUES ('DWhours', '8', '�
 -- until MisClientManage is turned on (269's settings).
 INSERT INTO Catalog (PID, Subject, Suffix, Author, FileDate) VALUES (0, '客户资料', '#Category', '系统管理员', getdate());
 INSERT INTO SysPara (SysPara, SysValue, Description) VALUES ('mireMexCMid', last_insert_rowid(), '客户资料');
+-- The portal's gazette (354 GazDefl, on the skin's page Gazette: web/Web/Portal/Gazette.xml names it, CatId 2): its issues, 第…期, go under it.
+INSERT INTO Catalog (ID, PID, Subject, Suffix, Author, FileDate) VALUES (2, 0, '期刊', '#Category', '系统管理员', getdate());
 -- The purposes and effects of use (049 PETotal; "其他" last: its text is asked for).
 INSERT INTO LPurpose (LPID, LPName) VALUES (1, '查阅资料'), (2, '工作参考'), (3, '编史修志'), (4, '其他');
 INSERT INTO LEffect (LEID, LEName) VALUES (1, '满意'), (2, '基本满意'), (3, '不满意'), (4, '其他');
