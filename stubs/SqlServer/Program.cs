@@ -14,13 +14,16 @@ namespace SqlServerStandIn
 {
     static class Program
     {
+        /// <summary>The port listened on (getservers knows this server by it).</summary>
+        public static int Port;
+
         static int Main(string[] args)
         {
             Encoding.RegisterProvider(CodePagesEncodingProvider.Instance);
             string settings = args.Length > 0 ? args[0] : "stubs/SqlServer/appsettings.json";
             if (!File.Exists(settings)) settings = Path.Combine(AppContext.BaseDirectory, "appsettings.json");
             var json = JsonDocument.Parse(File.ReadAllText(settings), new JsonDocumentOptions { CommentHandling = JsonCommentHandling.Skip }).RootElement;
-            int port = json.GetProperty("Port").GetInt32();
+            int port = Port = json.GetProperty("Port").GetInt32();
             string folder = args.Length > 1 ? Path.GetFullPath(args[1]) : Path.GetFullPath(Path.Combine(Path.GetDirectoryName(Path.GetFullPath(settings)), json.GetProperty("DataFolder").GetString()));
             var store = new Store(folder);
             foreach (var db in json.GetProperty("Databases").EnumerateArray()) store.Prepare(db.GetString());

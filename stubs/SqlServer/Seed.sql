@@ -25,8 +25,9 @@ INSERT INTO SysPara (SysPara, SysValue, Description) VALUES
     ('MisClientManage', '0', '客户管理'),
     ('MisInfoSearch', '0', '信息检索'),
     ('gLPETotal', '0', '登录评价');
--- The secret levels and retention periods that entries take and the search forms offer.
-INSERT INTO Mj (MjID, Name) VALUES (0, '公开'), (1, '内部'), (2, '秘密'), (3, '机密'), (4, '绝密');
+-- The secret levels and retention periods that entries take and the search forms offer; 5 the level of a new file given none
+-- (003's and 002's AddFile, 118, 200, VeldeLix), the last that 106, 143 and 323 offer first.
+INSERT INTO Mj (MjID, Name) VALUES (0, '公开'), (1, '内部'), (2, '秘密'), (3, '机密'), (4, '绝密'), (5, '普通');
 INSERT INTO BGQX (ID, BGQX) VALUES (1, '永久'), (2, '长期'), (3, '短期');
 -- The states and urgencies that the property cards offer; state 3 is a new entry's (086's card page, 003's AddFile).
 INSERT INTO State (ID, StateName) VALUES (0, '正常'), (1, '提交'), (2, '审批'), (3, '新建');
@@ -52,3 +53,7 @@ INSERT INTO SysPara (SysPara, SysValue, Description) VALUES ('mireMexCMid', last
 -- The purposes and effects of use (049 PETotal; "其他" last: its text is asked for).
 INSERT INTO LPurpose (LPID, LPName) VALUES (1, '查阅资料'), (2, '工作参考'), (3, '编史修志'), (4, '其他');
 INSERT INTO LEffect (LEID, LEName) VALUES (1, '满意'), (2, '基本满意'), (3, '不满意'), (4, '其他');
+-- The template folders, found by their suffix (GetExec): body texts (070 套用模板), extra fields (214), report formats (141);
+-- named as 281 names their kinds.
+INSERT INTO Catalog (PID, Subject, Suffix, Author, FileDate) VALUES (0, '正文模板', '#FileTpls', '系统管理员', getdate()),
+    (0, '附加属性模板', '#OtherFieldTpls', '系统管理员', getdate()), (0, '打印格式模板', '#RptTpls', '系统管理员', getdate());

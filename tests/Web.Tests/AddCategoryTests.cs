@@ -47,6 +47,9 @@ namespace Web.Tests
             Assert.Greater(second, first);
         }
 
+        /// <summary>A new category under the top, added through the dialog; gives its ID.</summary>
+        internal static long Category(Site site) { return NewId(Add(site, 0, "Category", "类" + Guid.NewGuid().ToString("N").Substring(0, 6))); }
+
         static string Dialog(long pid, string suf) { return "/File/mireMexAddCategory.aspx?PID=" + pid + "&suf=" + suf; }
 
         /// <summary>Opens the dialog under <paramref name="pid"/> and saves it with its kind's radio and the name given, as its button does.</summary>

@@ -35,6 +35,18 @@ namespace Web.Tests
         }
 
         [Test]
+        public void AServerWithoutADescriptionIsShownByItsNameAndOneNotAddedIsNone()
+        {
+            var site = new Site();
+            site.LoginAsAdmin();
+            string name = "SV" + System.Guid.NewGuid().ToString("N").Substring(0, 6), other = "SV" + System.Guid.NewGuid().ToString("N").Substring(0, 6);
+            string page = Site.Text(site.Get("/MisFrame/addserver.aspx"));
+            site.PostBack("/MisFrame/addserver.aspx", page, "Submit1", "确定", new NameValueCollection { { "ServerN", name }, { "Description", "" } }).Close();
+            StringAssert.Contains("整个网络 \\ " + name + "</td>", Site.Text(site.Get("/MisFrame/AddDatabase.aspx?SV=" + name)));
+            StringAssert.DoesNotContain("\\ " + other, Site.Text(site.Get("/MisFrame/AddDatabase.aspx?SV=" + other)));
+        }
+
+        [Test]
         public void ADatabaseOfTheServerIsAddedWithItsDescription()
         {
             var site = new Site();

@@ -37,6 +37,7 @@ namespace Web.Tests
                 StringAssert.Contains("会议" + name, notices);
                 string notice = Regex.Match(notices, "CID=(\\d+)' target='_blank' title='通知" + name + "'").Groups[1].Value;
                 Assert.AreEqual("附件", Site.Text(site.Get("/File/Download.aspx?CID=" + notice + "&Sequence=0")));
+                StringAssert.EndsWith("通知" + name + ".txt", ExchangeZWTests.FileName(site, long.Parse(notice)));
             }
         }
 

@@ -32,6 +32,19 @@ namespace Web.Tests
             Assert.AreEqual("<Script>parent.refreshPgee();</Script>", Upload(site, "TypeX=Mail&ItemID=" + mail + "&BatchX=1", "附件", "c.doc", new byte[] { 9, 9 }));
         }
 
+        [Test]
+        public void AFileWithAnEmptyAttachmentIsListedInItsFolder()
+        {
+            var site = new Site();
+            site.LoginAsAdmin();
+            long folder = AddCategoryTests.Category(site), file = UpdatafileTests.Upload(site, folder, "报告.txt", new byte[] { 65 });
+            Assert.AreEqual("<Script>parent.refreshPgee();</Script>", Upload(site, "TypeX=File&ItemID=" + file, "空附件", "empty.txt", new byte[0]));
+            // 027's list of the folder links the file's attachments (size 0).
+            HttpWebResponse list = site.Get("/File/FileList.aspx?SV=127.0.0.1%2c1433&DB=quatatix&CID=" + folder);
+            Assert.AreEqual(HttpStatusCode.OK, list.StatusCode);
+            StringAssert.Contains("附件:", Site.Text(list));
+        }
+
         /// <summary>As the card pages open it (../file/Append_Attach.aspx), on to the page with its UploadID, then the form with the file.</summary>
         static string Upload(Site site, string query, string subject, string name, byte[] content)
         {

@@ -13,7 +13,7 @@ namespace Web.Tests
         {
             string path = "/Client_Management/CMAddCmCat.aspx?CID=" + folder;
             string page = Site.Text(site.Get(path));
-            var fields = new NameValueCollection { { "Subject", subject }, { "Author", "张三" }, { "ZTC", "13800000001" }, { "FLH", "F1" }, { "GeogId", "北京" }, { "Tag", "" }, { "Des", "" } };
+            var fields = new NameValueCollection { { "Subject", subject }, { "Author", "张三" }, { "ZTC", "13800000001" }, { "FLH", "F1" }, { "GeogId", "北京" }, { "Tag", "重点客户" }, { "Des", "" } };
             return Site.Text(site.PostBack(path, page, "__EVENTTARGET", "ImageButton1", fields));
         }
 
@@ -26,6 +26,7 @@ namespace Web.Tests
             long client = Convert.ToInt64(Regex.Match(Add(site, folder, "壬公司"), "returnValue=(\\d+);").Groups[1].Value);
             var row = Data.Entry(client);
             Assert.AreEqual("mireMexCM", row["GDBH"]);
+            Assert.AreEqual("重点客户", row["Tag"]); // 主题词
             Assert.AreEqual("13800000001", row["ZTC"]);
             Assert.AreEqual(folder, Convert.ToInt64(row["PID"]));
         }

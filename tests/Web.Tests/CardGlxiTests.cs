@@ -20,5 +20,17 @@ namespace Web.Tests
             StringAssert.Contains(">批复.htm</a>", page);
             StringAssert.DoesNotContain(">请示.htm</a>", page);
         }
+
+        [Test]
+        public void EntriesRelatedToNothingListNone()
+        {
+            var site = new Site();
+            site.LoginAsAdmin();
+            long category = AddCategoryTests.Category(site);
+            long first = PropertyTestTests.NewEntry(site, category, out _), second = PropertyTestTests.NewEntry(site, category, out _);
+            CardTjbTests.Save(site, first, "请示", 0);
+            CardTjbTests.Save(site, second, "批复", 0);
+            StringAssert.DoesNotContain("|0&#39;", Site.Text(site.Get("/Property/Card_GLXi.aspx?CID=" + first)));
+        }
     }
 }

@@ -29,6 +29,21 @@ namespace Web.Tests
         }
 
         [Test]
+        public void APunchFromAnotherMachineThanTheRegisteredOneIsRefused()
+        {
+            Site site = Attendance.NewUser(out int uid);
+            Attendance.Plan(uid, DateTime.Today, DateTime.Today.AddDays(1).AddSeconds(-1));
+            var admin = new Site();
+            admin.LoginAsAdmin();
+            UserInfoTests.Save(admin, uid, "2020-03-01", "0", ""); // his machine AA-BB
+            StringAssert.StartsWith("<script>alert('打卡失败');", Attendance.Punch(site, 1, "AA-BB-CC-DD-EE-FF"));
+            StringAssert.Contains("<td>未打卡,未打卡</td>", Attendance.Day(site));
+            // The browser's WMI writes the address with colons.
+            Assert.AreEqual("<script>window.location='CheckinMain.aspx?XUID=" + uid + "';</script>", Attendance.Punch(site, 1, "aa:bb"));
+            StringAssert.Contains("<td>迟到,未打卡</td>", Attendance.Day(site));
+        }
+
+        [Test]
         public void OnADayWithoutAPlanThePunchFails()
         {
             Site site = Attendance.NewUser(out int uid);

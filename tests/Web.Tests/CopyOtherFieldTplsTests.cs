@@ -1,7 +1,5 @@
 using System;
-using System.Data.SqlClient;
 using NUnit.Framework;
-using ZaltaTro;
 
 namespace Web.Tests
 {
@@ -14,7 +12,7 @@ namespace Web.Tests
         {
             var site = new Site();
             site.LoginAsAdmin();
-            long templates = TemplatesFolder();
+            long templates = Data.Templates("#OtherFieldTpls");
             string name = "模板" + Guid.NewGuid().ToString("N").Substring(0, 6);
             Data.AddCategory(templates, name + "甲", null);
             Data.AddCategory(templates, name + "乙", null);
@@ -22,19 +20,6 @@ namespace Web.Tests
             StringAssert.Contains(">" + name + "甲</option>", page);
             StringAssert.Contains(">" + name + "乙</option>", page);
             StringAssert.DoesNotContain("disabled", page);
-        }
-
-        /// <summary>The first folder of extra-field templates (the one the dialog lists), made when there is none.</summary>
-        static long TemplatesFolder()
-        {
-            var exec = new ClTo_E.Cls_ExecFunc { OperationUid = Data.Admin, Password = Data.Hash("admin"), XType = "#OtherFieldTpls" };
-            using (var cn = new SqlConnection("Data Source=127.0.0.1,1433;uid=sa;pwd=sa;Initial Catalog=quatatix"))
-            {
-                cn.Open();
-                var rows = exec.ExecFunc(cn).Rows;
-                if (rows.Count > 0) return Convert.ToInt64(rows[0]["ID"]);
-            }
-            return Convert.ToInt64(Data.AddCategory(0, "附加属性模板", null, suffix: "#OtherFieldTpls").Rows[0]["ID"]);
         }
     }
 }

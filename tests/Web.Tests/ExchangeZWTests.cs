@@ -2,6 +2,7 @@ using System;
 using System.Collections.Specialized;
 using System.IO;
 using System.Net;
+using System.Web;
 using NUnit.Framework;
 
 namespace Web.Tests
@@ -24,6 +25,8 @@ namespace Web.Tests
             StringAssert.Contains("window.returnValue=" + first + ";", Upload(site, "TypeX=Files_Ext&ItemID=" + first + "&SequenceX=0", "a.doc", body, "(文件正文)"));
             StringAssert.Contains("window.returnValue=" + second + ";", Upload(site, "TypeX=Files_Ext&ItemID=" + second + "&SequenceX=1", "b.txt", attachment, "(文件附件, 顺序:1)"));
             CollectionAssert.AreEqual(body, Download(site, first, 0));
+            // The body is of the new file's type.
+            StringAssert.EndsWith(".doc", FileName(site, first));
             CollectionAssert.AreEqual(attachment, Download(site, second, 1));
         }
 
@@ -57,6 +60,12 @@ namespace Web.Tests
             string page = Site.Text(site.Get(path));
             StringAssert.Contains(typeName, page);
             return Site.Text(site.PostFile(path, page, "File1", name, content, new NameValueCollection { { "__EVENTTARGET", "Button1" }, { "__EVENTARGUMENT", "Click" } }));
+        }
+
+        /// <summary>The name the download of entry <paramref name="id"/>'s body gives (its subject and type).</summary>
+        internal static string FileName(Site site, long id)
+        {
+            using (var response = site.Get("/File/Download.aspx?CID=" + id + "&Sequence=0")) return HttpUtility.UrlDecode(response.Headers["Content-Disposition"]);
         }
 
         static byte[] Download(Site site, long id, int sequence)

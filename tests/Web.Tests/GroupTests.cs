@@ -29,6 +29,9 @@ namespace Web.Tests
             StringAssert.IsMatch("序乙" + group + ".*序丙" + group + ".*序甲" + group, Members(site, group));
             site.Ajax("UserManager_Group,Web", "DelMembers", "[" + group + "," + c + "]");
             StringAssert.DoesNotContain("序丙", Members(site, group));
+            // The right tree's 未加入组的用户 (-1) is no user: not taken as a member.
+            site.Ajax("UserManager_Group,Web", "AddMembers", "[" + group + "," + group + ",-1,\"\"]");
+            Assert.AreEqual(0, Convert.ToInt64(ProImageTests.Sql("select count(*) from GroupMembers where GroupUID = " + group + " and MemberUID = -1")));
         }
     }
 }

@@ -56,6 +56,17 @@ namespace Web.Tests
             StringAssert.DoesNotContain("来信 " + key, Dates(site, "all", "2000-01-01", "2000-02-01"));
         }
 
+        [Test]
+        public void ALetterUploadedTodayIsInTheFirstView()
+        {
+            var site = new Site();
+            site.LoginAsAdmin();
+            string subject = "来信" + Guid.NewGuid().ToString("N").Substring(0, 8);
+            long letter = UpdatafileTests.Upload(site, AddCategoryTests.Category(site), subject + ".txt", new byte[] { 65 });
+            // Its dates are a month ago to today (the day alone: to its end).
+            StringAssert.Contains("cid=" + letter + "\" target=\"_blank\">" + subject + "</a>", Site.Text(site.Get(Page + "all")));
+        }
+
         /// <summary>The page of leader (all: every letter) after its dates are set and 首页 is clicked.</summary>
         static string Dates(Site site, string leader, string from, string to)
         {

@@ -123,6 +123,20 @@ namespace Web.Tests
             return group;
         }
 
+        /// <summary>The template folder of that suffix (#FileTpls, #OtherFieldTpls, #RptTpls) that a new database holds, as the pages find it.</summary>
+        public static long Templates(string suffix)
+        {
+            var exec = new ZaltaTro.ClTo_E.Cls_ExecFunc { OperationUid = Admin, Password = Hash("admin"), XType = suffix };
+            return Convert.ToInt64(With(cn => exec.ExecFunc(cn)).Rows[0]["ID"]);
+        }
+
+        /// <summary>User <paramref name="uid"/>'s registration details as GetRegUserInfo gives them to the administrator.</summary>
+        public static DataRow RegUser(int uid)
+        {
+            var reg = new Cls_GetRegUser { OperationUid = Admin, Password = Hash("admin"), UID = uid };
+            return With(cn => reg.GetRegUser(ref cn)).Rows[0];
+        }
+
         public static long BoxOf(int uid, string password)
         {
             var reg = new Cls_GetRegUser { OperationUid = uid, Password = Hash(password), UID = uid };

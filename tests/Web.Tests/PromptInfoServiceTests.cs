@@ -19,7 +19,8 @@ namespace Web.Tests
             var site = new Site();
             site.LoginAsAdmin();
             int uid = Data.Register("pw", out string name);
-            long file = Data.AddFile(0, "提醒详情");
+            // A file uploaded (325) takes the level of a file given none, which the page names.
+            long file = UpdatafileTests.Upload(site, AddCategoryTests.Category(site), "提醒详情.txt", new byte[] { 65 });
             string set = "/PromptInfo/PromptInfoSet.aspx?CID=" + file;
             var fields = new NameValueCollection { { "TextArea1", "用户" + name + "#" }, { "TXZQ", "9" }, { "StDate", DateTime.Now.ToString("yyyy-MM-dd") }, { "StTime", "0:00" },
                                                    { "EndDate", DateTime.Now.AddDays(30).ToString("yyyy-MM-dd") }, { "EndTime", "18:00" }, { "Des", "归还档案" } };
@@ -34,6 +35,7 @@ namespace Web.Tests
                 string path = "/PromptInfo/" + HttpUtility.HtmlDecode(Regex.Match(Site.Text(user.Get(desktop)), "href='../PromptInfo/(PromptInfoService\\.aspx\\?[^']*CID=" + file + "&[^']*)'").Groups[1].Value);
                 string page = Site.Text(user.Get(path));
                 StringAssert.Contains("仅提醒一次", page);
+                StringAssert.Contains("<span id=\"MiJi\">普通</span>", page);
                 StringAssert.Contains("归还档案</textarea>", page);
                 StringAssert.Contains("window.close()", Site.Text(user.PostBack(path, page, "Button1", "确定", new NameValueCollection { { "Select1", "3" } })));
                 StringAssert.DoesNotContain("CID=" + file + "&", Site.Text(user.Get(desktop)));

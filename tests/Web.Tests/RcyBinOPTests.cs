@@ -26,6 +26,9 @@ namespace Web.Tests
             // Not a bin: the procedure refuses, what the folder holds stays.
             Site.Text(site.Get("/File/RcyBinOP.aspx?ACT=Clear&CIDS=" + folder));
             Assert.AreEqual("乙", FileEditTests.Subjects(folder));
+            // Not in the bin: restoring leaves it where it is.
+            Assert.AreEqual("1", Site.Text(site.Get("/File/RcyBinOP.aspx?ACT=Restore&CIDS=" + second)));
+            Assert.AreEqual("乙", FileEditTests.Subjects(folder));
         }
     }
 }

@@ -21,6 +21,12 @@ namespace Web.Tests
             StringAssert.Contains("action=show&r=" + mid, Site.Text(site.PostBack(path, Site.Text(site.Get(path)), "__EVENTTARGET", "Button1", fields)));
             StringAssert.Contains("红色", Site.Text(site.Get("/ChatNew/roomstyle_view.aspx?action=show&r=" + mid)));
             StringAssert.Contains("font-family:黑体", Site.Text(site.Get("/ChatNew/Chat.aspx?r=" + mid + "&u=10001")).Replace(" ", ""));
+            // 修改 (upd) shows the room's style and 保存 makes the one changed the room's.
+            string upd = "/ChatNew/roomstyle_view.aspx?action=upd&r=" + mid;
+            fields["hid0"] = "隶书";
+            site.PostBack(upd, Site.Text(site.Get(upd)), "__EVENTTARGET", "Button1", fields).Close();
+            StringAssert.Contains("value=\"隶书\"", Site.Text(site.Get(upd)));
+            StringAssert.Contains("font-family:隶书", Site.Text(site.Get("/ChatNew/Chat.aspx?r=" + mid + "&u=10001")).Replace(" ", ""));
             fields["stylename"] = "";
             StringAssert.Contains("请检查必填项的录入完整性", Site.Text(site.PostBack(path, Site.Text(site.Get(path)), "__EVENTTARGET", "Button1", fields)));
         }

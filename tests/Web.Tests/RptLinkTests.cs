@@ -14,8 +14,7 @@ namespace Web.Tests
         {
             var site = new Site();
             site.LoginAsAdmin();
-            long tpls = Convert.ToInt64(Data.AddCategory(0, "报表模板", "", suffix: "#RptTpls").Rows[0]["ID"]);
-            long tpl = Convert.ToInt64(Data.AddCategory(tpls, "借阅表", "", suffix: "#Tpls").Rows[0]["ID"]);
+            long tpl = Convert.ToInt64(Data.AddCategory(Data.Templates("#RptTpls"), "借阅表", "", suffix: "#Tpls").Rows[0]["ID"]);
             long cid = Convert.ToInt64(Data.AddCategory(0, "报表" + Guid.NewGuid().ToString("N").Substring(0, 6), "").Rows[0]["ID"]);
             long child = Convert.ToInt64(Data.AddCategory(cid, "下级", "").Rows[0]["ID"]);
             string path = "/File/RptLink.aspx?CID=" + cid;

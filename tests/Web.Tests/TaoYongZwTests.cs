@@ -16,12 +16,12 @@ namespace Web.Tests
         {
             var site = new Site();
             site.LoginAsAdmin();
-            long tpls = Convert.ToInt64(Data.AddCategory(0, "正文模板", null, suffix: "#FileTpls").Rows[0]["ID"]);
+            long tpls = Data.Templates("#FileTpls");
             long one = Template(tpls, "<p>通知</p>"), two = Template(tpls, "<p>请示</p>");
             long file = Data.AddFile(Convert.ToInt64(Data.AddCategory(0, "公文", null).Rows[0]["ID"]), "公文");
             StringAssert.Contains("onclick=\"fTymb()\" href=\"#\">套用模板</a>", Site.Text(site.Get("/Property/mireMexCards.aspx?ItemID=" + file)));
             string path = "/Property/TaoYongZW.aspx?CID=" + file, page = Site.Text(site.Get(path));
-            StringAssert.Contains("src=\"Card_OT.aspx?Card=zwmb&amp;CID=", page);
+            StringAssert.Contains("src=\"Card_OT.aspx?Card=zwmb&amp;CID=" + tpls + "\"", page);
             Assert.AreEqual("<Script>parent.returnValue=1;parent.closeWin()</Script>", Apply(site, path, page, one).Substring(0, 55));
             Assert.AreEqual("<p>通知</p>", Body(site, file));
             Apply(site, path, page, two);

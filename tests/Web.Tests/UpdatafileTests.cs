@@ -24,6 +24,14 @@ namespace Web.Tests
             Assert.AreEqual("报告:.txt:3,表:.xls:1", ProImageTests.Sql("select group_concat(Subject || ':' || Suffix || ':' || length(f.ConTent)) from (select * from Catalog where PID = " + folder + " order by ID) k join Files f on f.ID = k.ID"));
         }
 
+        /// <summary>Uploads one file into the folder through the dialog, as the tree's 上传文件 opens it; gives the new entry's ID.</summary>
+        internal static long Upload(Site site, long folder, string name, byte[] content)
+        {
+            string path = Site.Follow("/File/updatafile.aspx?CID=" + folder, site.Get("/File/updatafile.aspx?CID=" + folder));
+            StringAssert.Contains("parent.closeWin();", Upload(site, path, Site.Text(site.Get(path)), "File1", name, content));
+            return Convert.ToInt64(ProImageTests.Sql("select max(ID) from Catalog where PID = " + folder));
+        }
+
         /// <summary>上传: the button's postback (its argument Click) with one file.</summary>
         static string Upload(Site site, string path, string page, string box, string name, byte[] content)
         {

@@ -8,7 +8,7 @@ namespace Web.Tests
     [TestFixture]
     public class UserInfoTests
     {
-        static string Save(Site site, int uid, string date, string userType, string group)
+        internal static string Save(Site site, int uid, string date, string userType, string group)
         {
             string path = "/QKSystem/UserInfo.aspx?XUID=" + uid;
             return Site.Text(site.PostBack(path, Site.Text(site.Get(path)), "Button1", "保存", new NameValueCollection {

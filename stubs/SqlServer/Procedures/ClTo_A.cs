@@ -25,8 +25,8 @@ namespace SqlServerStandIn
         /// Cls_AddRegUser (a registration, with no operator): adds user @UserName with his details; @Pslwd
         /// is the password hash, then ",#$#" and a tag and ",###" and the version. The tag mireMexUser
         /// also makes the user's info box (GDBH mireMexUser, Owner the user) under folder @CateGoryID (0:
-        /// the top). Gives the new user's row. A login name that is taken is an error. Of the details,
-        /// those the Users table keeps are stored.
+        /// the top). Gives the new user's row. A login name that is taken is an error. The details are stored, each
+        /// in its Users column.
         /// </summary>
         [Proc("RegUser")]
         static void RegUser(ProcContext c)
@@ -36,8 +36,8 @@ namespace SqlServerStandIn
             int tagAt = pslwd.IndexOf(",#$#", System.StringComparison.Ordinal);
             string hash = ProcContext.PasswordPart(tagAt < 0 ? pslwd : pslwd.Substring(0, tagAt));
             string tag = tagAt < 0 ? "" : ProcContext.PasswordPart(pslwd.Substring(tagAt + 4));
-            c.Exec("insert into Users (Name, CName, Pslwd, Email, xingbie, GZDW, SZBM, DRZW, DWDZ, YDDH, Description) " +
-                   "values (@UserName, @UserCName, @Hash, @Email, @XingBie, @GZDW, @SZBM, @DRZW, @DWDZ, @YDDH, @Description)", ("Hash", hash));
+            c.Exec("insert into Users (Name, CName, Pslwd, Email, xingbie, GZDW, SZBM, DRZW, DWDZ, YDDH, Description, SFZ, BGDH, JTDH, DWYB, JTDZ, JTYB, BirthDay, Tel, Address, Zip) " +
+                   "values (@UserName, @UserCName, @Hash, @Email, @XingBie, @GZDW, @SZBM, @DRZW, @DWDZ, @YDDH, @Description, @SFZ, @BGDH, @JTDH, @DWYB, @JTDZ, @JTYB, @BirthDay, @Tel, @Address, @Zip)", ("Hash", hash));
             long uid = c.LastId();
             if (tag == "mireMexUser")
                 c.Exec("insert into Catalog (PID, Subject, Suffix, GDBH, Owner, Author, FileDate, Mode) values (@CateGoryID, ifnull(@UserCName, @UserName), '#Category', 'mireMexUser', @New, ifnull(@UserCName, @UserName), getdate(), " +
@@ -49,7 +49,7 @@ namespace SqlServerStandIn
         /// Cls_AddCategory, @Operation 新建类型: a new folder @CategoryName (Suffix @Categorysuffix) under
         /// @ToID (NULL: the top), made by the operator. @CategoryTag "mireMexUser,name" makes it that
         /// user's info box (GDBH mireMexUser, Owner the user) when he has none yet, else a plain folder;
-        /// another tag becomes its GDBH. Gives the new entry's row (ID ...).
+        /// another mark of the program's (mireMex...) becomes its GDBH, any other tag (227's 主题词) its Tag. Gives the new entry's row (ID ...).
         /// </summary>
         [Proc("addcategory")]
         static void AddCategory(ProcContext c)
@@ -57,16 +57,17 @@ namespace SqlServerStandIn
             c.CheckUser();
             if (c.Str("Operation") != "新建类型") throw c.Raise("addcategory: unknown @Operation " + c.Str("Operation"));
             string tag = c.Str("CategoryTag") ?? "";
-            object gdbh = tag == "" ? null : tag, owner = c.Long("OperationUid");
+            bool mark = tag.StartsWith("mireMex", System.StringComparison.Ordinal);
+            object gdbh = mark ? tag : null, owner = c.Long("OperationUid");
             if (tag.StartsWith("mireMexUser,", System.StringComparison.Ordinal))
             {
                 gdbh = null;
                 var user = c.Scalar("select UID from Users where Name = @Who and IsMember = 0 and not exists (select 1 from Catalog where GDBH = 'mireMexUser' and Owner = Users.UID)", ("Who", tag.Substring(12)));
                 if (user != null) { gdbh = "mireMexUser"; owner = user; }
             }
-            c.Exec("insert into Catalog (PID, Subject, Suffix, GDBH, Owner, Author, FileDate, Mode, Kind, MjID, Tier, Tier_Sequence, State, BGQX, Rela, QZH, ArchiveNo, GeogID, Description, Operation) " +
-                   "values (ifnull(@ToID, 0), @CategoryName, ifnull(nullif(@Categorysuffix, ''), '#Category'), @Gdbh, @Owner, @Author, getdate(), @Mode, @Kind, @MjID, @Tier, @Tier_Sequence, @State, @BGQX, @Rela, @QZH, @ArchiveNo, @GeogID, @Description, @Operation)",
-                   ("Gdbh", gdbh), ("Owner", owner));
+            c.Exec("insert into Catalog (PID, Subject, Suffix, GDBH, Tag, Owner, Author, FileDate, Mode, Kind, MjID, Tier, Tier_Sequence, State, BGQX, Rela, QZH, ArchiveNo, GeogID, Description, Operation) " +
+                   "values (ifnull(@ToID, 0), @CategoryName, ifnull(nullif(@Categorysuffix, ''), '#Category'), @Gdbh, @Tag, @Owner, @Author, getdate(), @Mode, @Kind, @MjID, @Tier, @Tier_Sequence, @State, @BGQX, @Rela, @QZH, @ArchiveNo, @GeogID, @Description, @Operation)",
+                   ("Gdbh", gdbh), ("Tag", mark || tag == "" ? null : tag), ("Owner", owner));
             c.Select("select * from Catalog where ID = @New", ("New", c.LastId()));
         }
 
@@ -128,7 +129,7 @@ namespace SqlServerStandIn
         }
 
         /// <summary>
-        /// Cls_AllFind (Search_Super): the entries under @CID (all when 0) made from @T1 to @T2 whose
+        /// Cls_AllFind (Search_Super): the entries under @CID (all when 0) made from @T1 to @T2 (a bare date: to that day's end) whose
         /// subject is like @KeyX, its part before a condition (###, the program's SQL on the entry's columns, 126's), wrapped in % when it has none (with @OtherField also author, keywords, class number or description),
         /// folders when @CateGory is set and files when @Catalog is; after ",#$#" a condition on the entry's extra fields
         /// (OtherField's Name, Value: 033, 340, 043). Ordered as @StrOrder asks (opencategory), else newest first.
@@ -147,8 +148,11 @@ namespace SqlServerStandIn
             c.Select((c.Long("CID") == 0 ? "with tree(ID) as (select ID from Catalog) " : ClTo_G.Tree) + "select " + (c.Long("XML") == -888 ? "ID, Suffix" : "*") + " from Catalog where ID in (select ID from tree) and ID <> @Node " +
                      "and " + fields + " like @Key and CreateDate between @From and @To " +
                      "and (case when ifnull(Suffix, '') like '#%' then @CateGory else @Catalog end) <> 0" + condition + ClTo_O.OrderBy(c, " order by CreateDate desc, ID desc"),
-                     ("Node", c.Long("CID")), ("Key", key.Contains('%') ? key : "%" + key + "%"), ("From", DateOf(c.Str("T1"))), ("To", DateOf(c.Str("T2"))));
+                     ("Node", c.Long("CID")), ("Key", key.Contains('%') ? key : "%" + key + "%"), ("From", DateOf(c.Str("T1"))), ("To", DayEnd(DateOf(c.Str("T2")))));
         }
+
+        /// <summary>A date with no time of day (a bare date the callers send as the last day) as the last moment of that day.</summary>
+        static string DayEnd(string date) => date.EndsWith(" 00:00:00.000") ? date.Substring(0, 10) + " 23:59:59.999" : date;
 
         /// <summary>Cls_ArchiveNoFound (no operator): @IsFound 1 when an entry already has archive number @ArchiveNo, else 0.</summary>
         [Proc("ArchiveNoFound")]
@@ -245,7 +249,7 @@ namespace SqlServerStandIn
 
         /// <summary>
         /// Cls_AddGroupMembers (052, 042): user or group @MemberUid joins group @GroupUid (administrators only); a
-        /// group may not hold itself, nor a group it is in. Gives the row count (0: refused or already a member). @Seq above 0
+        /// group may not hold itself, nor a group it is in, nor what is no user (357's -1, 未加入组的用户). Gives the row count (0: refused or already a member). @Seq above 0
         /// is the member's place (357; a member already in takes it), else he comes last; group 4096 makes him a system administrator (339).
         /// </summary>
         [Proc("AddGroupMembers")]
@@ -254,7 +258,8 @@ namespace SqlServerStandIn
             c.CheckUser();
             bool loop = System.Convert.ToInt64(c.Scalar("with recursive up(UID) as (select cast(@GroupUid as integer) union select g.GroupUID from GroupMembers g join up on g.MemberUID = up.UID) " +
                                                  "select count(*) from up where UID = cast(@MemberUid as integer)")) > 0;
-            if (!c.IsSysAdmin() || loop) { c.Count(0); return; }
+            bool known = c.Scalar("select 1 from Users where UID = @MemberUid") != null;
+            if (!c.IsSysAdmin() || loop || !known) { c.Count(0); return; }
             if (c.Long("GroupUid") == 4096) { c.Count(c.Exec("update Users set IsSysAdmin = 1 where UID = @MemberUid and IsSysAdmin = 0")); return; } // 339: the administrators
             c.Count(c.Long("Seq") > 0 ? c.Exec("insert into GroupMembers (GroupUID, MemberUID, Seq) values (@GroupUid, @MemberUid, @Seq) on conflict (GroupUID, MemberUID) do update set Seq = excluded.Seq")
                 : c.Exec("insert or ignore into GroupMembers (GroupUID, MemberUID, Seq) values (@GroupUid, @MemberUid, (select ifnull(max(Seq), 0) + 1 from GroupMembers where GroupUID = @GroupUid))"));

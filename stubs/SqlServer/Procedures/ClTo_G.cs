@@ -220,14 +220,14 @@ namespace SqlServerStandIn
         }
 
         /// <summary>
-        /// Cls_GetFile_Ext: the extras (Files_Ext) of entry @CID: ID (the extra's own), CID, Sequence, size (bytes),
+        /// Cls_GetFile_Ext: the extras (Files_Ext) of entry @CID: ID (the extra's own), CID, Sequence, size (bytes, 0 before its content comes),
         /// and the Subject, Suffix and FileDate that AddFile_Ext kept (Files_ExtInfo; NULL for one written without it).
         /// </summary>
         [Proc("getfile_ext")]
         static void GetFileExt(ProcContext c)
         {
             c.CheckUser();
-            c.Select("select e.rowid as ID, e.ID as CID, e.Sequence, i.Subject, i.Suffix, length(e.ConTent) as size, i.FileDate from Files_Ext e " +
+            c.Select("select e.rowid as ID, e.ID as CID, e.Sequence, i.Subject, i.Suffix, ifnull(length(e.ConTent), 0) as size, i.FileDate from Files_Ext e " +
                      "left join Files_ExtInfo i on i.ID = e.ID and i.Sequence = e.Sequence where e.ID = @CID order by e.Sequence");
         }
 
@@ -293,13 +293,32 @@ namespace SqlServerStandIn
             c.Select("select * from Mail_Attach where CID = @CID and Batch = @Batch and (@Sequence = 0 or Sequence = @Sequence) order by Sequence, ID");
         }
 
-        /// <summary>Cls_GetServers (@LocalServerName, @Name): the servers (ID, Name, Description); the stand-in is the one server, @Name or else @LocalServerName (both empty: this computer's name), with the description ReDescribeServer gave it.</summary>
+        /// <summary>
+        /// Cls_GetServers (@LocalServerName, @Name): the servers of the network (ID, Name, Description) that 252's AddServer (or
+        /// ReDescribeServer) put in table Servers, @Name's alone when it is given; Description NULL when none was given. This server
+        /// is one of them unregistered: by @Name where that names it, in the list by @LocalServerName or else this computer's name;
+        /// it is described by its name when it has no description (223's rootprops reads its description as text).
+        /// </summary>
         [Proc("getservers")]
         static void GetServers(ProcContext c)
         {
             c.CheckUser();
-            const string Name = "coalesce(nullif(@Name, ''), nullif(@LocalServerName, ''), @Self)";
-            c.Select("select 1 as ID, " + Name + " as Name, ifnull((select Description from Servers where Name = " + Name + "), '') as Description", ("Self", Environment.MachineName));
+            string name = c.Str("Name") ?? "", local = c.Str("LocalServerName") ?? "";
+            string self = name != "" ? (IsThisServer(name) ? name : null)
+                : c.Query("select Name from Servers").Rows.Select(r => (string)r[0]).FirstOrDefault(IsThisServer) ?? (local != "" ? local : Environment.MachineName);
+            c.Select("select 0 as ID, @Self as Name, @Self as Description where @Self is not null and not exists (select 1 from Servers where Name = @Self) " +
+                     "union all select rowid, Name, case when Name = @Self then ifnull(nullif(Description, ''), Name) else nullif(Description, '') end from Servers " +
+                     "where @Which = '' or Name = @Which order by ID", ("Self", self), ("Which", name));
+        }
+
+        /// <summary>True when a server name as the program writes it ("host,port") names this server: this computer and the port it listens on.</summary>
+        static bool IsThisServer(string name)
+        {
+            string[] parts = name.Split(',');
+            string host = parts[0].Trim();
+            bool here = host == "." || host == "(local)" || host.Equals("localhost", StringComparison.OrdinalIgnoreCase) || host.Equals(Environment.MachineName, StringComparison.OrdinalIgnoreCase)
+                || System.Net.IPAddress.TryParse(host, out var a) && (System.Net.IPAddress.IsLoopback(a) || QuatatixDbTo.MachineAddresses().Contains(a));
+            return here && (parts.Length < 2 ? 1433 : int.TryParse(parts[1], out int port) ? port : -1) == Program.Port;
         }
 
         /// <summary>Cls_GetState (@ID): the states of an entry or a process step (ID, StateName, OFR, PSR, Description).</summary>
@@ -469,12 +488,12 @@ namespace SqlServerStandIn
 
         /// <summary>
         /// Cls_GetRelaInfo (no operator): the entries related to entry @CID (ID, Subject, Suffix, FileDate): those whose relation
-        /// (Rela "prefix#ID*info") names @CID or the category @CID's names, @CID aside.
+        /// (Rela "prefix#ID*info") names @CID or the category @CID's names, @CID aside; a relation naming nothing (" | # *") relates none.
         /// </summary>
         [Proc("GetRelaInfo")]
         static void GetRelaInfo(ProcContext c)
         {
-            const string Named = "cast(substr(Rela, instr(Rela, '#') + 1, instr(Rela, '*') - instr(Rela, '#') - 1) as integer)";
+            const string Named = "cast(nullif(trim(substr(Rela, instr(Rela, '#') + 1, instr(Rela, '*') - instr(Rela, '#') - 1)), '') as integer)";
             c.Select("select ID, Subject, Suffix, FileDate from Catalog where ID <> @CID and instr(ifnull(Rela, ''), '#') > 0 and instr(Rela, '*') > 0 and " +
                      "(" + Named + " = @CID or " + Named + " = (select " + Named + " from Catalog where ID = @CID and instr(ifnull(Rela, ''), '#') > 0 and instr(Rela, '*') > 0)) order by FileDate, ID");
         }

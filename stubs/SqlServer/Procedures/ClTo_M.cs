@@ -281,7 +281,7 @@ namespace SqlServerStandIn
 
         /// <summary>
         /// Cls_MRoomStyleInfo by @Action: ADD (a style of room @MID; gives it with its UIStyleID), GET (style
-        /// @UIStyleID, else room @MID's), DEL (style @UIStyleID, else room @MID's).
+        /// @UIStyleID, else room @MID's, the last saved first: the one the room wears, 062's 修改 saving by ADD), DEL (style @UIStyleID, else room @MID's).
         /// </summary>
         [Proc("MRoomStyleInfo")]
         static void MRoomStyleInfo(ProcContext c)
@@ -300,7 +300,7 @@ namespace SqlServerStandIn
                     c.Select("select * from MRoomStyle where UIStyleID = @UIStyleID");
                     break;
                 case "GET":
-                    c.Select(c.Long("UIStyleID") != 0 ? "select * from MRoomStyle where UIStyleID = @UIStyleID" : "select * from MRoomStyle where MID = @MID order by UIStyleID");
+                    c.Select(c.Long("UIStyleID") != 0 ? "select * from MRoomStyle where UIStyleID = @UIStyleID" : "select * from MRoomStyle where MID = @MID order by UIStyleID desc");
                     break;
                 case "DEL":
                     c.Count(c.Exec(c.Long("UIStyleID") != 0 ? "delete from MRoomStyle where UIStyleID = @UIStyleID" : "delete from MRoomStyle where MID = @MID"));

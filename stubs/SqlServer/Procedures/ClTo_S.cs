@@ -86,7 +86,8 @@ namespace SqlServerStandIn
         /// Part periods StartTimeN-EndTimeN, WHour) with his CName, SZBM, WorkerID (271) and CheckInTimeN/CheckOutTimeN: of his punches of that
         /// day, the first in (@InorOut 1) nearest each period's start and the last out (2) nearest its end, unless an
         /// administrator set that time (KQUpdateInfo InorOut N1/N2). Add: a punch of @UID at @CheckTime (@Mac,
-        /// @Description), on a day that has a plan (else nothing is kept), then that day's row; GetUID, GetGUID (the
+        /// @Description), on a day that has a plan (else nothing is kept), then that day's row; no row and no punch when @Mac is not
+        /// the machine registered for @UID (KQUserInfo's Mac, "-" or ":" between its bytes; none registered: any); GetUID, GetGUID (the
         /// members of group @UID), GetAll: the day rows from @WorkDate1 to @WorkDate2; GetID: day row @ID; GetType: the
         /// day row of @UID on @CheckTime's day, an empty plan (Part 0, 正常, 0 hours) made when the day has none.
         /// </summary>
@@ -99,6 +100,8 @@ namespace SqlServerStandIn
             switch (c.Str("Operation"))
             {
                 case "Add":
+                    string registered = Mac(c.Scalar("select Mac from KQUserInfo where UID = @UID"));
+                    if (registered != "" && registered != Mac(c["Mac"])) { DayRows(c, rows + "where 0"); break; } // not the user's machine: refused
                     if (c.Scalar("select ID from KQWorkTimeInfo where UID = @UID and date(WorkDate) = date(@CheckTime)") != null)
                         c.Exec("insert into KQDataInfo (UID, WorkDate, CheckTime, InorOut, Mac, Description) values (@UID, date(@CheckTime), @CheckTime, @InorOut, @Mac, @Description)");
                     DayRows(c, rows + "where w.UID = @UID and date(w.WorkDate) = date(@CheckTime)"); break;
@@ -116,6 +119,8 @@ namespace SqlServerStandIn
                 default: throw c.Raise("SL_KQDataInfo: @Operation " + c.Str("Operation"));
             }
         }
+
+        static string Mac(object mac) => (System.Convert.ToString(mac) ?? "").Trim().Replace(':', '-').ToUpperInvariant();
 
         static void DayRows(ProcContext c, string sql)
         {

@@ -299,12 +299,12 @@ namespace SqlServerStandIn
         }
     
 
-        /// <summary>Cls_UnDeleteCatalog: entry @ID, in the recycle bin, goes back under the folder it was deleted from (RecycleBin; else the top). Gives that folder's ID.</summary>
+        /// <summary>Cls_UnDeleteCatalog: entry @ID, in the recycle bin, goes back under the folder it was deleted from (RecycleBin); one that is not there stays where it is. Gives that folder's ID.</summary>
         [Proc("UnDeleteCatalog")]
         static void UnDeleteCatalog(ProcContext c)
         {
             c.CheckUser();
-            var pid = c.Scalar("select PID from RecycleBin where ID = @ID") ?? 0L;
+            var pid = c.Scalar("select PID from RecycleBin where ID = @ID") ?? c.Scalar("select PID from Catalog where ID = @ID") ?? 0L;
             c.Exec("update Catalog set PID = @Pid where ID = @ID", ("Pid", pid));
             c.Exec("delete from RecycleBin where ID = @ID");
             c.Select("select @Pid as PID", ("Pid", pid));

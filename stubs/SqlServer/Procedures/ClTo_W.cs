@@ -10,7 +10,7 @@ namespace SqlServerStandIn
         /// <summary>
         /// Cls_WriteFile (@TableName, @ID, @Batch): the content of filetemp's row @ID/@Batch becomes the
         /// ConTent of entry @ID in table @TableName ("name,n": its extra number n, in a table with a
-        /// Sequence column); a Files entry also takes its size. The filetemp row goes. Gives the row count.
+        /// Sequence column); a Files entry also takes its size, and a file its type (filetemp's Suffix). The filetemp row goes. Gives the row count.
         /// </summary>
         [Proc("WriteFile")]
         static void WriteFile(ProcContext c)
@@ -35,8 +35,10 @@ namespace SqlServerStandIn
             // Where the table keeps them: the type (Suffix) and the picture's name that rsToBin gives in Temp (ImgID).
             foreach (var (column, temp) in new[] { ("Suffix", "Suffix"), ("ImgID", "Temp") }.Where(k => columns.Contains(k.Item1, StringComparer.OrdinalIgnoreCase)))
                 c.Exec("update " + table + " set " + column + " = (select " + temp + " from filetemp where id = @ID and Batch = @Batch) where ID = @ID" + seq + batch, content);
+            // A file (not a folder, whose description Files also keeps) takes the type of its new content ("." none given).
             if (name[0].Trim().Equals("Files", StringComparison.OrdinalIgnoreCase))
-                c.Exec("update Catalog set Size = (select size from filetemp where id = @ID and Batch = @Batch) where ID = @ID");
+                c.Exec("update Catalog set Size = (select size from filetemp where id = @ID and Batch = @Batch), Suffix = case when ifnull(Suffix, '') like '#%' then Suffix " +
+                       "else ifnull(nullif((select Suffix from filetemp where id = @ID and Batch = @Batch), '.'), Suffix) end where ID = @ID");
             c.Count(c.Exec("delete from filetemp where id = @ID and Batch = @Batch"));
         }
     }
