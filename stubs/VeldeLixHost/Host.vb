@@ -6,10 +6,11 @@
 ' buttons for the next page, AllSearch (ShowSearch) and SetCol (ShowSetCol).
 '   VeldeLixHost [site root] [CID] [/auto]    (default http://127.0.0.1:8080/3Hmisweb, CID 0: the organisations)
 ' /auto prints what the window and the two dialogs show (opened without waiting for a click), searches 乙, and closes.
+' As the user's Windows desktop does, it first makes the folders that every Windows account has and the controls write to.
 Imports System.Net
 Imports System.Text.RegularExpressions
 
-Module Host
+Public Module Host
     Const SV As String = "127.0.0.1,1433", DB As String = "quatatix"
     ReadOnly Cookies As New CookieContainer
 
@@ -73,10 +74,17 @@ Module Host
         Return CType(form.GetType().GetProperty(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(form), Control)
     End Function
 
+    ''' <summary>The account's folders that Windows always has and a new account here lacks: Templates, where SetCol keeps
+    ''' the column choices (Catalog_*.xml).</summary>
+    Sub MakeUserFolders()
+        IO.Directory.CreateDirectory(Environment.GetFolderPath(Environment.SpecialFolder.Templates))
+    End Sub
+
     Function Main(ByVal args() As String) As Integer
         Dim root As String = If(args.Length > 0 AndAlso args(0).StartsWith("http"), args(0), "http://127.0.0.1:8080/3Hmisweb")
         Dim cid As Integer = args.Where(Function(a) IsNumeric(a)).Select(Function(a) CInt(a)).FirstOrDefault()
         Dim auto As Boolean = args.Contains("/auto")
+        MakeUserFolders()
         RunTopBarScript(root)
 
         Dim form As New Form With {.Text = "VeldeLix", .ClientSize = New Size(700, 420)}

@@ -223,19 +223,24 @@ Public Class VeldeLixTests
     End Sub
 
     <Test>
-    Public Sub SetColsChoiceIsKeptForTheFolder()
-        Directory.CreateDirectory(Environment.GetFolderPath(Environment.SpecialFolder.Templates)) ' the user's Templates folder, where the choices are kept
-        Dim col As New SetCol With {.CatID = CInt(Folder)}
-        col.Show()
-        CType(Field(col, "ComboBox1"), ComboBox).SelectedIndex = 5
-        Dim offered As ListBox = CType(Field(col, "ListBox2"), ListBox)
-        offered.SelectedIndex = offered.Items.IndexOf("Quantity[中文名称]")
-        col.GetType().GetMethod("ListBox2_DoubleClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(col, {offered, EventArgs.Empty})
-        CType(Field(col, "OK_Button"), Button).PerformClick()
+    Public Sub SetColsChoiceIsKeptForTheFolder_OnANewAccount()
+        ' A new account: its Templates folder, where the choices are kept, not there until the desktop (the host) makes it.
+        Dim templates As String = Path.Combine(Path.GetTempPath(), "templates" & Guid.NewGuid().ToString("N"))
+        Dim before As String = Environment.GetEnvironmentVariable("XDG_TEMPLATES_DIR")
+        Environment.SetEnvironmentVariable("XDG_TEMPLATES_DIR", templates)
         Try
+            VeldeLixHost.Host.MakeUserFolders()
+            Dim col As New SetCol With {.CatID = CInt(Folder)}
+            col.Show()
+            CType(Field(col, "ComboBox1"), ComboBox).SelectedIndex = 5
+            Dim offered As ListBox = CType(Field(col, "ListBox2"), ListBox)
+            offered.SelectedIndex = offered.Items.IndexOf("Quantity[中文名称]")
+            col.GetType().GetMethod("ListBox2_DoubleClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(col, {offered, EventArgs.Empty})
+            CType(Field(col, "OK_Button"), Button).PerformClick()
             StringAssert.EndsWith(",Quantity[中文名称]", CStr(NewGetData().GetColumns()))
         Finally
-            File.Delete(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Templates), "Catalog_" & Folder & ".xml"))
+            Environment.SetEnvironmentVariable("XDG_TEMPLATES_DIR", before)
+            If Directory.Exists(templates) Then Directory.Delete(templates, True)
         End Try
     End Sub
 
