@@ -206,6 +206,14 @@ Public Class FormStar
     Private Sub ToolStripMenuItem4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem4.Click
         Me.Close()
     End Sub
+    ' The dialogs shown from here are kept for the session (ShowDialog leaves them undisposed): they are disposed
+    ' with this window, as Mono's finalizer can't dispose a form that owns another or has an owner.
+    Private Sub FormStar_FormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs) Handles Me.FormClosed
+        My.Forms.FormBack = Nothing
+        My.Forms.FormRstore = Nothing
+        My.Forms.FormFujia = Nothing
+        My.Forms.FormTHInst = Nothing
+    End Sub
     '备份数据库
     Private Sub ToolStripMenuItem5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem5.Click
         Me.FormBackSub()

@@ -59,9 +59,12 @@ Public Module PubMod
             FormTHInst.TopMost = True
             FormTHInst.StartPosition = FormStartPosition.CenterScreen
             FormTHInst.ShowDialog()
+            FormTHInst.Dispose()
 
         Else
             FormStar.ShowDialog()
+            ' Disposed while the program runs: Mono's finalizer can't dispose a form that owns another.
+            FormStar.Dispose()
         End If
     End Sub
 

@@ -96,7 +96,7 @@ Public Class AlreTroTests
         AddHandler timer.Tick,
             Sub()
                 For Each f As Form In New List(Of Form)(Application.OpenForms.Cast(Of Form)())
-                    If f Is Star OrElse Not f.Visible OrElse Not seen.Add(f) Then Continue For
+                    If TypeOf f Is FormStar OrElse Not f.Visible OrElse Not seen.Add(f) Then Continue For
                     If f.GetType() Is boxField.DeclaringType Then
                         texts.Add(CStr(boxField.GetValue(f)))
                         f.DialogResult = DialogResult.Yes
@@ -188,6 +188,32 @@ Public Class AlreTroTests
             Assert.AreEqual(0, New Cls_QuatatixRockey With {.Path = "."}.QuatatixRockey(cn))
             Assert.IsNull(ss.GetSS(cn))
         End Using
+    End Sub
+
+    <Test>
+    Public Sub ClosingTheProgram_DisposesTheStartWindowAndTheDialogsItShowed()
+        ' The program as its Sub main runs it, on a thread of its own (so with default forms of its own): 备份 opened and
+        ' closed, then 文件 → 关闭. A form left undisposed with an owner ends the program in Mono's finalizer.
+        Dim forms As New List(Of Form)
+        Dim program As New Threading.Thread(
+            Sub()
+                Dim start As FormStar = DirectCast(DefaultForm("FormStar"), FormStar)
+                AddHandler start.Shown, Sub() start.BeginInvoke(
+                    Sub()
+                        Drive(AddressOf start.FormBackSub, Sub(f)
+                                                              forms.Add(f)
+                                                              f.Close()
+                                                          End Sub)
+                        forms.Add(start)
+                        DirectCast(start.GetType().GetProperty("ToolStripMenuItem4", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(start), ToolStripMenuItem).PerformClick()
+                    End Sub)
+                PubMod.main()
+            End Sub)
+        program.SetApartmentState(Threading.ApartmentState.STA)
+        program.Start()
+        program.Join()
+        Assert.AreEqual({"FormBack", "FormStar"}, forms.Select(Function(f) f.Name).ToArray())
+        Assert.That(forms, Has.All.Property("IsDisposed").True)
     End Sub
 
     <Test>
