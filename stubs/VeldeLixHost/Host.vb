@@ -4,8 +4,8 @@
 ' names, SetSerConnect, SetLogin); then creates GetData as a page does (SetSerSV, SetSerDB, SetUsrId, SetUserPsw,
 ' SetSerConnect, SetCatId), lists its first page (GetColumns, GetIds, GetAllCatData, reDate) in a window, with
 ' buttons for the next page, AllSearch (ShowSearch) and SetCol (ShowSetCol).
-'   VeldeLixHost [site root] [CID] [/auto]    (default http://127.0.0.1:8080/3Hmisweb, CID 0: the organisations)
-' /auto prints what the window and the two dialogs show (opened without waiting for a click), searches 乙, and closes.
+'   VeldeLixHost [site root] [CID] [/auto word]    (default http://127.0.0.1:8080/3Hmisweb, CID 0: the organisations)
+' /auto prints what the window and the two dialogs show (opened without waiting for a click), searches the word, and closes.
 ' As the user's Windows desktop does, it first makes the folders that every Windows account has and the controls write to.
 Imports System.Net
 Imports System.Text.RegularExpressions
@@ -84,6 +84,7 @@ Public Module Host
         Dim root As String = If(args.Length > 0 AndAlso args(0).StartsWith("http"), args(0), "http://127.0.0.1:8080/3Hmisweb")
         Dim cid As Integer = args.Where(Function(a) IsNumeric(a)).Select(Function(a) CInt(a)).FirstOrDefault()
         Dim auto As Boolean = args.Contains("/auto")
+        Dim word As String = args.SkipWhile(Function(a) a <> "/auto").Skip(1).FirstOrDefault()
         MakeUserFolders()
         RunTopBarScript(root)
 
@@ -121,10 +122,10 @@ Public Module Host
                                    Dim search As New VeldeLix.AllSearch With {.CatID = cid}
                                    search.Show(form)
                                    Console.WriteLine("AllSearch: path {0}", Field(search, "Path").Text)
-                                   Field(search, "AllFindText").Text = "乙"
+                                   Field(search, "AllFindText").Text = word
                                    CType(Field(search, "AllFindTo"), DateTimePicker).Value = Now.AddDays(1) ' up to tomorrow: the search asks up to the date's midnight
                                    CType(Field(search, "OK_Button"), Button).PerformClick()
-                                   Console.WriteLine("AllSearch 乙: {0} found", search.DataTag.Rows.Count)
+                                   Console.WriteLine("AllSearch {0}: {1} found", word, search.DataTag.Rows.Count)
                                    Dim col As New VeldeLix.SetCol With {.CatID = cid}
                                    col.Show(form)
                                    CType(Field(col, "ComboBox1"), ComboBox).SelectedIndex = 5
