@@ -48,7 +48,7 @@ Partial Class UserManager_PswSet
                         sErr += "更新密码(服务器:" + uconn.SerSVName + ",数据库:" + uconn.SerDBName + "):失败!\n\r"
                     End If
                 Else
-                    uconn.UserPsw = strPsw1
+                    If LCase(WebID) = LCase(uconn.UserName) Then uconn.UserPsw = strPsw1
                     uconn.ReSet(svname, dbname)
                 End If
                 Response.Write("<script>alert(""" & sErr & """);window.close();</script>")

@@ -872,21 +872,20 @@ Public Module ClToMod
         Private m_iOperationUid As Integer
         Public Property OperationUid() As Integer
             Get
-                ' Outside a request with a session (a thread of its own, a desktop program), the
-                ' value set on this object is used.
-                If HttpContext.Current Is Nothing OrElse HttpContext.Current.Session Is Nothing Then Return m_iOperationUid
+                ' A value set on this object (the guest's, ASClass.DbConn) is used, as outside a request
+                ' with a session (a thread of its own, a desktop program); the session's user stays his.
+                If HttpContext.Current Is Nothing OrElse HttpContext.Current.Session Is Nothing OrElse m_iOperationUid <> 0 Then Return m_iOperationUid
                 ' With no user in the session, 0 is sent as the operation user.
                 OperationUid = IIf(HttpContext.Current.Session("m_iUId") Is Nothing, 0, HttpContext.Current.Session("m_iUId"))
             End Get
             Set(ByVal Value As Integer)
                 m_iOperationUid = Value
-                If HttpContext.Current IsNot Nothing AndAlso HttpContext.Current.Session IsNot Nothing Then HttpContext.Current.Session("m_iUId") = Value
             End Set
         End Property
 
         Public Property Password() As String
             Get
-                If HttpContext.Current Is Nothing OrElse HttpContext.Current.Session Is Nothing Then Return m_sPassword
+                If HttpContext.Current Is Nothing OrElse HttpContext.Current.Session Is Nothing OrElse m_sPassword IsNot Nothing Then Return m_sPassword
                 Password = IIf(HttpContext.Current.Session("m_sPwd") Is Nothing, "", HttpContext.Current.Session("m_sPwd"))
             End Get
             Set(ByVal Value As String)

@@ -12,7 +12,7 @@ namespace Web.Tests
     public class GetImgDataTests
     {
         /// <summary>Stores a picture as the editors do (rsToBin into DAYBOOKIMG, its name in Temp, or into QuatatixUserScript); gives its batch, the BID of the links.</summary>
-        static int Store(byte[] content, long id, string suffix, string table, string name = "")
+        internal static int Store(byte[] content, long id, string suffix, string table, string name = "")
         {
             using (var cn = new SqlConnection("Data Source=127.0.0.1,1433;uid=sa;pwd=sa;Initial Catalog=quatatix"))
             {
@@ -29,7 +29,7 @@ namespace Web.Tests
             return (HttpWebResponse)request.GetResponse();
         }
 
-        static byte[] Body(HttpWebResponse response, string type)
+        internal static byte[] Body(HttpWebResponse response, string type)
         {
             using (response)
             using (var body = new MemoryStream())

@@ -7,7 +7,7 @@ namespace Web.Tests
     [TestFixture]
     public class HalpTests
     {
-        const string Path = "/Control/HtmlEditor/UploadImg.aspx";
+        internal const string Path = "/Control/HtmlEditor/UploadImg.aspx";
 
         [Test]
         public void EachPictureBecomesTheUsersSignature()
@@ -30,7 +30,7 @@ namespace Web.Tests
             StringAssert.StartsWith("<script>alert('你没有选择图片!')</script>", Upload(site, Site.Text(site.Get(Path)), "", new byte[0]));
         }
 
-        static string Upload(Site site, string page, string name, byte[] picture)
+        internal static string Upload(Site site, string page, string name, byte[] picture)
         {
             return Site.Text(site.PostFile(Path, page, "file", name, picture, new NameValueCollection { { "Button1", "上传" } }));
         }

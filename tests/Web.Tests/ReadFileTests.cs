@@ -22,11 +22,14 @@ namespace Web.Tests
             long notice = Data.AddFile(folder, "通知" + name);
             Store(notice, "<p>正文" + name + "</p>", 0);
             Store(notice, "附件", 1);
-            new Site().LoginAsAdmin();
-            string page = Site.Text(new Site().Get("/Web/Control/readfile.aspx?CID=" + notice));
+            var site = new Site();
+            site.LoginAsAdmin();
+            string page = Site.Text(site.Get("/Web/Control/readfile.aspx?CID=" + notice));
             StringAssert.Contains("<Div class=\"data\"><p>正文" + name + "</p></Div>", page);
             StringAssert.Contains("<b class='cBlue'>通知" + name + "</b>", page);
             StringAssert.Contains("<a href='Download.aspx?CID=" + notice + "&Sequence=1&sv=127.0.0.1,1433&db=quatatix' class='cBlue'>点击下载</a>", page);
+            // Read as the guest, in the user's session, which stays his: File/ReadFile.aspx gives him the body.
+            CollectionAssert.AreEqual(Encoding.GetEncoding("gb2312").GetBytes("<p>正文" + name + "</p>"), DownloadTests.Body(site.Get("/File/ReadFile.aspx?CID=" + notice)));
         }
 
         [Test]

@@ -181,8 +181,9 @@ namespace SqlServerStandIn
 
         /// <summary>
         /// Cls_GetDbName: the databases of server @ServerName (this stand-in, under the name the caller
-        /// gives it), master aside; @DatabaseName, when given, only that one, each with the description
-        /// ReDescribeDataBase gave it (else empty), and Sequence, its number (from 1).
+        /// gives it; with none, every server's: this computer's name, as getservers gives it), master aside;
+        /// @DatabaseName, when given, only that one, each with the description ReDescribeDataBase gave it
+        /// (else empty), and Sequence, its number (from 1).
         /// </summary>
         [Proc("getdbname")]
         static void GetDbName(ProcContext c)
@@ -191,10 +192,11 @@ namespace SqlServerStandIn
             string db = c.Str("DatabaseName") ?? "";
             var names = new Store(System.IO.Path.GetDirectoryName(c.Db.DataSource)).Names()
                 .Where(n => !Store.IsMaster(n) && (db == "" || string.Equals(n, db, StringComparison.OrdinalIgnoreCase))).ToList();
-            string sql = "select @ServerName as ServerName, '' as DataBaseName, '' as Description, 0 as Sequence where 0";
+            string sv = string.IsNullOrEmpty(c.Str("ServerName")) ? Environment.MachineName : c.Str("ServerName");
+            string sql = "select @Sv as ServerName, '' as DataBaseName, '' as Description, 0 as Sequence where 0";
             for (int i = 0; i < names.Count; i++)
-                sql += " union all select @ServerName, @n" + i + ", ifnull((select Description from DataBases where ServerName = @ServerName and DataBaseName = @n" + i + "), ''), " + (i + 1);
-            c.Select(sql, names.Select((n, i) => ("n" + i, (object)n)).ToArray());
+                sql += " union all select @Sv, @n" + i + ", ifnull((select Description from DataBases where ServerName = @Sv and DataBaseName = @n" + i + "), ''), " + (i + 1);
+            c.Select(sql, names.Select((n, i) => ("n" + i, (object)n)).Append(("Sv", sv)).ToArray());
         }
 
         /// <summary>The right bits of the user and of the groups the user is in on catalog entry <paramref name="cid"/> (all bits for a system administrator, 32768 the right to the extra fields' titles among them).</summary>
