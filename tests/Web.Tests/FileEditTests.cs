@@ -1,5 +1,8 @@
 using System;
+using System.Data.SqlClient;
+using System.IO;
 using NUnit.Framework;
+using static ZaltaTro.ClTo_F;
 
 namespace Web.Tests
 {
@@ -24,6 +27,37 @@ namespace Web.Tests
             Act(site, "delete", second.ToString(), from);
             Assert.AreEqual("", Subjects(from));
             Assert.AreEqual("#RecycleBin", FileEditTests.Sql("select Suffix from Catalog where ID = (select PID from Catalog where ID = " + second + ")"));
+        }
+
+        /// <summary>
+        /// With the file server on (FileSysSW, FileSysDir), a copy takes the content from the entry's file there (003 DrEdit
+        /// CopyDrCatalog, GetFileList_Dr). Logged in on the server by another spelling, whose switch the site keeps apart
+        /// (it keeps each one it reads until it restarts).
+        /// </summary>
+        [Test]
+        public void ACopyTakesItsContentFromTheFileServer()
+        {
+            string dir = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N")) + "/";
+            Directory.CreateDirectory(dir);
+            byte[] onServer = { 7, 8, 9, 10 };
+            File.WriteAllBytes(dir + "甲.bin", onServer);
+            long from = Folder(), to = Folder(), file = Data.AddFile(from, "甲");
+            // Its content on the file server alone, as the upload pages put it there (rsToBin, FilesDir).
+            var cn = new SqlConnection("Data Source=127.0.0.1,1433;uid=sa;pwd=sa;Initial Catalog=quatatix");
+            cn.Open();
+            new Cls_FilesDirInfo { OperationUid = Data.Admin, Password = Data.Hash("admin"), CID = file, Operation = "Add", Sequence = 0, Suffix = ".bin", FileDir = "甲.bin" }.FilesDirInfo(ref cn);
+            cn.Dispose();
+            using (Data.SysPara("FileSysSW", "on"))
+            using (Data.SysPara("FileSysDir", dir))
+            {
+                var site = new Site();
+                site.Get("/MisFrame/login.aspx?lgt=MM&svn=127.0.0.1&dbn=quatatix&rolusr=sa&rolpsw=sa&x1=admin&x2=admin").Close();
+                foreach (string act in new[] { "copy&CIDS=" + file + "&PID=" + from, "paste&CIDS=&PID=" + to })
+                    Site.Text(site.Get("/File/File_edit.aspx?SV=127.0.0.1&DB=quatatix&ACT=" + act));
+                Assert.AreEqual("甲", Subjects(to));
+                // The copy's content, written where the file server keeps it (rsToBin), opens from there.
+                CollectionAssert.AreEqual(onServer, DownloadTests.Body(site.Get("/File/ReadFile.aspx?CID=" + Sql("select ID from Catalog where PID = " + to))));
+            }
         }
 
         internal static long Folder() { return Convert.ToInt64(Data.AddCategory(0, "剪贴" + Guid.NewGuid().ToString("N").Substring(0, 6), "").Rows[0]["ID"]); }

@@ -354,7 +354,7 @@ Public Class DrEdit
         Dim dtal As DataTable = ctlg.GetFile_List(Id)
         ' Content starts as DBNull and stays so when no directory entry or file exists, which
         ' makes WirteTo skip that row.
-        dtal.Columns.Add("Content", Global.System.Type.GetType("Global.System.Byte[]"))
+        dtal.Columns.Add("Content", Global.System.Type.GetType("System.Byte[]"))
         Dim dr As New GARRAVEX.DbFun.DrFile
 
         For Each df As DataRow In dtal.Rows
@@ -397,7 +397,7 @@ Public Class DrEdit
         Dim dtal As DataTable = gfile.GetFileContent(objconn)
         objconn.Close()
 
-        dtal.Columns.Add("Content", Global.System.Type.GetType("Global.System.Byte[]"))
+        dtal.Columns.Add("Content", Global.System.Type.GetType("System.Byte[]"))
         Dim dr As New GARRAVEX.DbFun.DrFile
 
         For Each df As DataRow In dtal.Rows
