@@ -37,6 +37,18 @@ namespace Web.Tests
         }
 
         [Test]
+        public void AnArchiveAndItsEventArchiveHaveTheirIconsByMode()
+        {
+            long folder = Convert.ToInt64(Data.AddCategory(0, "档案室", "").Rows[0]["ID"]);
+            long archive = Convert.ToInt64(Data.AddCategory(folder, "全宗", "", suffix: "#OrgCategory", mode: 50).Rows[0]["ID"]);
+            long events = Convert.ToInt64(Data.AddCategory(folder, "案卷", "", suffix: "#Archive", mode: 51).Rows[0]["ID"]);
+            var site = new Site();
+            site.LoginAsAdmin();
+            string rows = Ajax(site, "GetCatlog", "\"" + archive + "," + events + "\"", "[\"Subject\"]");
+            StringAssert.IsMatch("\"SuffImg\":\"[^\"]*/Suffix/Archiveclose32.Gif\".*\"ID\":\"" + archive + "\".*\"SuffImg\":\"[^\"]*/Suffix/subArchive32.Gif\".*\"ID\":\"" + events + "\"", rows);
+        }
+
+        [Test]
         public void ASearchListsWhatTheSessionAsks()
         {
             long folder = Convert.ToInt64(Data.AddCategory(0, "检索", "").Rows[0]["ID"]);

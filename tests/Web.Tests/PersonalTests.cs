@@ -129,9 +129,9 @@ namespace Web.Tests
             return Convert.ToInt64(With(cn => reg.GetRegUser(ref cn)).Rows[0]["CID"]);
         }
 
-        public static DataTable AddCategory(long under, string subject, string tag, int uid = Admin, string password = "admin", string suffix = "#Category", short kind = 0)
+        public static DataTable AddCategory(long under, string subject, string tag, int uid = Admin, string password = "admin", string suffix = "#Category", short kind = 0, short mode = 1)
         {
-            var add = new Cls_AddCategory { OperationUid = uid, Password = Hash(password), Operation = "新建类型", CategoryName = subject, CategoryTag = tag, ToID = under, CategorySuffix = suffix, Mode = 1, Tier = 1, Author = "test", Kind = kind };
+            var add = new Cls_AddCategory { OperationUid = uid, Password = Hash(password), Operation = "新建类型", CategoryName = subject, CategoryTag = tag, ToID = under, CategorySuffix = suffix, Mode = mode, Tier = 1, Author = "test", Kind = kind };
             return With(cn => add.AddCategory(ref cn));
         }
 

@@ -126,9 +126,9 @@ namespace GARRAVEX.ICO
                 #region 分类目
 
                 case "#ORGCATEGORY":
-                    if (Mode == (int)ZaltaTro.ClTo_G.GDBValue.NrGdbType.Archive ||
-                        Mode == (int)ZaltaTro.ClTo_G.GDBValue.NrGdbType.Newpig ||
-                        Mode == (int)ZaltaTro.ClTo_G.GDBValue.NrGdbType.Event)
+                    if (Mode == (int)GARRAVEX.ClTo_G.GDBValue.NrGdbType.Archive ||
+                        Mode == (int)GARRAVEX.ClTo_G.GDBValue.NrGdbType.Newpig ||
+                        Mode == (int)GARRAVEX.ClTo_G.GDBValue.NrGdbType.Event)
                     {
                         if (open == true)
                         {
@@ -203,11 +203,11 @@ namespace GARRAVEX.ICO
                     IconPath = "AnnexFieldTpls" + Size + ".Gif";
                     break;
                 case "#ARCHIVE":
-                    if (Mode == (int)ZaltaTro.ClTo_G.GDBValue.NrGdbType.SubEvent)
+                    if (Mode == (int)GARRAVEX.ClTo_G.GDBValue.NrGdbType.SubEvent)
                     {
                         IconPath = "subArchive" + Size + ".Gif";
                     }
-                    else if (Mode == (int)ZaltaTro.ClTo_G.GDBValue.NrGdbType.SubEventRebut)
+                    else if (Mode == (int)GARRAVEX.ClTo_G.GDBValue.NrGdbType.SubEventRebut)
                     {
                         IconPath = "subArchivecancel" + Size + ".Gif";
                     }
