@@ -11,15 +11,18 @@ namespace Web.Tests
     [TestFixture]
     public class DotNetPageDefaultTests
     {
-        /// <summary>A folder with a section holding an entry, and the page of the address given (with the folder's CID), as the administrator.</summary>
-        static string PortalPage(string address, out string name, out long folder, out long section)
+        /// <summary>A folder with a section holding an entry, and the page of the address given (with the folder's CID), as the administrator, or in the site's session given.</summary>
+        static string PortalPage(string address, out string name, out long folder, out long section, Site site = null)
         {
             name = Guid.NewGuid().ToString("N").Substring(0, 8);
             folder = Convert.ToInt64(Data.AddCategory(0, "门户" + name, "").Rows[0]["ID"]);
             section = Convert.ToInt64(Data.AddCategory(folder, "栏目" + name, "").Rows[0]["ID"]);
             Data.AddFile(section, "文章" + name);
-            var site = new Site();
-            site.LoginAsAdmin();
+            if (site == null)
+            {
+                site = new Site();
+                site.LoginAsAdmin();
+            }
             return Site.Text(site.Get(address + folder));
         }
 
@@ -35,15 +38,22 @@ namespace Web.Tests
             StringAssert.Contains("title='文章" + name + "'>文章" + name + "</a>", page);
         }
 
+        /// <summary>The handler keeps the session (IRequiresSessionState) for the page it runs: a guest's, or a logged-in user's, which stays his.</summary>
         [Test]
-        public void TheControlsArchiveradLinkShowsTheEntry()
+        public void TheControlsArchiveradLinkShowsTheEntryToAGuestAndToAUser()
         {
-            string page = PortalPage("/web/Archiverad.ashx?Url=&CID=", out string name, out long folder, out long section);
-            StringAssert.Contains("<title>档案</title>", page);
-            StringAssert.Contains("当前位置:\\门户" + name + "</span>", page);
-            StringAssert.Contains("_CatName\">门户" + name + "</span>", page);
-            StringAssert.Contains("<a href='" + Site.Dir + "/web/Archiverad.ashx?MID=" + folder + "&CID=" + section + "&Url=' title='浏览更多' target='_self' >栏目" + name + "</a>", page);
-            StringAssert.Contains("title='文章" + name + "'>文章" + name + "</a>", page);
+            var user = new Site();
+            user.LoginAsAdmin();
+            foreach (Site site in new[] { new Site(), user })
+            {
+                string page = PortalPage("/web/Archiverad.ashx?Url=&CID=", out string name, out long folder, out long section, site);
+                StringAssert.Contains("<title>档案</title>", page);
+                StringAssert.Contains("当前位置:\\门户" + name + "</span>", page);
+                StringAssert.Contains("_CatName\">门户" + name + "</span>", page);
+                StringAssert.Contains("<a href='" + Site.Dir + "/web/Archiverad.ashx?MID=" + folder + "&CID=" + section + "&Url=' title='浏览更多' target='_self' >栏目" + name + "</a>", page);
+                StringAssert.Contains("title='文章" + name + "'>文章" + name + "</a>", page);
+            }
+            StringAssert.Contains("var uid=10001", Site.Text(user.Get("/FileList/FileList.aspx?SV=127.0.0.1%2c1433&DB=quatatix")));
         }
 
         [Test]

@@ -144,7 +144,7 @@ Public Class Skin
     End Sub
 End Class
 Class Handler
-    Implements System.Web.IHttpHandler
+    Implements System.Web.IHttpHandler, IRequiresSessionState
 
     Public Sub ProcessRequest(ByVal Context As HttpContext) Implements System.Web.IHttpHandler.ProcessRequest
         Dim req As HttpRequest = Context.Request
@@ -156,7 +156,8 @@ Class Handler
         ' The query string is everything after the last "?", or empty when there is none. An empty
         ' query still forms "Default.aspx?&pageName=Home".
         Dim para As String = IIf(url.LastIndexOf("?") = -1, "", url.Substring(url.LastIndexOf("?") + 1))
-        ' Server.Execute runs the target page inside the same request.
+        ' Server.Execute runs the target page inside the same request, and IRequiresSessionState
+        ' keeps session data available to it.
         Context.Server.Execute(req.ApplicationPath & "/web/Default.aspx?" & para & "&pageName=" & pagename)
     End Sub
 

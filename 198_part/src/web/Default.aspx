@@ -1,1 +1,1 @@
-<%@ Page Language="C#" AutoEventWireup="false" EnableSessionState="false" Inherits="Web_DotNetPage_Default" %>
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="Web_DotNetPage_Default" %>
