@@ -87,7 +87,7 @@ Partial Class MisFrame_UserConfigSet
         Try
 
             '加载Xml文档
-            doc.Load(Server.MapPath("~/Web.config"))
+            doc.Load(Server.MapPath("web.config"))
             '取得应用程序设置节点
             Dim nodes As XmlNodeList = doc.SelectSingleNode("configuration/appSettings").ChildNodes
             '循环设置每个节点字段
@@ -102,7 +102,7 @@ Partial Class MisFrame_UserConfigSet
                 End If
             Next
 
-            doc.Save(Server.MapPath("~/Web.config"))
+            doc.Save(Server.MapPath("web.config"))
         Catch
         End Try
 

@@ -1,4 +1,6 @@
+using System;
 using System.Collections.Specialized;
+using System.Net;
 using NUnit.Framework;
 
 namespace Web.Tests
@@ -48,6 +50,35 @@ namespace Web.Tests
                 StringAssert.DoesNotMatch("id=\"InfoSearch\"[^>]*display:none", Site.Text(site.Get("/MisFrame/Top.aspx")));
             }
             finally { undo.ForEach(u => u.Dispose()); }
+        }
+
+        /// <summary>
+        /// 更新启动 turns the top frame's keep-alive (RefreshAble of MisFrame/web.config, which 072 reads) on, then off. The
+        /// changed web.config restarts the site, which ends its sessions: a new login's top frame shows the setting.
+        /// </summary>
+        [Test]
+        public void UpdateStartTurnsTheTopFramesKeepAliveOnAndOff()
+        {
+            foreach (bool on in new[] { true, false })
+            {
+                var site = Admin();
+                site.PostBack(Page, Tab(site, 1), "__EVENTTARGET", "LinkButton1").Close();
+                // Until the site restarts the session still greets its user.
+                for (DateTime end = DateTime.Now.AddMinutes(1); Greets(site);)
+                    Assert.That(DateTime.Now, Is.LessThan(end), "the site did not restart");
+                Assert.AreEqual(on, Site.Text(Admin().Get("/MisFrame/Top.aspx")).Contains("_postRefresh"));
+            }
+        }
+
+        /// <summary>Whether the top frame greets the session's administrator, as it does too when the restart cuts the request off (3 s).</summary>
+        static bool Greets(Site site)
+        {
+            var request = (HttpWebRequest)WebRequest.Create(Site.Root + "/MisFrame/Top.aspx");
+            request.CookieContainer = new CookieContainer();
+            request.CookieContainer.Add(new Uri(Site.Root), new Cookie("ASP.NET_SessionId", site.Cookie("ASP.NET_SessionId"), "/"));
+            request.Timeout = 3000;
+            try { return Site.Text((HttpWebResponse)request.GetResponse()).Contains("系统管理员,您好"); }
+            catch (WebException) { return true; }
         }
 
         [Test]
