@@ -56,7 +56,6 @@ Public Class File_CategoryRightList
         ' The connection closes before DataBind, so the returned source must be usable without it.
         conn.Close()
         DataGrid1.DataBind()
-        pageno()
     End Sub
     Private Sub homep_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles homep.Click
         DataGrid1.CurrentPageIndex = 0

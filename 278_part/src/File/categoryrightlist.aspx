@@ -19,7 +19,7 @@
         </asp:DataGrid>
         <asp:LinkButton ID="homep" runat="server" Text="首页" /> <asp:LinkButton ID="upp" runat="server" Text="上一页" />
         <asp:LinkButton ID="nextp" runat="server" Text="下一页" /> <asp:LinkButton ID="lastp" runat="server" Text="末页" />
-        第<asp:Label ID="nowno" runat="server" />页 共<asp:Label ID="count" runat="server" />页
+        <% pageno(); %>第<asp:Label ID="nowno" runat="server" />页 共<asp:Label ID="count" runat="server" />页
         <asp:Label ID="Label1" runat="server" />
     </form>
 </body>
