@@ -12,8 +12,9 @@
         // Addpa: the number of copies to add.
         function fGhzw(url, w, h) {
             if (url == "Addpa") { document.getElementById("DIVinput").style.display = ""; return; }
-            window.showModalDialog(url, window, "dialogWidth:" + w + "px;dialogHeight:" + h + "px;status:no");
-            reload();
+            if (window.showModalDialog) { window.showModalDialog(url, window, "dialogWidth:" + w + "px;dialogHeight:" + h + "px;status:no"); reload(); return; }
+            // Without modal dialogs (Chromium): a window of its own, its opener this list, read again once it closes.
+            var d = window.open(url, "", "width=" + w + ",height=" + h), t = setInterval(function () { if (d.closed) { clearInterval(t); reload(); } }, 500);
         }
         function addPaper() {
             var n = document.getElementById("txtNum").value;

@@ -7,6 +7,10 @@
     <script type="text/javascript">
         // The template list (039) calls chmodel with the picked template; 确定 applies it.
         function chmodel(PMID) { document.getElementById("PMid").value = PMID; }
+        // The dialog frame's functions where the page is its own parent: the opener reads the mail's steps again
+        // (GetProcess); reached by its address, there is none to tell.
+        function GetdialogArguments() { return window.dialogArguments || window.opener || { GetProcess: function () { } }; }
+        function closeWin() { window.close(); }
     </script>
 </head>
 <body>

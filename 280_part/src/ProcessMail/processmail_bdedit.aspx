@@ -2,7 +2,16 @@
 <%@ Register Src="~/HtmlEdit/EditControl.ascx" TagPrefix="uc" TagName="EditControl" %>
 <html><head><title>表单编辑</title>
 <script type="text/javascript">
-function dropFieldChange() { }
+// A field picked goes into the form at the caret as one that 保存 keeps (runat, RalveVex): an entry's column, or a
+// step's receiver (and date), shown (ofType 20, CanWrite the column or "step-n", "step-nd"); a step's opinion (ofType 9,
+// PMMID the step). Its text, the item's after one sign, is what a mail's form matches a step by.
+function dropFieldChange() {
+    var list = window.event.srcElement, item = list.options[list.selectedIndex], id = "F" + new Date().getTime();
+    var text = ("#" + item.text).replace(/"/g, "&quot;"), field = ' id="' + id + '" run' + 'at="server" RalveVex="true" Decription="' + text + '"';
+    EditCmd("insertHTML", list.id == "DpDownPMailto"
+        ? '<textarea' + field + ' ofType="9" PMMID="' + item.value + '">' + text + '</textarea>'
+        : '<input type="text"' + field + ' ofType="20" CanWrite="' + item.value + '" value="' + text + '" />');
+}
 </script></head>
 <body>
 <form id="formEdit" runat="server">

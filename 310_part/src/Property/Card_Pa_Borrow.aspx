@@ -31,5 +31,11 @@
         <asp:Button ID="butSubmit" runat="server" Text="确定" CausesValidation="false" />
         <asp:Label ID="JavascriptLabel" runat="server" />
     </form>
+    <iframe name="Answer" style="display:none"></iframe>
+    <script type="text/javascript">
+        // Once the copies are confirmed (their list shown), 确定 lends them into the hidden frame, whose answer calls
+        // this page as its parent (GetdialogArguments, closeWin).
+        if (document.getElementById("ChList").style.display != "none") document.getElementById("Form_PaBo").target = "Answer";
+    </script>
 </body>
 </html>

@@ -209,14 +209,22 @@ namespace SqlServerStandIn
 
         /// <summary>
         /// Cls_GetCatalogFromCID: the catalogue entries whose IDs @CIDs lists (comma-separated), in that
-        /// order, each with Children, the count of entries under it.
+        /// order, each with Children, the count of entries under it, and a column for each extra field (OtherField)
+        /// that a listed entry has, by its name (255 reads 移动电话, 272 台商姓名).
         /// </summary>
         [Proc("GetCatalogFromCID")]
         static void GetCatalogFromCID(ProcContext c)
         {
             c.CheckUser();
             const string At = "instr(',' || replace(@CIDs, ' ', '') || ',', ',' || ID || ',')";
-            c.Select("select *, (select count(*) from Catalog k where k.PID = Catalog.ID) as Children from Catalog where " + At + " > 0 order by " + At);
+            var names = new System.Collections.Generic.List<(string name, object value)>();
+            string extra = "";
+            foreach (var row in c.Query("select distinct Name from OtherField where ifnull(Name, '') <> '' and " + At.Replace("|| ID ||", "|| CID ||") + " > 0").Rows)
+            {
+                names.Add(("Extra" + names.Count, row[0]));
+                extra += ", (select Value from OtherField o where o.CID = Catalog.ID and o.Name = @Extra" + (names.Count - 1) + ") as \"" + row[0].ToString().Replace("\"", "\"\"") + "\"";
+            }
+            c.Select("select *, (select count(*) from Catalog k where k.PID = Catalog.ID) as Children" + extra + " from Catalog where " + At + " > 0 order by " + At, names.ToArray());
         }
 
         /// <summary>

@@ -222,6 +222,24 @@ namespace SqlServerStandIn
             c.Select("select PMID, Prop from ProcessModel where PMID = @Id", ("Id", id));
         }
 
+        /// <summary>
+        /// Cls_UpdatePModelForm (230 ProcessModel.aspx): the form of process model @PMID and its fields, their values
+        /// empty, become the form of the process mail of step @MailID (MailForm, MailFormControl), as 230's own
+        /// AddProcessForm would copy them; a model without a form gives nothing. Gives the mail's form.
+        /// </summary>
+        [Proc("UpdatePModelForm")]
+        static void UpdatePModelForm(ProcContext c)
+        {
+            c.CheckUser();
+            if (c.Exec("insert into MailForm (CID, MailID, Description, Size, Content) select t.CID, t.MailID, f.Description, f.Size, f.Content " +
+                       "from ProcessModelForm f join MailTo t on t.MailID = @MailID where f.PMID = @PMID") == 0) { c.Select("select * from MailForm where 0"); return; }
+            long form = c.LastId();
+            c.Exec("insert into MailFormControl (MailFID, CID, Sequence, Name, OfType, SubItems, Value, CanWrite, Description) " +
+                   "select @Form, (select CID from MailForm where MailFID = @Form), Sequence, Name, OfType, SubItems, '', CanWrite, Description " +
+                   "from ProcessModelFormControl where PMFID = (select PMFID from ProcessModelForm where PMID = @PMID) order by Sequence", ("Form", form));
+            c.Select("select * from MailForm where MailFID = @Form", ("Form", form));
+        }
+
         /// <summary>Cls_UpdateGeog (245 addgeog.aspx): storage location @GeogID added, or its @Zone and @Description changed.</summary>
         [Proc("UpdateGeog")]
         static void UpdateGeog(ProcContext c)
