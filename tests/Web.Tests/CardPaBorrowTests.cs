@@ -2,7 +2,6 @@ using System.Collections.Specialized;
 using System.Data.SqlClient;
 using System.Text.RegularExpressions;
 using NUnit.Framework;
-using static ZaltaTro.ClTo_A;
 using static ZaltaTro.ClTo_G;
 
 namespace Web.Tests
@@ -19,7 +18,9 @@ namespace Web.Tests
             long file = Data.AddFile(0, "档案");
             var cn = new SqlConnection("Data Source=127.0.0.1,1433;uid=sa;pwd=sa;Initial Catalog=quatatix");
             cn.Open();
-            new Cls_AddPaper { OperationUid = Data.Admin, Password = Data.Hash("admin"), CID = file, Quantity = 2 }.AddPaper(ref cn);
+            // Two copies, as 172's list adds them (增加份数).
+            string list = "/Property/Card_OT.aspx?CID=" + file + "&Card=fsqd&RIG=True";
+            site.PostBack(list, Site.Text(site.Get(list)), "ImageButton1.x", "1", new NameValueCollection { { "PSeq", "Add&2" }, { "ImageButton1.y", "1" } }).Close();
             string path = "/Property/Card_Pa_Borrow.aspx?CID=" + file + "&BorrowID=1", page = Site.Text(site.Get(path));
             var fields = new NameValueCollection { { "Input_BorrowId", "1-3" }, { "Borrower", "张三" }, { "Address", "办公室" } };
             page = Site.Text(site.PostBack(path, page, "butSubmit", "确定", fields));
@@ -31,7 +32,7 @@ namespace Web.Tests
             Assert.AreEqual("张三", papers.Rows[0]["Borrower"]);
             Assert.AreEqual("张三", papers.Rows[1]["Borrower"]);
             // The operator's return reminders (one a copy), which 172's 归还 of a copy ends.
-            string reminders = "/PromptInfo/PromptInfoSet.aspx?CID=" + file, list = "/Property/Card_OT.aspx?CID=" + file + "&Card=fsqd";
+            string reminders = "/PromptInfo/PromptInfoSet.aspx?CID=" + file;
             Assert.AreEqual(2, Regex.Matches(Site.Text(site.Get(reminders)), "系统管理员 \\|.*\\[修改\\]").Count);
             site.PostBack(list, Site.Text(site.Get(list)), "PSeq", "Ret&" + papers.Rows[0]["borrowid"]).Close();
             Assert.AreEqual(1, Regex.Matches(Site.Text(site.Get(reminders)), "系统管理员 \\|.*\\[修改\\]").Count);
