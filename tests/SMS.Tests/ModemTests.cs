@@ -278,14 +278,14 @@ namespace SMS.Tests
                 Assert.AreEqual(1, mails.Rows.Count);
                 Assert.AreEqual(new object[] { "审批", "请审批合同" }, new[] { mails.Rows[0]["Process"], mails.Rows[0]["description"] });
 
-                // The mail's steps: the administrator's submission, done, then wangwu's, waiting; its body.
+                // The mail's steps: the administrator's submission, finished (2), then wangwu's, in progress (1); its body.
                 Cls_GetMailTo steps = new Cls_GetMailTo();
                 steps.OperationUid = wangwu;
                 steps.Password = wangwuPsw;
                 steps.CID = Convert.ToInt64(mails.Rows[0]["CID"]);
                 steps.Batch = (short)mails.Rows[0]["Batch"];
                 DataTable rows = steps.GetMailTo(ref conn);
-                Assert.AreEqual(new object[] { "提交", (short)1, "审批", (short)0 },
+                Assert.AreEqual(new object[] { "提交", (short)2, "审批", (short)1 },
                     new[] { rows.Rows[0]["Process"], rows.Rows[0]["ProcessState"], rows.Rows[1]["Process"], rows.Rows[1]["ProcessState"] });
                 Cls_GetFileContent body = new Cls_GetFileContent();
                 body.OperationUid = wangwu;

@@ -25,6 +25,7 @@ namespace Web.Tests
             int uid = Data.Register("pw", out string name);
             long mail = Data.AddFile(0, "审批 " + name);
             long mailId = Convert.ToInt64(Data.AddMailTo(mail, uid, "会签").Rows[0]["MailID"]);
+            Data.SetProcessState(mail, mailId, 1);
             using (Data.SysPara("MisAllCtrl", "0"))
             using (Data.SysPara("MisInfoBox", "1"))
             using (Data.SysPara("MisMailBox", "1"))
@@ -146,6 +147,13 @@ namespace Web.Tests
         {
             var add = new Cls_AddMailTo { OperationUid = Admin, Password = Hash("admin"), CID = mail, Batch = 1, Sequence = 1, UID = uid, Process = process, Receiver = "收件人", MailToTime = DateTime.Now };
             return With(cn => add.AddMailTo(ref cn));
+        }
+
+        /// <summary>The steps of batch <paramref name="batch"/> of process mail <paramref name="mail"/> in their order, as getmailto gives them.</summary>
+        public static DataTable Steps(long mail, short batch)
+        {
+            var get = new Cls_GetMailTo { OperationUid = Admin, Password = Hash("admin"), CID = mail, Batch = batch };
+            return With(cn => get.GetMailTo(ref cn));
         }
 
         /// <summary>Catalogue entry <paramref name="id"/> as getcatalog gives it (ArchiveNo, MjID, BGQX ...).</summary>

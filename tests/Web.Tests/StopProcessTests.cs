@@ -21,7 +21,8 @@ namespace Web.Tests
             Stop(site, second, "已撤回");
             // Stopped again: no step is open, so no second note.
             Stop(site, first, "再次终止");
-            Assert.AreEqual("4,4", Query("select group_concat(ProcessState) from MailTo where CID = @CID", first));
+            // The writer's 提交 stays finished (2), the open 审批 is stopped (4).
+            Assert.AreEqual("2,4", Query("select group_concat(ProcessState) from MailTo where CID = @CID", first));
             Assert.AreEqual("1", Query("select count(*) from DayBook where CID = @CID and Process = '终止流程'", first));
             StringAssert.EndsWith("终止原因:<br>重复提交", Query(Note, first));
             StringAssert.EndsWith("终止原因:<br>已撤回", Query(Note, second));
@@ -42,7 +43,7 @@ namespace Web.Tests
             return cn;
         }
 
-        /// <summary>A process mail as a "P#admin#admin#subject#admin#审批" message makes it: its 提交 step taken, 审批 waiting; gives its entry.</summary>
+        /// <summary>A process mail as a "P#admin#admin#subject#admin#审批" message makes it: its 提交 step finished, 审批 in progress; gives its entry.</summary>
         static long NewMail()
         {
             string subject = "请审批" + Guid.NewGuid().ToString("N").Substring(0, 6);

@@ -1,4 +1,4 @@
-<%@ Page Language="C#" Inherits="ProcessMail_MailView" EnableEventValidation="false" %>
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="ProcessMail_MailView" EnableEventValidation="false" ValidateRequest="false" %>
 <%@ Register Src="~/HtmlEdit/EditControl.ascx" TagPrefix="uc" TagName="EditControl" %>
 <html>
 <head>

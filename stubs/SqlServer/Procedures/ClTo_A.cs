@@ -86,8 +86,9 @@ namespace SqlServerStandIn
         }
 
         /// <summary>
-        /// Cls_AddMailTo: a step (@Batch, @Sequence) of process mail @CID to user @UID, sent at
-        /// @MailToTime, waiting (ProcessState 0). @Batch 0 starts the mail's next batch (as the
+        /// Cls_AddMailTo: a step (@Batch, @Sequence) of process mail @CID to user @UID (@UID 0, as 003's
+        /// NewMail and 196 send it: the user whose name is @Receiver), sent at @MailToTime, not yet
+        /// reached (ProcessState 0). @Batch 0 starts the mail's next batch (as the
         /// "提交" step of a new mail does), @Sequence 0 takes the step after the batch's last. Gives
         /// the step's row (MailID, Batch, Sequence ...).
         /// </summary>
@@ -99,14 +100,16 @@ namespace SqlServerStandIn
             if (batch == 0) batch = 1 + (long)c.Scalar("select ifnull(max(Batch), 0) from MailTo where CID = @CID");
             if (sequence == 0) sequence = 1 + (long)c.Scalar("select ifnull(max(Sequence), 0) from MailTo where CID = @CID and Batch = @B", ("B", batch));
             c.Exec("insert into MailTo (CID, Batch, Sequence, UID, MailType, Receiver, IsAnswer, Days, Mode, Process, Officer, Address, Zip, Tel, MailToTime, Description, SMS, Mphone, ProcessDesc) " +
-                   "values (@CID, @B, @S, @UID, @MailType, @Receiver, @IsAnswer, @Days, @Mode, @Process, @Officer, @Address, @Zip, @Tel, @Time, @Description, @SMS, @Mphone, @ProcessDesc)",
+                   "values (@CID, @B, @S, ifnull(nullif(@UID, 0), ifnull((select min(UID) from Users where CName = @Receiver), 0)), @MailType, @Receiver, @IsAnswer, @Days, @Mode, @Process, @Officer, @Address, @Zip, @Tel, @Time, @Description, @SMS, @Mphone, @ProcessDesc)",
                    ("Time", DateOf(c.Str("MailToTime"))), ("B", batch), ("S", sequence));
             c.Select("select * from MailTo where MailID = @New", ("New", c.LastId()));
         }
 
         /// <summary>
         /// Cls_AddDayBook: an entry of the daybook of mail @CID (step @Batch/@Sequence, MailTo row
-        /// @MailID), by the operator at @Time. Gives the entry's row (ID ...).
+        /// @MailID), by the operator at @Time: the answer to that step, which, in progress (ProcessState 1),
+        /// is finished (2; MailType 11, 只要其中一人处理: with the other receivers of its step). When no
+        /// receiver of its step is left, the batch's next step opens (0 to 1). Gives the entry's row (ID ...).
         /// </summary>
         [Proc("adddaybook")]
         static void AddDayBook(ProcContext c)
@@ -115,7 +118,17 @@ namespace SqlServerStandIn
             c.Exec("insert into DayBook (CID, Batch, Sequence, MailID, UID, Time, Process, Author, Address, Description, SendTo, SMS, Mphone, Subject) " +
                    "values (@CID, @Batch, @Sequence, @MailID, @OperationUid, @At, @Process, @Author, @Address, @Description, @SendTo, @SMS, @Mphone, @Subject)",
                    ("At", DateOf(c.Str("Time"))));
-            c.Select("select * from DayBook where ID = @New", ("New", c.LastId()));
+            long id = c.LastId();
+            const string Step = "from MailTo s where s.CID = m.CID and s.Batch = m.Batch";
+            if (c.Exec("update MailTo set ProcessState = 2 where MailID = @MailID and ProcessState = 1") > 0)
+            {
+                c.Exec("update MailTo set ProcessState = 2 where ProcessState in (0, 1) and exists (select 1 from MailTo m where m.MailID = @MailID and m.MailType = 11 " +
+                       "and m.CID = MailTo.CID and m.Batch = MailTo.Batch and m.Sequence = MailTo.Sequence)");
+                c.Exec("update MailTo set ProcessState = 1 where MailID in (select n.MailID from MailTo m join MailTo n on n.CID = m.CID and n.Batch = m.Batch where m.MailID = @MailID " +
+                       "and not exists (select 1 " + Step + " and s.Sequence = m.Sequence and s.ProcessState in (0, 1)) " +
+                       "and n.ProcessState = 0 and n.Sequence = (select min(s.Sequence) " + Step + " and s.Sequence > m.Sequence and s.ProcessState = 0))");
+            }
+            c.Select("select * from DayBook where ID = @New", ("New", id));
         }
 
         /// <summary>A date the client sent as text (in its own culture or the invariant one); now when there is none.</summary>

@@ -130,7 +130,7 @@ namespace SqlServerStandIn
         }
 
         /// <summary>
-        /// Cls_GetUserProcessing, @Para 1: the operator's process-mail steps still to do (ProcessState 0,
+        /// Cls_GetUserProcessing, @Para 1: the operator's process-mail steps in progress (ProcessState 1,
         /// 11 overdue) sent from @StartDate to @EndDate, newest first, with the mail's subject as
         /// description; @ParaKeyWord given, only those whose subject holds it. A reminder's step (提醒) gives as UID
         /// its reminder's ID (PromptInfo), which the desktop's link (258) hands to PromptInfoService.aspx as Id.
@@ -141,7 +141,7 @@ namespace SqlServerStandIn
             c.CheckUser();
             if (c.Long("Para") != 1) throw c.Raise("GetUserProcessing: @Para " + c.Long("Para") + " is not written");
             c.Select("select m.MailID, m.CID, m.Batch, m.Sequence, ifnull((select p.ID from PromptInfo p where p.MailID = m.MailID), m.UID) as UID, m.Process, ifnull(k.Subject, m.Description) as description, m.Tel, m.MailToTime, m.ProcessState, m.IsAnswer, m.Officer " +
-                     "from MailTo m left join Catalog k on k.ID = m.CID where m.UID = @OperationUid and m.ProcessState in (0, 11) " +
+                     "from MailTo m left join Catalog k on k.ID = m.CID where m.UID = @OperationUid and m.ProcessState in (1, 11) " +
                      "and m.MailToTime >= @StartDate and m.MailToTime <= @EndDate and (ifnull(@ParaKeyWord, '') = '' or instr(k.Subject, @ParaKeyWord) > 0) order by m.MailToTime desc");
         }
 

@@ -102,7 +102,7 @@ namespace SqlServerStandIn
             switch (c.Str("Action"))
             {
                 case "ADD":
-                    c.Exec("insert into MailTo (CID, UID, Process, MailToTime, Description) values (@CID, @AdminUID, '提醒', @StartTime, @Decription)");
+                    c.Exec("insert into MailTo (CID, UID, Process, MailToTime, Description, ProcessState) values (@CID, @AdminUID, '提醒', @StartTime, @Decription, 1)");
                     long mail = c.LastId();
                     c.Exec("insert into PromptInfo (CID, OperUID, AdminUID, Decription, StartTime, EndTime, Status, Promint1, Promint2, Promint3, PromCHR1, PromCHR2, PromCHR3, MailID) " +
                            "values (@CID, @OperUID, @AdminUID, @Decription, @StartTime, @EndTime, @Status, @Promint1, @Promint2, @Promint3, @PromCHR1, @PromCHR2, @PromCHR3, @Mail)", ("Mail", mail));

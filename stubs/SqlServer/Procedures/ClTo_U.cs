@@ -14,7 +14,7 @@ namespace SqlServerStandIn
 
         /// <summary>
         /// Cls_UpdateProcessState: the step @Batch/@Sequence of process mail @CID (only MailTo row
-        /// @MailID when given) takes state @ProcessState (0 to do, 1 done, 11 overdue); gives the row count.
+        /// @MailID when given) takes state @ProcessState (0 not yet reached, 1 in progress, 2 finished, 4 stopped, 11 overdue); gives the row count.
         /// </summary>
         [Proc("updateprocessstate")]
         static void UpdateProcessState(ProcContext c)
