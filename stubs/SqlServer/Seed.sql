@@ -35,6 +35,8 @@ UPDATE State SET OFR = 3 WHERE StateName = '提交';
 -- The steps a process mail's receivers take (330's ProcessControl lists IDs 7 to 90).
 INSERT INTO State (ID, StateName, Description) VALUES (7, '审核', '审核文件内容'), (8, '批示', '领导批示'), (9, '阅办', '阅读并办理'),
     (10, '校对', '校对文稿'), (11, '会签', '各部门会签'), (12, '签发', '签发文件'), (13, '归档', '办结归档');
+-- 审核 may add and change the attachments (OFR 2), and so keep the mail in the box (171's 存入邮箱).
+UPDATE State SET OFR = 2 WHERE StateName = '审核';
 INSERT INTO Emergency (ID, Emergency) VALUES (1, '一般'), (2, '急件'), (3, '特急');
 -- The types a new file offers (332; ".txt" chosen first).
 INSERT INTO filetemplates (Suffix, Description) VALUES ('.txt', '文本'), ('.htm', '网页'), ('.doc', 'Word'), ('.xls', 'Excel');

@@ -33,6 +33,31 @@ namespace Web.Tests
         }
 
         [Test]
+        public void The存入邮箱OfAReceiverKeepsTheMailInHisBox()
+        {
+            int uid = Data.Register("pw", out string name);
+            var site = new Site();
+            StringAssert.Contains("parent.closeWin();", site.Login(name, "pw"));
+            long mail = Data.AddFile(0, "公文" + name);
+            long mailId = Convert.ToInt64(Data.AddMailTo(mail, uid, "审核").Rows[0]["MailID"]);
+            Data.SetProcessState(mail, mailId, 1);
+            Data.AddMailAttach(mail, "正文", Encoding.UTF8.GetBytes("正文"));
+            string page = Site.Text(site.Get("/ProcessMail/MailExt.aspx?Cid=" + mail + "&BatChID=1&Sequence=1&MailId=" + mailId));
+            StringAssert.Contains("onclick=\"SaveToMailBox();\"", page);
+            // The link's dialog: 309's page with the mail and its batch, as it reads them.
+            StringAssert.Contains("OpenDialog(\"SaveToMyInbox.aspx?CID=\" + encodeURIComponent(q.get(\"Cid\")) + \"&BID=\" + encodeURIComponent(q.get(\"BatChID\"))", page);
+            string dialog = "/ProcessMail/SaveToMyInbox.aspx?CID=" + mail + "&BID=1";
+            StringAssert.Contains("保存成功", Site.Text(site.PostBack(dialog, Site.Text(site.Get(dialog)), "button", "保存到我的文件")));
+            var box = new ZaltaTro.ClTo_O.Cls_OpenCategory { OperationUid = uid, Password = Data.Hash("pw"), CID = Data.BoxOf(uid, "pw"), FromSeq = 0, ToSeq = 0 };
+            using (var cn = new System.Data.SqlClient.SqlConnection("Data Source=127.0.0.1,1433;uid=sa;pwd=sa;Initial Catalog=quatatix"))
+            {
+                cn.Open();
+                var c = cn;
+                Assert.AreEqual("公文" + name, box.OpenCategory(ref c).Rows[0]["Subject"]);
+            }
+        }
+
+        [Test]
         public void AStepWithoutAttachmentRightsOnlyLists()
         {
             var site = new Site();

@@ -18,7 +18,11 @@ namespace Web.Tests
             Assert.AreEqual(HttpStatusCode.Found, answer.StatusCode, Site.Text(answer));
             string view = Site.Follow("/ProcessMail/MailStart.aspx", answer);
             StringAssert.StartsWith("/ProcessMail/MailView_new.aspx?Cid=" + file + "&BatChID=", view);
-            StringAssert.Contains("提交：启动流程", Site.Text(site.Get(view)));
+            string page = Site.Text(site.Get(view));
+            StringAssert.Contains("提交：启动流程", page);
+            // Its attachments' frame (171): the file, which has no document, is the mail's body (attachment 1).
+            string frame = System.Web.HttpUtility.HtmlDecode(System.Text.RegularExpressions.Regex.Match(page, "src=\"(MailExt.aspx[^\"]*)\"").Groups[1].Value);
+            StringAssert.Contains("<span id=\"Subject\" style=\"font-weight:bold;\">请批示</span>", Site.Text(site.Get("/ProcessMail/" + frame)));
         }
 
         [Test]

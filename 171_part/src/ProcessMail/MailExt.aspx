@@ -1,12 +1,16 @@
-<%@ Page Language="C#" Inherits="ProcessMail_MailExt" %>
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="ProcessMail_MailExt" %>
 <html>
 <head>
     <meta http-equiv="Content-Type" content="text/html; charset=utf-8" />
     <title>附件</title>
     <script type="text/javascript">
-        // The attachment dialogs (add, change, copy into files) open beside the list, which 刷新 reads again.
+        // The attachment dialogs (add, change, copy into files) open beside the list, which 刷新 reads again;
+        // 存入邮箱: the mail as this batch has it copied into the user's box (309's SaveToMyInbox.aspx?CID=&BID=).
         function OpenDialog(url, w, h) { window.open(url, "_blank", "width=" + w + ",height=" + h + ",resizable=yes"); }
-        function SaveToMailBox() { OpenDialog("MailToFiles.aspx" + location.search, 410, 280); }
+        function SaveToMailBox() {
+            var q = new URLSearchParams(location.search);
+            OpenDialog("SaveToMyInbox.aspx?CID=" + encodeURIComponent(q.get("Cid")) + "&BID=" + encodeURIComponent(q.get("BatChID")), 410, 280);
+        }
     </script>
 </head>
 <body style="margin: 4px; font-size: 12px">

@@ -8,8 +8,9 @@ namespace SqlServerStandIn
     {
         /// <summary>
         /// Cls_Mail_Attach_Append: batch @Batch of process mail @CID takes on the attachments of its
-        /// earlier batch @OldBatch; with none (@Para 999) the mail entry's own content (Files: attachment 1, the
-        /// body) and its extras (Files_Ext) when the batch has no attachments yet; gives the batch's attachments.
+        /// earlier batch @OldBatch; with none (@Para 999) the mail entry itself as attachment 1, the body (its
+        /// content from Files, none for an entry without a document), and its extras (Files_Ext) when the batch
+        /// has no attachments yet; gives the batch's attachments.
         /// </summary>
         [Proc("Mail_Attach_Append")]
         static void Mail_Attach_Append(ProcContext c)
@@ -21,7 +22,7 @@ namespace SqlServerStandIn
             else if (c.Long("Para") == 999 && c.Scalar("select count(*) from Mail_Attach where CID = @CID and Batch = @Batch") is long n && n == 0)
             {
                 c.Exec("insert into Mail_Attach (CID, Batch, Sequence, Subject, Suffix, Size, FileDate, ConTent) " +
-                       "select k.ID, @Batch, 1, k.Subject, k.Suffix, length(f.ConTent), k.FileDate, f.ConTent from Catalog k join Files f on f.ID = k.ID where k.ID = @CID");
+                       "select k.ID, @Batch, 1, k.Subject, k.Suffix, ifnull(length(f.ConTent), 0), k.FileDate, f.ConTent from Catalog k left join Files f on f.ID = k.ID where k.ID = @CID");
                 c.Exec("insert into Mail_Attach (CID, Batch, Sequence, Subject, Suffix, Size, FileDate, ConTent) " +
                        "select e.ID, @Batch, e.Sequence + 1, ifnull(i.Subject, k.Subject), ifnull(i.Suffix, k.Suffix), length(e.ConTent), ifnull(i.FileDate, k.FileDate), e.ConTent " +
                        "from Files_Ext e join Catalog k on k.ID = e.ID left join Files_ExtInfo i on i.ID = e.ID and i.Sequence = e.Sequence where e.ID = @CID");
