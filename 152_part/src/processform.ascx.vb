@@ -124,7 +124,7 @@ Public Class ProcessMail_ProcessForm
     Public Sub GetFormFilesStr(ByVal CID As Long, ByVal MailID As Long)
         Dim Dt As DataTable = GetFormFiles(CID, MailID)
         If Dt.Rows.Count = 0 Then
-            PageControl.Controls.Add(Me.TemplateControl.ParseControl("<br>[未包含表单]<br>"))
+            PageControl.Controls.Add(Me.TemplateControl.ParseControl("<%@ Control LinePragmas=""false"" %><br>[未包含表单]<br>"))
             Return
         End If
         Dim ByteFile() As Byte = Dt.Rows(0)("Content")
