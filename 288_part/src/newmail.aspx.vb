@@ -295,6 +295,7 @@ Public Class ProcessMail_InterNetMail_NewMail
             Response.Write("<script>alert('邮件发送成功');</script>")
             Response.Write("<script>window.close();</script>")
             Response.End()
+        Catch ex As Global.System.Threading.ThreadAbortException
         Catch ex As Exception
             Response.Write("<script>alert('邮件发送失败!请检查你的邮箱设置!');</script>")
         End Try

@@ -31,6 +31,7 @@ namespace Web.Tests
                     { "TxtBox", "<p>你好</p>" }, { "ImageButton1", "发送" } };
                 string page = Site.Text(site.PostFile(Page, Site.Text(site.Get(Page)), "File0", "附件.txt", Encoding.UTF8.GetBytes("附件内容"), fields));
                 StringAssert.Contains("邮件发送成功", page);
+                StringAssert.DoesNotContain("邮件发送失败", page);
                 foreach (string to in new[] { "a", "b" })
                     StringAssert.Contains(Convert.ToBase64String(Encoding.UTF8.GetBytes("附件内容")), File.ReadAllText(Directory.GetFiles(Box(key + to))[0]));
             }
