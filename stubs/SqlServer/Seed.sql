@@ -14,6 +14,8 @@ INSERT INTO Menu (No, Name, Kind, NeedRight) VALUES (1, '刷新', 'DB', 0), (45,
 -- The folder as the default pre-archive box (312; administrators), as the user's send box (351); a category's entries
 -- renumbered (335), an entry's archive number (336): by the write right on the node.
 INSERT INTO Menu (No, Name, Kind, AdminOnly, NeedRight) VALUES (39, '设为默认预归档箱', 'DB', 1, 0), (107, '设为默认发送箱', 'DB', 0, 0), (40, '自动排序', 'DB', 0, 256), (41, '修改档号', 'DB', 0, 256);
+-- The folder as the user's address book (108, tree.aspx through 067's setstate: gMyTXL<uid>).
+INSERT INTO Menu (No, Name, Kind, AdminOnly, NeedRight) VALUES (108, '设为个人通讯录', 'DB', 0, 0);
 -- The main frame's own layout: the main frameset shown (MisAllCtrl), the optional home pages off.
 INSERT INTO SysPara (SysPara, SysValue, Description) VALUES
     ('MisAllCtrl', '1', '主框架'),

@@ -106,6 +106,8 @@
             // 39 预归档箱 (312), 107 发送箱 (351), 40 自动排序 (335), 41 修改档号 (336): their dialogs on the node.
             var dialog = { 39: "../File/defarcprebox.aspx", 107: "../File/defsendbox.aspx", 40: "../File/autotier_sequence.aspx", 41: "../File/ArchiveNoUpdate.aspx" }[no];
             if (dialog) showModalDialog(dialog + "?CID=" + id, window, "dialogWidth:420px;dialogHeight:240px");
+            // 108 设为个人通讯录: the folder becomes the user's address book (gMyTXL<uid>, which 296's 收件人 and the SMS pickers list).
+            if (no == 108) setState(sv, db, id, 108);
         }
     </script>
 </head>
