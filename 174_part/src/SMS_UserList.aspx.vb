@@ -50,7 +50,7 @@ Public Class SMS_UserList
             If dr("Suffix").ToString.ToUpper = "#CATEGORY" Or dr("Suffix").ToString.ToUpper = "#FOLDER" Then
                 ' Category and folder rows are searched recursively, and their members are merged
                 ' so a number reached through several branches appears only once.
-                sl = AddArr(sl, GetMber(CInt(dr("ID"))))
+                sl = AddArr(sl, GetMber(CInt(dr("uid"))))
             ElseIf dr("kind") = 1 Then
                 ' Only kind 1 rows add a number, and a number already in the list is skipped.
                 If sl.IndexOf(dr("FLH").ToString) = -1 Then

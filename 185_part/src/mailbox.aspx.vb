@@ -28,6 +28,7 @@ Partial Class ProcessMail_InterNetMail_MailBox
             PopServer = CStr(rw(0).Item("POPSer"))
             SmtpServer = CStr(rw(0).Item("SMTPSer"))
             MailAddress = CStr(rw(0).Item("Address"))
+            Session("MailAddress") = MailAddress
             UserName = CStr(rw(0).Item("UserName"))
             UserPsw = CStr(rw(0).Item("UserPsw"))
             Mc = CInt(rw(0).Item("MC"))
@@ -441,6 +442,7 @@ Partial Class ProcessMail_InterNetMail_MailBox
             Response.Write("<script defer>alert('" & scID.Split(","c).Length & "个文件成功复制!');</script>")
         Else
             Dim MailListDs As New DataSet
+            MailAddress = CStr(Session("MailAddress"))
             MailListDs.ReadXml(Request.PhysicalApplicationPath & "MailXML/" & Me.MailAddress.Replace(".", "_") & ".XML")
             Bind_MailList(MailListDs, CInt(PageID.Text))
             Response.Write("<script defer>alert('你没有选中文件!');</script>")

@@ -236,11 +236,11 @@ Partial Class PromptInfo_PromptInfoSet_
 
         sqldbconn = myCOM.U_GetSqlDBconn
 
-        ' Each comma-separated entry is split on "#". Only entries with two parts or more are
+        ' Each comma-separated entry is split on "#". Only entries with more than two parts are
         ' used: part 0 is the name passed to P_CTo_UID and part 1 is the phone. Every accepted
         ' entry makes its own PromptInfo call, reusing the same object and connection.
         For Each ob As String In Split(TextArea1.Value, ",")
-            If Split(ob, "#").Length > 1 Then
+            If Split(ob, "#").Length > 2 Then
                 Dim UID As String = Split(ob, "#")(0)
                 Dim tel As String = Split(ob, "#")(1)
                 If UID <> String.Empty Then

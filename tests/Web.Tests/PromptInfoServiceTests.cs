@@ -21,7 +21,7 @@ namespace Web.Tests
             int uid = Data.Register("pw", out string name);
             long file = Data.AddFile(0, "提醒详情");
             string set = "/PromptInfo/PromptInfoSet.aspx?CID=" + file;
-            var fields = new NameValueCollection { { "TextArea1", "用户" + name + "#" }, { "TXZQ", "9" }, { "StDate", DateTime.Now.ToString("yyyy-MM-dd") }, { "StTime", "0:00" },
+            var fields = new NameValueCollection { { "TextArea1", "用户" + name + "##" }, { "TXZQ", "9" }, { "StDate", DateTime.Now.ToString("yyyy-MM-dd") }, { "StTime", "0:00" },
                                                    { "EndDate", DateTime.Now.AddDays(30).ToString("yyyy-MM-dd") }, { "EndTime", "18:00" }, { "Des", "归还档案" } };
             site.PostBack(set, Site.Text(site.Get(set)), "Button1", "确定", fields).Close();
             var user = new Site();

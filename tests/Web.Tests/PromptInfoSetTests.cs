@@ -3,7 +3,7 @@ using NUnit.Framework;
 
 namespace Web.Tests
 {
-    /// <summary>232 PromptInfo/PromptInfoSet.aspx?CID=: a file's reminders set (recipients Name#Tel, period, SMS) and listed.</summary>
+    /// <summary>232 PromptInfo/PromptInfoSet.aspx?CID=: a file's reminders set (recipients Name#Tel#, as its 确定 sends them; period, SMS) and listed.</summary>
     [TestFixture]
     public class PromptInfoSetTests
     {
@@ -15,7 +15,7 @@ namespace Web.Tests
             long file = Data.AddFile(0, "提醒文件");
             string path = "/PromptInfo/PromptInfoSet.aspx?CID=" + file, page = Site.Text(site.Get(path));
             StringAssert.Contains("提醒文件", page);
-            var fields = new NameValueCollection { { "TextArea1", "系统管理员#13900000001,没有此人,匿名用户#" }, { "TXZQ", "1" }, { "StDate", "2030-1-1" }, { "StTime", "9:00" },
+            var fields = new NameValueCollection { { "TextArea1", "系统管理员#13900000001#,没有此人,匿名用户##" }, { "TXZQ", "1" }, { "StDate", "2030-1-1" }, { "StTime", "9:00" },
                                                    { "EndDate", "2030-2-1" }, { "EndTime", "18:00" }, { "SMS", "on" }, { "Des", "请阅" } };
             StringAssert.Contains("window.close()", Site.Text(site.PostBack(path, page, "Button1", "确定", fields)));
             page = Site.Text(site.Get(path));

@@ -15,7 +15,7 @@ namespace Web.Tests
             site.LoginAsAdmin();
             long file = Data.AddFile(0, "提醒修改");
             string set = "/PromptInfo/PromptInfoSet.aspx?CID=" + file;
-            var fields = new NameValueCollection { { "TextArea1", "系统管理员#" }, { "TXZQ", "9" }, { "StDate", "2030-1-1" }, { "StTime", "9:00" },
+            var fields = new NameValueCollection { { "TextArea1", "系统管理员##" }, { "TXZQ", "9" }, { "StDate", "2030-1-1" }, { "StTime", "9:00" },
                                                    { "EndDate", "2030-2-1" }, { "EndTime", "18:00" }, { "Des", "一" } };
             site.PostBack(set, Site.Text(site.Get(set)), "Button1", "确定", fields).Close();
             string id = Regex.Match(Site.Text(site.Get(set)), "Id=(\\d+)").Groups[1].Value;

@@ -5,6 +5,9 @@
 function fGhzw(url, w, h) { window.open(url, "_blank", "width=" + w + ",height=" + h + ",resizable=yes"); }
 function showLog() { var d = document.getElementById("logdiv"), b = document.getElementById("logbutton");
   if (d.style.display == "none") { d.style.display = ""; b.innerHTML = "[隐藏]"; } else { d.style.display = "none"; b.innerHTML = "[显示]"; } }
+// 确定: each recipient goes as 姓名#手机# (the page takes the entries of three parts or more; a name alone is none).
+function SendTo() { var t = document.getElementById("TextArea1");
+  t.value = t.value.split(",").map(function (s) { return s.split("#").length == 2 ? s + "#" : s; }).join(","); }
 </script></head>
 <body>
 <form id="form1" runat="server">
@@ -23,14 +26,14 @@ function showLog() { var d = document.getElementById("logdiv"), b = document.get
 </asp:DataList>
 </div>
 <table border="1" cellspacing="0" width="100%">
-<tr><td>提醒人(姓名#手机,逗号分隔)</td><td><textarea id="TextArea1" runat="server" cols="50" rows="2"></textarea></td></tr>
+<tr><td>提醒人(姓名#手机#,逗号分隔)</td><td><textarea id="TextArea1" runat="server" cols="50" rows="2"></textarea></td></tr>
 <tr><td>提醒周期</td><td><select id="TXZQ" runat="server"><option value="9">仅提醒一次</option><option value="1">每天提醒</option><option value="2">每周提醒</option><option value="3">每月提醒</option><option value="4">每两月提醒</option><option value="5">每季提醒</option><option value="6">每年提醒</option></select></td></tr>
 <tr><td>开始</td><td><input id="StDate" runat="server" type="text" /> <input id="StTime" runat="server" type="text" value="9:00" /></td></tr>
 <tr><td>结束</td><td><input id="EndDate" runat="server" type="text" /> <input id="EndTime" runat="server" type="text" value="18:00" /></td></tr>
 <tr><td>短信提醒</td><td><input id="SMS" runat="server" type="checkbox" /></td></tr>
 <tr><td>提醒内容</td><td><textarea id="Des" runat="server" cols="50" rows="4"></textarea></td></tr>
 </table>
-<asp:Button ID="Button1" runat="server" Text="确定" />
+<asp:Button ID="Button1" runat="server" Text="确定" OnClientClick="SendTo()" />
 <input id="Button5" runat="server" type="button" value="返回" />
 <input id="Button6" runat="server" type="button" value="关闭" onclick="window.close()" />
 </form>

@@ -7,14 +7,14 @@ namespace SqlServerStandIn
         /// <summary>
         /// Cls_OpenCategory: the entries directly under @CID, folders first, then in their order
         /// (Tier_Sequence) and as they came; @ToSeq above 0, only the @FromSeq-th to the @ToSeq-th
-        /// (counted from 1), each with Children, the count of entries under it (120's list). @FromSeq -999 gives their count (quantity), -888 their IDs.
+        /// (counted from 1), each with Children, the count of entries under it (120's list), and uid, its ID (174's groups). @FromSeq -999 gives their count (quantity), -888 their IDs.
         /// @StrOrder ("column [asc|desc]", a column of Catalog) orders them instead.
         /// </summary>
         [Proc("opencategory")]
         static void OpenCategory(ProcContext c)
         {
             c.CheckUser();
-            const string Under = " from Catalog where PID = @CID", Entries = "select *, (select count(*) from Catalog k where k.PID = Catalog.ID) as Children";
+            const string Under = " from Catalog where PID = @CID", Entries = "select *, (select count(*) from Catalog k where k.PID = Catalog.ID) as Children, ID as uid";
             string Order = OrderBy(c, " order by case when ifnull(Suffix, '') like '#%' then 0 else 1 end, Tier_Sequence, ID");
             switch (c.Long("FromSeq"))
             {
