@@ -16,6 +16,8 @@ INSERT INTO Menu (No, Name, Kind, NeedRight) VALUES (1, '刷新', 'DB', 0), (45,
 INSERT INTO Menu (No, Name, Kind, AdminOnly, NeedRight) VALUES (39, '设为默认预归档箱', 'DB', 1, 0), (107, '设为默认发送箱', 'DB', 0, 0), (40, '自动排序', 'DB', 0, 256), (41, '修改档号', 'DB', 0, 256);
 -- The folder as the notice box (gAID, which 258's desktop and 106's 发布公告 read; administrators).
 INSERT INTO Menu (No, Name, Kind, AdminOnly, NeedRight) VALUES (38, '设为公告箱', 'DB', 1, 0);
+-- The folder as the user's address book (108, tree.aspx through 067's setstate: gMyTXL<uid>).
+INSERT INTO Menu (No, Name, Kind, AdminOnly, NeedRight) VALUES (108, '设为个人通讯录', 'DB', 0, 0);
 -- The main frame's own layout: the main frameset shown (MisAllCtrl), the optional home pages off.
 INSERT INTO SysPara (SysPara, SysValue, Description) VALUES
     ('MisAllCtrl', '1', '主框架'),
@@ -38,6 +40,8 @@ UPDATE State SET OFR = 3 WHERE StateName = '提交';
 -- The steps a process mail's receivers take (330's ProcessControl lists IDs 7 to 90).
 INSERT INTO State (ID, StateName, Description) VALUES (7, '审核', '审核文件内容'), (8, '批示', '领导批示'), (9, '阅办', '阅读并办理'),
     (10, '校对', '校对文稿'), (11, '会签', '各部门会签'), (12, '签发', '签发文件'), (13, '归档', '办结归档');
+-- 审核 may add and change the attachments (OFR 2), and so keep the mail in the box (171's 存入邮箱).
+UPDATE State SET OFR = 2 WHERE StateName = '审核';
 INSERT INTO Emergency (ID, Emergency) VALUES (1, '一般'), (2, '急件'), (3, '特急');
 -- The types a new file offers (332; ".txt" chosen first).
 INSERT INTO filetemplates (Suffix, Description) VALUES ('.txt', '文本'), ('.htm', '网页'), ('.doc', 'Word'), ('.xls', 'Excel');

@@ -22,7 +22,7 @@ namespace Web.Tests
             // A file uploaded (325) takes the level of a file given none, which the page names.
             long file = UpdatafileTests.Upload(site, AddCategoryTests.Category(site), "提醒详情.txt", new byte[] { 65 });
             string set = "/PromptInfo/PromptInfoSet.aspx?CID=" + file;
-            var fields = new NameValueCollection { { "TextArea1", "用户" + name + "#" }, { "TXZQ", "9" }, { "StDate", DateTime.Now.ToString("yyyy-MM-dd") }, { "StTime", "0:00" },
+            var fields = new NameValueCollection { { "TextArea1", "用户" + name + "##" }, { "TXZQ", "9" }, { "StDate", DateTime.Now.ToString("yyyy-MM-dd") }, { "StTime", "0:00" },
                                                    { "EndDate", DateTime.Now.AddDays(30).ToString("yyyy-MM-dd") }, { "EndTime", "18:00" }, { "Des", "归还档案" } };
             site.PostBack(set, Site.Text(site.Get(set)), "Button1", "确定", fields).Close();
             var user = new Site();

@@ -109,6 +109,8 @@
             if (dialog) showModalDialog(dialog + "?CID=" + id, window, "dialogWidth:420px;dialogHeight:240px");
             // 38 设为公告箱: no dialog, the folder becomes the notice box once confirmed.
             if (no == 38 && confirm("设为公告箱?")) setState(sv, db, id, 38);
+            // 108 设为个人通讯录: the folder becomes the user's address book (gMyTXL<uid>, which 296's 收件人 and the SMS pickers list).
+            if (no == 108) setState(sv, db, id, 108);
         }
     </script>
 </head>
