@@ -26,7 +26,7 @@ Public Class Web_DotNetPage_Default
 
 
         Dim file1 As String
-        file1 = IO.Path.Combine(HttpContext.Current.Request.PhysicalApplicationPath, "Web/" & projectPath)
+        file1 = IO.Path.Combine(HttpContext.Current.Request.PhysicalApplicationPath, "web/" & projectPath)
 
         Dim PageName As String = "NoPage"
 

@@ -5,7 +5,7 @@ namespace Web.Tests
 {
     /// <summary>
     /// 198 web/Default.aspx, the portal page, which 003's ASClass.Handler runs for web/NAME.ashx (PageName NAME): the
-    /// skin of SysInitVal.ini's [ver] ProjectsName (Web/Skin.xml, web/Web/Portal) gives its template and places the
+    /// skin of SysInitVal.ini's [ver] ProjectsName (web/Web/Skin.xml, web/web/Portal) gives its template and places the
     /// portal controls (103, 308, 347, 352, 365; 354 on the page Gazette), which read the catalogue as the guest.
     /// </summary>
     [TestFixture]
@@ -74,7 +74,7 @@ namespace Web.Tests
             var site = new Site();
             site.LoginAsAdmin();
             Assert.That(Site.Text(site.Get("/web/Default.aspx?PageName=Nope")),
-                Does.StartWith("Error:未找到指定的文件!<br>文件路径:/").And.EndWith("/site/Web/Portal/Nope"));
+                Does.StartWith("Error:未找到指定的文件!<br>文件路径:/").And.EndWith("/site/web/Portal/Nope"));
         }
     }
 }

@@ -58,9 +58,9 @@ Public Class Skin
         End If
     End Function
     Public Sub AddControl(ByRef oPage As Page, ByVal Var As String, ByVal PageName As String)
-        ' For example, skin path "skins/blue" and PageName "Home" load "Web\skins/blue/Home.xml".
+        ' For example, skin path "skins/blue" and PageName "Home" load "web\skins/blue/Home.xml".
         Dim path As String = GetSkinPath(Var) & "/" & PageName & ".xml"
-        Dim Xml As XmlDocument = GetXmlDocument("Web\" & path)
+        Dim Xml As XmlDocument = GetXmlDocument("web\" & path)
         If Xml Is Nothing Then
             Exit Sub
         End If
