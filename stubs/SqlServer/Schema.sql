@@ -350,6 +350,12 @@ CREATE TABLE IF NOT EXISTS KQTravelInfo (
     ID INTEGER PRIMARY KEY AUTOINCREMENT, UID INT NOT NULL, Subject VARCHAR(255), PlanNo INT NOT NULL DEFAULT 0,
     StartTime DATETIME, EndTime DATETIME, Whour FLOAT, RestDays TINYINT, IsCheck TINYINT
 );
+-- A user's working hours of each weekday, WWeek 0 Sunday (SL_KQWorkTypeInfo: SetWorkTimeInfo.aspx).
+CREATE TABLE IF NOT EXISTS KQWorkTypeInfo (
+    ID INTEGER PRIMARY KEY AUTOINCREMENT, UID INT NOT NULL, WWeek TINYINT NOT NULL, WName VARCHAR(50), StartY TINYINT, EndY TINYINT,
+    Part TINYINT NOT NULL DEFAULT 0, StartTime1 DATETIME, EndTime1 DATETIME, StartTime2 DATETIME, EndTime2 DATETIME,
+    StartTime3 DATETIME, EndTime3 DATETIME, StartTime4 DATETIME, EndTime4 DATETIME, Whour FLOAT, Description VARCHAR(500)
+);
 -- The old chat (002 Chat.ChatCls): its rooms (MRoomInfo), who is in them or may enter them (MMembersInfo), what was said
 -- (MRecordInfo; the text in ConTent through WriteFile) and the rooms' display styles (MRoomStyleInfo).
 CREATE TABLE IF NOT EXISTS MRoom (

@@ -9,7 +9,7 @@
         function SelectChange(id) { $id("MapId").value = id; $id("MapDef").submit(); }
         // The dialogs answer through their argument: 150's add_map sets MapId and posts the form, 192's Add-point posts it.
         function AddMap() { (window.showModalDialog || window.open)("add_map.aspx", window, "dialogWidth:420px;dialogHeight:220px"); }
-        // The picture of the map (229's ReadFile.aspx, MapId): a click there is the new marker's place for 192's Add-point.
+        // A click on the map in ShowMap.aspx's frame is the new marker's place for 192's Add-point.
         var clickX = null, clickY = null;
         function MapClick(e) {
             if ($id("Lucked").checked) return;
@@ -25,9 +25,6 @@
         function SearchMeg(key, page) { $id("SearchList").innerHTML = GeogMap_Default.TurnSeach(key, page).value; }
         function Search_Str(str) { $id("Key").value = str; SearchMeg(str, 0); }
         function SeachFilelist(geogId) { GeogMap_Default.SearchFilelist(geogId); }
-        window.onload = function () {
-            if ($id("MapId").value != "") { $id("IMG1").src = "../File/ReadFile.aspx?CID=0&MapId=" + $id("MapId").value; $id("IMG1").style.display = ""; }
-        };
     </script>
 </head>
 <body>
@@ -42,9 +39,8 @@
         <br />
         查找标记 <input type="text" id="Key" /> <input type="button" value="查找" onclick="SearchMeg($id('Key').value, 0)" />
         <div id="SearchList"></div>
-        <img id="IMG1" runat="server" alt="" style="display:none" onclick="MapClick(event)" />
-        <!-- The map with its markers, ShowMap.aspx, is no part's: the frame stays hidden. -->
-        <iframe id="MapFrame" runat="server" style="display:none"></iframe>
+        <img id="IMG1" runat="server" alt="" style="display:none" />
+        <iframe id="MapFrame" runat="server" width="100%" height="520" frameborder="0"></iframe>
     </form>
 </body>
 </html>

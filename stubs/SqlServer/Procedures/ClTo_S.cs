@@ -344,5 +344,29 @@ namespace SqlServerStandIn
             c.Select("select 0 as No, '今日签到排行' as CName, '' as Tm union all select * from (select row_number() over (order by min(d.CheckTime)), u.CName, strftime('%H:%M', min(d.CheckTime)) " +
                      "from KQDataInfo d join Users u on u.UID = d.UID where d.InorOut = 1 and date(d.WorkDate) = date('now', 'localtime') group by d.UID order by min(d.CheckTime) limit 10)");
         }
+
+        /// <summary>
+        /// Cls_SL_KQWorkTypeInfo (003 WorkTypeInfo; SetWorkTimeInfo.aspx): a user's working hours of a weekday (KQWorkTypeInfo,
+        /// one row a user and @WWeek, 0 Sunday), by @Operation: Get the row @ID, else @UID's rows; Add, Update that row.
+        /// </summary>
+        [Proc("SL_KQWorkTypeInfo")]
+        static void SL_KQWorkTypeInfo(ProcContext c)
+        {
+            c.CheckUser();
+            const string fields = "WName = @WName, StartY = @StartY, EndY = @EndY, Part = @Part, StartTime1 = @StartTime1, EndTime1 = @EndTime1, " +
+                "StartTime2 = @StartTime2, EndTime2 = @EndTime2, StartTime3 = @StartTime3, EndTime3 = @EndTime3, StartTime4 = @StartTime4, EndTime4 = @EndTime4, " +
+                "Whour = @Whour, Description = @Description";
+            switch (c.Str("Operation"))
+            {
+                case "Get": break;
+                case "Add":
+                    c.Exec("insert into KQWorkTypeInfo (UID, WWeek) values (@UID, @WWeek)");
+                    c.Exec("update KQWorkTypeInfo set " + fields + " where ID = @New", ("New", c.LastId()));
+                    break;
+                case "Update": c.Exec("update KQWorkTypeInfo set " + fields + " where ID = @ID"); break;
+                default: throw c.Raise("SL_KQWorkTypeInfo: unknown @Operation " + c.Str("Operation"));
+            }
+            c.Select("select * from KQWorkTypeInfo where " + (c.Str("Operation") == "Get" && c.Long("ID") != 0 ? "ID = @ID" : "UID = @UID") + " order by WWeek");
+        }
     }
 }
