@@ -232,9 +232,10 @@ Public Class ClsPub
             Return c
         End Get
     End Property
-    ''' <summary>An open connection to the working database; Nothing when it can't be opened.</summary>
+    ''' <summary>An open connection to the working database; Nothing when it can't be opened or no one is logged in.</summary>
     Public Property cnQuatatix() As SqlConnection
         Get
+            If SV Is Nothing Then Return Nothing
             If m_cn Is Nothing OrElse m_cn.State <> ConnectionState.Open Then m_cn = dbcon.Connect()
             Return m_cn
         End Get

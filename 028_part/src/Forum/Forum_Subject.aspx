@@ -11,6 +11,16 @@
         function AJAXmainconternt(cid, suffix, seq) { document.getElementById("content").innerHTML = Forum_Subject.mainconternt(cid, suffix, seq).value; }
         function fGhzw(url, w, h) { window.open(url, "", "width=" + w + ",height=" + h); }
     </script>
+    <script runat="server">
+        // The topic's files, each with its 删除 (dell: the attachments, not the topic's own text).
+        System.Data.DataTable AttList(long cid)
+        {
+            var cn = new GARRAVEXLibrary.GARRAVEX_UserConn().U_GetSqlDBconn();
+            var list = new ZaltaTro.ClTo_G.Cls_GetFileList();
+            list.CID = cid;
+            try { return list.GetFileList(ref cn); } finally { cn.Close(); }
+        }
+    </script>
 </head>
 <body style="font-size:12px">
 <form id="Form1" runat="server">
@@ -20,6 +30,9 @@
             <b><%# Eval("subject") %></b> <%# Eval("Author") %> <%# GetMJ(System.Convert.ToInt32(Eval("MjID"))) %> <%# GetRe() %>
             <%# Exchange(0) %>
             <div id="content"></div><%# GetAtt(System.Convert.ToInt64(Eval("ID"))) %>
+            <asp:Repeater ID="Atts" runat="server" DataSource='<%# AttList(System.Convert.ToInt64(Eval("ID"))) %>'>
+                <ItemTemplate><%# Eval("subject") %> <%# dell(System.Convert.ToInt32(Eval("Sequence"))) %><br /></ItemTemplate>
+            </asp:Repeater>
         </ItemTemplate>
     </asp:DataList>
     <asp:DataList ID="DataList_Att" runat="server">
