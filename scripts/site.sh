@@ -16,7 +16,7 @@ rm -rf "$SITE"
 mkdir -p "$SITE/bin"
 # GARRAVEX.ICO.GetCreat writes the file-type icons it makes (GetIcon) into this folder.
 mkdir -p "$SITE/Resources/images/Suffix"
-(cd "$ROOT/web" && find . \( -path ./bin -o -path ./obj \) -prune -o -type f ! -name '*.vbproj' ! -name '*.csproj' ! -name '*.vb' -print) | publish "$ROOT/web"
+(cd "$ROOT/web" && find . \( -path ./bin -o -path ./obj \) -prune -o -type f ! -name '*.vbproj' ! -name '*.csproj' ! -name '*.vb' ! -name '*.cs' -print) | publish "$ROOT/web"
 for src in "$ROOT"/[0-9][0-9][0-9]_*/src; do
     (cd "$src" && find . \( -name bin -o -name obj \) -prune -o -type f \( -iname '*.aspx' -o -iname '*.ascx' \
         -o -iname '*.asmx' -o -iname '*.ashx' -o -iname '*.asax' -o -iname '*.master' -o -iname '*.ini' -o -iname '*.xml' \) -print) | publish "$src"

@@ -13,5 +13,8 @@
             </Columns>
         </asp:DataGrid>
     </form>
+    <%-- Under RightPage.aspx's Server.Transfer Mono writes the action from the site's root (MisFrame/MisServer.aspx), which the
+         browser takes against MisFrame/: the form posts back to the address shown, as ASP.NET writes it. --%>
+    <script type="text/javascript">document.forms[0].action = location.href;</script>
 </body>
 </html>

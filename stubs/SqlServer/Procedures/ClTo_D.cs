@@ -80,6 +80,14 @@ namespace SqlServerStandIn
             c.Count(c.Exec("delete from MailTo where CID = @CID and Batch = @Batch and Sequence = @Sequence and (@MailID = 0 or MailID = @MailID)"));
         }
 
+        /// <summary>Cls_DelProcessMMailto (ProcessModel_MailToList.aspx's 删除): step @PMMID of a process model goes. Gives the row count.</summary>
+        [Proc("DelProcessMMailto")]
+        static void DelProcessMMailto(ProcContext c)
+        {
+            c.CheckUser();
+            c.Count(c.Exec("delete from ProcessMMailto where PMMID = @PMMID"));
+        }
+
         /// <summary>Cls_DelRpt (141 rptlink): report link @RptID (its IDx) deleted.</summary>
         [Proc("DelRpt")]
         static void DelRpt(ProcContext c)

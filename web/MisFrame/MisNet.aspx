@@ -1,0 +1,20 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="MisFrame_MisNet" %>
+<html>
+<head>
+    <meta http-equiv="Content-Type" content="text/html; charset=utf-8" />
+    <title><%= HttpUtility.HtmlEncode(net_desc) %></title>
+</head>
+<body>
+    <form id="form1" runat="server">
+        <h4><%= HttpUtility.HtmlEncode(net_desc) %></h4>
+        <asp:DataGrid id="server_info" runat="server" AutoGenerateColumns="false" ShowHeader="false" GridLines="None">
+            <Columns>
+                <asp:BoundColumn DataField="Name" />
+            </Columns>
+        </asp:DataGrid>
+    </form>
+    <%-- Under RightPage.aspx's Server.Transfer Mono writes the action from the site's root (MisFrame/MisNet.aspx), which the
+         browser takes against MisFrame/: the form posts back to the address shown, as ASP.NET writes it. --%>
+    <script type="text/javascript">document.forms[0].action = location.href;</script>
+</body>
+</html>
