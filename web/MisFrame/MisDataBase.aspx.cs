@@ -36,6 +36,8 @@ public partial class MisFrame_MisDataBase : System.Web.UI.Page
             dbcon.Close();
         }
         dbcon = clpub.Getcn(sv, db);
+        // No connection: the server's overview, which marks the database 连接失败 (044 reads FCDB).
+        if (dbcon == null) Response.Redirect("MisServer.aspx?SV=" + HttpUtility.UrlEncode(sv) + "&SVDesc=" + HttpUtility.UrlEncode(sv_desc) + "&FCDB=" + HttpUtility.UrlEncode(db));
         try
         {
             DataTable cats = clpub.getCategory(dbcon, clpub.getDBUID(dbcon, ClsPub.curName, ClsPub.Password), ClsPub.Password, 0, 0);
