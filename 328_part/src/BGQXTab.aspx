@@ -4,9 +4,10 @@
     <meta http-equiv="Content-Type" content="text/html; charset=utf-8" />
     <title>保管期限表</title>
     <script type="text/javascript">
-        // The add/edit dialog (AddBGQX.aspx, addBGQX.aspx?ID=&BGQX=), which no part holds.
+        // The add/edit dialog (AddBGQX.aspx, addBGQX.aspx?ID=&BGQX=); a window of its own where a browser has no modal dialogs.
         function fGhzw(url, w, h) {
-            window.showModalDialog(url, window, "dialogWidth:" + w + "px;dialogHeight:" + h + "px;status:no");
+            if (window.showModalDialog) { window.showModalDialog(url, window, "dialogWidth:" + w + "px;dialogHeight:" + h + "px;status:no"); return; }
+            window.open(url, "", "width=" + w + ",height=" + h);
         }
     </script>
 </head>

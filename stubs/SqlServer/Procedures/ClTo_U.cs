@@ -350,5 +350,13 @@ namespace SqlServerStandIn
             c.Exec("insert or replace into UserMQ (UID, Para1, Para2) values (@OperationUid, @Para1, @Para2)");
             c.Select("select UID, Para1, Para2 from UserMQ where UID = @OperationUid");
         }
+
+        /// <summary>Cls_UpdateBGQX (AddBGQX.aspx, from 328): retention period @ID (added when new) takes the name @BGQX; gives the row count.</summary>
+        [Proc("UpdateBGQX")]
+        static void UpdateBGQX(ProcContext c)
+        {
+            c.CheckUser();
+            c.Count(c.Exec("insert into BGQX (ID, BGQX) values (@ID, @BGQX) on conflict (ID) do update set BGQX = excluded.BGQX"));
+        }
     }
 }
