@@ -145,7 +145,7 @@ CREATE TABLE IF NOT EXISTS DayBook (
 );
 CREATE TABLE IF NOT EXISTS DAYBOOKFILES (
     ID BIGINT NOT NULL PRIMARY KEY,
-    ConTent BLOB
+    ConTent BLOB, Suffix VARCHAR(20)
 );
 
 -- The attachments of a process mail's batch (Mail_Attach_Append carries them on to a new batch).

@@ -27,6 +27,10 @@
     <asp:DataList ID="DataList3" runat="server">
         <ItemTemplate><%# StrSub(Eval("Subject").ToString(), Eval("ID").ToString()) %> <%# DateShort(System.Convert.ToDateTime(Eval("FileDate"))) %></ItemTemplate>
     </asp:DataList>
+    <h4>流程邮件 (<%= Mcount %><%= MWcount %>) <%= Mmore %></h4>
+    <asp:DataList ID="DataList4" runat="server">
+        <ItemTemplate><%# StrSubMail(Eval("description").ToString(), Eval("CID").ToString(), Eval("Batch").ToString(), Eval("Sequence").ToString()) %> <%# ItemState(System.Convert.ToDateTime(Eval("MailToTime")), Eval("ProcessState").ToString()) %></ItemTemplate>
+    </asp:DataList>
     <input type="hidden" id="AddFlag" runat="server" />
 </form>
 </body>

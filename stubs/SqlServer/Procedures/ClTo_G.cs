@@ -526,12 +526,12 @@ namespace SqlServerStandIn
             c.Select("select t.ID, " + suffix + " as Suffix, t.ConTent as Content from \"" + name + "\" t left join Catalog k on k.ID = t.ID where t.ID = @CID");
         }
 
-        /// <summary>Cls_GetDayBookFile (@DayBookID): the text (Content) of daybook entry @DayBookID of mail @CID, or with @CID 0 (a forum reply; 069, 122 give none) of any entry (DAYBOOKFILES); the text third, where 028 and 003 read it.</summary>
+        /// <summary>Cls_GetDayBookFile (@DayBookID): the text (Content) of daybook entry @DayBookID of mail @CID, or with @CID 0 (a forum reply; 069, 122 give none) of any entry (DAYBOOKFILES); the text third, where 028 and 003 read it; its type (Suffix), which MailBase.GetDayBookFileStr reads.</summary>
         [Proc("getdaybookfile")]
         static void GetDayBookFile(ProcContext c)
         {
             c.CheckUser();
-            c.Select("select f.ID, d.CID, f.ConTent as Content from DAYBOOKFILES f join DayBook d on d.ID = f.ID where f.ID = @DayBookID and (@CID = 0 or d.CID = @CID)");
+            c.Select("select f.ID, d.CID, f.ConTent as Content, f.Suffix from DAYBOOKFILES f join DayBook d on d.ID = f.ID where f.ID = @DayBookID and (@CID = 0 or d.CID = @CID)");
         }
 
         /// <summary>
