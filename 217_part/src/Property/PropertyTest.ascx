@@ -97,3 +97,16 @@
     <tr><td id="TDoftao" runat="server"><a id="Aotch" runat="server" href="javascript:CopyOf()">附加属性套用</a></td></tr>
     <tr><td id="TDOf" runat="server"></td></tr>
 </table>
+<script type="text/javascript">
+    // A tab's card, once saved (its answer counts the window's isClose up), is read again from its address, so that it
+    // shows what was stored and a next 保存 posts its fields again.
+    var isClose = 0, isCloseSeen = 0;
+    (function () {
+        var f = document.getElementsByTagName("IFRAME");
+        for (var i = 0; i < f.length; i++) f[i].addEventListener("load", function () {
+            if (isClose == isCloseSeen) return;
+            isCloseSeen = isClose;
+            this.contentWindow.location.replace(this.contentWindow.location.href);
+        });
+    })();
+</script>

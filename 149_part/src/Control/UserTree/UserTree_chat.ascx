@@ -48,9 +48,11 @@
         <input type="button" id="Find" runat="server" value="查找" />
         <input type="button" id="allTree" runat="server" value="全部" />
     </div>
-    <div id="UserDiv" runat="server" style="overflow: auto; height: <%= _InnerHeight %>px"></div>
+    <div id="UserDiv" runat="server" style="overflow: auto"></div>
 </span>
 <script type="text/javascript">
+    // The list's height (_InnerHeight, which the pages set): a server control's attribute takes no inline expression.
+    document.getElementById("<%= UserDiv.ClientID %>").style.height = "<%= _InnerHeight %>px";
     document.getElementById("<%= Find.ClientID %>").onclick = function () { <%= ClientID %>.Find(); };
     document.getElementById("<%= allTree.ClientID %>").onclick = function () { <%= ClientID %>.All(); };
     <%= ClientID %>.All();
