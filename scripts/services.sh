@@ -47,7 +47,7 @@ start_site() {
     "$root/scripts/site.sh" || return 1
     DATA=${DATA:-$root/data}
     mkdir -p "$DATA/nginx"
-    sed -e "s|@DATA@|$DATA/nginx|g" -e "s|@SITE@|$root/site|g" "$root/scripts/nginx.conf" >"$DATA/nginx/nginx.conf"
+    sed -e "s|@DATA@|$DATA/nginx|g" -e "s|@SITE@|$root/site|g" -e "s|@USER@|$(id -un) $(id -gn)|g" "$root/scripts/nginx.conf" >"$DATA/nginx/nginx.conf"
     # Mono caches the configuration of 100 of the site's paths by default; the site has more (site.log then warns
     # that the LRUcache evictions count reached its max size).
     MONO_ASPNET_WEBCONFIG_CACHESIZE=2000 MONO_IOMAP=all LD_LIBRARY_PATH="$root/site/bin${LD_LIBRARY_PATH:+:$LD_LIBRARY_PATH}" \
