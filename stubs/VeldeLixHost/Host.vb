@@ -5,7 +5,8 @@
 ' SetSerConnect, SetCatId), lists its first page (GetColumns, GetIds, GetAllCatData, reDate) in a window, with
 ' buttons for the next page, AllSearch (ShowSearch) and SetCol (ShowSetCol).
 '   VeldeLixHost [site root] [CID] [/auto word]    (default http://127.0.0.1:8080/3Hmisweb, CID 0: the organisations)
-' /auto prints what the window and the two dialogs show (opened without waiting for a click), searches the word, and closes.
+' /auto prints what the window and the two dialogs show (opened without waiting for a click), searches the word, and closes
+' (where nothing matches the word, AllSearch's box 检索不到任何条目 waits for its OK first).
 ' As the user's Windows desktop does, it first makes the folders that every Windows account has and the controls write to.
 Imports System.Net
 Imports System.Text.RegularExpressions
@@ -49,7 +50,8 @@ Public Module Host
     End Function
 
     ''' <summary>A page of the list: the columns and, for each ID of the page, its fields (reDate, asked again until
-    ''' the control's download thread has them).</summary>
+    ''' the control's threads have them). The host first waits for the download that GetAllCatData starts to end, and asks
+    ''' again where the control's thread changed its table while reDate read it.</summary>
     Sub ListPage(ByVal g As VeldeLix.GetData, ByVal list As ListView, ByVal page As Integer)
         list.Clear()
         For Each c As String In CStr(g.GetColumns()).Split(","c)
@@ -57,15 +59,31 @@ Public Module Host
         Next
         Dim ids As String = g.GetIds(page)
         g.GetAllCatData()
+        WaitForDownload(g)
         For Each id As String In ids.Split(New Char() {","c}, StringSplitOptions.RemoveEmptyEntries)
             Dim row As String = ""
             For i As Integer = 1 To 100
-                row = g.reDate(CInt(id))
+                Try
+                    row = g.reDate(CInt(id))
+                Catch ex As InvalidOperationException ' Collection was modified: the table grew meanwhile
+                    row = ""
+                End Try
                 If row <> "" Then Exit For
                 Threading.Thread.Sleep(100)
                 Application.DoEvents()
             Next
             list.Items.Add(New ListViewItem(Regex.Replace(WebUtility.HtmlDecode(row), "<[^>]*>", "").Replace("&nbsp;", "").Split(New String() {"#$%"}, StringSplitOptions.None)))
+        Next
+    End Sub
+
+    ''' <summary>Waits (up to five minutes) until the control's download jobs (its _ArryThread, which each job leaves as it
+    ''' ends) have all ended; meanwhile the window takes the progress that the jobs hand to it (SetText).</summary>
+    Sub WaitForDownload(ByVal g As VeldeLix.GetData)
+        Dim jobs As ArrayList = CType(GetType(VeldeLix.GetData).GetField("_ArryThread", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(g), ArrayList)
+        For i As Integer = 1 To 3000
+            If jobs.Count = 0 Then Exit Sub
+            Threading.Thread.Sleep(100)
+            Application.DoEvents()
         Next
     End Sub
 
