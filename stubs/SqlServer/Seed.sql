@@ -65,3 +65,12 @@ INSERT INTO LEffect (LEID, LEName) VALUES (1, '满意'), (2, '基本满意'), (3
 -- named as 281 names their kinds.
 INSERT INTO Catalog (PID, Subject, Suffix, Author, FileDate) VALUES (0, '正文模板', '#FileTpls', '系统管理员', getdate()),
     (0, '附加属性模板', '#OtherFieldTpls', '系统管理员', getdate()), (0, '打印格式模板', '#RptTpls', '系统管理员', getdate());
+-- Where 096's forms (Web/ActionPage.aspx) file what comes in: ManagementDatabase, this database (its file's name); a folder
+-- for each kind under the root, 意见反馈 (Other), 在线购买 (Sales), 技术支持 (Tech), and the administrator as the user each goes to.
+INSERT INTO Catalog (PID, Subject, Suffix, Author, FileDate) VALUES (0, '意见反馈', '#Category', '系统管理员', getdate()),
+    (0, '在线购买', '#Category', '系统管理员', getdate()), (0, '技术支持', '#Category', '系统管理员', getdate());
+INSERT INTO SysPara (SysPara, SysValue, Description) VALUES
+    ('ManagementOtherPID', (SELECT ID FROM Catalog WHERE PID = 0 AND Subject = '意见反馈'), '意见反馈'), ('ManagementOtherUID', 10001, '意见反馈'),
+    ('ManagementSalesPID', (SELECT ID FROM Catalog WHERE PID = 0 AND Subject = '在线购买'), '在线购买'), ('ManagementSalesUID', 10001, '在线购买'),
+    ('ManagementTechPID', (SELECT ID FROM Catalog WHERE PID = 0 AND Subject = '技术支持'), '技术支持'), ('ManagementTechUID', 10001, '技术支持'),
+    ('ManagementDatabase', (SELECT replace(substr(file, length(rtrim(file, replace(file, '/', ''))) + 1), '.db', '') FROM pragma_database_list WHERE name = 'main'), '数据库');

@@ -6,6 +6,8 @@
     <script type="text/javascript">
         // The dialog frame's function where the page is its own parent.
         function closeWin() { window.close(); }
+        // The frame's 套用 (172 Card_OT, zwmb): the template chosen is posted back.
+        function fMtdo(id) { document.getElementById("TaoCID").value = id; document.forms[0].submit(); }
     </script>
 </head>
 <body style="margin: 0">

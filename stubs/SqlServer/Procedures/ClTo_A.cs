@@ -132,12 +132,16 @@ namespace SqlServerStandIn
             c.Select("select * from DayBook where ID = @New", ("New", id));
         }
 
-        /// <summary>A date the client sent as text (in its own culture or the invariant one); now when there is none.</summary>
+        /// <summary>
+        /// A date the client sent as text (in its own culture or the invariant one); now when there is none. Text that is no
+        /// date is refused as SQL Server refuses to convert it (Msg 241).
+        /// </summary>
         internal static string DateOf(string text)
         {
             System.DateTime d;
-            if (!System.DateTime.TryParse(text, System.Globalization.CultureInfo.InvariantCulture, System.Globalization.DateTimeStyles.None, out d)
-                && !System.DateTime.TryParse(text, out d)) d = System.DateTime.Now;
+            if (string.IsNullOrWhiteSpace(text)) d = System.DateTime.Now;
+            else if (!System.DateTime.TryParse(text, System.Globalization.CultureInfo.InvariantCulture, System.Globalization.DateTimeStyles.None, out d)
+                && !System.DateTime.TryParse(text, out d)) throw new ProcError("Conversion failed when converting date and/or time from character string.", 241);
             return d.ToString("yyyy-MM-dd HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture);
         }
 

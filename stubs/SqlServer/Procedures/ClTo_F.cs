@@ -5,7 +5,8 @@ namespace SqlServerStandIn
     {
         /// <summary>
         /// Cls_FromFileTpls (@FromServerName, @FromDatabaseName: this database; @FromCID the template, @ToCID the entry):
-        /// the entry's body (Files) becomes a copy of the template's, with its type and size; gives the row count.
+        /// the entry's body (Files) becomes a copy of the template's (in Files, else its file on the file server), with its
+        /// type and size; the entry's own file on the file server, where it has one, takes the copy too. Gives the row count.
         /// </summary>
         [Proc("FromFileTpls")]
         static void FromFileTpls(ProcContext c)
@@ -13,9 +14,24 @@ namespace SqlServerStandIn
             c.CheckUser();
             c.Exec("delete from Files where ID = @ToCID");
             int n = c.Exec("insert into Files (ID, ConTent) select @ToCID, ConTent from Files where ID = @FromCID");
+            if (n == 0 && OnFileServer(c, c.Long("FromCID")) is string from) n = c.Exec("insert into Files (ID, ConTent) values (@ToCID, @Content)", ("Content", System.IO.File.ReadAllBytes(from)));
+            if (n > 0 && OnFileServer(c, c.Long("ToCID")) is string to) System.IO.File.WriteAllBytes(to, c.Scalar("select ConTent from Files where ID = @ToCID") as byte[] ?? new byte[0]);
             c.Exec("update Catalog set Suffix = (select Suffix from Catalog where ID = @FromCID), Size = (select Size from Catalog where ID = @FromCID) " +
-                   "where ID = @ToCID and exists (select 1 from Files where ID = @FromCID)");
+                   "where ID = @ToCID and @Copied > 0", ("Copied", n));
             c.Count(n);
+        }
+
+        /// <summary>
+        /// The file of content number <paramref name="seq"/> of entry <paramref name="cid"/> on the file server: its FilesDir row's FileDir
+        /// under the system parameter FileSysDir, where rsToBin writes it (FileSysDir\FileDir, the site's backslashes as separators);
+        /// null when none is there.
+        /// </summary>
+        internal static string OnFileServer(ProcContext c, long cid, long seq = 0)
+        {
+            var fileDir = c.Scalar("select FileDir from FilesDir where CID = @Cid and Sequence = @Seq and ifnull(FileDir, '') <> ''", ("Cid", cid), ("Seq", seq)) as string;
+            var dir = c.Scalar("select SysValue from SysPara where SysPara = 'FileSysDir'") as string;
+            string path = (dir + "\\" + fileDir).Replace('\\', '/');
+            return fileDir != null && dir != null && System.IO.File.Exists(path) ? path : null;
         }
 
         /// <summary>

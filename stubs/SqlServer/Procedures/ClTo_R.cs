@@ -34,18 +34,20 @@ namespace SqlServerStandIn
 
         /// <summary>
         /// Cls_ReadFileContent: @length bytes from byte @offset (from 0) of the content of entry @CID, in
-        /// @TableName Files (its own) or Files_Ext (its extra number @ID). @StartOK (9 on the first slice) is
-        /// not needed here.
+        /// @TableName Files (its own) or Files_Ext (its extra number @ID); where the database holds none, of the
+        /// file on the file server (FilesDir), as GetFilelist lists it. @StartOK (9 on the first slice) is not needed here.
         /// </summary>
         [Proc("ReadFileContent")]
         static void ReadFileContent(ProcContext c)
         {
             c.CheckUser();
             var table = (c.Str("TableName") ?? "").Trim();
-            const string Slice = "select substr(ConTent, @offset + 1, @length) as ConTent from ";
-            if (table.Equals("Files", StringComparison.OrdinalIgnoreCase)) c.Select(Slice + "Files where ID = @CID");
-            else if (table.Equals("Files_Ext", StringComparison.OrdinalIgnoreCase)) c.Select(Slice + "Files_Ext where ID = @CID and Sequence = @ID");
-            else throw c.Raise("ReadFileContent: no table " + table);
+            bool own = table.Equals("Files", StringComparison.OrdinalIgnoreCase);
+            if (!own && !table.Equals("Files_Ext", StringComparison.OrdinalIgnoreCase)) throw c.Raise("ReadFileContent: no table " + table);
+            var slice = c.Query("select substr(ConTent, @offset + 1, @length) as ConTent from " + (own ? "Files where ID = @CID" : "Files_Ext where ID = @CID and Sequence = @ID"));
+            if ((slice.Rows.Count == 0 || slice.Rows[0][0] == null) && ClTo_F.OnFileServer(c, c.Long("CID"), own ? 0 : c.Long("ID")) is string file)
+                slice = ResultSet.Of(new[] { "ConTent" }, new[] { new object[] { System.IO.File.ReadAllBytes(file).Skip(c.Int("offset")).Take(c.Int("length")).ToArray() } });
+            c.Emit(slice);
         }
 
         /// <summary>Cls_ReDescribeServer: server @Name takes the description @Description; a system administrator's job. Gives the row count.</summary>
