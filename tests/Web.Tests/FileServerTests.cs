@@ -52,6 +52,28 @@ namespace Web.Tests
             }
         }
 
+        [Test]
+        public void ARoomsRecordsFiledThereDownload()
+        {
+            using (Data.SysPara("FileSysSW", "on"))
+            using (Data.SysPara("FileSysDir", Directory.CreateDirectory(Store).FullName + "/"))
+            {
+                var site = Login();
+                string mid = Regex.Match(Site.Text(site.Get("/ChatNew/Server.aspx?action=RoomShowList&u=10001")), "<div id=(\\d+) class=\"roomentran\"").Groups[1].Value;
+                Assert.AreEqual("1", Site.Text(site.Get("/ChatNew/Server.aspx?action=LoginRoom&r=" + mid + "&uid=10001&ucname=admin")));
+                string said = Guid.NewGuid().ToString("N");
+                site.Get("/ChatNew/Server.aspx?action=PostMsg&r=" + mid + "&u=10001&rn=x&t=" + said + "&ran=1").Close();
+                long archive = Convert.ToInt64(Data.AddCategory(0, "会议档案", "", suffix: "#Archive").Rows[0]["ID"]);
+                string path = "/ChatNew/room_gd.aspx?r=" + mid, page = Site.Text(site.Get(path));
+                var fields = new System.Collections.Specialized.NameValueCollection { { "Txet_StartDate", "2020-01-01" }, { "Txet_EndDate", "2099-01-01" }, { "Text_PID", archive.ToString() } };
+                StringAssert.Contains("归档成功！", Site.Text(site.PostBack(path, page, "but_confirmgd", "归档", fields)));
+                // 123 keeps the records as the entry's extra 1, on the file server.
+                long filed = Convert.ToInt64(FileEditTests.Sql("select max(ID) from Catalog where PID = " + archive));
+                Assert.AreEqual("1", FileEditTests.Sql("select count(*) from FilesDir where CID = " + filed + " and Sequence = 1"));
+                StringAssert.Contains(said, Encoding.GetEncoding("gb2312").GetString(Download(site, filed, 1)));
+            }
+        }
+
         static Site Login()
         {
             var site = new Site();
@@ -59,11 +81,11 @@ namespace Web.Tests
             return site;
         }
 
-        /// <summary>131's 下载 of the entry's content, in the link's own spelling as its details give it.</summary>
-        static byte[] Download(Site site, long id)
+        /// <summary>131's 下载 of the entry's content number sequence, in the link's own spelling as its details give it.</summary>
+        static byte[] Download(Site site, long id, int sequence = 0)
         {
-            string link = Regex.Match(site.Ajax("File_FileList_FileList,Web", "GetMeg", "[" + id + "]"), "href=\\\\\"(\\.\\./file/Download\\.aspx\\?Cid=" + id + "[^\\\\]*)\\\\\">下载").Groups[1].Value;
-            StringAssert.Contains("Sequence=0", link);
+            string link = Regex.Match(site.Ajax("File_FileList_FileList,Web", "GetMeg", "[" + id + "]"), "href=\\\\\"(\\.\\./file/Download\\.aspx\\?Cid=" + id + "(?:&|&amp;)Sequence=" + sequence + ")\\\\\">下载").Groups[1].Value;
+            Assert.IsNotEmpty(link);
             return DownloadTests.Body(site.Get(new Uri(new Uri(Site.Root + "/FileList/FileList.aspx"), HttpUtility.HtmlDecode(link)).PathAndQuery));
         }
     }

@@ -248,16 +248,21 @@ namespace SqlServerStandIn
         /// <summary>
         /// Cls_GetFileList: the files of entry @CID (CID, Sequence, Subject, Suffix, Size, FileDate): Sequence 0
         /// its own content (Files), then its numbered extras (Files_Ext, which keep no name: the entry's is given);
-        /// those that lie on the file server alone (FilesDir, as rsToBin puts them with FileSysSW on) too.
+        /// those that lie on the file server alone (FilesDir, as rsToBin puts them with FileSysSW on) too; a size that the
+        /// database doesn't give (an extra whose content lies there) is its file's there.
         /// </summary>
         [Proc("GetFilelist")]
         static void GetFileList(ProcContext c)
         {
             c.CheckUser();
-            c.Select("select k.ID as CID, 0 as Sequence, k.Subject, k.Suffix, length(f.ConTent) as Size, k.FileDate from Catalog k join Files f on f.ID = k.ID where k.ID = @CID " +
+            var files = c.Query("select k.ID as CID, 0 as Sequence, k.Subject, k.Suffix, length(f.ConTent) as Size, k.FileDate from Catalog k join Files f on f.ID = k.ID where k.ID = @CID " +
                      "union all select k.ID, e.Sequence, k.Subject, k.Suffix, length(e.ConTent), k.FileDate from Catalog k join Files_Ext e on e.ID = k.ID where k.ID = @CID " +
                      "union all select k.ID, d.Sequence, k.Subject, k.Suffix, case d.Sequence when 0 then k.Size end, k.FileDate from FilesDir d join Catalog k on k.ID = d.CID where d.CID = @CID " +
                      "and not exists (select 1 from Files where ID = d.CID and d.Sequence = 0) and not exists (select 1 from Files_Ext where ID = d.CID and Sequence = d.Sequence) order by 2");
+            foreach (var row in files.Rows.Where(r => r[4] == null))
+                if (ClTo_F.OnFileServer(c, Convert.ToInt64(row[0]), Convert.ToInt64(row[1])) is string file) row[4] = new System.IO.FileInfo(file).Length;
+            if (files.Columns[4].Type.Type != Tds.IntN) files.Columns[4].Type = TypeInfo.Of(Tds.IntN, 4);
+            c.Emit(files);
         }
 
         /// <summary>Cls_GetBGQX: the retention periods (ID, BGQX) that the search forms offer.</summary>
