@@ -18,6 +18,8 @@ INSERT INTO Menu (No, Name, Kind, AdminOnly, NeedRight) VALUES (39, '设为默�
 INSERT INTO Menu (No, Name, Kind, AdminOnly, NeedRight) VALUES (38, '设为公告箱', 'DB', 1, 0);
 -- The folder as the user's address book (108, tree.aspx through 067's setstate: gMyTXL<uid>).
 INSERT INTO Menu (No, Name, Kind, AdminOnly, NeedRight) VALUES (108, '设为个人通讯录', 'DB', 0, 0);
+-- The folder as the forum (36, gBbsID, which 207 searches; administrators) and as the user's inbox (37, g<uid>: 185's 复制, 170, 187, 255), through 067's setstate.
+INSERT INTO Menu (No, Name, Kind, AdminOnly, NeedRight) VALUES (36, '设为论坛目录', 'DB', 1, 0), (37, '设为收件箱', 'DB', 0, 0);
 -- The main frame's own layout: the main frameset shown (MisAllCtrl), the optional home pages off.
 INSERT INTO SysPara (SysPara, SysValue, Description) VALUES
     ('MisAllCtrl', '1', '主框架'),

@@ -14,6 +14,8 @@ namespace SqlServerStandIn
         readonly TdsStream _tds;
         readonly Store _store;
         string _database = "master";
+        /// <summary>The server name the client connected with (LOGIN7's ServerName: "127.0.0.1,1433" as SysInitVal.ini names it).</summary>
+        string _serverName = "";
         SqliteConnection _db;
         SqliteTransaction _tx;
         // SET NO_BROWSETABLE ON (browse-mode metadata) and SET FMTONLY ON (metadata only), as
@@ -101,6 +103,7 @@ namespace SqlServerStandIn
                 return false;
             }
             _database = database;
+            _serverName = Field(52);
             _db = _store.Open(database);
             w.EnvChange(1, TdsWriter.BVar(database), TdsWriter.BVar("master"));
             w.Error(true, 5701, 0, "Changed database context to '" + database + "'.", "");
@@ -226,7 +229,7 @@ namespace SqlServerStandIn
                 return;
             }
             var own = _tx == null ? _db.BeginTransaction() : null;
-            var ctx = new ProcContext(name, _db, own ?? _tx, ps, w) { Store = _store };
+            var ctx = new ProcContext(name, _db, own ?? _tx, ps, w) { Store = _store, ServerName = _serverName };
             try
             {
                 proc(ctx);

@@ -29,7 +29,7 @@ namespace Web.Tests
             var site = new Site();
             site.LoginAsAdmin();
             int uid = Data.Register("old", out string login);
-            StringAssert.Contains("(服务器:" + Environment.MachineName + ",数据库:quatatix):成功!", Set(site, uid, login, "new", "new"));
+            StringAssert.Contains("(服务器:127.0.0.1,1433,数据库:quatatix):成功!", Set(site, uid, login, "new", "new"));
             StringAssert.Contains("parent.closeWin();", new Site().Login(login, "new"));
             StillIn(site, uid, login);
         }

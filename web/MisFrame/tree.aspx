@@ -111,6 +111,9 @@
             if (no == 38 && confirm("设为公告箱?")) setState(sv, db, id, 38);
             // 108 设为个人通讯录: the folder becomes the user's address book (gMyTXL<uid>, which 296's 收件人 and the SMS pickers list).
             if (no == 108) setState(sv, db, id, 108);
+            // 36 设为论坛目录: the forum (gBbsID, which 207 searches) once confirmed; 37 设为收件箱: the user's inbox (g<uid>, where 185's 复制 stores).
+            if (no == 36 && confirm("设为论坛目录?")) setState(sv, db, id, 36);
+            if (no == 37) setState(sv, db, id, 37);
         }
     </script>
 </head>

@@ -181,7 +181,7 @@ namespace SqlServerStandIn
 
         /// <summary>
         /// Cls_GetDbName: the databases of server @ServerName (this stand-in, under the name the caller
-        /// gives it; with none, every server's: this computer's name, as getservers gives it), master aside;
+        /// gives it; with none, every server's: this one under the name the caller connected with), master aside;
         /// @DatabaseName, when given, only that one, each with the description ReDescribeDataBase gave it
         /// (else empty), and Sequence, its number (from 1).
         /// </summary>
@@ -192,7 +192,7 @@ namespace SqlServerStandIn
             string db = c.Str("DatabaseName") ?? "";
             var names = new Store(System.IO.Path.GetDirectoryName(c.Db.DataSource)).Names()
                 .Where(n => !Store.IsMaster(n) && (db == "" || string.Equals(n, db, StringComparison.OrdinalIgnoreCase))).ToList();
-            string sv = string.IsNullOrEmpty(c.Str("ServerName")) ? Environment.MachineName : c.Str("ServerName");
+            string sv = string.IsNullOrEmpty(c.Str("ServerName")) ? (c.ServerName != "" ? c.ServerName : Environment.MachineName) : c.Str("ServerName");
             string sql = "select @Sv as ServerName, '' as DataBaseName, '' as Description, 0 as Sequence where 0";
             for (int i = 0; i < names.Count; i++)
                 sql += " union all select @Sv, @n" + i + ", ifnull((select Description from DataBases where ServerName = @Sv and DataBaseName = @n" + i + "), ''), " + (i + 1);

@@ -23,11 +23,16 @@ namespace SqlServerStandIn
             c.Count(c.Exec("update MailTo set ProcessState = @ProcessState where CID = @CID and Batch = @Batch and Sequence = @Sequence and (@MailID is null or MailID = @MailID)"));
         }
 
-        /// <summary>Cls_UpdateQuatatix_Sys: system parameter @InfoName becomes @InfoValue (made when missing); a system administrator's job. Gives the row count.</summary>
+        /// <summary>
+        /// Cls_UpdateQuatatix_Sys: system parameter @InfoName becomes @InfoValue (made when missing); a system administrator's job,
+        /// but for a user's own boxes (067's states 37, 107, 108): his inbox g&lt;uid&gt;, send box gSEND&lt;uid&gt;, address book gMyTXL&lt;uid&gt;. Gives the row count.
+        /// </summary>
         [Proc("UpdateQuatatix_Sys")]
         static void UpdateQuatatix_Sys(ProcContext c)
         {
-            if (!c.IsSysAdmin()) throw c.Raise("只有系统管理员可以设置系统参数");
+            string uid = c.Long("OperationUid").ToString(), name = c.Str("InfoName") ?? "";
+            bool own = System.Array.Exists(new[] { "g", "gSEND", "gMyTXL" }, k => string.Equals(name, k + uid, System.StringComparison.OrdinalIgnoreCase)) && c.UserOk();
+            if (!own && !c.IsSysAdmin()) throw c.Raise("只有系统管理员可以设置系统参数");
             c.Count(c.Exec("insert into SysPara (SysPara, SysValue) values (@InfoName, @InfoValue) on conflict (SysPara) do update set SysValue = excluded.SysValue"));
         }
 

@@ -39,6 +39,8 @@ namespace SqlServerStandIn
         public readonly string Name;
         /// <summary>The server's databases (for the procedures of master, whose Db is in memory).</summary>
         public Store Store;
+        /// <summary>The server name the client connected with (its login's).</summary>
+        public string ServerName = "";
         readonly Dictionary<string, RpcParam> _params = new Dictionary<string, RpcParam>(StringComparer.OrdinalIgnoreCase);
         readonly TdsWriter _w;
         public int Return;
