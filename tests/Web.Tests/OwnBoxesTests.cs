@@ -64,11 +64,6 @@ namespace Web.Tests
             return site.Ajax("File_FileList_FileList,Web", "GetCatlog", "[\"" + string.Join(",", ids) + "\",[\"Subject\"]]");
         }
 
-        static string Menu(Site site, long folder)
-        {
-            return Site.Text(site.Post("/MisFrame/rightmenu.aspx", new NameValueCollection { { "sv", "127.0.0.1,1433" }, { "db", "quatatix" }, { "cid", folder.ToString() }, { "mpara", "DB,1" }, { "istv", "true" } }));
-        }
-
         [Test]
         public void UsersMadeWithAnInfoBoxHaveItAndLandOnIt()
         {
@@ -76,7 +71,8 @@ namespace Web.Tests
             admin.LoginAsAdmin();
             string key = Guid.NewGuid().ToString("N").Substring(0, 8);
             long org = Convert.ToInt64(Data.AddCategory(0, key + "部", "mireMexOrg").Rows[0]["ID"]);
-            int first = RegisterWithBox(admin, "c" + key, org), second = RegisterWithBox(admin, "d" + key, org);
+            RegisterWithBox(admin, "c" + key, org);
+            int second = RegisterWithBox(admin, "d" + key, org);
             string list = Listed(admin, org);
             StringAssert.Contains("员工c" + key, list);
             StringAssert.Contains("员工d" + key, list);
@@ -90,23 +86,19 @@ namespace Web.Tests
         }
 
         [Test]
-        public void TheTreesMenuOffersTheInboxToEveryoneAndTheForumToTheAdministrator()
+        public void TheTreesMenuMakesAFolderTheForum()
         {
-            var site = NewUser(out string login, out long box);
-            string menu = Menu(site, box);
-            StringAssert.IsMatch("mId=\"m37\" mText=\"[^\"]+\" mEnable=\"1\"", menu);
-            StringAssert.IsMatch("mId=\"m36\" mText=\"[^\"]+\" mEnable=\"0\"", menu);
-            string tree = Site.Text(site.Get("/MisFrame/tree.aspx"));
-            StringAssert.Contains("if (no == 37) setState(sv, db, id, 37);", tree);
-            StringAssert.Contains("if (no == 36 && confirm(\"设为论坛目录?\")) setState(sv, db, id, 36);", tree);
             var admin = new Site();
             admin.LoginAsAdmin();
-            StringAssert.IsMatch("mId=\"m36\" mText=\"[^\"]+\" mEnable=\"1\"", Menu(admin, box));
-            long forum = Folder(0, "论坛" + login);
+            string tree = Site.Text(admin.Get("/MisFrame/tree.aspx"));
+            StringAssert.Contains("if (no == 37) setState(sv, db, id, 37);", tree);
+            StringAssert.Contains("if (no == 36 && confirm(\"设为论坛目录?\")) setState(sv, db, id, 36);", tree);
+            string key = Guid.NewGuid().ToString("N").Substring(0, 8);
+            long forum = Folder(0, "论坛" + key);
             using (Data.SysPara("gBbsID", ""))
             {
                 SetState(admin, forum, 36);
-                StringAssert.Contains("<td>论坛目录:</td><td>\\论坛" + login + "</td>", RootProps(admin));
+                StringAssert.Contains("<td>论坛目录:</td><td>\\论坛" + key + "</td>", RootProps(admin));
             }
         }
 

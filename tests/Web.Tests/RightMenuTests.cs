@@ -43,7 +43,7 @@ namespace Web.Tests
         [Test]
         public void AnAdministratorGetsEveryItemOfTheNode()
         {
-            CollectionAssert.AreEqual(new[] { "m1=1", "m38=1", "m39=1", "m40=1", "m41=1", "m45=1", "m46=1", "m102=1", "m107=1", "m108=1" }, Menu(Admin(), Node("DB,5")));
+            CollectionAssert.AreEqual(new[] { "m1=1", "m36=1", "m37=1", "m38=1", "m39=1", "m40=1", "m41=1", "m45=1", "m46=1", "m102=1", "m107=1", "m108=1" }, Menu(Admin(), Node("DB,5")));
         }
 
         [Test]
@@ -53,27 +53,27 @@ namespace Web.Tests
             AddUser(name, "pw");
             var site = new Site();
             StringAssert.Contains("parent.closeWin();", site.Login(name, "pw"));
-            CollectionAssert.AreEqual(new[] { "m1=1", "m38=0", "m39=0", "m107=1", "m108=1" }, Menu(site, Node("DB,5")));
+            CollectionAssert.AreEqual(new[] { "m1=1", "m36=0", "m37=1", "m38=0", "m39=0", "m107=1", "m108=1" }, Menu(site, Node("DB,5")));
         }
 
         [Test]
         public void InASearchListTheNewAndUploadItemsAreLeftOut()
         {
             // The page leaves out items 102, 45 and 46 when mpara names SEARCH; the level stays the DB one.
-            CollectionAssert.AreEqual(new[] { "m1=1", "m38=1", "m39=1", "m40=1", "m41=1", "m107=1", "m108=1" }, Menu(Admin(), Node("SEARCH,DB,5")));
+            CollectionAssert.AreEqual(new[] { "m1=1", "m36=1", "m37=1", "m38=1", "m39=1", "m40=1", "m41=1", "m107=1", "m108=1" }, Menu(Admin(), Node("SEARCH,DB,5")));
         }
 
         [Test]
         public void WithoutItsFormValuesItTakesTheLoginDatabase()
         {
-            CollectionAssert.AreEqual(new[] { "m1=1", "m38=1", "m39=1", "m40=1", "m41=1", "m45=1", "m46=1", "m102=1", "m107=1", "m108=1" }, Menu(Admin(), new NameValueCollection { { "mpara", "DB,1" } }));
+            CollectionAssert.AreEqual(new[] { "m1=1", "m36=1", "m37=1", "m38=1", "m39=1", "m40=1", "m41=1", "m45=1", "m46=1", "m102=1", "m107=1", "m108=1" }, Menu(Admin(), new NameValueCollection { { "mpara", "DB,1" } }));
         }
 
         [Test]
         public void ADatabaseItCannotOpenFallsBackToTheLoginDatabase()
         {
             // mpara becomes "DB,5" there, so the level the form asked for (none here) no longer matters.
-            CollectionAssert.AreEqual(new[] { "m1=1", "m38=1", "m39=1", "m40=1", "m41=1", "m45=1", "m46=1", "m102=1", "m107=1", "m108=1" }, Menu(Admin(), Node("", "nosuchdb")));
+            CollectionAssert.AreEqual(new[] { "m1=1", "m36=1", "m37=1", "m38=1", "m39=1", "m40=1", "m41=1", "m45=1", "m46=1", "m102=1", "m107=1", "m108=1" }, Menu(Admin(), Node("", "nosuchdb")));
         }
 
         /// <summary>Adds a user (no rights anywhere) through the stand-in's AddUser, as the administrator.</summary>
