@@ -22,5 +22,18 @@ namespace Web.Tests
             StringAssert.Contains("<td>审批</td><td><a href='" + open + "'", box);
             StringAssert.Contains("流程邮件处理单", Site.Text(site.Get("/ProcessMail/" + open)));
         }
+
+        [Test]
+        public void TheTopBarsMailOfficeIsTheBox()
+        {
+            var site = new Site();
+            site.LoginAsAdmin();
+            long mail = Data.AddFile(0, "邮局" + Guid.NewGuid().ToString("N").Substring(0, 6));
+            MailViewRptTests.Started(site, mail, "审批", "请审批");
+            StringAssert.Contains("PMail_mireMex: \"../ProcessMail/MailBox.aspx?CkId=1&\"", Site.Text(site.Get("/MisFrame/Top.aspx")));
+            string box = Site.Text(site.Get("/ProcessMail/MailBox.aspx?CkId=1&SV=127.0.0.1%2c1433&DB=quatatix"));
+            StringAssert.Contains("<title>流程邮局</title>", box);
+            StringAssert.Contains("MailView_new.aspx?CID=" + mail + "&", box);
+        }
     }
 }
