@@ -14,6 +14,9 @@ namespace Web.Tests
         {
             var staff = new Site();
             staff.LoginAsAdmin();
+            // online as the main frame makes one (041 manage.aspx's LoginIn)
+            staff.Get("/MisFrame/manage.aspx").Close();
+            staff.Ajax("MisFrame_Manage,WebCs", "LoginIn_gLPETotal", "[]");
             var guest = new Site();
             guest.Get("/ChatNew/WebServiceEntrance.aspx?type=XS").Close();
             string talk = Site.Follow("/ChatNew/Link.aspx?Yid=10000&Tid=10001", guest.Get("/ChatNew/Link.aspx?Yid=10000&Tid=10001"));
