@@ -29,5 +29,16 @@ namespace Web.Tests
             StringAssert.Contains("<Script>window.parent.isClose++</Script>", CardTjbTests.Save(site, entry, "批复", 0));
             StringAssert.Contains("value=\"批复\" name=\"txtSubject\"", Site.Text(site.Get("/Property/Card_TJB.aspx?ItemID=" + entry)));
         }
+
+        [Test]
+        public void TheDetailsOpenNoCardOutsideTheCardsWindow()
+        {
+            var site = new Site();
+            site.LoginAsAdmin();
+            string list = Site.Text(site.Get("/FileList/FileList.aspx?SV=127.0.0.1%2c1433&DB=quatatix&CID=" + CardTjbTests.Category()));
+            // 118's card saves a second time only inside the cards window (window.parent.isClose), where 属性 opens it.
+            StringAssert.Contains("callDialog1(\\\"../Property/mireMexCards.aspx?ItemID=\" + id", list);
+            StringAssert.DoesNotContain("../Property/Card_T", list);
+        }
     }
 }

@@ -82,12 +82,11 @@
             if (page + 1 < pages) p += " <a href='javascript:show(" + (page + 1) + ")'>下一页</a>";
             document.getElementById("Pager").innerHTML = p;
         }
-        // An entry's details, its properties in the cards window (mireMexCards, as 120's 属性 opens them) and its card (Card_T by its kind);
+        // An entry's details, its properties in the cards window (mireMexCards, as 120's 属性 opens them; its card is a tab there);
         // its sequence number (165, which then submits this list's form with AddFlag) and the display style of its cards (089).
         function meg(id, kind) {
             document.getElementById("Meg").innerHTML = F.GetMeg(id).value +
                 "<a href='javascript:callDialog1(\"../Property/mireMexCards.aspx?ItemID=" + id + "\",650,520)'>属性</a> " +
-                "<a href='javascript:callDialog1(\"../Property/Card_T" + (["JB", "RY", "DW", "ZC", "MB"][kind] || "JB") + ".aspx?ItemID=" + id + "\",650,520)'>卡片</a> " +
                 "<a href='javascript:void(showModalDialog(\"../File/InputTier_Sequence.aspx?CID=" + id + "\", window))'>顺序</a> " +
                 "<a href='javascript:void(showModalDialog(\"../Property/Card_MuSie.aspx?CID=" + id + "&Kind=" + kind + "\", window))'>显示样式</a> " +
                 "<a href='javascript:arcDialog(\"../File/ToArcBox.aspx?CIDs=" + id + "\")'>移入预归档</a> <a href='javascript:arcDialog(\"../Archive/cancel.aspx?CID=" + id + "\")'>注销</a>";
