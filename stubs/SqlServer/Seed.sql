@@ -6,6 +6,11 @@ INSERT INTO Users (UID, Name, CName, Pslwd, IsSysAdmin) VALUES (10001, 'admin', 
 -- The guest account "anyone" (empty password), under which the SMS scheduler (002 SMS: SetUidPsw) and
 -- the guest logins (003 LoginAnyone, RegisterConn) work.
 INSERT INTO Users (UID, Name, CName, Pslwd) VALUES (10000, 'anyone', '匿名用户', '');
+-- The groups whose online members 080 lists to a visitor (ChatNew/WebServiceEntrance.aspx): 50044 销售 (type=XS), 50043 技术
+-- (type=JS), as 052 makes a group (UidMode 50000), with no members (042's member page adds them). Users and groups made
+-- later number on from 50045 (the AUTOINCREMENT counter passes the largest UID).
+INSERT INTO Users (UID, Name, CName, UidMode, IsMember, Description) VALUES (50043, '技术', '技术', 50000, 1, '在线技术支持'),
+    (50044, '销售', '销售', 50000, 1, '在线销售咨询');
 -- The version row that the login reads (MenuRight, RightCode 999).
 INSERT INTO Menu (No, Name, Kind, Sequence) VALUES (999, '版本', 'DB', 1);
 -- The context menu of a node of the database tree (270 MisFrame/rightmenu.aspx, web/MisFrame/MenuData.xml):

@@ -29,6 +29,25 @@ namespace Web.Tests
             StringAssert.Contains("alert('第1份不存在或已经借出')", Put(site, file, 1, "赵六"));
         }
 
+        [Test]
+        public void AHandOutDateIsKeptAsADateAndANonDateLendsNothing()
+        {
+            var site = new Site();
+            site.LoginAsAdmin();
+            long file = FileWithCopies(site, 3);
+            Put(site, file, 1, "李四", "2026-12-15");
+            Put(site, file, 2, "王五", "12/16/2026");
+            // not a date: AddBorrow refuses it as SQL Server does (Msg 241), so no lending of copy 3 is stored
+            Put(site, file, 3, "赵六", "明天");
+            var cn = new SqlConnection("Data Source=127.0.0.1,1433;uid=sa;pwd=sa;Initial Catalog=quatatix");
+            cn.Open();
+            var lendings = new Cls_GetBorrow { OperationUid = Data.Admin, Password = Data.Hash("admin"), CID = file }.GetBorrow(ref cn);
+            cn.Dispose();
+            Assert.AreEqual(2, lendings.Rows.Count);
+            Assert.AreEqual(new System.DateTime(2026, 12, 15), lendings.Rows[0]["Bo_Time"]);
+            Assert.AreEqual(new System.DateTime(2026, 12, 16), lendings.Rows[1]["Bo_Time"]);
+        }
+
         /// <summary>A new file entry with that many paper copies, as 172's list adds them (增加份数).</summary>
         internal static long FileWithCopies(Site site, int copies)
         {
@@ -38,11 +57,12 @@ namespace Web.Tests
             return file;
         }
 
-        /// <summary>The 发放 of copy n (the list's spelling of its link) to that receiver.</summary>
-        internal static string Put(Site site, long file, int n, string receiver)
+        /// <summary>The 发放 of copy n (the list's spelling of its link) to that receiver, on that date (else the page's, today).</summary>
+        internal static string Put(Site site, long file, int n, string receiver, string date = null)
         {
             string path = "/Property/Card_Pa_put.aspx?CID=" + file + "&BorrowID=" + n;
             var fields = new NameValueCollection { { "Borrower", receiver }, { "Address", "档案室" } };
+            if (date != null) fields.Add("Bo_Time", date);
             return Site.Text(site.PostBack(path, Site.Text(site.Get(path)), "butSubmit", "确定", fields));
         }
     }

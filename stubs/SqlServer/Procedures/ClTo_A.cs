@@ -304,14 +304,14 @@ namespace SqlServerStandIn
 
         /// <summary>
         /// Cls_AddBorrow: paper copy @Sequence of entry @CID lent (@Mode, @Borrower, @Address, @Bo_Time, @Ratifier,
-        /// @Description, the operator as Bo_Officer); the copy takes the borrower and counts one more lending; gives the new ID.
+        /// @Description, the operator as Bo_Officer; @Bo_Time a date, DateOf's); the copy takes the borrower and counts one more lending; gives the new ID.
         /// </summary>
         [Proc("AddBorrow")]
         static void AddBorrow(ProcContext c)
         {
             c.CheckUser();
             c.Exec("insert into Borrow (CID, Sequence, Mode, Borrower, Bo_Officer, Ratifier, Address, Bo_Time, Description) " +
-                   "values (@CID, @Sequence, @Mode, @Borrower, (select CName from Users where UID = @OperationUid), @Ratifier, @Address, @Bo_Time, @Description)");
+                   "values (@CID, @Sequence, @Mode, @Borrower, (select CName from Users where UID = @OperationUid), @Ratifier, @Address, @At, @Description)", ("At", DateOf(c.Str("Bo_Time"))));
             long id = c.LastId();
             c.Exec("update Papers set Borrower = @Borrower, borrowid = @ID, Frequency = Frequency + 1 where CID = @CID and Sequence = @Sequence", ("ID", id));
             c.Select("select @ID as ID", ("ID", id));
