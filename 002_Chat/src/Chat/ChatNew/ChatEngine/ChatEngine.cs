@@ -428,7 +428,7 @@ namespace Chat.ChatNew.ChatEngine
                 }
                 else
                 {
-                    if (temp[1] != sender && temp[2] != target && temp[1] != target && temp[2] != sender)
+                    if (!((temp[1] == sender && temp[2] == target) || (temp[1] == target && temp[2] == sender)))
                     {
                         tempstr.Add(str);
                     }                   
