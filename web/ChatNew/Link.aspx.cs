@@ -3,9 +3,10 @@ using System.IO;
 using System.Web.UI.HtmlControls;
 
 /// <summary>
-/// ChatNew/Link.aspx?Yid=&amp;Tid= (written): the visitor Yid asks the person online Tid to a talk of two, as 313 asks one
-/// (064 SetChatPerson, the system room 3Hmis在线用户交流), and the talk's window (009) opens; Tid finds the request in 018.
-/// Linked by 003's OnlineService and 080's WebServiceEntrance.
+/// ChatNew/Link.aspx?Yid=&amp;Tid=&amp;type=XS|JS (written): the visitor Yid asks the person online Tid to a talk of two in 064's
+/// visitors' room (SetChatPerson r=-2 销售 for XS, else r=-3 技术支持), under the name ws-Yid-NNN that 064 gives him, so that
+/// each visitor has his own talk; the talk's window (009) opens, and Tid finds the request in 018.
+/// Linked by 080's WebServiceEntrance (its type) and 003's OnlineService (its 技术支持组, no type).
 /// </summary>
 public partial class ChatNew_Link : System.Web.UI.Page
 {
@@ -24,11 +25,12 @@ public partial class ChatNew_Link : System.Web.UI.Page
             return;
         }
 
+        string system = Request.QueryString["type"] == "XS" ? "-2" : "-3";
         StringWriter answer = new StringWriter();
-        Server.Execute("Server.aspx?action=SetChatPerson&r=-1&t=" + tid + "&s=" + yid, answer);
+        Server.Execute("Server.aspx?action=SetChatPerson&r=" + system + "&t=" + tid + "&s=" + yid, answer);
         string[] room = answer.ToString().Split(',');
         if (room[0] == "1")
-            Response.Redirect("chatPerson.aspx?r=" + room[1] + "&t=" + tid + "&s=" + yid);
+            Response.Redirect("chatPerson.aspx?r=" + room[1] + "&t=" + tid + "&s=" + room[2]);
         else
             Message.InnerText = "已向对方发起过对话请求！";
     }

@@ -10,12 +10,13 @@
         .mouseoverli { cursor: pointer; background: #e0ecff; }
     </style>
     <script type="text/javascript">
-        // A person online is talked to through the new chat's link (ChatNew/Link.aspx, as 003's OnlineService links it).
+        // A person online is talked to through the new chat's link (ChatNew/Link.aspx, as 003's OnlineService links it),
+        // in the visitors' room of his list (type XS: 销售, JS: 技术支持).
         function mouseover_li(li) { li.className = "mouseoverli"; }
         function mouseout_li(li) { li.className = "mouseoutli"; }
-        function chat_ws(li) { window.open("Link.aspx?Yid=" + document.getElementById("anyoneid").value + "&Tid=" + li.id); }
-        function chat_ws_xs(li) { chat_ws(li); }
-        function chat_ws_js(li) { chat_ws(li); }
+        function chat_ws(li, type) { window.open("Link.aspx?Yid=" + document.getElementById("anyoneid").value + "&Tid=" + li.id + "&type=" + type); }
+        function chat_ws_xs(li) { chat_ws(li, "XS"); }
+        function chat_ws_js(li) { chat_ws(li, "JS"); }
     </script>
 </head>
 <body>

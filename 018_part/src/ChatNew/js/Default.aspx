@@ -24,14 +24,17 @@
             if (answer == "1") window.open("../Chat.aspx?r=" + el.id + "&u=" + uid, "room" + el.id + "_" + session);
             else alert("你不是会议【" + answer + "】的成员，不能进入！");
         }
-        // A talk someone asks for (GetMsgBox of the system room): accepted, its window (009) opens; else refused.
+        // A talk someone asks for (GetMsgBox of each system room: -1 the users', -2 and -3 the visitors' 销售 and 技术支持):
+        // accepted, its window (009) opens; else refused.
         function msgbox() {
-            var box = ask("action=GetMsgBox&r=-1&u=" + uid).split(",");
-            if (box[0] != "1") return;
-            if (confirm("【" + box[2] + "】请求与你交谈！")) {
-                var room = ask("action=AcceptChatPerson&r=-1&t=" + box[1] + "&s=" + uid);
-                window.open("../chatPerson.aspx?r=" + room + "&t=" + box[1] + "&s=" + uid, "person" + box[1]);
-            } else ask("action=RefuseChatPerson&r=-1&t=" + box[1] + "&s=" + uid);
+            for (var r = -1; r >= -3; r--) {
+                var box = ask("action=GetMsgBox&r=" + r + "&u=" + uid).split(",");
+                if (box[0] != "1") continue;
+                if (confirm("【" + box[2] + "】请求与你交谈！")) {
+                    var room = ask("action=AcceptChatPerson&r=" + r + "&t=" + box[1] + "&s=" + uid);
+                    window.open("../chatPerson.aspx?r=" + room + "&t=" + box[1] + "&s=" + uid, "person" + box[1]);
+                } else ask("action=RefuseChatPerson&r=" + r + "&t=" + box[1] + "&s=" + uid);
+            }
         }
         window.onload = function () { rooms(); setInterval(msgbox, 5000); };
     </script>
