@@ -38,7 +38,7 @@ Partial Public Class Archive_cancle
 
         AC.Archive_Cancel(Request.QueryString("CID"))
         CAT = New CatalogBase
-        PID = CAT.Get_Catalog_Columns_Value(Request.QueryString("CID"), "PID")
+        PID = IIf(IsDBNull(CAT.Get_Catalog_Columns_Value(Request.QueryString("CID"), "PID")), 0, CAT.Get_Catalog_Columns_Value(Request.QueryString("CID"), "PID"))
         Response.Write("<script>alert('注销成功!');</script>")
         Response.Write("<script>window.dialogArguments.parent.top.left.frames[0].subHide(" & PID.ToString & ",'" & AC.SerSVName & "','" & AC.SerDBName & "');</script>")
         Response.Write("<script>window.dialogArguments.parent.top.right.document.forms[0].submit();</script>")

@@ -78,7 +78,7 @@ CREATE TABLE IF NOT EXISTS SMS (
 
 -- The catalogue (getcatalog, opencategory, getorgcategory, addcategory, addfile, RegUser): folders
 -- (Suffix '#...': '#Category', '#OrgCategory' ...) and files (Suffix their extension), each under its
--- parent PID (0: the top). GDBH marks a special folder (addcategory's tag): mireMexUser a user's info
+-- parent PID (NULL: the top, as the callers read it). GDBH marks a special folder (addcategory's tag): mireMexUser a user's info
 -- box (Owner that user), mireMexMyArt and mireMexMyComm its articles and exchange zone, mireMexOrg an
 -- organisation. Owner is the user who made the entry, Size a file's size in bytes, Tag its number (编号), FileNO
 -- its sequence number (顺序号), Category_No a category's number (标识), StartDate and EndDate the dates its
@@ -86,7 +86,7 @@ CREATE TABLE IF NOT EXISTS SMS (
 -- addfile), which garteRix's copy sends again.
 CREATE TABLE IF NOT EXISTS Catalog (
     ID INTEGER PRIMARY KEY AUTOINCREMENT,
-    PID BIGINT NOT NULL DEFAULT 0,
+    PID BIGINT,
     Subject VARCHAR(255), Suffix VARCHAR(50), GDBH VARCHAR(50),
     Owner INT NOT NULL DEFAULT 0, Author VARCHAR(50),
     FileDate DATETIME, Size INT NOT NULL DEFAULT 0,
@@ -391,7 +391,7 @@ CREATE TABLE IF NOT EXISTS Role (
 );
 -- The folder an entry in a recycle bin was deleted from (DeleteCatalog; UnDeleteCatalog puts it back there).
 CREATE TABLE IF NOT EXISTS RecycleBin (
-    ID BIGINT NOT NULL PRIMARY KEY, PID BIGINT NOT NULL
+    ID BIGINT NOT NULL PRIMARY KEY, PID BIGINT
 );
 -- Goods taken in and given out of an entry (108's addgoodsin, addgoodsout; getgoodsin, getgoodsout): GoodsUser, whom they were given to, is NULL for goods taken in.
 CREATE TABLE IF NOT EXISTS GoodsInOut (

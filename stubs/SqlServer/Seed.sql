@@ -56,23 +56,23 @@ INSERT INTO KQJia (Jia, JiaName, Category) VALUES (50, '正常', 50), (51, '调�
 INSERT INTO SysPara (SysPara, SysValue, Description) VALUES ('DWhours', '8', '每日工时');
 -- The client files' folder (mireMexCMid: 072's top bar, 041, 126 and 003's CMTreeView read it; no page sets it), off
 -- until MisClientManage is turned on (269's settings).
-INSERT INTO Catalog (PID, Subject, Suffix, Author, FileDate) VALUES (0, '客户资料', '#Category', '系统管理员', getdate());
+INSERT INTO Catalog (PID, Subject, Suffix, Author, FileDate) VALUES (NULL, '客户资料', '#Category', '系统管理员', getdate());
 INSERT INTO SysPara (SysPara, SysValue, Description) VALUES ('mireMexCMid', last_insert_rowid(), '客户资料');
 -- The portal's gazette (354 GazDefl, on the skin's page Gazette: web/Web/Portal/Gazette.xml names it, CatId 2): its issues, 第…期, go under it.
-INSERT INTO Catalog (ID, PID, Subject, Suffix, Author, FileDate) VALUES (2, 0, '期刊', '#Category', '系统管理员', getdate());
+INSERT INTO Catalog (ID, PID, Subject, Suffix, Author, FileDate) VALUES (2, NULL, '期刊', '#Category', '系统管理员', getdate());
 -- The purposes and effects of use (049 PETotal; "其他" last: its text is asked for).
 INSERT INTO LPurpose (LPID, LPName) VALUES (1, '查阅资料'), (2, '工作参考'), (3, '编史修志'), (4, '其他');
 INSERT INTO LEffect (LEID, LEName) VALUES (1, '满意'), (2, '基本满意'), (3, '不满意'), (4, '其他');
 -- The template folders, found by their suffix (GetExec): body texts (070 套用模板), extra fields (214), report formats (141);
 -- named as 281 names their kinds.
-INSERT INTO Catalog (PID, Subject, Suffix, Author, FileDate) VALUES (0, '正文模板', '#FileTpls', '系统管理员', getdate()),
-    (0, '附加属性模板', '#OtherFieldTpls', '系统管理员', getdate()), (0, '打印格式模板', '#RptTpls', '系统管理员', getdate());
+INSERT INTO Catalog (PID, Subject, Suffix, Author, FileDate) VALUES (NULL, '正文模板', '#FileTpls', '系统管理员', getdate()),
+    (NULL, '附加属性模板', '#OtherFieldTpls', '系统管理员', getdate()), (NULL, '打印格式模板', '#RptTpls', '系统管理员', getdate());
 -- Where 096's forms (Web/ActionPage.aspx) file what comes in: ManagementDatabase, this database (its file's name); a folder
 -- for each kind under the root, 意见反馈 (Other), 在线购买 (Sales), 技术支持 (Tech), and the administrator as the user each goes to.
-INSERT INTO Catalog (PID, Subject, Suffix, Author, FileDate) VALUES (0, '意见反馈', '#Category', '系统管理员', getdate()),
-    (0, '在线购买', '#Category', '系统管理员', getdate()), (0, '技术支持', '#Category', '系统管理员', getdate());
+INSERT INTO Catalog (PID, Subject, Suffix, Author, FileDate) VALUES (NULL, '意见反馈', '#Category', '系统管理员', getdate()),
+    (NULL, '在线购买', '#Category', '系统管理员', getdate()), (NULL, '技术支持', '#Category', '系统管理员', getdate());
 INSERT INTO SysPara (SysPara, SysValue, Description) VALUES
-    ('ManagementOtherPID', (SELECT ID FROM Catalog WHERE PID = 0 AND Subject = '意见反馈'), '意见反馈'), ('ManagementOtherUID', 10001, '意见反馈'),
-    ('ManagementSalesPID', (SELECT ID FROM Catalog WHERE PID = 0 AND Subject = '在线购买'), '在线购买'), ('ManagementSalesUID', 10001, '在线购买'),
-    ('ManagementTechPID', (SELECT ID FROM Catalog WHERE PID = 0 AND Subject = '技术支持'), '技术支持'), ('ManagementTechUID', 10001, '技术支持'),
+    ('ManagementOtherPID', (SELECT ID FROM Catalog WHERE PID IS NULL AND Subject = '意见反馈'), '意见反馈'), ('ManagementOtherUID', 10001, '意见反馈'),
+    ('ManagementSalesPID', (SELECT ID FROM Catalog WHERE PID IS NULL AND Subject = '在线购买'), '在线购买'), ('ManagementSalesUID', 10001, '在线购买'),
+    ('ManagementTechPID', (SELECT ID FROM Catalog WHERE PID IS NULL AND Subject = '技术支持'), '技术支持'), ('ManagementTechUID', 10001, '技术支持'),
     ('ManagementDatabase', (SELECT replace(substr(file, length(rtrim(file, replace(file, '/', ''))) + 1), '.db', '') FROM pragma_database_list WHERE name = 'main'), '数据库');

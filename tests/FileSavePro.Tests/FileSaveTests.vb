@@ -23,7 +23,7 @@ Public Class FileSaveTests
     <OneTimeSetUp>
     Public Sub MakeDatabase()
         Sql("master", "create database " & Db)
-        Sql(Db, "insert into Catalog (PID, Subject, Suffix) values (0, 'Docs', '#Category')")
+        Sql(Db, "insert into Catalog (PID, Subject, Suffix) values (NULL, 'Docs', '#Category')")
         Dim category As Object = Sql(Db, "select max(ID) from Catalog")
         Sql(Db, "insert into Catalog (PID, Subject, Suffix) values (@p0, 'Letter', '.txt')", category)
         FileID = CLng(Sql(Db, "select max(ID) from Catalog"))

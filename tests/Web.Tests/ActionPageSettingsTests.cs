@@ -17,7 +17,7 @@ namespace Web.Tests
             foreach (var (kind, folder, subject, form) in forms)
             {
                 string pid = FileEditTests.Sql("select SysValue from SysPara where SysPara = 'Management" + kind + "PID'");
-                Assert.AreEqual(folder, FileEditTests.Sql("select Subject from Catalog where PID = 0 and ID = " + pid));
+                Assert.AreEqual(folder, FileEditTests.Sql("select Subject from Catalog where PID is null and ID = " + pid));
                 Assert.AreEqual(Data.Admin.ToString(), FileEditTests.Sql("select SysValue from SysPara where SysPara = 'Management" + kind + "UID'"));
                 StringAssert.Contains("你的申请已提交！", Site.Text(new Site().Post("/Web/ActionPage.aspx", form)));
                 string id = FileEditTests.Sql("select max(ID) from Catalog where PID = " + pid + " and Subject like '" + subject + "%'");

@@ -125,6 +125,19 @@ namespace Web.Tests
         }
 
         [Test]
+        public void ATopFoldersBackGoesToTheDatabasesTopAndItsCardHasNoPreviousOrNext()
+        {
+            long top = Convert.ToInt64(Data.AddCategory(0, "顶层" + Guid.NewGuid().ToString("N"), "").Rows[0]["ID"]);
+            var site = new Site();
+            site.LoginAsAdmin();
+            Assert.AreEqual("{\"value\":\"FileList.aspx?SV=127.0.0.1,1433&DB=quatatix&CID=0\",\"error\":null}", Ajax(site, "Goback", top.ToString(), "\"\""));
+            string card = Site.Text(site.Get("/Property/mireMexCards.aspx?ItemID=" + top));
+            StringAssert.Contains("name=\"PutCID\"", card);
+            StringAssert.DoesNotContain("MyProCard$Button1", card);
+            StringAssert.DoesNotContain("MyProCard$Button2", card);
+        }
+
+        [Test]
         public void AUserWithoutRightsOnTheFolderCannotMakeOneInIt()
         {
             long folder = Convert.ToInt64(Data.AddCategory(0, "无权", "").Rows[0]["ID"]);

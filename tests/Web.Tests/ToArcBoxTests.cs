@@ -37,7 +37,7 @@ namespace Web.Tests
             var site = new Site();
             site.LoginAsAdmin();
             using (Data.SysPara("gARCpreID", box.ToString())) Move(site, box + "," + a);
-            Assert.AreEqual(0L, Parent(box));
+            Assert.IsNull(Parent(box));
             Assert.AreEqual(box, Parent(a));
         }
     }

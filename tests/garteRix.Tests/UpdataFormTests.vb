@@ -19,12 +19,12 @@ Public Class UpdataFormTests
     Public Sub MakeDatabases()
         Sql("master", "create database " & SrcDb)
         Sql("master", "create database " & DstDb)
-        Dim org As Object = Add(SrcDb, 0, "源单位", "#OrgCategory")
+        Dim org As Object = Add(SrcDb, DBNull.Value, "源单位", "#OrgCategory")
         Dim cat As Object = Add(SrcDb, org, "移交目录", "#Category")
         Dim entry As Object = Add(SrcDb, cat, "合同", ".txt")
         Sql(SrcDb, "insert into OtherField (CID, Sequence, Name, OfType, SubItems, Value) values (@p0, 0, '合同号', 1, '', 'HT-7')", entry)
         Sql(SrcDb, "insert into Files (ID, ConTent) values (@p0, @p1)", entry, Document)
-        Add(DstDb, 0, "接收单位", "#OrgCategory")
+        Add(DstDb, DBNull.Value, "接收单位", "#OrgCategory")
     End Sub
 
     <OneTimeTearDown>

@@ -12,7 +12,7 @@
         <table width="100%">
             <tr id="CategoryPicTR" runat="server"><td><span id="Cat_Name" runat="server"></span></td></tr>
             <tr><td><asp:Label ID="fileTitle" runat="server" /> <asp:Label ID="path" runat="server" /></td></tr>
-            <tr><td><input type="button" value="返回" onclick="location.href = F.Goback(cid || 0, type).value" />
+            <tr><td><input type="button" value="返回" onclick="location.href = F.Goback(cid || 0, window.type).value" />
                 <span id="MenuBar"></span> <asp:HyperLink ID="BatchUp" runat="server" NavigateUrl="javascript:void(0)">批量修改</asp:HyperLink></td></tr>
             <tr><td>检索: <a href="javascript:find('../File/Find/efind.aspx')">查找文件</a> <a href="javascript:find('../File/Find/mFind.aspx')">高级查找</a>
                 <a href="javascript:void(showModalDialog('../File/Find/cFind.aspx?CID=' + cid, window))">按责任者查找</a> <a href="javascript:find('../Search/Mfind.aspx')">高级检索</a></td></tr>

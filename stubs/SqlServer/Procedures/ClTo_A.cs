@@ -40,14 +40,14 @@ namespace SqlServerStandIn
                    "values (@UserName, @UserCName, @Hash, @Email, @XingBie, @GZDW, @SZBM, @DRZW, @DWDZ, @YDDH, @Description, @SFZ, @BGDH, @JTDH, @DWYB, @JTDZ, @JTYB, @BirthDay, @Tel, @Address, @Zip)", ("Hash", hash));
             long uid = c.LastId();
             if (tag == "mireMexUser")
-                c.Exec("insert into Catalog (PID, Subject, Suffix, GDBH, Owner, Author, FileDate, Mode) values (@CateGoryID, ifnull(@UserCName, @UserName), '#Category', 'mireMexUser', @New, ifnull(@UserCName, @UserName), getdate(), " +
+                c.Exec("insert into Catalog (PID, Subject, Suffix, GDBH, Owner, Author, FileDate, Mode) values (nullif(@CateGoryID, 0), ifnull(@UserCName, @UserName), '#Category', 'mireMexUser', @New, ifnull(@UserCName, @UserName), getdate(), " +
                        "ifnull((select Mode from Catalog where ID = @CateGoryID), 1))", ("New", uid));
             c.Select("select " + ClTo_G.UserColumns + " from Users where UID = @New", ("New", uid));
         }
 
         /// <summary>
         /// Cls_AddCategory, @Operation 新建类型: a new folder @CategoryName (Suffix @Categorysuffix) under
-        /// @ToID (NULL: the top), made by the operator. @CategoryTag "mireMexUser,name" makes it that
+        /// @ToID (NULL or 0: the top), made by the operator. @CategoryTag "mireMexUser,name" makes it that
         /// user's info box (GDBH mireMexUser, Owner the user) when he has none yet, else a plain folder;
         /// another mark of the program's (mireMex...) becomes its GDBH, any other tag (227's 主题词) its Tag. Gives the new entry's row (ID ...).
         /// </summary>
@@ -66,7 +66,7 @@ namespace SqlServerStandIn
                 if (user != null) { gdbh = "mireMexUser"; owner = user; }
             }
             c.Exec("insert into Catalog (PID, Subject, Suffix, GDBH, Tag, Owner, Author, FileDate, Mode, Kind, MjID, Tier, Tier_Sequence, State, BGQX, Rela, QZH, ArchiveNo, GeogID, Description, Operation) " +
-                   "values (ifnull(@ToID, 0), @CategoryName, ifnull(nullif(@Categorysuffix, ''), '#Category'), @Gdbh, @Tag, @Owner, @Author, getdate(), @Mode, @Kind, @MjID, @Tier, @Tier_Sequence, @State, @BGQX, @Rela, @QZH, @ArchiveNo, @GeogID, @Description, @Operation)",
+                   "values (nullif(@ToID, 0), @CategoryName, ifnull(nullif(@Categorysuffix, ''), '#Category'), @Gdbh, @Tag, @Owner, @Author, getdate(), @Mode, @Kind, @MjID, @Tier, @Tier_Sequence, @State, @BGQX, @Rela, @QZH, @ArchiveNo, @GeogID, @Description, @Operation)",
                    ("Gdbh", gdbh), ("Tag", mark || tag == "" ? null : tag), ("Owner", owner));
             c.Select("select * from Catalog where ID = @New", ("New", c.LastId()));
         }
@@ -81,7 +81,7 @@ namespace SqlServerStandIn
             c.CheckUser();
             if (c.Str("Operation") != "新建" && c.Str("Operation") != "新建条目") throw c.Raise("addfile: unknown @Operation " + c.Str("Operation"));
             c.Exec("insert into Catalog (PID, Subject, Suffix, GDBH, Owner, Author, FileDate, Size, Mode, Kind, MjID, Tier, Tier_Sequence, State, BGQX, Quantity, Pages, Rela, Emergency, QZH, ArchiveNo, GeogID, ZTC, FLH, Description, Operation) " +
-                   "values (@ToFolderID, @Subject, @Suffix, nullif(@Tag, ''), @OperationUid, @Author, @Date, ifnull(@Size, 0), @Mode, @Kind, @MjID, @Tier, @Tier_Sequence, @State, @BGQX, @Quantity, @Pages, @Rela, @Emergency, @QZH, @ArchiveNo, @GeogID, @ZTC, @FLH, @Description, @Operation)",
+                   "values (nullif(@ToFolderID, 0), @Subject, @Suffix, nullif(@Tag, ''), @OperationUid, @Author, @Date, ifnull(@Size, 0), @Mode, @Kind, @MjID, @Tier, @Tier_Sequence, @State, @BGQX, @Quantity, @Pages, @Rela, @Emergency, @QZH, @ArchiveNo, @GeogID, @ZTC, @FLH, @Description, @Operation)",
                    ("Date", DateOf(c.Str("FileDate"))));
             c.Select("select * from Catalog where ID = @New", ("New", c.LastId()));
         }

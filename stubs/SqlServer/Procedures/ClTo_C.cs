@@ -90,7 +90,7 @@ namespace SqlServerStandIn
             void Copy(object id, object to)
             {
                 c.Exec("insert into Catalog (PID, Subject, Suffix, GDBH, Owner, Author, FileDate, Size, Mode, Kind, MjID, Tier, Tier_Sequence, State, BGQX, Quantity, Pages, Rela, Emergency, QZH, ArchiveNo, GeogID, ZTC, FLH, Description, Tag, FileNO, Category_No, StartDate, EndDate, Operation) " +
-                       "select @To, Subject, Suffix, GDBH, @OperationUid, Author, FileDate, Size, Mode, Kind, MjID, ifnull((select Tier from Catalog where ID = @To), 0) + 1, Tier_Sequence, State, BGQX, Quantity, Pages, Rela, Emergency, QZH, ArchiveNo, GeogID, ZTC, FLH, Description, Tag, FileNO, Category_No, StartDate, EndDate, Operation from Catalog where ID = @Id", ("Id", id), ("To", to));
+                       "select nullif(@To, 0), Subject, Suffix, GDBH, @OperationUid, Author, FileDate, Size, Mode, Kind, MjID, ifnull((select Tier from Catalog where ID = @To), 0) + 1, Tier_Sequence, State, BGQX, Quantity, Pages, Rela, Emergency, QZH, ArchiveNo, GeogID, ZTC, FLH, Description, Tag, FileNO, Category_No, StartDate, EndDate, Operation from Catalog where ID = @Id", ("Id", id), ("To", to));
                 long copy = c.LastId();
                 c.Exec("insert into Files (ID, ConTent) select @New, ConTent from Files where ID = @Id", ("Id", id), ("New", copy));
                 c.Exec("insert into Files_Ext (ID, Sequence, ConTent) select @New, Sequence, ConTent from Files_Ext where ID = @Id", ("Id", id), ("New", copy));

@@ -17,7 +17,7 @@ namespace SqlServerStandIn
             c.CheckUser();
             const string Bin = "select ID from Catalog where Suffix = '#RecycleBin' and Owner = @OperationUid";
             if (c.Scalar(Bin) == null)
-                c.Exec("insert into Catalog (PID, Subject, Suffix, Owner, FileDate) values (0, '回收站', '#RecycleBin', @OperationUid, getdate())");
+                c.Exec("insert into Catalog (PID, Subject, Suffix, Owner, FileDate) values (null, '回收站', '#RecycleBin', @OperationUid, getdate())");
             var bin = c.Scalar(Bin);
             if (c.Scalar("select PID from Catalog where ID = @CID") is long pid && pid == (long)bin)
             {

@@ -84,13 +84,13 @@ namespace SqlServerStandIn
         /// Cls_GetOrgCategory: the organisation tree, the organisations (Suffix '#OrgCategory', GDBH
         /// mireMexOrg) and the users' info boxes (GDBH mireMexUser, Owner the user), parents first;
         /// @ID given, only what lies under entry @ID. The desktop version (",###NETCS" after @Pslwd: 307 FileSavePro's
-        /// tree of a database) gets the top entries of the catalogue (PID 0).
+        /// tree of a database) gets the top entries of the catalogue (PID NULL).
         /// </summary>
         [Proc("getorgcategory")]
         static void GetOrgCategory(ProcContext c)
         {
             c.CheckUser();
-            if ((c.Str("Pslwd") ?? "").EndsWith(",###NETCS")) { c.Select("select * from Catalog where PID = 0 order by Tier_Sequence, ID"); return; }
+            if ((c.Str("Pslwd") ?? "").EndsWith(",###NETCS")) { c.Select("select * from Catalog where PID is null order by Tier_Sequence, ID"); return; }
             c.Select((c.Has("ID") ? Tree : "with tree(ID) as (select ID from Catalog) ") +
                      "select * from Catalog where (Suffix = '#OrgCategory' or GDBH in ('mireMexOrg', 'mireMexUser')) and ID in (select ID from tree) and (@ID is null or ID <> @ID) " +
                      "order by PID, Tier_Sequence, ID", ("Node", c["ID"]));

@@ -58,7 +58,7 @@ namespace SqlServerStandIn
             if (c.Long("ToID") != 0 && c.Scalar("select 1 from Catalog where ID = @ToID and Suffix like '#%'") == null) throw c.Raise("目标不是目录");
             if (c.Scalar(ClTo_G.Tree + "select 1 from tree where ID = @ToID", ("Node", c["FromID"])) != null) throw c.Raise("不能移动到自身或其下级目录中");
             c.Exec(ClTo_G.Tree + "update Catalog set Tier = Tier - (select Tier from Catalog where ID = @FromID) + ifnull((select Tier from Catalog where ID = @ToID), 0) + 1 where ID in (select ID from tree)", ("Node", c["FromID"]));
-            c.Exec("update Catalog set PID = @ToID where ID = @FromID");
+            c.Exec("update Catalog set PID = nullif(@ToID, 0) where ID = @FromID");
             c.Select("select * from Catalog where ID = @FromID");
         }
 
@@ -83,7 +83,7 @@ namespace SqlServerStandIn
             c.CheckUser();
             if (c.Scalar("select 1 from Catalog where ID = @CID") == null) throw c.Raise("该邮件不存在");
             long box = System.Convert.ToInt64(c.Scalar("select ifnull(min(ID), 0) from Catalog where GDBH = 'mireMexUser' and Owner = @OperationUid"));
-            c.Exec("insert into Catalog (PID, Subject, Suffix, Owner, Author, FileDate, Size, Tier) select @Box, Subject, Suffix, @OperationUid, Author, FileDate, Size, " +
+            c.Exec("insert into Catalog (PID, Subject, Suffix, Owner, Author, FileDate, Size, Tier) select nullif(@Box, 0), Subject, Suffix, @OperationUid, Author, FileDate, Size, " +
                    "ifnull((select Tier from Catalog where ID = @Box), 0) + 1 from Catalog where ID = @CID", ("Box", box));
             long id = c.LastId();
             c.Exec("insert into Files (ID, ConTent) select @Id, ConTent from Files where ID = @CID", ("Id", id));

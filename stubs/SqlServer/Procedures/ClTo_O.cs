@@ -5,7 +5,7 @@ namespace SqlServerStandIn
     static class ClTo_O
     {
         /// <summary>
-        /// Cls_OpenCategory: the entries directly under @CID, folders first, then in their order
+        /// Cls_OpenCategory: the entries directly under @CID (0: the top ones), folders first, then in their order
         /// (Tier_Sequence) and as they came; @ToSeq above 0, only the @FromSeq-th to the @ToSeq-th
         /// (counted from 1), each with Children, the count of entries under it (120's list), and uid, its ID (174's groups). @FromSeq -999 gives their count (quantity), -888 their IDs.
         /// @StrOrder ("column [asc|desc]", a column of Catalog) orders them instead.
@@ -14,7 +14,7 @@ namespace SqlServerStandIn
         static void OpenCategory(ProcContext c)
         {
             c.CheckUser();
-            const string Under = " from Catalog where PID = @CID", Entries = "select *, (select count(*) from Catalog k where k.PID = Catalog.ID) as Children, ID as uid";
+            const string Under = " from Catalog where PID is nullif(@CID, 0)", Entries = "select *, (select count(*) from Catalog k where k.PID = Catalog.ID) as Children, ID as uid";
             string Order = OrderBy(c, " order by case when ifnull(Suffix, '') like '#%' then 0 else 1 end, Tier_Sequence, ID");
             switch (c.Long("FromSeq"))
             {

@@ -67,12 +67,12 @@ namespace SqlServerStandIn
                            "on conflict (ServerName, DataBaseName) do update set Description = excluded.Description"));
         }
 
-        /// <summary>Cls_ReTier: rebuilds the tier index of the database: each entry's Tier is its depth (1 at the top, under PID 0). Gives the row count.</summary>
+        /// <summary>Cls_ReTier: rebuilds the tier index of the database: each entry's Tier is its depth (1 at the top, PID NULL). Gives the row count.</summary>
         [Proc("ReTier")]
         static void ReTier(ProcContext c)
         {
             c.CheckUser();
-            c.Count(c.Exec("with recursive t(ID, Tier) as (select ID, 1 from Catalog where PID = 0 union all select k.ID, t.Tier + 1 from Catalog k join t on k.PID = t.ID) " +
+            c.Count(c.Exec("with recursive t(ID, Tier) as (select ID, 1 from Catalog where PID is null union all select k.ID, t.Tier + 1 from Catalog k join t on k.PID = t.ID) " +
                            "update Catalog set Tier = (select Tier from t where t.ID = Catalog.ID) where ID in (select ID from t)"));
         }
     }

@@ -322,15 +322,16 @@ namespace SqlServerStandIn
         }
     
 
-        /// <summary>Cls_UnDeleteCatalog: entry @ID, in the recycle bin, goes back under the folder it was deleted from (RecycleBin); one that is not there stays where it is. Gives that folder's ID.</summary>
+        /// <summary>Cls_UnDeleteCatalog: entry @ID, in the recycle bin, goes back under the folder it was deleted from (RecycleBin); one that is not there stays where it is. Gives that folder's ID (0: the top).</summary>
         [Proc("UnDeleteCatalog")]
         static void UnDeleteCatalog(ProcContext c)
         {
             c.CheckUser();
-            var pid = c.Scalar("select PID from RecycleBin where ID = @ID") ?? c.Scalar("select PID from Catalog where ID = @ID") ?? 0L;
+            var back = c.Query("select PID from RecycleBin where ID = @ID").Rows;
+            var pid = back.Count > 0 ? back[0][0] : c.Scalar("select PID from Catalog where ID = @ID");
             c.Exec("update Catalog set PID = @Pid where ID = @ID", ("Pid", pid));
             c.Exec("delete from RecycleBin where ID = @ID");
-            c.Select("select @Pid as PID", ("Pid", pid));
+            c.Select("select ifnull(@Pid, 0) as PID", ("Pid", pid));
         }
 
         /// <summary>
