@@ -76,6 +76,22 @@ namespace Web.Tests
             Assert.AreEqual("{\"value\":\"\",\"error\":null}", Ajax(site, "GetMeg", "[" + (file + 100000) + "]"));
         }
 
+        [Test]
+        public void ItsBackButtonGoesToTheParentFoldersListOrFromNoneToTheDatabase()
+        {
+            long top = Convert.ToInt64(Data.AddCategory(0, "门户上级", "").Rows[0]["ID"]);
+            long folder = Convert.ToInt64(Data.AddCategory(top, "门户下级", "").Rows[0]["ID"]);
+            var site = new Site();
+            site.LoginAsAdmin();
+            StringAssert.Contains("value=\"返回上级\" onclick=\"location.href = PublicFile_Default.Goback(cid, '').value\"", Site.Text(site.Get(Page)));
+            Assert.AreEqual("{\"value\":\"../MisFrame/misDataBase.aspx?DbDesc=&SV=127.0.0.1,1433&Db=quatatix\",\"error\":null}", Ajax(site, "Goback", "[0,\"\"]"));
+            string back = Page + "FileList.aspx?SV=127.0.0.1,1433&DB=quatatix&CID=" + top + "&Type=&Kind=0";
+            Assert.AreEqual("{\"value\":\"" + back.Substring(Page.Length) + "\",\"error\":null}", Ajax(site, "Goback", "[" + folder + ",\"\"]"));
+            string list = Site.Follow(back, site.Get(back));
+            StringAssert.StartsWith("/FileList/FileList.aspx?", list);
+            StringAssert.Contains("/ajax/File_FileList_FileList,Web.ashx", Site.Text(site.Get(list)));
+        }
+
         /// <summary>Calls an Ajax method of the portal as its client script does, in the site's session.</summary>
         static string Ajax(Site site, string method, string args) => site.Ajax("PublicFile_Default,Web", method, args);
     }

@@ -11,8 +11,11 @@
             if (r.error) { alert(r.error.Message); return []; }
             return r.value ? r.value.Rows : [];
         }
+        // The category shown (0: none), whose 返回上级 (Goback) goes to its parent's list, or to the database (MisDataBase) from none.
+        var cid = 0;
         // A click on a category of the tree: its name, path and entries.
         function AllLoad_1(id) {
+            cid = id;
             getElById("path").innerHTML = PublicFile_Default.GetCatName("", String(id)).value + " " + PublicFile_Default.GetPath("", String(id)).value;
             ShowList(Rows(PublicFile_Default.openCatlog(id, "")));
         }
@@ -55,6 +58,7 @@
         <div id="TitleDiv" runat="server"><asp:Label ID="LoginMeg" runat="server" /></div>
         <input id="KeyWord" type="text" runat="server" /><input type="button" value="搜索" onclick="Find()" />
         <input type="button" value="分类" onclick="getElById('TreeView').style.display = ''" />
+        <input type="button" value="返回上级" onclick="location.href = PublicFile_Default.Goback(cid, '').value" />
         <div id="TreeView" style="display:none"><uc1:MisTreeView ID="MisTreeView1" runat="server" /></div>
         <asp:Label ID="path" runat="server" />
         <div id="List"></div>
