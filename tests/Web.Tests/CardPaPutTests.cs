@@ -30,15 +30,15 @@ namespace Web.Tests
         }
 
         [Test]
-        public void AHandOutDateIsKeptAsADateAndANonDateLendsNothing()
+        public void AHandOutDateIsKeptAsADateAndANonDateIsRefused()
         {
             var site = new Site();
             site.LoginAsAdmin();
             long file = FileWithCopies(site, 3);
             Put(site, file, 1, "李四", "2026-12-15");
             Put(site, file, 2, "王五", "12/16/2026");
-            // not a date: AddBorrow refuses it as SQL Server does (Msg 241), so no lending of copy 3 is stored
-            Put(site, file, 3, "赵六", "明天");
+            // not a date: refused, as 310's 借阅 refuses one, and copy 3 stays in the list to hand out
+            StringAssert.Contains("alert('日期格式不对!')", Put(site, file, 3, "赵六", "明天"));
             var cn = new SqlConnection("Data Source=127.0.0.1,1433;uid=sa;pwd=sa;Initial Catalog=quatatix");
             cn.Open();
             var lendings = new Cls_GetBorrow { OperationUid = Data.Admin, Password = Data.Hash("admin"), CID = file }.GetBorrow(ref cn);
@@ -46,6 +46,7 @@ namespace Web.Tests
             Assert.AreEqual(2, lendings.Rows.Count);
             Assert.AreEqual(new System.DateTime(2026, 12, 15), lendings.Rows[0]["Bo_Time"]);
             Assert.AreEqual(new System.DateTime(2026, 12, 16), lendings.Rows[1]["Bo_Time"]);
+            StringAssert.Contains("BorrowID=3", Site.Text(site.Get("/Property/Card_OT.aspx?CID=" + file + "&Card=fsqd&RIG=True")));
         }
 
         /// <summary>A new file entry with that many paper copies, as 172's list adds them (增加份数).</summary>

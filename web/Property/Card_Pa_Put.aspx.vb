@@ -31,6 +31,10 @@ Public Class Property_Card_Pa_Put
             Response.Write("<Script>alert('请输入领取人')</Script>")
             Return
         End If
+        If Not IsDate(Bo_Time.Text) Then
+            Response.Write("<Script>alert('日期格式不对!')</Script>")
+            Return
+        End If
         Dim cnn As SqlClient.SqlConnection = New ClsPub().cnQuatatix
         Dim papers As New ZaltaTro.ClTo_G.Cls_GetPapers
         papers.CID = CID
