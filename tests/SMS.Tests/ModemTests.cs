@@ -227,6 +227,8 @@ namespace SMS.Tests
             {
                 string expected = new PDUDeCoding().smsDecodedsms(Centre, "13912345678", "短信流程邮件提交信息有误,提交失败,请检查修正后重新发送!");
                 Assert.IsTrue(WaitFor(() => Array.IndexOf(Sent(), expected) >= before));
+                // The answer is filed too; the scheduler is stopped (its threads aborted) only after that, not amid it.
+                Assert.IsTrue(WaitFor(() => Filed("短信流程邮件提交信息有误,提交失败,请检查修正后重新发送!").Rows.Count == 1), "the answer is filed");
             }
             finally
             {
@@ -258,6 +260,7 @@ namespace SMS.Tests
             {
                 string answer = new PDUDeCoding().smsDecodedsms(Centre, "13912345678", "短信流程邮件提交成功!");
                 Assert.IsTrue(WaitFor(() => Array.IndexOf(Sent(), answer) >= 0), "the sender is told the mail was filed");
+                Assert.IsTrue(WaitFor(() => Filed("短信流程邮件提交成功!").Rows.Count == 1), "the answer is filed");
             }
             finally
             {
