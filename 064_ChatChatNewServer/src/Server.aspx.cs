@@ -583,7 +583,7 @@ namespace Chat.ChatNew.Server
                     MName = "mireMexOnline";
                     break;
 
-                case "3Hmis在线销售":
+                case "3Hmis在线销售咨询":
                     MName = "WebService-Xs";
                     break;
 

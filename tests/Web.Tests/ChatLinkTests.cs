@@ -58,5 +58,26 @@ namespace Web.Tests
                 staff.Ajax("UserManager_Group,Web", "DelMembers", "[50043,10001]");
             }
         }
+
+        [Test]
+        public void AVisitorWithNoSessionWhoLeavesTheSalesRoomUnansweredIsSeenToHaveGone()
+        {
+            var staff = new Site();
+            staff.LoginAsAdmin();
+            staff.Get("/MisFrame/manage.aspx").Close();
+            staff.Ajax("MisFrame_Manage,WebCs", "LoginIn_gLPETotal", "[]");
+            // 003's OnlineService link, opened from another site's page: logged in here as the guest
+            var guest = new Site();
+            string link = "/ChatNew/Link.aspx?Yid=10000&Tid=10001&type=XS";
+            Match talk = Regex.Match(Site.Follow(link, guest.Get(link)), @"^/ChatNew/chatPerson\.aspx\?r=(\d+)&t=10001&s=(ws-10000-\d{3})$");
+            Assert.IsTrue(talk.Success);
+            string room = talk.Groups[1].Value, name = talk.Groups[2].Value, server = "/ChatNew/Server.aspx?action=";
+            // the talk's window closed before any answer (009's ExitChatPerson), then the request accepted in 018
+            guest.Get(server + "ExitChatPerson&r=" + room + "&t=10001&s=" + name).Close();
+            Assert.AreEqual(room, Site.Text(staff.Get(server + "AcceptChatPerson&r=-2&t=" + name + "&s=10001")));
+            string seen = Site.Text(staff.Get(server + "GetPersonMsg&r=" + room + "&t=" + name + "&s=10001&chatCount=0"));
+            StringAssert.Contains("发起请求，并进入", seen);
+            StringAssert.Contains("】退出", seen);
+        }
     }
 }

@@ -16,6 +16,8 @@ public partial class ChatNew_Link : System.Web.UI.Page
     {
         string yid = Request.QueryString["Yid"];
         string tid = Request.QueryString["Tid"];
+        // the visitor comes from a page of another site, with no session here: logged in as the guest, as 080 does
+        new LoginAnyone().CheckLogin("", "");
 
         LoginUser target = new LoginUser();
         target.Uid = Convert.ToInt32(tid);

@@ -38,7 +38,8 @@
             if (news != null) document.getElementById("roomnews").innerText = ChatNew_Chat.UpdateRoomNews(mid, muid, news).value;
         }
         window.onload = function () { refresh(); setInterval(refresh, 3000); };
-        window.onbeforeunload = function () { ask("action=ExitRoom&r=" + mid + "&u=" + muid); };
+        // a closing window may not wait for an answer (browsers drop such a request): the exit goes as a beacon
+        window.onbeforeunload = function () { navigator.sendBeacon("Server.aspx?action=ExitRoom&r=" + mid + "&u=" + muid); };
     </script>
 </head>
 <body>

@@ -7,12 +7,15 @@
     <style type="text/css">body, td { font-size: 12px; }</style>
     <script type="text/javascript">
         // A talk of two in room r (sender s, target t; a visitor is "ws-uid-n"): what is said goes by the page's Ajax postGenMsg,
-        // what was said comes from the server page (064 GetPersonMsg); the window closed ends it (ExitChatPerson).
+        // what was said comes from the server page (064 GetPersonMsg); the window closed ends it (ExitChatPerson, sent as a beacon).
         var mid = "<%= HttpUtility.JavaScriptStringEncode(Request.QueryString["r"]) %>", target = "<%= HttpUtility.JavaScriptStringEncode(Request.QueryString["t"]) %>",
             sender = "<%= HttpUtility.JavaScriptStringEncode(Request.QueryString["s"]) %>", chatCount = 0;
+        function address(query) {
+            return "Server.aspx?" + query + "&r=" + mid + "&t=" + encodeURIComponent(target) + "&s=" + encodeURIComponent(sender) + "&ran=" + Math.random();
+        }
         function ask(query) {
             var x = new XMLHttpRequest();
-            x.open("GET", "Server.aspx?" + query + "&r=" + mid + "&t=" + encodeURIComponent(target) + "&s=" + encodeURIComponent(sender) + "&ran=" + Math.random(), false);
+            x.open("GET", address(query), false);
             x.send(null);
             return x.responseText;
         }
@@ -33,7 +36,8 @@
             refresh();
         }
         window.onload = function () { refresh(); setInterval(refresh, 3000); };
-        window.onbeforeunload = function () { ask("action=ExitChatPerson"); };
+        // a closing window may not wait for an answer (browsers drop such a request): the exit goes as a beacon
+        window.onbeforeunload = function () { navigator.sendBeacon(address("action=ExitChatPerson")); };
     </script>
 </head>
 <body>
