@@ -14,11 +14,8 @@ namespace Web.Tests
         [Test]
         public void VisitorsTalkWithOnePersonOnlineEachInHisOwnTalkButNotWithSomeoneOffline()
         {
-            var staff = new Site();
-            staff.LoginAsAdmin();
-            // online as the main frame makes one (041 manage.aspx's LoginIn), and in 080's two groups (357's AddMembers)
-            staff.Get("/MisFrame/manage.aspx").Close();
-            staff.Ajax("MisFrame_Manage,WebCs", "LoginIn_gLPETotal", "[]");
+            var staff = AdminOnline();
+            // in 080's two groups (357's AddMembers)
             staff.Ajax("UserManager_Group,Web", "AddMembers", "[50044,50044,10001,\"\"]");
             staff.Ajax("UserManager_Group,Web", "AddMembers", "[50043,50043,10001,\"\"]");
             try
@@ -62,10 +59,7 @@ namespace Web.Tests
         [Test]
         public void AVisitorWithNoSessionWhoLeavesTheSalesRoomUnansweredIsSeenToHaveGone()
         {
-            var staff = new Site();
-            staff.LoginAsAdmin();
-            staff.Get("/MisFrame/manage.aspx").Close();
-            staff.Ajax("MisFrame_Manage,WebCs", "LoginIn_gLPETotal", "[]");
+            var staff = AdminOnline();
             // 003's OnlineService link, opened from another site's page: logged in here as the guest
             var guest = new Site();
             string link = "/ChatNew/Link.aspx?Yid=10000&Tid=10001&type=XS";
@@ -78,6 +72,16 @@ namespace Web.Tests
             string seen = Site.Text(staff.Get(server + "GetPersonMsg&r=" + room + "&t=" + name + "&s=10001&chatCount=0"));
             StringAssert.Contains("发起请求，并进入", seen);
             StringAssert.Contains("】退出", seen);
+        }
+
+        /// <summary>The administrator logged in and online, as the main frame makes one (041 manage.aspx's LoginIn).</summary>
+        static Site AdminOnline()
+        {
+            var staff = new Site();
+            staff.LoginAsAdmin();
+            staff.Get("/MisFrame/manage.aspx").Close();
+            staff.Ajax("MisFrame_Manage,WebCs", "LoginIn_gLPETotal", "[]");
+            return staff;
         }
     }
 }
