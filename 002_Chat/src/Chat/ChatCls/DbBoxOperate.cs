@@ -588,7 +588,6 @@ namespace Chat.ChatCls
                 dr = dt.DefaultView[0];
                 roomStyle.UIStyleID = Convert.ToInt32(dr["UIStyleID"]);
                 roomStyle.StyleName = ChatUtility.strNotNullValue(dr["UIStyleName"]);
-                HttpContext.Current.Response.Write("fdsa=" + HttpUtility.HtmlEncode(roomStyle.StyleName));
                 roomStyle.FontName = ChatUtility.strNotNullValue(dr["FontName"]);
                 roomStyle.FontColor = ChatUtility.strNotNullValue(dr["FontColor"]);
                 roomStyle.FontSize = Convert.ToInt16(dr["FontSize"]);
@@ -883,6 +882,7 @@ namespace Chat.ChatCls
                 int senderID = 0;
                 int toID = 0;
                 StringBuilder body = new StringBuilder();
+                mb = MemBox.GetInstance();
                 int lastP = Convert.ToInt32(mb.MsgLastPoint[Rid]);
                 DataTable dt = DB_MessageInfoOperation("GETLASTMESSAGE", Rid);
                 if (dt != null && dt.Rows.Count > 0)
