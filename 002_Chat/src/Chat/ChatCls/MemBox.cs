@@ -295,14 +295,17 @@ namespace Chat.ChatCls
         /// </summary>
         public bool MB_DelMessage(int rid, string message)
         {
-            mb = MemBox.GetInstance();
-            StringCollection ArrayMessage = (StringCollection)mb.MessageList[rid];
-            if (ArrayMessage != null)
+            lock (syncRoot)
             {
-                ArrayMessage.Remove(message);
-                mb.MessageList[rid] = ArrayMessage;
+                mb = MemBox.GetInstance();
+                StringCollection ArrayMessage = (StringCollection)mb.MessageList[rid];
+                if (ArrayMessage != null)
+                {
+                    ArrayMessage.Remove(message);
+                    mb.MessageList[rid] = ArrayMessage;
+                }
+                return true;
             }
-            return true;
         }
 
         /// <summary>
@@ -310,15 +313,18 @@ namespace Chat.ChatCls
         /// </summary>
         public bool MB_DelMember(int rid, ChatUser aChatUser)
         {
-            int Uid = aChatUser.ID;
-            mb = MemBox.GetInstance();
-            Hashtable MemberList = (Hashtable)mb.MemberList[rid];
-            if (MemberList != null)
+            lock (syncRoot)
             {
-                MemberList.Remove(Uid);
-                mb.MemberList[rid] = MemberList;
+                int Uid = aChatUser.ID;
+                mb = MemBox.GetInstance();
+                Hashtable MemberList = (Hashtable)mb.MemberList[rid];
+                if (MemberList != null)
+                {
+                    MemberList.Remove(Uid);
+                    mb.MemberList[rid] = MemberList;
+                }
+                return true;
             }
-            return true;
         }
 
         /// <summary>
@@ -326,14 +332,17 @@ namespace Chat.ChatCls
         /// </summary>
         public bool MB_ClearMemBox(int rid)
         {
-            mb = MemBox.GetInstance();
-            mb.MsgInitPoint.Remove(rid);
-            mb.MsgLastPoint.Remove(rid);
-            mb.NewMessage.Remove(rid);
-            mb.MessageList.Remove(rid);
-            mb.MemberList.Remove(rid);
-            mb.NewMember.Remove(rid);
-            return true;
+            lock (syncRoot)
+            {
+                mb = MemBox.GetInstance();
+                mb.MsgInitPoint.Remove(rid);
+                mb.MsgLastPoint.Remove(rid);
+                mb.NewMessage.Remove(rid);
+                mb.MessageList.Remove(rid);
+                mb.MemberList.Remove(rid);
+                mb.NewMember.Remove(rid);
+                return true;
+            }
         }
         #region IDisposable 成员
 
