@@ -79,12 +79,12 @@ public class ChatRoomStyle
 	}
 
     /// <summary>
-    /// uistyleid and mid are static, so UIStyleID and MID are shared by every ChatRoomStyle
-    /// instance. Setting them on one object changes them on all.
+    /// uistyleid and mid are instance fields, so UIStyleID and MID belong to each ChatRoomStyle
+    /// instance. Setting them on one object does not change them on others.
     /// </summary>
-    private static int uistyleid;
+    private int uistyleid;
     private string stylename;
-    private static int mid;
+    private int mid;
     private string fontname;
     private short fontsize;
     private short italic;
