@@ -23,7 +23,7 @@ namespace GARRAVEX.Catalog
             }
             if (FieldName2 != "")
             {
-                strSequence = strSequence + "," + FieldName2;
+                strSequence = strSequence + (strSequence != "" ? "," : "") + FieldName2;
                 if (!Sequence2)
                     strSequence = strSequence + " desc";
             }
