@@ -89,7 +89,7 @@ namespace GARRAVEX.Catalog
         {
             get
             {
-                return System.Web.HttpContext.Current.Session["Old_SearKey"].ToString();
+                return Convert.ToString(System.Web.HttpContext.Current.Session["Old_SearKey"]);
             }
             set
             {
@@ -101,7 +101,7 @@ namespace GARRAVEX.Catalog
         {
             get
             {
-                return (bool)System.Web.HttpContext.Current.Session["Old_OnlyArchive"];
+                return Convert.ToBoolean(System.Web.HttpContext.Current.Session["Old_OnlyArchive"]);
             }
             set
             {
@@ -113,7 +113,7 @@ namespace GARRAVEX.Catalog
         {
             get
             {
-                return (bool)System.Web.HttpContext.Current.Session["Old_OnlyNOArchive"];
+                return Convert.ToBoolean(System.Web.HttpContext.Current.Session["Old_OnlyNOArchive"]);
             }
             set
             {
@@ -125,7 +125,7 @@ namespace GARRAVEX.Catalog
         {
             get
             {
-                return (bool)System.Web.HttpContext.Current.Session["Old_OtherField"];
+                return Convert.ToBoolean(System.Web.HttpContext.Current.Session["Old_OtherField"]);
             }
             set
             {
@@ -137,7 +137,7 @@ namespace GARRAVEX.Catalog
         {
             get
             {
-                return (bool)System.Web.HttpContext.Current.Session["Old_CateGory"];
+                return Convert.ToBoolean(System.Web.HttpContext.Current.Session["Old_CateGory"]);
             }
             set
             {
@@ -149,7 +149,7 @@ namespace GARRAVEX.Catalog
         {
             get
             {
-                return (bool)System.Web.HttpContext.Current.Session["Old_Entry"];
+                return Convert.ToBoolean(System.Web.HttpContext.Current.Session["Old_Entry"]);
             }
             set
             {
@@ -161,7 +161,7 @@ namespace GARRAVEX.Catalog
         {
             get
             {
-                return (bool)System.Web.HttpContext.Current.Session["Old_FullText"];
+                return Convert.ToBoolean(System.Web.HttpContext.Current.Session["Old_FullText"]);
             }
             set
             {
@@ -173,7 +173,7 @@ namespace GARRAVEX.Catalog
         {
             get
             {
-                return System.Web.HttpContext.Current.Session["Old_T1"].ToString();
+                return Convert.ToString(System.Web.HttpContext.Current.Session["Old_T1"]);
             }
             set
             {
@@ -185,7 +185,7 @@ namespace GARRAVEX.Catalog
         {
             get
             {
-                return System.Web.HttpContext.Current.Session["Old_T2"].ToString();
+                return Convert.ToString(System.Web.HttpContext.Current.Session["Old_T2"]);
             }
             set
             {
@@ -197,7 +197,7 @@ namespace GARRAVEX.Catalog
         {
             get
             {
-                return System.Web.HttpContext.Current.Session["Old_OrderBy"].ToString();
+                return Convert.ToString(System.Web.HttpContext.Current.Session["Old_OrderBy"]);
             }
             set
             {
