@@ -12,7 +12,7 @@ namespace GARRAVEX.Html
             {
                 index = HttpContext.Current.Request.RawUrl.Length;
             }
-            string str = HttpContext.Current.Request.RawUrl.Substring(0, index);
+            string str = HttpUtility.HtmlAttributeEncode(HttpContext.Current.Request.RawUrl.Substring(0, index));
             string str2 = string.Empty;
             string str3 = string.Empty;
             string str4 = string.Empty;
