@@ -145,7 +145,7 @@ namespace GARRAVEX.Html
             //	image tag 正则表达式
             strRegex = "(<img[^>]*src=(['\"]?))([^'\"<]*getImgData.aspx.[^'\">]*)(\\2[^>]*>)";
             MatchCollection matches = Regex.Matches(HTMLStrHtml, strRegex, RegexOptions.IgnoreCase);
-            string oHostaddress = "http://" + HttpContext.Current.Request.UserHostAddress;
+            string oHostaddress = "http://" + HttpContext.Current.Request.Url.Authority;
             string sFile = string.Empty;
             string imgFile = string.Empty;
             string newImg = string.Empty;
@@ -209,6 +209,10 @@ namespace GARRAVEX.Html
             string ImgPath = imgfile.FileName;//文件名
             //获取文件的index
             int fileIndex = FileIdx(FilesList, ImgPath);
+            if (fileIndex < 0)
+            {
+                return 0;
+            }
             //数据库连接对象
             SqlConnection conn = GetSqlDBconn();
             // The stream is rewound so the whole upload is read from the start, whatever earlier
@@ -225,11 +229,11 @@ namespace GARRAVEX.Html
 
         /// <summary>
         /// This returns the first upload whose name matches and whose stream is not empty. When
-        /// none matches, it returns index 0.
+        /// none matches, it returns -1.
         /// </summary>
         private static int FileIdx(HttpFileCollection FilesList, string ImgPath)
         {
-            int MaxLength = 0;
+            int MaxLength = -1;
             int i_count = FilesList.Count;
             string path = "";
             long flength = 0;
@@ -279,6 +283,10 @@ namespace GARRAVEX.Html
 
         private int P_NewImg(HttpFileCollection FilesList, string ImgPath, long DayBookID, string Suffix, string i)
         {
+            if (P_FileNO(FilesList, ImgPath) < 0)
+            {
+                return 0;
+            }
             SqlConnection conn = new SqlConnection();//连接数据库
             conn = GetSqlDBconn();
             // P_FileNO is evaluated twice, and both calls pick the same index, because the list
@@ -294,11 +302,11 @@ namespace GARRAVEX.Html
         }
 
         /// <summary>
-        /// Same rule as FileIdx: first matching upload that is not empty, otherwise 0.
+        /// Same rule as FileIdx: first matching upload that is not empty, otherwise -1.
         /// </summary>
         private int P_FileNO(HttpFileCollection FilesList, string ImgPath)
         {
-            int MaxLength = 0;
+            int MaxLength = -1;
             for (int i = 0; i < FilesList.Count; i++)
             {
                 if (ImgPath == FilesList[i].FileName && FilesList[i].InputStream.Length > 0)
