@@ -244,11 +244,11 @@ namespace GARRAVEX.ProcessMail
         public void SetSession(long MailId)
         {
             // The method expects at least one row. An empty table throws at Rows[0], and in that
-            // case only MailId has been updated.
+            // case nothing is cached.
             System.Data.DataTable Dt = GetMailTo(MailId);
-            // MailId is stored before the fields, so a failure part way through leaves a mix of
-            // new and old values under the new id.
-            this.MailId = MailId;
+            // MailId is cleared before the fields and stored after them, so a failure part way
+            // through leaves nothing cached.
+            this.MailId = 0;
             // Only the first row is cached, even if the mail has several recipients.
             Process = Convert.ToString(Dt.Rows[0]["Process"]);
             Taken = Convert.ToString(Dt.Rows[0]["Taken"]);
@@ -259,6 +259,7 @@ namespace GARRAVEX.ProcessMail
             Tel = Convert.ToString(Dt.Rows[0]["Tel"]);
             Receiver = Convert.ToString(Dt.Rows[0]["Receiver"]);
             ProcessDesc = Convert.ToString(Dt.Rows[0]["ProcessDesc"]);
+            this.MailId = MailId;
         }
     }
 
