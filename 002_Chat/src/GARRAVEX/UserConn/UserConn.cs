@@ -242,7 +242,7 @@ namespace GARRAVEX.UserConn
         public bool IsAdmin()
         {
             // The result is cached in session under "IsAdmin" after the first check. Only a reply
-            // of 1 counts as admin. ReSet queries again but keeps this cached value.
+            // of 1 counts as admin. ReSet clears this cached value and queries again.
             if (HttpContext.Current.Session["IsAdmin"] != null)
             {
                 return Convert.ToBoolean(HttpContext.Current.Session["IsAdmin"]);
@@ -276,8 +276,9 @@ namespace GARRAVEX.UserConn
             SerDBName = DB;
             UserUID = Get_UID();
             UserCName = Get_CName();
-            // Because IsAdmin returns the cached session flag, switching databases does not
-            // refresh admin status unless "IsAdmin" is cleared first.
+            // IsAdmin returns the cached session flag, so "IsAdmin" is cleared first to
+            // refresh admin status for the new database.
+            HttpContext.Current.Session.Remove("IsAdmin");
             IsAdmin();
         }
 
