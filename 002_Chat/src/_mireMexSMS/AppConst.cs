@@ -12,10 +12,10 @@ namespace _mireMexSMS
         /// <summary>
         /// 日期格式
         /// </summary>
-        public const string DateFormatLong = "yyyy-MM-dd hh:mm:ss";
+        public const string DateFormatLong = "yyyy-MM-dd HH:mm:ss";
         /// <summary>
-        /// DateFormatShort is a plain date. DateFormatLong uses "hh", a 12-hour clock with no AM/PM
-        /// marker, so 13:05 and 01:05 print the same.
+        /// DateFormatShort is a plain date. DateFormatLong uses "HH", a 24-hour clock,
+        /// so 13:05 and 01:05 print differently.
         /// </summary>
         public const string DateFormatShort = "yyyy-MM-dd";
 
