@@ -63,9 +63,8 @@ namespace _mireMexSMS
                     }
                     else
                     {
-                        // When the connection is already open, the threads are still started.
-                        // Calling this twice replaces the stored thread references without
-                        // stopping the earlier threads.
+                        // When the connection is already open, only a thread that no longer runs
+                        // is started again.
                         StartScheduler();//构建线程
                     }
                 }
@@ -131,19 +130,18 @@ namespace _mireMexSMS
         {
             //功能1：启动消息接收和处理线程
             ts1 = new ThreadStart(RecvThread);
-            // A newly constructed Thread is never alive, so this check always passes.
-            recvT = new Thread(ts1);
-            if (!recvT.IsAlive)
+            if (recvT == null || !recvT.IsAlive)
             {
+                recvT = new Thread(ts1);
                 // Background threads do not keep the process alive when it shuts down.
                 recvT.IsBackground = true;
                 recvT.Start();
             }
             //功能2：启动消息发送定时任务
             ts2 = new ThreadStart(SendThread);
-            sendT = new Thread(ts2);
-            if (!sendT.IsAlive)
+            if (sendT == null || !sendT.IsAlive)
             {
+                sendT = new Thread(ts2);
                 sendT.IsBackground = true;
                 sendT.Start();
             }
