@@ -481,10 +481,11 @@ namespace _mireMexSMS
 					if (result.IndexOf("OK") != -1)
 					{
 						result = result.Replace("\r\n\r\nOK", "");
-						Regex regex = new Regex("(^\\+CSCA: \"\\+(?<smscadr>\\d+)\",\\d+$)");
+						Regex regex = new Regex("(\\+CSCA: \"\\+(?<smscadr>\\d+)\",\\d+)");
 						Match match = regex.Match(result);
 						if (!match.Success)
 						{
+							result = string.Empty;
 							break;
 						}
 						result = match.Groups["smscadr"].Value;
@@ -832,7 +833,6 @@ namespace _mireMexSMS
 				if (Opened && e.SmsIndex > 0)
 				{
 					message = ExeATCommand(string.Format("AT+CMGR={0}\r", e.SmsIndex));
-					ExeATCommand("AT+CMGD=" + e.SmsIndex + "\r");
 					if (message.Length > 0 && message.IndexOf("+CMGR:") != -1)
 					{
 						Regex regex = new Regex("(?:CMGR: (?<index>\\d+),,\\d+\r\n(?<sms>\\S+)\r\n)");
@@ -873,6 +873,7 @@ namespace _mireMexSMS
 							{
 								OtherSMStoDb(smsInfo);
 							}
+							ExeATCommand("AT+CMGD=" + e.SmsIndex + "\r");
 						}
 					}
 				}
@@ -1107,6 +1108,8 @@ namespace _mireMexSMS
 				{
 					return;
 				}
+				try
+				{
 				string received = string.Empty;
 				Thread.Sleep(p_RetryTimeOut);
 				received = _serialPort.ReadExisting();
@@ -1131,7 +1134,11 @@ namespace _mireMexSMS
 					{
 					}
 				}
-				Monitor.Exit(comLock);
+				}
+				finally
+				{
+					Monitor.Exit(comLock);
+				}
 			}
 			catch (Exception ex)
 			{
