@@ -318,12 +318,14 @@ namespace _mireMexSMS
                     byteCount = Encoding.GetEncoding("GB2312").GetByteCount(stringBuilder.ToString());
                     // If the segment is already within 5 bytes of the limit, its last character is
                     // removed to make room for the marker, and i is decremented. The character
-                    // that caused the overflow is never appended, so it is lost.
+                    // that caused the overflow, and any removed character, is read again for the
+                    // next segment.
                     if (byteCount > subLength - 5)
                     {
                         stringBuilder.Remove(stringBuilder.Length - 1, 1);
                         i--;
                     }
+                    i--;
                     stringBuilder.Append("(续上");
                     arrayList.Add(stringBuilder.ToString());
                     if (length <= 140)
