@@ -48,8 +48,8 @@ public partial class Chat_Admin : System.Web.UI.Page
         {
             drv = dv[i];
             mid = Convert.ToInt32(drv["Mid"]);
-            mname = Chat.ChatCls.ChatUtility.GetNotNullValue(drv["MName"],"string").ToString();
-            mdesc = Chat.ChatCls.ChatUtility.GetNotNullValue(drv["MDesc"],"string").ToString();
+            mname = HttpUtility.HtmlEncode(Chat.ChatCls.ChatUtility.GetNotNullValue(drv["MName"],"string").ToString()).Replace("'", "&#39;");
+            mdesc = HttpUtility.HtmlEncode(Chat.ChatCls.ChatUtility.GetNotNullValue(drv["MDesc"],"string").ToString()).Replace("'", "&#39;");
 
             sbuilder.Append("<tr onmouseover='MVItem(this);' ");
             sbuilder.Append("onmouseout='MOItem(this);' ");
