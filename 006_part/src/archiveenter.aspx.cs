@@ -76,7 +76,6 @@ public partial class File_ArchiveEnter : System.Web.UI.Page
     protected string psw;
     protected string xtype;
     protected int maxTier;
-    private static int currentpage = 0;
     protected System.Data.SqlClient.SqlConnection tempDBcon;
     protected ClsPub clpub;
     protected GARRAVEXLibrary.GARRAVEX_File dbcf;
@@ -151,11 +150,11 @@ public partial class File_ArchiveEnter : System.Web.UI.Page
     {
         get
         {
-            return currentpage;
+            return ViewState["currentpage"] == null ? 0 : (int)ViewState["currentpage"];
         }
         set
         {
-            currentpage = value;
+            ViewState["currentpage"] = value;
         }
     }
 
@@ -715,7 +714,7 @@ public partial class File_ArchiveEnter : System.Web.UI.Page
             }
         }
         Session["_dtT"] = _dtT;
-        return ((DataTable)Session["_dtT"]).Rows[2]["Subject"].ToString();
+        return _dr[FieldName].ToString();
     }
 
     // 日期验证
@@ -955,7 +954,7 @@ public partial class File_ArchiveEnter : System.Web.UI.Page
                 uc.Rela = "NULL";
                 uc.Pages = Convert.ToInt16(FormatValue(_dr["Pages"], 1));
                 uc.BGQX = Convert.ToInt16(FormatValue(_dr["BGQX"], 1));
-                uc.MjID = Convert.ToInt16(_dr["MJID"]);
+                uc.MjID = Convert.ToInt16(FormatValue(_dr["MJID"], 1));
                 uc.OperationUid = uid;
                 uc.Password = psw;
                 uc.CID = Convert.ToInt32(_dr["ID"]);
@@ -964,7 +963,7 @@ public partial class File_ArchiveEnter : System.Web.UI.Page
                 uc.Subject = _dr["Subject"].ToString();
                 uc.GeogID = _dr["GeogID"].ToString();
                 uc.FLH = _dr["FLH"].ToString();
-                uc.Quantity = Convert.ToInt16(_dr["Quantity"]);
+                uc.Quantity = Convert.ToInt16(FormatValue(_dr["Quantity"], 1));
                 uc.UpdateCatalog(ref tempDBcon);
                 refv.OperationUid = uid;
                 refv.Password = psw;
