@@ -101,11 +101,17 @@ public partial class ChatNew_Chat: System.Web.UI.Page {
 	/// <param name="MNews">新公告</param>
 	[Ajax.AjaxMethod(Ajax.HttpSessionStateRequirement.ReadWrite)]
 	public string UpdateRoomNews(int mid, int muid,string MNews ) {
-		ChatUtility.WriteContent("MRoom", Convert.ToInt64(mid),muid, MNews);  
-         
 		MRoomInfo RoomInfo = new MRoomInfo();
 		RoomInfo.MID = mid;
 		RoomOperate RoomOprea = new RoomOperate();
+		RoomOprea.GetRoomInfo(RoomInfo);
+
+		if (RoomInfo.MUID != ClsPub.curUID) {
+			return ChatUtility.GetContent(RoomInfo.MNews);
+		}
+
+		ChatUtility.WriteContent("MRoom", Convert.ToInt64(mid),muid, MNews);  
+         
 		RoomOprea.GetRoomInfo(RoomInfo);
 
 		string ret = ChatUtility.GetContent(RoomInfo.MNews); 
