@@ -322,14 +322,22 @@ public partial class CheckCard_CheckCard : System.Web.UI.Page
     protected void Button1_ServerClick1(object sender, System.EventArgs e)
     {
         // Value "1" searches one user by month; any other choice treats Text1 as a date, and an
-        // unparsable value throws from ToDateTime.
+        // empty or unparsable value shows a message instead of searching.
         if(Request["RadioGroup"]=="1")
         {
             bing(GetSearch(Select1.Value,Select2.Value));
         }
         else
         {
-            bing(GetDate(System.Convert.ToDateTime(Text1.Value),""));
+            DateTime SearchDate;
+            if (DateTime.TryParse(Text1.Value, out SearchDate))
+            {
+                bing(GetDate(SearchDate,""));
+            }
+            else
+            {
+                ClientScript.RegisterStartupScript(GetType(), "DateError", "alert('请输入有效的日期');", true);
+            }
         }
     }
 
