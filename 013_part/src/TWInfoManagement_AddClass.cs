@@ -72,7 +72,6 @@ public partial class TWInfoManagement_AddClass : System.Web.UI.Page
         act.AC_Author = ClsPub.curCName;
         act.AC_Category.QZH = string.Empty;
         act.AC_Category.ArchiveNO = string.Empty;
-        act.AC_Category.CategoryTag = string.Empty;
         act.AC_Category.MjID = Convert.ToInt16(dt.Rows[0]["MjID"]);
         act.AC_Category.Operation = "新建类型";
         act.AC_Category.AddCategory(ref cnn);
@@ -121,6 +120,10 @@ public partial class TWInfoManagement_AddClass : System.Web.UI.Page
 
     protected void Del(object sender, EventArgs e)
     {
+        if (!DelRight())
+        {
+            return;
+        }
         Int64 ID = Convert.ToInt64(Request.QueryString["CID"]);
         GARRAVEX.DbFun.DrEdit de = new GARRAVEX.DbFun.DrEdit();
         de.DrDelCatalog(ID);
