@@ -231,6 +231,12 @@ public partial class TWInfoManagement_CompatriotInfo : System.Web.UI.Page, IRequ
     {
         Int64 cid = Convert.ToInt64(Request.QueryString["CID"]);
 
+        //没有删除权利则不执行删除
+        if (!DelRight())
+        {
+            return;
+        }
+
         GARRAVEX.DbFun.DrEdit de = new GARRAVEX.DbFun.DrEdit();
         de.DrDelCatalog(cid);
 
