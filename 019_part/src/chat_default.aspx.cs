@@ -46,7 +46,14 @@ public class Chat_Default : System.Web.UI.Page, System.Web.SessionState.IRequire
         
         // The user is an administrator only when this call returns exactly 1; any other result
         // counts as not.
-        IsAdmin = clsPub.IsAdmin(cnQuatatix, ClsPub.OperationUid, ClsPub.Password) == 1;
+        try
+        {
+            IsAdmin = clsPub.IsAdmin(cnQuatatix, ClsPub.OperationUid, ClsPub.Password) == 1;
+        }
+        finally
+        {
+            if (cnQuatatix != null) cnQuatatix.Close();
+        }
 
         if (Conf.CategoryPic == false)
         {
