@@ -73,6 +73,8 @@ namespace EC.File.Page
 				}
 				case "paste":
 				{
+					if (Session["editAct"] == null)
+						break;
 					editAct = Session["editAct"].ToString();
 					srcSV = Session["srcSV"].ToString();
 					srcDB = Session["srcDB"].ToString();
