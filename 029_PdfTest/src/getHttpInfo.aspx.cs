@@ -155,7 +155,7 @@ namespace PdfTest
                 request.ContentType = "application/x-www-form-urlencoded";     //post类型的特殊设置
                 CookieContainer cookieContainer = new CookieContainer();  //获取Cookie 
                 request.CookieContainer = cookieContainer;  //附带Cookie容器 
-                request.CookieContainer.SetCookies(new Uri(url), cookieheader);  //设置Cookie
+                request.CookieContainer.SetCookies(new Uri(url), cookieheader.Replace("; ", ","));  //设置Cookie
                
                 StringBuilder builder = new StringBuilder();
                 char[] reserved = { '?', '=', '&' };
