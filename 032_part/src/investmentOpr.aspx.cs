@@ -163,6 +163,10 @@ public partial class TWInfoManagement_investmentOpr : System.Web.UI.Page
      }
      protected void Add(object sender, System.EventArgs e)
      {
+         if (this.AddRight() == false)
+         {
+             return;
+         }
 
          DataTable dt = DT_CIDTz(Convert.ToInt64(Request.QueryString["CID"]));
          if (dt.Rows.Count > 0)
