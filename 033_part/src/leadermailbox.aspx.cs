@@ -372,7 +372,7 @@ public class ProcessMail_leaderMailBox : System.Web.UI.Page, System.Web.SessionS
             if (dt.Rows.Count > 0)
                 content = dt.Rows[0]["Value"].ToString();
         }
-        content = content.Replace("\r", "<br>");
+        content = HttpUtility.HtmlEncode(content).Replace("\r", "<br>");
         if (l != -1)
         {
             content = SubString(content, l);
