@@ -72,9 +72,13 @@ public class CheckCard_Leave : System.Web.UI.Page
 
             conn.Close();
             Response.Write("<script>window.close();</script>");
-            // Response.End throws ThreadAbortException; the bare catch below also catches it, so
-            // the error alert can be written after a successful insert.
+            // Response.End throws ThreadAbortException; it is rethrown below so the bare catch
+            // does not write the error alert after a successful insert.
             Response.End();
+        }
+        catch (System.Threading.ThreadAbortException)
+        {
+            throw;
         }
         catch
         {
