@@ -148,6 +148,7 @@ public class Chat_LimitUser : System.Web.UI.Page, System.Web.SessionState.IRequi
             }
         }
 
+        cn.Close();
         return dt;
     }
 
@@ -200,7 +201,8 @@ public class Chat_LimitUser : System.Web.UI.Page, System.Web.SessionState.IRequi
 
             // Removal needs the exact "id|name" string built the same way as on adding. A pair
             // with no match leaves the list unchanged.
-            arr.Remove(sid + "|" + CName);
+            if (arr != null)
+                arr.Remove(sid + "|" + CName);
       
 
         Response.Redirect(Request.RawUrl);
