@@ -16,11 +16,11 @@ public partial class MisFrame_MisServer : System.Web.UI.Page
 {
     protected DataGrid database_info;
     protected HtmlInputHidden AddFlag;
-    static protected string psw;
-    static protected string servername;
-    static protected string SVn;
-    static protected string DBn;
-    static protected int uid;
+    protected string psw;
+    protected string servername;
+    protected string SVn;
+    protected string DBn;
+    protected int uid;
     protected string failconDB;
     public string sv_desc;
     protected int bLogcount = 0;
