@@ -140,7 +140,7 @@ public partial class ChatNew_roominfo_view : System.Web.UI.Page
             }
             else//已经设置
             {
-                string[] str1 = str.Split(',');
+                string[] str1 = str.Split('\u0001');
                 if (Convert.ToInt64(str1[2]) != Convert.ToInt64(str1[3]))//该文档已经被删除
                 {
                     this.span_filepath.InnerHtml = "(未设置)";            //文件信息显示
@@ -220,6 +220,14 @@ public partial class ChatNew_roominfo_view : System.Web.UI.Page
         MRoomInfo minfo = new MRoomInfo();
         RoomOperate mope = new RoomOperate();
 
+        MRoomInfo owner = new MRoomInfo();
+        owner.MID = MID;
+        mope.GetRoomInfo(owner);
+        if (owner.MUID != ClsPub.curUID)
+        {
+            return;
+        }
+
         minfo.MID = MID;
         minfo.CID = CID;
         minfo.MName = mname;
@@ -257,8 +265,8 @@ public partial class ChatNew_roominfo_view : System.Web.UI.Page
         System.Data.DataTable mCatalog = NewTable.GetCatalog(cid);
         if(mCatalog.Rows.Count>0)
         {
-            retstr = Convert.ToString(mCatalog.Rows[0]["Subject"])+"," + Convert.ToString(mCatalog.Rows[0]["Suffix"])+"," +
-                Convert.ToString(mCatalog.Rows[0]["PID"]+","+ Convert.ToString(mCatalog.Rows[0]["RecycleID"])+","+Convert.ToString(mCatalog.Rows[0]["Tag"]));
+            retstr = Convert.ToString(mCatalog.Rows[0]["Subject"])+"\u0001" + Convert.ToString(mCatalog.Rows[0]["Suffix"])+"\u0001" +
+                Convert.ToString(mCatalog.Rows[0]["PID"]+"\u0001"+ Convert.ToString(mCatalog.Rows[0]["RecycleID"])+"\u0001"+Convert.ToString(mCatalog.Rows[0]["Tag"]));
         }
         return retstr;
     }
@@ -297,6 +305,13 @@ public partial class ChatNew_roominfo_view : System.Web.UI.Page
         RoomOperate ope = new RoomOperate();
 
         mroom.MID = Convert.ToInt32(Request.QueryString["r"]);
+        MRoomInfo owner = new MRoomInfo();
+        owner.MID = mroom.MID;
+        ope.GetRoomInfo(owner);
+        if (owner.MUID != ClsPub.curUID)
+        {
+            return;
+        }
         mroom.MUID = ClsPub.curUID;
         mroom.MName = mname;
         mroom.StartDate = startdate;
