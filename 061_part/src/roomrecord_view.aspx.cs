@@ -99,7 +99,7 @@ public class ChatNew_roomrecord_view : System.Web.UI.Page
                 string[] m1_Arr = m1.Split('-');
                 m1 = m1_Arr[1];
             }
-            else if (m2.StartsWith("ws-"))
+            if (m2.StartsWith("ws-"))
             {
                 string[] m2_Arr = m2.Split('-');
                 m2 = m2_Arr[1];
