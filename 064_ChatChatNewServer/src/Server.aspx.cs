@@ -90,7 +90,7 @@ namespace Chat.ChatNew.Server
 
             dbroom.MID = MID;
             bool isAllowAnyOne = oproom.AllowAnyOne(dbroom, Convert.ToInt32(MUID));
-            dbmember.MID = (Int32)Convert.ToInt16(MID);
+            dbmember.MID = MID;
             bool isMemberExist = opmember.MemberExist(dbmember, Convert.ToInt32(MUID));
 
             dbmember.MUID = Convert.ToInt32(MUID);
@@ -252,6 +252,11 @@ namespace Chat.ChatNew.Server
                 targetUID = arr[1];
                 webUID = MUID;
             }
+            else
+            {
+                webUID = MUID;
+                targetUID = TargetUID;
+            }
 
             MRecordInfo R_info = new MRecordInfo();
             R_info.MID = Convert.ToInt32(MID);
@@ -296,6 +301,11 @@ namespace Chat.ChatNew.Server
                 targetUID = arr[1];
                 webUID = MUID;
             }
+            else
+            {
+                webUID = MUID;
+                targetUID = TargetUID;
+            }
 
             MRecordInfo R_info = new MRecordInfo();
             R_info.MID = Convert.ToInt32(MID);
@@ -310,7 +320,7 @@ namespace Chat.ChatNew.Server
 
             mtext = GetInnerHTML_hasImg(Sid, mtext);
 
-            ChatUtility.WriteContent("MRecord", Sid, Convert.ToInt32(webUID), mtext);
+            ChatUtility.WriteContent("MRecord", R_info.CRID, Convert.ToInt32(webUID), mtext);
 
             Global.Engine.AddPersonText(MID, TargetUID, MUID, mtext, date);
         }
@@ -321,13 +331,16 @@ namespace Chat.ChatNew.Server
             int MUID = Convert.ToInt32(Request.QueryString["u"]);
             int chatCount = Convert.ToInt32(Request.QueryString["chatCount"]);
 
-            Global.Engine.room = MID;
-            Global.Engine.muid = MUID;
-            Global.Engine.recordNum = chatCount;
-
-            if (Global.Engine.RoomChatCount != chatCount)
+            lock (Global.Engine)
             {
-                Response.Write(Global.Engine.RoomChatCount + "@#<$%>~^&~*" + Global.Engine.BufferText);
+                Global.Engine.room = MID;
+                Global.Engine.muid = MUID;
+                Global.Engine.recordNum = chatCount;
+
+                if (Global.Engine.RoomChatCount != chatCount)
+                {
+                    Response.Write(Global.Engine.RoomChatCount + "@#<$%>~^&~*" + Global.Engine.BufferText);
+                }
             }
         }
 
@@ -339,11 +352,14 @@ namespace Chat.ChatNew.Server
 
             int chatCount = Convert.ToInt32(Request.QueryString["chatCount"]);
 
-            Global.Engine.recordNum = chatCount;
-
-            if (Global.Engine.RoomPensonChatCount(MID, targetUID, MUID) != chatCount)
+            lock (Global.Engine)
             {
-                Response.Write(Global.Engine.RoomPensonChatCount(MID, targetUID, MUID) + "@#<$%>~^&~*" + Global.Engine.PersonBufferText + "@#<$%>~^&~*" + Global.Engine.lastRecord);
+                Global.Engine.recordNum = chatCount;
+
+                if (Global.Engine.RoomPensonChatCount(MID, targetUID, MUID) != chatCount)
+                {
+                    Response.Write(Global.Engine.RoomPensonChatCount(MID, targetUID, MUID) + "@#<$%>~^&~*" + Global.Engine.PersonBufferText + "@#<$%>~^&~*" + Global.Engine.lastRecord);
+                }
             }
         }
 
@@ -351,8 +367,11 @@ namespace Chat.ChatNew.Server
         {
             int MID = Convert.ToInt32(Request.QueryString["r"]);
 
-            Global.Engine.room = MID;
-            Response.Write(Global.Engine.UserList);
+            lock (Global.Engine)
+            {
+                Global.Engine.room = MID;
+                Response.Write(Global.Engine.UserList);
+            }
         }
 
         protected void processRoomShowList()
