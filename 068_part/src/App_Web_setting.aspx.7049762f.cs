@@ -47,7 +47,7 @@ public class TWInfoManagement_Setting: System.Web.UI.Page
 		XmlDocument doc = new XmlDocument();
 		string url = Server.MapPath("~/TWInfoManagement/sort.xml");
         doc.Load(url);
-        XmlNodeList list = doc.SelectSingleNode("/sort/"+nodename+"s/"+nodename).ChildNodes;
+        XmlNodeList list = doc.SelectSingleNode("/sort/"+nodename+"s").ChildNodes;
         list[index].InnerText = Nvalue;
         doc.Save(url);
     }
