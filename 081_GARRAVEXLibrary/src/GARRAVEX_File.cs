@@ -256,25 +256,26 @@ namespace GARRAVEXLibrary
                     objDate = Convert.ToDateTime("2000-1-1");
                 }
 
-                Dt.Rows[i]["HtmlSubject"] = F_linkInput(ID, Suffix, m_strOrderNoID) + F_GetImg(Suffix, Mode, Children, Kind, GDBH) + F_GetLinkSubject(Suffix, Subject, ID, m_strOrderNoID, State, Rela, Size) + F_IsNew(objDate);
+                string SufHtml = HttpUtility.HtmlEncode(HttpUtility.JavaScriptStringEncode(Suffix));
+                Dt.Rows[i]["HtmlSubject"] = F_linkInput(ID, SufHtml, m_strOrderNoID) + F_GetImg(Suffix, Mode, Children, Kind, GDBH) + F_GetLinkSubject(SufHtml, Subject, ID, m_strOrderNoID, State, Rela, Size) + F_IsNew(objDate);
                 bool blnIsSZZD = true;
                 if (!Convert.IsDBNull(Dt.Rows[i]["state"]))
                 {
                     if (Convert.ToInt32(Dt.Rows[i]["state"]) == 91)
                     {
-                        Dt.Rows[i]["Htmltag"] = "<b><font color='Red'>" + Dt.Rows[i]["tag"].ToString() + "</font></b>";
-                        DateTime dtm1 = (DateTime)Dt.Rows[i]["FileDate"];
+                        Dt.Rows[i]["Htmltag"] = "<b><font color='Red'>" + HttpUtility.HtmlEncode(Dt.Rows[i]["tag"].ToString()) + "</font></b>";
+                        DateTime dtm1 = objDate;
                         Dt.Rows[i]["HtmlDate"] = dtm1.ToShortDateString();
                         if (Dt.Rows[i]["FileNO"].ToString().Length > 9)
                         {
-                            Dt.Rows[i]["HtmlFileNO"] = "<b><font color='Red'>" + Dt.Rows[i]["FileNO"].ToString().Substring(0, 9) + "</font></b>";
+                            Dt.Rows[i]["HtmlFileNO"] = "<b><font color='Red'>" + HttpUtility.HtmlEncode(Dt.Rows[i]["FileNO"].ToString().Substring(0, 9)) + "</font></b>";
                         }
                         else
                         {
-                            Dt.Rows[i]["HtmlFileNO"] = "<b><font color='Red'>" + Dt.Rows[i]["FileNO"].ToString() + "</font></b>";
+                            Dt.Rows[i]["HtmlFileNO"] = "<b><font color='Red'>" + HttpUtility.HtmlEncode(Dt.Rows[i]["FileNO"].ToString()) + "</font></b>";
                         }
-                        Dt.Rows[i]["GeogID"] = "<b><font color='Red'>" + Dt.Rows[i]["GeogID"].ToString() + "</font></b>";
-                        Dt.Rows[i]["HtmlTier_Sequence"] = "<b><font color='Red'>" + Dt.Rows[i]["Tier_Sequence"].ToString() + "</font></b>"; ;
+                        Dt.Rows[i]["GeogID"] = "<b><font color='Red'>" + HttpUtility.HtmlEncode(Dt.Rows[i]["GeogID"].ToString()) + "</font></b>";
+                        Dt.Rows[i]["HtmlTier_Sequence"] = "<b><font color='Red'>" + HttpUtility.HtmlEncode(Dt.Rows[i]["Tier_Sequence"].ToString()) + "</font></b>"; ;
                     }
                     else
                     {
@@ -287,18 +288,18 @@ namespace GARRAVEXLibrary
                 }
                 if (blnIsSZZD == false)
                 {
-                    Dt.Rows[i]["Htmltag"] = Dt.Rows[i]["tag"].ToString();
-                    DateTime dtm = Convert.ToDateTime(Dt.Rows[i]["FileDate"]);
+                    Dt.Rows[i]["Htmltag"] = HttpUtility.HtmlEncode(Dt.Rows[i]["tag"].ToString());
+                    DateTime dtm = objDate;
                     Dt.Rows[i]["HtmlDate"] = dtm.ToShortDateString();
                     if (Dt.Rows[i]["FileNO"].ToString().Length > 9)
                     {
-                        Dt.Rows[i]["HtmlFileNO"] = Dt.Rows[i]["FileNO"].ToString().Substring(0, 9);
+                        Dt.Rows[i]["HtmlFileNO"] = HttpUtility.HtmlEncode(Dt.Rows[i]["FileNO"].ToString().Substring(0, 9));
                     }
                     else
                     {
-                        Dt.Rows[i]["HtmlFileNO"] = Dt.Rows[i]["FileNO"].ToString();
+                        Dt.Rows[i]["HtmlFileNO"] = HttpUtility.HtmlEncode(Dt.Rows[i]["FileNO"].ToString());
                     }
-                    Dt.Rows[i]["HtmlTier_Sequence"] = Dt.Rows[i]["Tier_Sequence"].ToString();
+                    Dt.Rows[i]["HtmlTier_Sequence"] = HttpUtility.HtmlEncode(Dt.Rows[i]["Tier_Sequence"].ToString());
                 }
             }
             Dt.AcceptChanges();
@@ -585,7 +586,7 @@ namespace GARRAVEXLibrary
         {
             string UserPath = System.Environment.GetFolderPath(System.Environment.SpecialFolder.Templates);
             string Ippath = HttpContext.Current.Request.UserHostAddress.ToString();
-            Ippath = Ippath.Replace(".", "_");
+            Ippath = Ippath.Replace(".", "_").Replace(":", "_");
             if (UserPath == string.Empty)
             {
                 UserPath = HttpContext.Current.Request.PhysicalApplicationPath + "FileTemp";
@@ -607,7 +608,7 @@ namespace GARRAVEXLibrary
             DataSet DS = new DataSet();
             string UserPath = System.Environment.GetFolderPath(System.Environment.SpecialFolder.Templates);
             string Ippath = HttpContext.Current.Request.UserHostAddress.ToString();
-            Ippath = Ippath.Replace(".", "_");
+            Ippath = Ippath.Replace(".", "_").Replace(":", "_");
             if (UserPath == string.Empty)
             {
                 UserPath = HttpContext.Current.Request.PhysicalApplicationPath + "FileTemp";
@@ -1050,7 +1051,7 @@ namespace GARRAVEXLibrary
             }
             if (FieldName2 != string.Empty)
             {
-                Sort += "," + FieldName2;
+                Sort += (Sort != string.Empty ? "," : "") + FieldName2;
                 if (Sequence2 == false)
                 {
                     Sort += " desc";
@@ -1087,6 +1088,7 @@ namespace GARRAVEXLibrary
         public  DataTable F_Temp_Find(string Columns, string Value)
         {
             DataTable FileTemp = F_ReadFormXML("");
+            if (FileTemp == null) return new DataTable();
             DataSet ds = new DataSet();
             DataTable XmlDt = (DataTable)FileTemp.Clone();
             for (int i = 0; i < FileTemp.Rows.Count; i++)
@@ -1101,6 +1103,7 @@ namespace GARRAVEXLibrary
             {
                 Value = Value.Replace("'", "''");
             }
+            if (ds.Tables.Count == 0) return XmlDt;
             DataRow[] tes;
             if (Columns.ToUpper() != "ALL")
             {
@@ -1140,7 +1143,14 @@ namespace GARRAVEXLibrary
                 ds.Merge(Temp);
             }
             DataView DV = new DataView(ds.Tables[0], "", OrderStr, DataViewRowState.CurrentRows);
-
+            for (int i = 0; i < DV.Count; i++)
+            {
+                DataRow DR = XmlDt.NewRow();
+                DR["ID"] = DV[i]["ID"];
+                DR["Noid"] = i;
+                DR["Flid"] = DV[i]["Flid"];
+                XmlDt.Rows.Add(DR);
+            }
             XmlDt.AcceptChanges();
             DataSet dsa = new DataSet();
             dsa.Tables.Add(XmlDt);
