@@ -136,7 +136,7 @@ namespace GARRAVEXLibrary
 			string strobj = "file://localhost/";
 			Postil = Postil.Replace(strobj, "$");
 			string[] _imgN = Postil.Split("$".ToCharArray());
-			string strapply = HttpContext.Current.Request.ApplicationPath + "/file/";
+			string strapply = HttpContext.Current.Request.ApplicationPath.TrimEnd('/') + "/file/";
 			string returnstr = _imgN[0];
 			// New image numbers continue after the ones already stored: with 2 stored, the first
 			// new image gets number 3.
@@ -144,9 +144,8 @@ namespace GARRAVEXLibrary
 			for (int i = 1; i < _imgN.Length; i++)
 			{
 				string imgpath = _imgN[i].Substring(0, _imgN[i].IndexOf("\""));
-				// The suffix starts at the first dot in the segment, so a dot in a folder name
-				// moves it.
-				string suffix = imgpath.Substring(_imgN[i].IndexOf("."));
+				// The suffix is the file name's extension, or empty when the file name has none.
+				string suffix = System.IO.Path.GetExtension(imgpath);
 				//保存图片
 				string _ImgID,_ImgPath,_s;
 				int _p = this.P_NewImg(FilesList, imgpath, DayBookID, suffix, (i + id).ToString());
