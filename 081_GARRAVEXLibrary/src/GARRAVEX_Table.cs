@@ -561,8 +561,8 @@ namespace GARRAVEXLibrary
 			pds.PageSize = PageSize;
 			pds.AllowPaging = true;
 			// Clamps an index past the end to the last page, e.g. 25 rows at 10 per page gives 3
-			// pages, so a request for index 7 becomes 2. With no rows PageCount is 0, so the index
-			// would become -1.
+			// pages, so a request for index 7 becomes 2. With no rows, or a negative index, the
+			// index becomes 0.
 			if (PageIndex > pds.PageCount - 1)
 			{
 				pds.CurrentPageIndex = pds.PageCount - 1;
@@ -570,6 +570,10 @@ namespace GARRAVEXLibrary
 			else
 			{
 				pds.CurrentPageIndex = PageIndex;
+			}
+			if (pds.CurrentPageIndex < 0)
+			{
+				pds.CurrentPageIndex = 0;
 			}
 			return pds;
 		}
