@@ -72,11 +72,11 @@ namespace SetUp
 
 
             StreamWriter streamWriter = new StreamWriter(Path.Combine(LogicDir, "MisRight.bat"), false, System.Text.Encoding.GetEncoding("GB2312"));
-            streamWriter.WriteLine("cscript.exe XCACLS.vbs \"" + LogicDir + "FileTemp\" /E /g Everyone:F /F /S /T");
-            streamWriter.WriteLine("cscript.exe XCACLS.vbs \"" + LogicDir + "ErrLog\" /E /g Everyone:F /F /S /T");
-            streamWriter.WriteLine("cscript.exe XCACLS.vbs \"" + LogicDir + "MailXML\" /E /g Everyone:F /F /S /T");
-            streamWriter.WriteLine("cscript.exe XCACLS.vbs \"" + LogicDir + "Resources/Images\\Suffix\" /E /g Everyone:F /F /S /T");
-            streamWriter.WriteLine("cscript.exe XCACLS.vbs %systemroot%\\system32\\inetsrv /E /g Everyone:F /F /S /T");
+            streamWriter.WriteLine("cscript.exe XCACLS.vbs \"" + LogicDir + "FileTemp\" /E /g Everyone:M /F /S /T");
+            streamWriter.WriteLine("cscript.exe XCACLS.vbs \"" + LogicDir + "ErrLog\" /E /g Everyone:M /F /S /T");
+            streamWriter.WriteLine("cscript.exe XCACLS.vbs \"" + LogicDir + "MailXML\" /E /g Everyone:M /F /S /T");
+            streamWriter.WriteLine("cscript.exe XCACLS.vbs \"" + LogicDir + "Resources/Images\\Suffix\" /E /g Everyone:M /F /S /T");
+            streamWriter.WriteLine("cscript.exe XCACLS.vbs %systemroot%\\system32\\inetsrv /E /g Everyone:R /F /S /T");
 
             streamWriter.WriteLine("sc config aspnet_state start= auto");
             streamWriter.WriteLine("net start aspnet_state");

@@ -58,7 +58,7 @@ namespace SetUp.Tests
         public void WritesThePermissionBatchForTheSiteFolders()
         {
             var lines = File.ReadAllLines(site + "MisRight.bat", Encoding.GetEncoding("GB2312"));
-            Assert.AreEqual("cscript.exe XCACLS.vbs \"" + site + "FileTemp\" /E /g Everyone:F /F /S /T", lines[0]);
+            Assert.AreEqual("cscript.exe XCACLS.vbs \"" + site + "FileTemp\" /E /g Everyone:M /F /S /T", lines[0]);
             StringAssert.Contains("Default Web Site/3Hmisweb", lines[lines.Length - 1]);
         }
     }
