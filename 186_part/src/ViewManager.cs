@@ -48,11 +48,12 @@ public class ViewManager<T> where T : UserControl
         StringWriter sw = new StringWriter();        
         // The control must be added to the page that loaded it before Execute runs, or nothing is
         // rendered.
-        m_pageHolder.Controls.Add(control);
+        Page page = control.Page;
+        page.Controls.Add(control);
         // Server.Execute needs a current request, so this only works inside ASP.NET request
         // handling; the false argument keeps the query string and form from being passed to the
         // page.
-        HttpContext.Current.Server.Execute(m_pageHolder, sw, false);
+        HttpContext.Current.Server.Execute(page, sw, false);
 
         string output = sw.ToString();
         return output;
