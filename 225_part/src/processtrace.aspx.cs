@@ -87,9 +87,9 @@ using static ZaltaTro.ClTo_P;
                         foreach (DataRow drr in dt.Rows)
                         {
                             dr = dtb.NewRow();
-                            dr["Process"] = drr["Process"];
-                            dr["CNameR"] = drr["CNameR"];
-                            dr["CNameT"] = drr["CNameT"];
+                            dr["Process"] = HttpUtility.HtmlEncode(drr["Process"].ToString());
+                            dr["CNameR"] = HttpUtility.HtmlEncode(drr["CNameR"].ToString());
+                            dr["CNameT"] = HttpUtility.HtmlEncode(drr["CNameT"].ToString());
                             int tmode = Convert.ToInt16(drr["Mode"]);
                             if (tmode == 1)
                             {
@@ -103,7 +103,7 @@ using static ZaltaTro.ClTo_P;
                             {
                                 dr["Mode"] = "电话督办";
                             }
-                            dr["SMSPhone"] = drr["SMSPhone"];
+                            dr["SMSPhone"] = HttpUtility.HtmlEncode(drr["SMSPhone"].ToString());
                             dr["PSDate"] = drr["PSDate"];
                             string description = HttpUtility.HtmlEncode(drr["Description"].ToString());
                             dr["Description"] = "<a title=\"" + description + "\">" + description + "</a>";
