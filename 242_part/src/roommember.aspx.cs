@@ -69,6 +69,10 @@ public partial class Chat_roommember : System.Web.UI.Page
     [AjaxMethod(HttpSessionStateRequirement.ReadWrite)]
   public  void MembersDel(int mid,int muid)
     {
+        Chat.ChatNew.MRoomInfo room = new Chat.ChatNew.MRoomInfo();
+        room.MID = mid;
+        new Chat.ChatNew.RoomOperate().GetRoomInfo(room);
+        if (room.MUID != ClsPub.curUID) return;
         Chat.ChatNew.MMembersInfo mem = new Chat.ChatNew.MMembersInfo();
         mem.MUID = muid ;
         mem.MID = mid;
