@@ -17,11 +17,14 @@ public partial class SMS_doSend : System.Web.UI.Page
         _mireMexSMS.SMS sms = _mireMexSMS.SMS.Instance;
         smsInfo.CellNumber = sCellNumbers;
         smsInfo.SmsContent = sContent;
-        sms.SmsInfo = smsInfo;
-        sms.Dbcon = clsPub.cnQuatatix;// 从已新建的数据库链接中获取con
-        sms.UID=ClsPub.OperationUid;
-        sms.PSW=ClsPub.Password;
-        sms.startInstantSend();// 开始发送短信
+        lock (sms)
+        {
+            sms.SmsInfo = smsInfo;
+            sms.Dbcon = clsPub.cnQuatatix;// 从已新建的数据库链接中获取con
+            sms.UID=ClsPub.OperationUid;
+            sms.PSW=ClsPub.Password;
+            sms.startInstantSend();// 开始发送短信
+        }
         string strReturn;
         if (Session["SmsStatus"] != null)
         {
