@@ -36,7 +36,7 @@ public class Web_DotNetPage_Default : System.Web.UI.Page, System.Web.SessionStat
 
         strPageName = strPageName + ".html";
         strPath = System.Web.HttpContext.Current.Request.PhysicalApplicationPath;
-        if (System.IO.File.Exists(System.IO.Path.Combine(strPath, strPageName)))
+        if (System.IO.Path.GetFullPath(System.IO.Path.Combine(strPath, strPageName)).StartsWith(System.IO.Path.GetFullPath(strPath), System.StringComparison.OrdinalIgnoreCase) && System.IO.File.Exists(System.IO.Path.Combine(strPath, strPageName)))
         {
             System.Web.UI.Control objControl = null;
             System.IO.StreamReader objSR = System.IO.File.OpenText(System.IO.Path.Combine(strPath, strPageName));
