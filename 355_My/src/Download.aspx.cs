@@ -116,10 +116,10 @@ public class Web_Download : System.Web.UI.Page, System.Web.SessionState.IRequire
                 long len = buffersize;
                 if (offset == Offsets - 1)
                 {
-                    len = checked((int)(Size % buffersize));
+                    len = checked((int)((Size - dataToRead) % buffersize));
                 }
 
-                _Response.BinaryWrite(this.GetCont(Cid, intID, checked(buffersize * offset), (int)len)); //每次输出长度
+                _Response.BinaryWrite(this.GetCont(Cid, intID, checked((int)dataToRead + buffersize * offset), (int)len)); //每次输出长度
                 System.Threading.Thread.Sleep(speed);
             }
             else
