@@ -35,6 +35,18 @@ namespace Web.Tests
             Assert.AreEqual(0, Children(root).Rows.Count);
         }
 
+        [Test]
+        public void TheTagEnteredIsKept()
+        {
+            var site = new Site();
+            site.LoginAsAdmin();
+            long root = Convert.ToInt64(Data.AddCategory(0, "图书库", "").Rows[0]["ID"]);
+            string page = "/TWInfoManagement/AddClass.aspx?CID=0&Type=ts&kind=0";
+            using (Data.SysPara("mireMexTWInfoTid", root.ToString()))
+                site.PostBack(page, Site.Text(site.Get(page)), "Button1", "新建", new NameValueCollection { { "txt_subject", "小说" }, { "txt_tag", "文学" } }).Close();
+            Assert.AreEqual("文学", FileEditTests.Sql("select Tag from Catalog where PID = " + root));
+        }
+
         static DataTable Children(long id)
         {
             var t = new DataTable();
