@@ -1,6 +1,7 @@
 using System;
 using System.Data.SqlClient;
 using System.IO;
+using System.Net;
 using NUnit.Framework;
 using static ZaltaTro.ClTo_F;
 
@@ -27,6 +28,19 @@ namespace Web.Tests
             Act(site, "delete", second.ToString(), from);
             Assert.AreEqual("", Subjects(from));
             Assert.AreEqual("#RecycleBin", FileEditTests.Sql("select Suffix from Catalog where ID = (select PID from Catalog where ID = " + second + ")"));
+        }
+
+        [Test]
+        public void APasteAfterTheCutWasPastedLeavesTheFoldersAsTheyAre()
+        {
+            var site = new Site();
+            site.LoginAsAdmin();
+            long from = Folder(), to = Folder(), file = Data.AddFile(from, "甲");
+            Act(site, "cut", file.ToString(), from);
+            Act(site, "paste", "", to);
+            using (var again = site.Get("/File/File_edit.aspx?ACT=paste&SV=127.0.0.1%2c1433&DB=quatatix&CIDS=&PID=" + from))
+                Assert.AreEqual(HttpStatusCode.OK, again.StatusCode);
+            Assert.AreEqual("甲", Subjects(to));
         }
 
         /// <summary>
