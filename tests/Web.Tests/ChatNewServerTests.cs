@@ -36,5 +36,23 @@ namespace Web.Tests
             // the room's records (GETTJ)
             StringAssert.Contains("你好</div>", Site.Text(site.Get("/ChatNew/Server.aspx?action=GetRecord&r=" + mid + "&pageId=0&type=group&view=general")));
         }
+
+        [Test]
+        public void ARoomNumberedAbove32767IsEntered()
+        {
+            var site = new Site();
+            site.LoginAsAdmin();
+            FileEditTests.Sql("insert into MRoom (MID, CID, MName, IsEnable, AllowAnyone, MUID) values (40000, 0, '大号会议', 1, 0, 10001)");
+            try
+            {
+                Assert.AreEqual("1", Site.Text(site.Get("/ChatNew/Server.aspx?action=LoginRoom&r=40000&uid=10001&ucname=admin")));
+            }
+            finally
+            {
+                // the rooms made later keep their numbers
+                FileEditTests.Sql("delete from MRoom where MID = 40000");
+                FileEditTests.Sql("update sqlite_sequence set seq = (select coalesce(max(MID), 0) from MRoom) where name = 'MRoom'");
+            }
+        }
     }
 }
