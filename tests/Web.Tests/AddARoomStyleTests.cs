@@ -19,6 +19,7 @@ namespace Web.Tests
             var style = System.Text.RegularExpressions.Regex.Match(Site.Text(site.Get("/Chat/RoomStyle.aspx?Mid=" + room)), "<option value=\"(\\d+)\">醒目</option>");
             Assert.IsTrue(style.Success);
             string page = Site.Text(site.Get("/Chat/AddARoomStyle.aspx?action=upd&mid=" + room + "&UIStyleId=" + style.Groups[1].Value));
+            StringAssert.StartsWith("<html>", page);
             StringAssert.Contains("value=\"醒目\"", page);
             StringAssert.Contains("<span style=\"FONT: 14px 'Arial'\" value=\"14\">", page);
             StringAssert.DoesNotContain("醒目", Site.Text(site.Get("/Chat/RoomStyle.aspx?Mid=0")));
