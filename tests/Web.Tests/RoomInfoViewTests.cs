@@ -30,5 +30,17 @@ namespace Web.Tests
             StringAssert.Contains(name, Site.Text(site.Get("/ChatNew/Server.aspx?action=RoomShowList&u=10001")));
             StringAssert.DoesNotContain(name, Site.Text(site.Get("/ChatNew/Server.aspx?action=RoomShowList&u=10000")));
         }
+
+        [Test]
+        public void AFileWithACommaInItsSubjectIsShown()
+        {
+            var site = new Site();
+            site.LoginAsAdmin();
+            string name = "纪要" + System.DateTime.Now.Ticks;
+            long file = Data.AddFile(System.Convert.ToInt64(Data.AddCategory(0, "类" + name, "").Rows[0]["ID"]), name + ",第一期");
+            site.Ajax("ChatNew_roominfo_view,WebCs", "Add", "[" + file + ",\"" + name + "\",\"2020-01-01 09:00\",\"2099-01-01 18:00\",1,0,0,\"\"]");
+            string mid = Regex.Match(Site.Text(site.Get("/ChatNew/RoomList.aspx")), "<li id=(\\d+) [^>]*>[^<]*<img[^>]*>" + name).Groups[1].Value;
+            StringAssert.IsMatch("<span id=\"span_filepath\">[^<]*" + name + ",第一期.html</span>", Site.Text(site.Get("/ChatNew/roominfo_view.aspx?r=" + mid)));
+        }
     }
 }
