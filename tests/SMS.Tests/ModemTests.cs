@@ -164,6 +164,13 @@ namespace SMS.Tests
         }
 
         [Test]
+        public void CenterNumber_AskedOfTheModem_IsItsDigits()
+        {
+            // The number that a send's PDU takes when the settings give none.
+            Assert.AreEqual(Centre.TrimStart('+'), Connected().GetCenterNumber());
+        }
+
+        [Test]
         public void Scheduler_QueuedMessage_IsSentAndMarkedSent()
         {
             int id;
@@ -186,6 +193,38 @@ namespace SMS.Tests
                 string expected = new PDUDeCoding().smsDecodedsms(Centre, "13800138000", "会议通知");
                 Assert.IsTrue(WaitFor(() => Array.IndexOf(Sent(), expected) >= 0), "sent through the modem");
                 Assert.IsTrue(WaitFor(() => Filed("会议通知").Rows[0]["Status"].Equals((short)9)), "marked sent");
+            }
+            finally
+            {
+                SchedulerAgent.stopTask();
+            }
+        }
+
+        [Test]
+        public void Scheduler_StartedAgainWhileConnected_SendsAQueuedMessageOnce()
+        {
+            using (SqlConnection cn = Open(Database))
+            {
+                Cls_SMSreceive queue = new Cls_SMSreceive();
+                queue.OperationUid = 10001;
+                queue.Password = "21232F297A57A5A743894A0E4A801FC3";
+                queue.ID = -9999;
+                queue.Mphone = "13800138000";
+                queue.Subject = "再次连接";
+                queue.ToName = "13800138000";
+                SqlConnection conn = cn;
+                queue.SMSreceive(ref conn);
+            }
+            // As SMSForm's Connect clicked twice.
+            SchedulerAgent.startTask();
+            Thread.Sleep(300);
+            SchedulerAgent.startTask();
+            try
+            {
+                string expected = new PDUDeCoding().smsDecodedsms(Centre, "13800138000", "再次连接");
+                Assert.IsTrue(WaitFor(() => Filed("再次连接").Rows[0]["Status"].Equals((short)9)), "marked sent");
+                Thread.Sleep(2000);
+                Assert.AreEqual(1, Sent().Count(x => x == expected));
             }
             finally
             {
