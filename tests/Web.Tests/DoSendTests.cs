@@ -1,9 +1,11 @@
 using System;
+using System.Collections.Generic;
 using System.Data;
 using System.Data.SqlClient;
 using System.IO;
 using System.Linq;
 using System.Net;
+using System.Threading.Tasks;
 using System.Web;
 using _mireMexSMS;
 using NUnit.Framework;
@@ -44,6 +46,33 @@ namespace Web.Tests
             string[] sent = Sent();
             Assert.AreEqual(before + 1, sent.Length);
             Assert.AreEqual(new PDUDeCoding().smsDecodedsms("+8613800100500", "13912345678", "明天九点开会"), sent[before]);
+        }
+
+        [Test]
+        public void TwoSendsAtOnceEachGoToTheirOwnNumbersWithTheirOwnText()
+        {
+            Site a = new Site(), b = new Site();
+            a.LoginAsAdmin();
+            b.LoginAsAdmin();
+            string tag = Guid.NewGuid().ToString("N").Substring(0, 6);
+            int before = Sent().Length;
+            Task.WaitAll(Task.Run(() => DoSend("13912345671,13912345672,13912345673,13912345674", "甲" + tag, a)),
+                Task.Run(() => DoSend("13912345675,13912345676,13912345677,13912345678", "乙" + tag, b)));
+            string[] sent = Sent().Skip(before).ToArray();
+            var filed = new List<string>();
+            using (var cn = new SqlConnection("Data Source=127.0.0.1,1433;uid=sa;pwd=sa;Initial Catalog=quatatix"))
+            {
+                cn.Open();
+                var read = new SqlCommand("select Mphone, Subject from SMS where Subject like @Tag", cn);
+                read.Parameters.AddWithValue("@Tag", "%" + tag);
+                using (var r = read.ExecuteReader()) while (r.Read()) filed.Add(r[0] + " " + r[1]);
+            }
+            for (int i = 1; i <= 8; i++)
+            {
+                string number = "1391234567" + i, text = (i <= 4 ? "甲" : "乙") + tag;
+                Assert.AreEqual(1, sent.Count(p => p == new PDUDeCoding().smsDecodedsms("+8613800100500", number, text)), number + " sent");
+                Assert.AreEqual(1, filed.Count(f => f == number + " " + text), number + " filed");
+            }
         }
 
         [Test]
