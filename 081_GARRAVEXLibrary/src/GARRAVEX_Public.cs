@@ -188,6 +188,10 @@ namespace GARRAVEXLibrary
 		private int P_NewImg(HttpFileCollection FilesList, string ImgPath, long DayBookID, string Suffix, string i)
 		{
 			int x;
+			if (this.P_FileNO(FilesList, ImgPath) < 0)
+			{
+				return 0;
+			}
 			SqlConnection MysqlDBconnT = new SqlConnection();
 			MysqlDBconnT = base.U_GetSqlDBconn();
 			// Rewound so the upload can be read again if it was read before.
@@ -207,8 +211,8 @@ namespace GARRAVEXLibrary
 		private int P_FileNO(HttpFileCollection FilesList, string ImgPath)
 		{
 			// Finds the first non-empty upload whose client file name equals the path; with no
-			// match it falls back to index 0.
-			int i = 0;
+			// match it gives -1.
+			int i = -1;
 			for (int j = 0; j < FilesList.Count; j++)
 			{
 				if (ImgPath == FilesList[j].FileName && FilesList[j].InputStream.Length > 0)
