@@ -11,9 +11,8 @@ namespace GARRAVEXLibrary
 	{
 		public string SearchType
 		{
-			// Throws when the key has not been set in this session, as do the other ToString
-			// getters.
-			get{return HttpContext.Current.Session["Old_SearchType"].ToString();}
+			// An unset key reads as an empty string, as do the other string getters.
+			get{return Convert.ToString(HttpContext.Current.Session["Old_SearchType"]);}
 			set{HttpContext.Current.Session["Old_SearchType"] = value;}
 		}
 
@@ -28,50 +27,49 @@ namespace GARRAVEXLibrary
 
 		public string SearKey
 		{
-			get{return HttpContext.Current.Session["Old_SearKey"].ToString();}
+			get{return Convert.ToString(HttpContext.Current.Session["Old_SearKey"]);}
 			set{HttpContext.Current.Session["Old_SearKey"] = value;}
 		}
 		public bool OnlyArchive
 		{
-			// Unboxing throws when the key is unset, so these flags must be written before they
-			// are read.
-			get{return (bool)HttpContext.Current.Session["Old_OnlyArchive"];}
+			// An unset key reads as false, as do the other flags.
+			get{return Convert.ToBoolean(HttpContext.Current.Session["Old_OnlyArchive"]);}
 			set{HttpContext.Current.Session["Old_OnlyArchive"] = value;}
 		}
 		public bool OnlyNOArchive
 		{
-			get{return (bool)HttpContext.Current.Session["Old_OnlyNOArchive"];}
+			get{return Convert.ToBoolean(HttpContext.Current.Session["Old_OnlyNOArchive"]);}
 			set{HttpContext.Current.Session["Old_OnlyNOArchive"] = value;}
 		}
 		public bool OtherField
 		{
-			get{return (bool)HttpContext.Current.Session["Old_OtherField"];}
+			get{return Convert.ToBoolean(HttpContext.Current.Session["Old_OtherField"]);}
 			set{HttpContext.Current.Session["Old_OtherField"] = value;}
 		}
 		public bool CateGory
 		{
-			get{return (bool)HttpContext.Current.Session["Old_CateGory"];}
+			get{return Convert.ToBoolean(HttpContext.Current.Session["Old_CateGory"]);}
 			set{HttpContext.Current.Session["Old_CateGory"] = value;}
 		}
 		public bool Entry
 		{
-			get{return (bool)HttpContext.Current.Session["Old_Entry"];}
+			get{return Convert.ToBoolean(HttpContext.Current.Session["Old_Entry"]);}
 			set{HttpContext.Current.Session["Old_Entry"] = value;}
 		}
 		public bool FullText
 		{
-			get{return (bool)HttpContext.Current.Session["Old_FullText"];}
+			get{return Convert.ToBoolean(HttpContext.Current.Session["Old_FullText"]);}
 			set{HttpContext.Current.Session["Old_FullText"] = value;}
 		}
 
 		public string T1
 		{
-			get{return HttpContext.Current.Session["Old_T1"].ToString();}
+			get{return Convert.ToString(HttpContext.Current.Session["Old_T1"]);}
 			set{HttpContext.Current.Session["Old_T1"] = value;}
 		}
 		public string T2
 		{
-			get{return HttpContext.Current.Session["Old_T2"].ToString();}
+			get{return Convert.ToString(HttpContext.Current.Session["Old_T2"]);}
 			set{HttpContext.Current.Session["Old_T2"] = value;}
 		}
 	}
