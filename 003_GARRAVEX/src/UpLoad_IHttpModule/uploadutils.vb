@@ -56,7 +56,7 @@ Public Structure SearchValue
     Private One As String
     Public Property SearchType() As String
         Get
-            Return HttpContext.Current.Session("Old_SearchType").ToString
+            Return Convert.ToString(HttpContext.Current.Session("Old_SearchType"))
         End Get
         Set(ByVal Value As String)
             HttpContext.Current.Session("Old_SearchType") = Value
@@ -72,7 +72,7 @@ Public Structure SearchValue
     End Property
     Public Property SearKey() As String
         Get
-            Return HttpContext.Current.Session("Old_SearKey").ToString
+            Return Convert.ToString(HttpContext.Current.Session("Old_SearKey"))
         End Get
         Set(ByVal Value As String)
             HttpContext.Current.Session("Old_SearKey") = Value
@@ -128,7 +128,7 @@ Public Structure SearchValue
     End Property
     Public Property T1() As String
         Get
-            Return HttpContext.Current.Session("Old_T1").ToString
+            Return Convert.ToString(HttpContext.Current.Session("Old_T1"))
         End Get
         Set(ByVal Value As String)
             HttpContext.Current.Session("Old_T1") = Value
@@ -136,7 +136,7 @@ Public Structure SearchValue
     End Property
     Public Property T2() As String
         Get
-            Return HttpContext.Current.Session("Old_T2").ToString
+            Return Convert.ToString(HttpContext.Current.Session("Old_T2"))
         End Get
         Set(ByVal Value As String)
             HttpContext.Current.Session("Old_T2") = Value
