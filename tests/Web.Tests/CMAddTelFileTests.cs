@@ -23,5 +23,19 @@ namespace Web.Tests
             Assert.AreEqual("来电咨询", Data.Entry(file)["Subject"]);
             Assert.AreEqual(client, Convert.ToInt64(Data.Entry(file)["PID"]));
         }
+
+        [Test]
+        public void ACallWhosePictureWasNotUploadedIsStillLogged()
+        {
+            var site = new Site();
+            site.LoginAsAdmin();
+            long client = Convert.ToInt64(Data.AddCategory(0, "辛公司", "mireMexCM").Rows[0]["ID"]);
+            string path = "/Client_Management/CMADDTelFile.aspx?ID=" + client + "&PID=" + client;
+            string page = Site.Text(site.Get(path));
+            string content = Uri.EscapeDataString("询价<img src=\"file://localhost/C:\\图.jpg\">");
+            string answer = Site.Text(site.PostBack(path, page, "__EVENTTARGET", "ImageButton1", new NameValueCollection { { "Subject", "来电附图" }, { "EditControl1$content", content } }));
+            long file = Convert.ToInt64(Regex.Match(answer, "returnValue='(\\d+)'").Groups[1].Value);
+            Assert.AreEqual("来电附图", Data.Entry(file)["Subject"]);
+        }
     }
 }

@@ -44,6 +44,18 @@ namespace Web.Tests
             StringAssert.Contains("身份已隐藏", shown);
         }
 
+        [Test]
+        public void AReplyWhosePictureWasNotUploadedIsShown()
+        {
+            var site = new Site();
+            site.LoginAsAdmin();
+            long topic = Topic(site, "看图");
+            string path = "/Forum/Forum_Attend.aspx?CID=" + topic;
+            string page = Site.Text(site.Get(path));
+            site.PostBack(path, page, "__EVENTTARGET", "Button", new NameValueCollection { { "Hidden1", "<p>图在此<img src=\"file://localhost/C:\\图.jpg\"></p>" } }).Close();
+            StringAssert.Contains("图在此", Site.Text(site.Get("/Forum/Forum_Subject.aspx?CID=" + topic)));
+        }
+
         static long Topic(Site site, string subject)
         {
             long board = ForumSubMainTests.Board("板块" + subject);
