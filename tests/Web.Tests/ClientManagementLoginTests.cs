@@ -1,4 +1,5 @@
 using System.Collections.Specialized;
+using System.Text.RegularExpressions;
 using NUnit.Framework;
 
 namespace Web.Tests
@@ -7,10 +8,10 @@ namespace Web.Tests
     [TestFixture]
     public class ClientManagementLoginTests
     {
-        static System.Net.HttpWebResponse LogIn(Site site, string password)
+        static System.Net.HttpWebResponse LogIn(Site site, string password, string user = "admin")
         {
             string page = Site.Text(site.Get("/Client_Management/Login.aspx"));
-            return site.PostBack("/Client_Management/Login.aspx", page, "__EVENTTARGET", "Button1", new NameValueCollection { { "Text1", "admin" }, { "Text2", password } });
+            return site.PostBack("/Client_Management/Login.aspx", page, "__EVENTTARGET", "Button1", new NameValueCollection { { "Text1", user }, { "Text2", password } });
         }
 
         [Test]
@@ -27,6 +28,24 @@ namespace Web.Tests
             var site = new Site();
             StringAssert.Contains("alert('登录失败')", Site.Text(LogIn(site, "wrong")));
             Assert.IsNull(site.Cookie("CardLogin"));
+        }
+
+        [Test]
+        public void AnotherUsersLoginInTheSameSessionTakesHisRights()
+        {
+            var site = new Site();
+            site.LoginAsAdmin();
+            StringAssert.DoesNotContain("display:none", AddRoomButton(site));
+            string user;
+            Data.Register("pw", out user);
+            LogIn(site, "pw", user).Close();
+            StringAssert.Contains("display:none", AddRoomButton(site));
+        }
+
+        /// <summary>221's 新建会议, which only an administrator sees.</summary>
+        static string AddRoomButton(Site site)
+        {
+            return Regex.Match(Site.Text(site.Get("/ChatNew/RoomList.aspx")), "<input[^>]*id=\"add\"[^>]*>").Value;
         }
     }
 }
