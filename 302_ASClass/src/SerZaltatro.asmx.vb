@@ -392,7 +392,7 @@ Public Class SerZaltatro
         If CIDS = "no" Then
             Dim dsCIDs As DataSet = New DataSet
             Dim templateDir As String = Environment.GetFolderPath(Environment.SpecialFolder.Templates)
-            Dim iip As String = System.Web.HttpContext.Current.Request.UserHostAddress.ToString.Replace(".", "_")
+            Dim iip As String = System.Web.HttpContext.Current.Request.UserHostAddress.ToString.Replace(".", "_").Replace(":", "_")
 
             If templateDir = "" Then templateDir = System.Web.HttpContext.Current.Request.PhysicalApplicationPath & "FileTemp"
             If System.IO.File.Exists(templateDir & "\\" & UID.ToString & "_" & iip & "_" & TableName & ".XML") Then dsCIDs.ReadXml(templateDir & "\\" & UID.ToString & "_" & iip & "_" & TableName & ".XML")
