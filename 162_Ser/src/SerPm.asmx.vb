@@ -326,7 +326,7 @@ Public Class SerPm
                 Dim XmlDT As DataTable
                 Dim TDS As New DataSet
                 Dim XMLPath As String = System.Environment.GetFolderPath(Environment.SpecialFolder.Templates)
-                Dim UserIP As String = System.Web.HttpContext.Current.Request.UserHostAddress.ToString.Replace(".", "_")
+                Dim UserIP As String = System.Web.HttpContext.Current.Request.UserHostAddress.ToString.Replace(".", "_").Replace(":", "_")
                 If XMLPath = "" Then XMLPath = System.Web.HttpContext.Current.Request.PhysicalApplicationPath + "FileTemp"
                 If System.IO.File.Exists(XMLPath + "\\" + UID.ToString + "_" + UserIP + "_" + TableName + ".XML") Then
                     TDS.ReadXml(XMLPath + "\\" + UID.ToString + "_" + UserIP + "_" + TableName + ".XML")
