@@ -47,7 +47,7 @@ namespace GARRAVEX.Html
             string[] sPostil;
             string html;
             string strImg;
-            string path = HttpContext.Current.Request.ApplicationPath + "/file/";
+            string path = HttpContext.Current.Request.ApplicationPath.TrimEnd('/') + "/file/";
             // The existing image count for this journal offsets the new identifiers. With 3 stored
             // images, the first pasted one (i = 1) becomes DBRmtimgNo.4.
             int count = P_Geti(DayBookID);
@@ -63,9 +63,8 @@ namespace GARRAVEX.Html
                 if (pos != -1 && pos2 != -1)
                 {
                     string FilePath = sPostil[i].Substring(0, sPostil[i].IndexOf("\""));
-                    // FilePath is a prefix of sPostil[i], so the dot index found in the segment
-                    // also applies here. This keeps the dot, so "a.jpg" gives ".jpg".
-                    string Suffix = FilePath.Substring(sPostil[i].IndexOf("."));
+                    // The file name's extension with its dot, so "a.jpg" gives ".jpg".
+                    string Suffix = System.IO.Path.GetExtension(FilePath);
                     int ImgNo = P_NewImg(FilesList, FilePath, DayBookID, Suffix, (System.Convert.ToInt32(i + count)).ToString());
                     string DBImgId = ImgNo.ToString();//用于加载的图片编号
                     string sPath = sPostil[i].Substring(sPostil[i].IndexOf("\""));
@@ -91,7 +90,7 @@ namespace GARRAVEX.Html
             string imgRegex = "(<img[^>]*src=(['\"]?))(file://localhost/.[^'\">]*\\.(gif|jpg|bmp|jpeg|png))(\\2[^>]*>)";
             //进行匹配
             MatchCollection matches = Regex.Matches(pPostil, imgRegex, RegexOptions.IgnoreCase);
-            string imgUri = HttpContext.Current.Request.ApplicationPath + "/file/getImgData.aspx?dayBookID=" + pDayBookID;
+            string imgUri = HttpContext.Current.Request.ApplicationPath.TrimEnd('/') + "/file/getImgData.aspx?dayBookID=" + pDayBookID;
             int mc = 0;
             string Suffix = string.Empty;
             string imgFile = string.Empty;
