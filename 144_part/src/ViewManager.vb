@@ -12,7 +12,7 @@ Public Class ViewManager(Of T As UserControl)
     Private m_pageHolder As Page
 
     ''' <summary>
-    ''' Each call replaces the holder page, so load and render one control at a time per instance.
+    ''' Each call makes a new holder page, the loaded control's own.
     ''' </summary>
     Public Function LoadViewControl(ByVal path As String) As T
 
@@ -26,16 +26,15 @@ Public Class ViewManager(Of T As UserControl)
     End Function
 
     ''' <summary>
-    ''' Must be called after LoadViewControl on the same instance. The holder page is created there,
-    ''' and without it the Add throws NullReferenceException.
+    ''' Renders the control on the holder page that LoadViewControl loaded it on.
     ''' </summary>
     Public Function RenderView(ByVal control As T) As String
         'create the stringwriter that will hold our rendered view
         Dim writer As New StringWriter
-        m_pageHolder.Controls.Add(DirectCast(control, UserControl))
+        control.Page.Controls.Add(DirectCast(control, UserControl))
 
         'Render the control
-        HttpContext.Current.Server.Execute(DirectCast(m_pageHolder, IHttpHandler), writer, False)
+        HttpContext.Current.Server.Execute(DirectCast(control.Page, IHttpHandler), writer, False)
 
         'return the rendered view
         Return writer.ToString
