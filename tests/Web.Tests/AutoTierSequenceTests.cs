@@ -57,5 +57,20 @@ namespace Web.Tests
             string list = List(site, category);
             Assert.That(list.IndexOf("a甲" + name), Is.LessThan(list.IndexOf("b乙" + name)));
         }
+
+        [Test]
+        public void TheSecondLevelAloneSortsTheEntries()
+        {
+            string name = Guid.NewGuid().ToString("N").Substring(0, 6);
+            long category = Convert.ToInt64(Data.AddCategory(0, "序" + name, "").Rows[0]["ID"]);
+            Data.AddFile(category, "a甲" + name);
+            Data.AddFile(category, "b乙" + name);
+            var site = new Site();
+            site.LoginAsAdmin();
+            Sort(site, category, new NameValueCollection { { "Select1", "Subject" }, { "Order1", "Radio1" },
+                                                          { "Checkbox2", "on" }, { "Select2", "Subject" }, { "Order2", "Radio4" } });
+            string list = List(site, category);
+            Assert.That(list.IndexOf("b乙" + name), Is.LessThan(list.IndexOf("a甲" + name)));
+        }
     }
 }

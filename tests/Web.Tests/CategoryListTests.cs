@@ -100,6 +100,17 @@ namespace Web.Tests
             StringAssert.Contains("value=\"2\"", page);
         }
 
+        [Test]
+        public void AFileWithoutADateIsListed()
+        {
+            string a = Unique("无日期");
+            long cid = Category(a);
+            ProImageTests.Sql("update Catalog set FileDate = null where PID = " + cid);
+            var site = new Site();
+            site.LoginAsAdmin();
+            StringAssert.Contains(">&nbsp;" + a + "</a>", Open(site, cid, out _));
+        }
+
         /// <summary>Searches with the list's search box; gives the answer.</summary>
         static HttpWebResponse Search(Site site, long cid, string text)
         {
