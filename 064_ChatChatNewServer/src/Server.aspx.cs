@@ -725,7 +725,7 @@ namespace Chat.ChatNew.Server
                             string[] arr = MID1.Split(new Char[] { '-' });
                             MID1 = arr[1];
                         }
-                        else if (MID2.StartsWith("ws-") == true)
+                        if (MID2.StartsWith("ws-") == true)
                         {
                             string[] arr = MID2.Split(new Char[] { '-' });
                             MID2 = arr[1];
