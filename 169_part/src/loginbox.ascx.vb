@@ -189,7 +189,7 @@ Partial Public Class MisFrame_loginbox
                 Dim LoginU As LoginUser = New LoginUser     '实体模型类LoginUser
                 Dim LoginUInfo As LoginInfo = New LoginInfo '逻辑类LoginInfo  定义在App_SubCode_vb_Code\clsLoginInfo.vb
                 LoginU.Uid = nUserUid
-                LoginU.StartTime = DateTime.Now.ToString("yyyy-MM-dd hh:mm:ss")
+                LoginU.StartTime = DateTime.Now.ToString("yyyy-MM-dd HH:mm:ss")
                 LoginU.OnlineStatus = 1
                 Dim dt As DataTable = LoginUInfo.LogIn(LoginU)      '执行登录
                 If (Not dt Is Nothing) AndAlso dt.Rows.Count > 0 Then
