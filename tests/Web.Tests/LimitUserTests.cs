@@ -1,4 +1,5 @@
 using System.Collections.Specialized;
+using System.Net;
 using System.Text.RegularExpressions;
 using System.Web;
 using NUnit.Framework;
@@ -34,6 +35,17 @@ namespace Web.Tests
                 new NameValueCollection { { "UsrId", row.Groups[1].Value }, { "CName", HttpUtility.HtmlDecode(row.Groups[2].Value) } }))));
             StringAssert.DoesNotContain("Uid='" + uid + "'", left);
             StringAssert.Contains("Uid='" + Data.Admin + "'", left);
+        }
+
+        [Test]
+        public void RemoveWithNoUserChosenYetReloadsTheDialog()
+        {
+            var site = new Site();
+            site.LoginAsAdmin();
+            const string Path = "/Chat/LimitUser.aspx?Mid=0&action=add";
+            HttpWebResponse r = site.PostBack(Path, Site.Text(site.Get(Path)), "__EVENTTARGET", "Button2");
+            Assert.AreEqual(HttpStatusCode.Redirect, r.StatusCode);
+            r.Close();
         }
     }
 }
