@@ -211,8 +211,7 @@ Public Class SMSViewManager(Of T As UserControl)
     Private m_pageHolder As Page
     Public Function LoadViewControl(ByVal path As String) As T
 
-        ' Each load creates a fresh holder page. RenderView must be called on the same manager
-        ' afterwards, or m_pageHolder is Nothing.
+        ' Each load creates a fresh holder page, the loaded control's own.
         m_pageHolder = New Page()
         Dim userControl As T = CType(m_pageHolder.LoadControl(path), T)
 
@@ -223,11 +222,11 @@ Public Class SMSViewManager(Of T As UserControl)
     Public Function RenderView(ByVal control As T) As String
 
         Dim sb As StringWriter = New StringWriter()
-        m_pageHolder.Controls.Add(control)
+        control.Page.Controls.Add(control)
 
         ' False means the current request's form and query string are not passed to the holder
         ' page.
-        HttpContext.Current.Server.Execute(m_pageHolder, sb, False)
+        HttpContext.Current.Server.Execute(control.Page, sb, False)
 
         Dim result As String = sb.ToString()
         Return result
