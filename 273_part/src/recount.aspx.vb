@@ -155,18 +155,17 @@ End Class
 Public Class CountViewManager(Of T As UserControl)
     Private m_pageHolder As Page
     Public Function LoadViewControl(ByVal path As String) As T
-        ' Each call makes a new holder page, so RenderView must follow LoadViewControl on the same
-        ' manager. Before that call the holder is Nothing.
+        ' Each call makes a new holder page, the loaded control's own.
         m_pageHolder = New Page()
         ' Throws InvalidCastException if the control's class is not T.
         Return DirectCast(CObj(m_pageHolder.LoadControl(path)), T)
     End Function
     Public Function RenderView(ByVal control As T) As String
         Dim stringWriter As New System.IO.StringWriter()
-        m_pageHolder.Controls.Add(DirectCast(control, Control))
+        control.Page.Controls.Add(DirectCast(control, Control))
         ' Runs the holder page as a child request and captures its markup in the writer; False
         ' means the current request's form and query string are not passed to it.
-        HttpContext.Current.Server.Execute(m_pageHolder, stringWriter, False)
+        HttpContext.Current.Server.Execute(control.Page, stringWriter, False)
         Return stringWriter.ToString()
     End Function
 End Class
