@@ -55,16 +55,15 @@ Public Class ViewManager(Of T As UserControl)
     Private m_pageHolder As Page
 
     Public Function LoadViewControl(ByVal path As String) As T
-        ' RenderView relies on this Page, so LoadViewControl must be called first on the same
-        ' instance.
+        ' The loaded control's own holder page, which RenderView renders it on.
         m_pageHolder = New Page
         Dim control As T = CType(m_pageHolder.LoadControl(path), T)
         Return control
     End Function
     Public Function RenderView(ByVal control As T) As String
         Dim output As New System.IO.StringWriter()
-        m_pageHolder.Controls.Add(control)
-        HttpContext.Current.Server.Execute(m_pageHolder, output, False)
+        control.Page.Controls.Add(control)
+        HttpContext.Current.Server.Execute(control.Page, output, False)
         Return output.ToString()
     End Function
 End Class
