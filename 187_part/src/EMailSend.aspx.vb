@@ -425,8 +425,8 @@ Public Class ViewManager(Of T As {UserControl})
 
     Public Function RenderView(ByVal control As T) As String
         Dim writer As New StringWriter()
-        m_pageHolder.Controls.Add(control)
-        HttpContext.Current.Server.Execute(m_pageHolder, writer, False)
+        control.Page.Controls.Add(control)
+        HttpContext.Current.Server.Execute(control.Page, writer, False)
         Return writer.ToString()
     End Function
 End Class
