@@ -72,8 +72,8 @@ public partial class CheckCard_Check : System.Web.UI.Page
 
             if (DB1.GetMac(userinfo.UserName) != txtMACAddr.Value) { ReaponseW("打卡失败", "你需要在你登记的计算机上打卡才有效!", "main.aspx"); return; }
 
-            if ((bool)DB1.IsOkTime(userinfo.UserName, Convert.ToInt16(Request.QueryString["Type"])) != true) { ReaponseW("打卡失败", "还没到上班时间,最早可提前30分钟打卡.!", "main.aspx"); return; }
-            if ((bool)DB1.Set_sl_Data(userinfo.UserName, Convert.ToInt16(Request.QueryString["Type"])) != true) { ReaponseW("打卡失败", "你已经打过了哦!", "main.aspx"); return; }
+            if (DB1.IsOkTime(userinfo.UserName, Convert.ToInt16(Request.QueryString["Type"])) != true) { ReaponseW("打卡失败", "还没到上班时间,最早可提前30分钟打卡.!", "main.aspx"); return; }
+            if (DB1.Set_sl_Data(userinfo.UserName, Convert.ToInt16(Request.QueryString["Type"])) != true) { ReaponseW("打卡失败", "你已经打过了哦!", "main.aspx"); return; }
             Response.Redirect("Main.aspx");
             return;
         }

@@ -71,7 +71,7 @@ public class ChatNew_roommail : System.Web.UI.Page
         GARRAVEX_Table GARRAVEX = new GARRAVEX_Table();
 
         this.Subject.Value = "【" + this.b_mname.InnerText + "】会议通知";
-        this.Author.Value = ((GARRAVEX_UserConn)GARRAVEX).UserCName;
+        this.Author.Value = GARRAVEX.UserCName;
         this.FileDate.Value = System.DateTime.Now.ToShortDateString();
 
         this.MjID.DataSource = GARRAVEX.T_MiJi_Get();

@@ -96,37 +96,37 @@ public class File_ReadFile : System.Web.UI.Page, System.Web.SessionState.IRequir
         if (!string.IsNullOrEmpty(Request.QueryString["MapId"]))
         {
             GARRAVEX.Map.MapBase BC = new GARRAVEX.Map.MapBase();
-            DT = BC.GetMap((Int32)Microsoft.VisualBasic.CompilerServices.Conversions.ToInteger(Request.QueryString["MapId"]));
+            DT = BC.GetMap(Microsoft.VisualBasic.CompilerServices.Conversions.ToInteger(Request.QueryString["MapId"]));
             if (DT.Rows.Count > 0)
             {
                 object MapName;
                 object Suffix;
                 MapName = DT.Rows[0]["MapName"];
                 Suffix = DT.Rows[0]["Suffix"];
-                Subject = (string)(Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Interaction.IIf(Microsoft.VisualBasic.Information.IsDBNull(MapName), "", MapName)));
-                szContent = (string)(Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Interaction.IIf(Microsoft.VisualBasic.Information.IsDBNull(Suffix), "", Suffix)));
+                Subject = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Interaction.IIf(Microsoft.VisualBasic.Information.IsDBNull(MapName), "", MapName));
+                szContent = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Interaction.IIf(Microsoft.VisualBasic.Information.IsDBNull(Suffix), "", Suffix));
             }
         }
         else if (!string.IsNullOrEmpty(Request.QueryString["BatchID"]))
         {
             ZaltaTro.ClTo_G.Cls_GetMail_Attach GAt = new ZaltaTro.ClTo_G.Cls_GetMail_Attach();
-            ((ZaltaTro.ClToMod.ClsAcNec)GAt).CID = (long)Microsoft.VisualBasic.CompilerServices.Conversions.ToLong(Request.QueryString["CID"]);
+            GAt.CID = Microsoft.VisualBasic.CompilerServices.Conversions.ToLong(Request.QueryString["CID"]);
             GAt.Batch = (short)Microsoft.VisualBasic.CompilerServices.Conversions.ToInteger(Request.QueryString["BatchID"]);
             GAt.Sequence = (short)Microsoft.VisualBasic.CompilerServices.Conversions.ToInteger(Request.QueryString["Sequence"]);
-            DT = (DataTable)GAt.GetMail_Attach(ref cnQuatatix);
+            DT = GAt.GetMail_Attach(ref cnQuatatix);
             if ((DT != null))
             {
                 object Subject_temp;
                 object Suffix;
                 Subject_temp = DT.Rows[0]["Subject"];
                 Suffix = DT.Rows[0]["Suffix"];
-                Subject = (string)(Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Interaction.IIf(Microsoft.VisualBasic.Information.IsDBNull(Subject_temp), "", Subject_temp)));
-                szContent = (string)(Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Interaction.IIf(Microsoft.VisualBasic.Information.IsDBNull(Suffix), "", Suffix)));
+                Subject = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Interaction.IIf(Microsoft.VisualBasic.Information.IsDBNull(Subject_temp), "", Subject_temp));
+                szContent = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Interaction.IIf(Microsoft.VisualBasic.Information.IsDBNull(Suffix), "", Suffix));
             }
         }
         else if ((CID > 0))
         {
-            ((ZaltaTro.ClToMod.ClsAcNec)Pub.Gca).CID = CID;
+            Pub.Gca.CID = CID;
             DT = Pub.Gca.GetCatalog(ref cnQuatatix);
 
                 GARRAVEX.System.GetQuatatix_Sys GS = new GARRAVEX.System.GetQuatatix_Sys();
@@ -141,11 +141,11 @@ public class File_ReadFile : System.Web.UI.Page, System.Web.SessionState.IRequir
                     GARRAVEX.UserConn.UserConn drUserConn = new GARRAVEX.UserConn.UserConn();
                     //读取文件路径 start
                     ZaltaTro.ClTo_F.Cls_FilesDirInfo Files = new ZaltaTro.ClTo_F.Cls_FilesDirInfo();
-                    ((ZaltaTro.ClToMod.ClsAcNec)Files).CID = (long)CID;
+                    Files.CID = CID;
                     Files.Sequence = (short)Sequence;
                     Files.Operation = "GetCIDSeq";
-                    ((ZaltaTro.ClToMod.ClsAcNew)Files).OperationUid = drUserConn.UserUID;
-                    ((ZaltaTro.ClToMod.ClsAcNew)Files).Password = drUserConn.UserPsw;
+                    Files.OperationUid = drUserConn.UserUID;
+                    Files.Password = drUserConn.UserPsw;
                     Files.DID = 0;
                     Files.FileDir = "";
                     DataTable dt = default(DataTable);
@@ -174,13 +174,13 @@ public class File_ReadFile : System.Web.UI.Page, System.Web.SessionState.IRequir
                 {
                     //2007-5-15以前正文内容从文件数据库中读取
                     ZaltaTro.ClTo_G.Cls_GetFileContent GFC = new ZaltaTro.ClTo_G.Cls_GetFileContent();
-                    ((ZaltaTro.ClToMod.ClsAcNec)GFC).CID = (long)CID;
+                    GFC.CID = CID;
                     GFC.ID = (int)Sequence;
-                    GFC.TableName = (string)Convert.ToString(Microsoft.VisualBasic.Interaction.IIf(GFC.ID == 0, "Files", "Files_Ext"));
+                    GFC.TableName = Convert.ToString(Microsoft.VisualBasic.Interaction.IIf(GFC.ID == 0, "Files", "Files_Ext"));
                     DT = GFC.GetFileContent(cnQuatatix);
                     if (GFC.ID == 0)
                     {
-                        ((ZaltaTro.ClToMod.ClsAcNec)Pub.Gca).CID = CID;
+                        Pub.Gca.CID = CID;
                         DataTable CatalogDT = Pub.Gca.GetCatalog(ref cnQuatatix);
                         if ((DT != null))
                         {
@@ -188,8 +188,8 @@ public class File_ReadFile : System.Web.UI.Page, System.Web.SessionState.IRequir
                             object Suffix;
                             Subject_temp = CatalogDT.Rows[0]["Subject"];
                             Suffix = CatalogDT.Rows[0]["Suffix"];
-                            Subject = (string)(Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Interaction.IIf(Microsoft.VisualBasic.Information.IsDBNull(Subject_temp), "", Subject_temp)));
-                            szContent = (string)(Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Interaction.IIf(Microsoft.VisualBasic.Information.IsDBNull(Suffix), "", Suffix)));
+                            Subject = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Interaction.IIf(Microsoft.VisualBasic.Information.IsDBNull(Subject_temp), "", Subject_temp));
+                            szContent = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Interaction.IIf(Microsoft.VisualBasic.Information.IsDBNull(Suffix), "", Suffix));
                         }
                     }
                     else
@@ -200,8 +200,8 @@ public class File_ReadFile : System.Web.UI.Page, System.Web.SessionState.IRequir
                             object Suffix;
                             Subject_temp = DT.Rows[0]["Subject"];
                             Suffix = DT.Rows[0]["Suffix"];
-                            Subject = (string)(Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Interaction.IIf(Microsoft.VisualBasic.Information.IsDBNull(Subject_temp), "", Subject_temp)));
-                            szContent = (string)(Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Interaction.IIf(Microsoft.VisualBasic.Information.IsDBNull(Suffix), "", Suffix)));
+                            Subject = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Interaction.IIf(Microsoft.VisualBasic.Information.IsDBNull(Subject_temp), "", Subject_temp));
+                            szContent = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Interaction.IIf(Microsoft.VisualBasic.Information.IsDBNull(Suffix), "", Suffix));
                         }
                     }
                 }
@@ -210,7 +210,7 @@ public class File_ReadFile : System.Web.UI.Page, System.Web.SessionState.IRequir
         else
         {
             ZaltaTro.ClTo_G.Cls_GetFileVers GFV = new ZaltaTro.ClTo_G.Cls_GetFileVers();
-            ((ZaltaTro.ClToMod.ClsAcNec)GFV).CID = 0;
+            GFV.CID = 0;
             GFV.ID = (int)Sequence;
             DT = GFV.GetFileVers(ref cnQuatatix);
         }
@@ -279,7 +279,7 @@ public class File_ReadFile : System.Web.UI.Page, System.Web.SessionState.IRequir
             try
             {
                 Response.AppendHeader("Content-Length", Convert.ToString(Content.Length));
-                Response.OutputStream.Write(Content, 0, (int)Content.Length);
+                Response.OutputStream.Write(Content, 0, Content.Length);
             }
             catch (Exception ex)
             {

@@ -15,7 +15,7 @@ namespace Web.Tests
         {
             var site = new Site();
             site.LoginAsAdmin();
-            long cid = Data.AddFile((long)System.Convert.ToInt64(Data.AddCategory(0, "单位库", "").Rows[0]["ID"]), "一厂");
+            long cid = Data.AddFile(System.Convert.ToInt64(Data.AddCategory(0, "单位库", "").Rows[0]["ID"]), "一厂");
             StringAssert.Contains("id=\"span_opr\"", Site.Text(site.Get("/TWInfoManagement/investment.aspx?CID=" + cid)));
             string add = "/TWInfoManagement/investmentOpr.aspx?CID=" + cid + "&action=add";
             foreach (string item in new[] { "厂房", "设备" })
