@@ -196,8 +196,8 @@ Public Class TreeFor3Hmis
 
                     drwNode = DaTable.Rows(lLoop)
 
-                    If CType(IsDBNull(drwNode.Item("Description")), Boolean) = True Then
-                        strServerText = CType(CType(drwNode.Item("Name"), String), String)
+                    If IsDBNull(drwNode.Item("Description")) = True Then
+                        strServerText = CType(drwNode.Item("Name"), String)
                     Else
                         strServerText = CType(drwNode.Item("Description"), String)
                         If strServerText = "" Then
@@ -240,8 +240,8 @@ Public Class TreeFor3Hmis
 
                     drwNode = DaTable.Rows(lLoop)
 
-                    If CType(IsDBNull(drwNode.Item("Description")), Boolean) = True Then
-                        strServerText = CType(CType(drwNode.Item("DatabaseName"), String), String)
+                    If IsDBNull(drwNode.Item("Description")) = True Then
+                        strServerText = CType(drwNode.Item("DatabaseName"), String)
                     Else
                         strServerText = CType(drwNode.Item("Description"), String)
                         If strServerText = "" Then
@@ -321,7 +321,7 @@ Public Class TreeFor3Hmis
                             ' columns of the table even when unused.
                             Suffix = CType(IIf(DRwser.Item("Suffix") = "#Archive", _
                                                 DRwser.Item("ArchiveNo"), _
-                                                IIf(CType(IsDBNull(DRwser.Item("GDBH")), Boolean) = True, "", DRwser.Item("GDBH"))), String)
+                                                IIf(IsDBNull(DRwser.Item("GDBH")) = True, "", DRwser.Item("GDBH"))), String)
                             ntnNode = New Cls_TaNode(DRwser.Item("Subject"), _
                                                                 Mode, _
                                                                 DRwser.Item("Suffix"), _
@@ -330,7 +330,7 @@ Public Class TreeFor3Hmis
                             ntnNode.UID = PaNode.UID
                             ' A null PID becomes 0, which leaves the node at the top level when a
                             ' database is regrouped.
-                            ntnNode.PID = CType(IIf(CType(IsDBNull(DRwser.Item("PID")), Boolean) = True, 0, DRwser.Item("PID")), Integer)
+                            ntnNode.PID = CType(IIf(IsDBNull(DRwser.Item("PID")) = True, 0, DRwser.Item("PID")), Integer)
                             ntnNode.CID = CType(DRwser.Item("ID"), Integer)
                             ntnNode.Kind = CType(DRwser.Item("Kind"), Byte)
 

@@ -208,7 +208,7 @@ Public Class Search_LoginBar
     Function gDbInfo(ByVal InfoName As String) As Boolean
         Dim QuatatixSys As New GARRAVEX.System.GetQuatatix_Sys
         Dim tmpStr As String = QuatatixSys.GetSysPara(InfoName)
-        Select Case CType(tmpStr.ToUpper, String)
+        Select Case tmpStr.ToUpper
             Case "", "0", "OFF", "FALSE"
                 Return False
             Case "1", "ON", "TRUE"

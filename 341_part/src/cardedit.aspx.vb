@@ -283,7 +283,7 @@ Partial Public Class CardEdit
         Dim t As DataTable = DBCF.F_GetFile_Ext(CIDint)
         Dim List As New ArrayList
         Dim a As Integer
-        For a = 0 To CType(Str.Length, Integer) - 1
+        For a = 0 To Str.Length - 1
             Dim StrCat() As String = Split(Str(a), "*MesCat*")
             Dim Idint As Long = CType(t.Rows(a)("ID"), Integer)
             Dim SeqInt As Integer

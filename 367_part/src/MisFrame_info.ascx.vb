@@ -108,7 +108,7 @@ Partial Public Class MisFrame_info
             Return str
         End Try
         cnn.Close()
-        Return CType(str, String)
+        Return str
     End Function
 
     Public Function GetFileImg(ByVal suffix As String) As String
