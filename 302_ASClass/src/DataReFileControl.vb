@@ -58,7 +58,7 @@ Public Class DataReFileControl
             Str = _oPage.Request.QueryString(Str.Replace("QueryString:", ""))
         ElseIf Str.IndexOf("QuatatixSys") = 0 Then
             Dim s As New GetSysPara(_SvName, _DbName)
-            Str = s.a(Str.Replace("QuatatixSys:", ""))
+            Str = s.GetDbSysPara(Str.Replace("QuatatixSys:", ""))
         End If
         Return Str
     End Function

@@ -18,13 +18,13 @@ Public Class GetSysPara
     ''' <summary>
     ''' A parameter of the database given to New (302's DataReFileControl: an attribute QuatatixSys:name).
     ''' </summary>
-    Public Function a(ByVal SysPara As String) As String
+    Public Function GetDbSysPara(ByVal SysPara As String) As String
         Dim Cls_GetSysPara As New ZaltaTro.ClTo_G.Cls_GetSysPara
         Cls_GetSysPara.OperationUid = DbConn.UID(_svName, _dbName)
         Cls_GetSysPara.Password = DbConn.UserPsw
         Cls_GetSysPara.SysPara = SysPara
         Dim tmpConn As SqlConnection = DbConn.GetConn(_svName, _dbName)
-        a = Cls_GetSysPara.GetSysPara(tmpConn)
+        GetDbSysPara = Cls_GetSysPara.GetSysPara(tmpConn)
         tmpConn.Close()
     End Function
     Public Function GetSysPara(ByVal SysPara As String) As String
