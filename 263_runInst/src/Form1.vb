@@ -32,7 +32,7 @@ Friend Class Form1
                         '安载 .net  开发环境
                         sPath = My.Application.Info.DirectoryPath & "\DotNetFx\dotnetfx20.exe"
                         ' 开始安装
-                        isok = ShellExecute(0, Nothing, sPath, Nothing, "", 1)
+                        isok = ShellExecute(0, Nothing, sPath, Nothing, "", SW_SHOWNORMAL)
                         '自动将 .net 安装向导显示在前端
                         Do
                             Sleep(100)

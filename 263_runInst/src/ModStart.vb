@@ -134,7 +134,7 @@ ps_err:
 
 	Public Sub Main_Renamed()
 		' A null verb runs the file's default action. "Install.htm" is a relative path, so it is
-		' found from the current directory. The final 1 equals SW_SHOWNORMAL.
-		ShellExecute(0, vbNullString, "Install.htm", vbNullString, "", 1)
+		' found from the current directory.
+		ShellExecute(0, vbNullString, "Install.htm", vbNullString, "", SW_SHOWNORMAL)
 	End Sub
 End Module
