@@ -200,8 +200,7 @@ daTable As DataTable _
         Protected m_iCID As Integer
         Public Property CID() As Integer
             Get
-                Dim Ret = m_iCID
-                Return Ret
+                Return m_iCID
             End Get
             Set(ByVal Value As Integer)
                 m_iCID = Value
@@ -272,8 +271,7 @@ daTable As DataTable _
         Private m_sDatabaseName As String
         Public Property DatabaseName() As String
             Get
-                Dim Ret = m_sDatabaseName
-                Return Ret
+                Return m_sDatabaseName
             End Get
             Set(ByVal Value As String)
                 m_sDatabaseName = Value
@@ -282,8 +280,7 @@ daTable As DataTable _
         Private m_sQuatatixRole As String
         Public Property QuatatixRole() As String
             Get
-                Dim Ret = m_sQuatatixRole
-                Return Ret
+                Return m_sQuatatixRole
             End Get
             Set(ByVal Value As String)
                 m_sQuatatixRole = Value
@@ -292,8 +289,7 @@ daTable As DataTable _
         Private m_sRolePassword As String
         Public Property RolePassword() As String
             Get
-                Dim Ret = m_sRolePassword
-                Return Ret
+                Return m_sRolePassword
             End Get
             Set(ByVal Value As String)
                 m_sRolePassword = Value
@@ -302,8 +298,7 @@ daTable As DataTable _
         Private m_sRPath As String
         Public Property RPath() As String
             Get
-                Dim Ret = m_sRPath
-                Return Ret
+                Return m_sRPath
             End Get
             Set(ByVal Value As String)
                 m_sRPath = Value
@@ -327,8 +322,7 @@ daTable As DataTable _
         Private m_sDatabaseName As String
         Public Property DatabaseName() As String
             Get
-                Dim Ret = m_sDatabaseName
-                Return Ret
+                Return m_sDatabaseName
             End Get
             Set(ByVal Value As String)
                 m_sDatabaseName = Value
@@ -337,8 +331,7 @@ daTable As DataTable _
         Private m_sDB_DataFile As String
         Public Property DB_DataFile() As String
             Get
-                Dim Ret = m_sDB_DataFile
-                Return Ret
+                Return m_sDB_DataFile
             End Get
             Set(ByVal Value As String)
                 m_sDB_DataFile = Value
@@ -347,8 +340,7 @@ daTable As DataTable _
         Private m_sDB_LogFile As String
         Public Property DB_LogFile() As String
             Get
-                Dim Ret = m_sDB_LogFile
-                Return Ret
+                Return m_sDB_LogFile
             End Get
             Set(ByVal Value As String)
                 m_sDB_LogFile = Value
