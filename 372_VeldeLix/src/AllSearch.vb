@@ -91,14 +91,14 @@ Public Class AllSearch
         Symbol(1) = New String() {">=", "<=", "", "like", "="}
     End Sub
     Dim DateTimePicker1, DateTimePicker2 As New DateTimePicker
-    Dim TextBoxmix, TextBoxmax As New TextBox
+    Dim TextBoxmin, TextBoxmax As New TextBox
     Dim MaskedTextBoxMix, MaskedTextBoxMax As New System.Windows.Forms.MaskedTextBox
     Public Sub SetCom()
-        TextBoxmix.ImeMode = Windows.Forms.ImeMode.On
+        TextBoxmin.ImeMode = Windows.Forms.ImeMode.On
         TextBoxmax.ImeMode = Windows.Forms.ImeMode.On
-        TextBoxmix.Height = 20
+        TextBoxmin.Height = 20
         TextBoxmax.Height = 20
-        TextBoxmix.Width = 255
+        TextBoxmin.Width = 255
         MaskedTextBoxMax.Height = 20
         MaskedTextBoxMix.Height = 20
         MaskedTextBoxMix.Width = 255
@@ -136,7 +136,7 @@ Public Class AllSearch
             ComboBox2.SelectedIndex = 0
         ElseIf Array.IndexOf(ColStrInt(0), ComboBox3.Text) <> -1 Then
             FlowLayoutPanel1.Controls.Clear()
-            FlowLayoutPanel1.Controls.Add(TextBoxmix)
+            FlowLayoutPanel1.Controls.Add(TextBoxmin)
             ComboBox2.Items.Clear()
             ComboBox2.Items.Add("等于")
             ComboBox2.Items.Add("大于")
@@ -146,7 +146,7 @@ Public Class AllSearch
             ComboBox2.SelectedIndex = 0
         Else
             FlowLayoutPanel1.Controls.Clear()
-            FlowLayoutPanel1.Controls.Add(TextBoxmix)
+            FlowLayoutPanel1.Controls.Add(TextBoxmin)
             ComboBox2.Items.Clear()
             ComboBox2.Items.Add("包含")
             ComboBox2.SelectedIndex = 0
@@ -177,14 +177,14 @@ Public Class AllSearch
                 label8.Text = "至"
                 label8.Width = 22
                 label8.TextAlign = ContentAlignment.BottomCenter
-                TextBoxmix.Width = 110
-                FlowLayoutPanel1.Controls.Add(TextBoxmix)
+                TextBoxmin.Width = 110
+                FlowLayoutPanel1.Controls.Add(TextBoxmin)
                 FlowLayoutPanel1.Controls.Add(label8)
                 FlowLayoutPanel1.Controls.Add(TextBoxmax)
             Else
                 FlowLayoutPanel1.Controls.Clear()
-                TextBoxmix.Width = 255
-                FlowLayoutPanel1.Controls.Add(TextBoxmix)
+                TextBoxmin.Width = 255
+                FlowLayoutPanel1.Controls.Add(TextBoxmin)
             End If
         End If
     End Sub
@@ -231,34 +231,34 @@ Public Class AllSearch
             arry(arry.Count() - 1) += "'" + DateTimePicker2.Value.ToShortDateString + "'))"
         ElseIf Array.IndexOf(ColStrInt(0), ComboBox3.Text) <> -1 Then
             If ComboBox2.Text = "间于" Then
-                If TextBoxmix.Text.Trim = "" Or TextBoxmax.Text.Trim = "" Then
+                If TextBoxmin.Text.Trim = "" Or TextBoxmax.Text.Trim = "" Then
                     arry.RemoveAt(arry.Count() - 1)
                     Exit Sub
                 End If
-                tstr = tstr + TextBoxmix.Text.Trim + "至" + TextBoxmax.Text.Trim
+                tstr = tstr + TextBoxmin.Text.Trim + "至" + TextBoxmax.Text.Trim
                 arry(arry.Count() - 1) += ColStrInt(1)(Array.IndexOf(ColStrInt(0), ComboBox3.Text)) + " >="
-                arry(arry.Count() - 1) += "'" + TextBoxmix.Text.Trim.Replace("'", "''") + "' and "
+                arry(arry.Count() - 1) += "'" + TextBoxmin.Text.Trim.Replace("'", "''") + "' and "
                 arry(arry.Count() - 1) += ColStrInt(1)(Array.IndexOf(ColStrInt(0), ComboBox3.Text)) + " <="
                 arry(arry.Count() - 1) += "'" + TextBoxmax.Text.Trim.Replace("'", "''") + "')"
             Else
-                If TextBoxmix.Text.Trim = "" Then
+                If TextBoxmin.Text.Trim = "" Then
                     arry.RemoveAt(arry.Count() - 1)
                     Exit Sub
                 End If
-                tstr = tstr + TextBoxmix.Text.Trim
+                tstr = tstr + TextBoxmin.Text.Trim
                 If ComboBox2.Text = "包含" Then
-                    arry(arry.Count() - 1) += ColStrInt(1)(Array.IndexOf(ColStrInt(0), ComboBox3.Text)) + " " + Symbol(1)(Array.IndexOf(Symbol(0), ComboBox2.Text)) + " '%" + TextBoxmix.Text.Trim.Replace("'", "''") + "%')"
+                    arry(arry.Count() - 1) += ColStrInt(1)(Array.IndexOf(ColStrInt(0), ComboBox3.Text)) + " " + Symbol(1)(Array.IndexOf(Symbol(0), ComboBox2.Text)) + " '%" + TextBoxmin.Text.Trim.Replace("'", "''") + "%')"
                 Else
-                    arry(arry.Count() - 1) += ColStrInt(1)(Array.IndexOf(ColStrInt(0), ComboBox3.Text)) + " " + Symbol(1)(Array.IndexOf(Symbol(0), ComboBox2.Text)) + " '" + TextBoxmix.Text.Trim.Replace("'", "''") + "')"
+                    arry(arry.Count() - 1) += ColStrInt(1)(Array.IndexOf(ColStrInt(0), ComboBox3.Text)) + " " + Symbol(1)(Array.IndexOf(Symbol(0), ComboBox2.Text)) + " '" + TextBoxmin.Text.Trim.Replace("'", "''") + "')"
                 End If
             End If
         Else
-            If TextBoxmix.Text.Trim = "" Then
+            If TextBoxmin.Text.Trim = "" Then
                 arry.RemoveAt(arry.Count() - 1)
                 Exit Sub
             End If
-            tstr = tstr + TextBoxmix.Text.Trim
-            arry(arry.Count() - 1) += ColString(1)(Array.IndexOf(ColString(0), ComboBox3.Text)) + " " + Symbol(1)(Array.IndexOf(Symbol(0), ComboBox2.Text)) + " '%" + TextBoxmix.Text.Trim.Replace("'", "''") + "%')"
+            tstr = tstr + TextBoxmin.Text.Trim
+            arry(arry.Count() - 1) += ColString(1)(Array.IndexOf(ColString(0), ComboBox3.Text)) + " " + Symbol(1)(Array.IndexOf(Symbol(0), ComboBox2.Text)) + " '%" + TextBoxmin.Text.Trim.Replace("'", "''") + "%')"
         End If
         tstr = tstr + ")"
         ListBox1.Items.Add(tstr)
