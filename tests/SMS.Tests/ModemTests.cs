@@ -67,6 +67,23 @@ namespace SMS.Tests
             }
         }
 
+        /// <summary>A message to 13800138000 queued for the scheduler, as the site's SMS page queues it.</summary>
+        private static void Queue(string subject)
+        {
+            using (SqlConnection cn = Open(Database))
+            {
+                Cls_SMSreceive queue = new Cls_SMSreceive();
+                queue.OperationUid = 10001;
+                queue.Password = "21232F297A57A5A743894A0E4A801FC3";
+                queue.ID = -9999;
+                queue.Mphone = "13800138000";
+                queue.Subject = subject;
+                queue.ToName = "13800138000";
+                SqlConnection conn = cn;
+                queue.SMSreceive(ref conn);
+            }
+        }
+
         private static bool WaitFor(Func<bool> done)
         {
             for (int i = 0; i < 150; i++)
@@ -173,20 +190,7 @@ namespace SMS.Tests
         [Test]
         public void Scheduler_QueuedMessage_IsSentAndMarkedSent()
         {
-            int id;
-            using (SqlConnection cn = Open(Database))
-            {
-                // As the site's SMS page queues a message.
-                Cls_SMSreceive queue = new Cls_SMSreceive();
-                queue.OperationUid = 10001;
-                queue.Password = "21232F297A57A5A743894A0E4A801FC3";
-                queue.ID = -9999;
-                queue.Mphone = "13800138000";
-                queue.Subject = "会议通知";
-                queue.ToName = "13800138000";
-                SqlConnection conn = cn;
-                id = Convert.ToInt32(queue.SMSreceive(ref conn).Rows[0]["ID"]);
-            }
+            Queue("会议通知");
             SchedulerAgent.startTask();
             try
             {
@@ -203,18 +207,7 @@ namespace SMS.Tests
         [Test]
         public void Scheduler_StartedAgainWhileConnected_SendsAQueuedMessageOnce()
         {
-            using (SqlConnection cn = Open(Database))
-            {
-                Cls_SMSreceive queue = new Cls_SMSreceive();
-                queue.OperationUid = 10001;
-                queue.Password = "21232F297A57A5A743894A0E4A801FC3";
-                queue.ID = -9999;
-                queue.Mphone = "13800138000";
-                queue.Subject = "再次连接";
-                queue.ToName = "13800138000";
-                SqlConnection conn = cn;
-                queue.SMSreceive(ref conn);
-            }
+            Queue("再次连接");
             // As SMSForm's Connect clicked twice.
             SchedulerAgent.startTask();
             Thread.Sleep(300);
