@@ -97,7 +97,7 @@ Public Class TreeFor3Hmis
         '刷新分类文件夹和文件节点
         ntnNetwork = RefreshTreeNode(ntnNetwork)
         '将跟设置为展开状态
-        ntnNetwork.Mode = 1
+        If Not ntnNetwork Is Nothing Then ntnNetwork.Mode = 1
         '刷新分类文件夹和文件节点
         ntnNetwork = RefreshTreeNode(ntnNetwork)
         ' Each RefreshTreeNode returns the first child it built, so the calls load the servers,
@@ -380,7 +380,8 @@ Public Class TreeFor3Hmis
                             Next
                             ' The moved node's row is dropped, so the table passed back through
                             ' DaTable keeps only the rows left at the top level.
-                            DaTable.Rows.Remove(DaTable.Rows(Ix))
+                            Dim drwMoved() As DataRow = DaTable.Select("ID = " & Str.CID.ToString)
+                            If drwMoved.Length > 0 Then DaTable.Rows.Remove(drwMoved(0))
                         End If
                     Next Ix
                     PaNode.Mode = 0
