@@ -62,7 +62,7 @@ Public Class UpdataForm
         Dim SourceNode As ClsMode.Cls_TaNode = TreeFor3Hmis1.SelectedNode '源结点
         Dim ToNode As ClsMode.Cls_TaNode = TreeFor3Hmis2.SelectedNode '目标结点
         ' Only nodes with a positive CID can be copied.
-        If SourceNode.CID > 0 Then
+        If SourceNode IsNot Nothing AndAlso ToNode IsNot Nothing AndAlso SourceNode.CID > 0 Then
             '取源记录
             Dim csp As New ClsMode.Cls_GetCatalog
             Dim nCount As Integer
@@ -77,6 +77,7 @@ Public Class UpdataForm
                     AllEnable(False)
                     isRunning = True
                     lstAdd("...开始转数据！")
+                    Try
                     '建新记录
                     Dim TPID As Integer = BuiltCat(rs.Rows(0), ToNode.CID)
                     ' BuiltCat returns 0 on failure. In that case the extra fields, documents and
@@ -92,12 +93,16 @@ Public Class UpdataForm
                     ' The target node is refreshed and expanded so the copied branch shows under
                     ' it.
                     With TreeFor3Hmis2
-                        .RefreshTreeNode(TreeFor3Hmis2.SelectedNode, Nothing)
+                        .RefreshTreeNode(ToNode, Nothing)
                         '展开结点
-                        TreeFor3Hmis2.SelectedNode.Expand()
+                        ToNode.Expand()
                     End With
-                    isRunning = False
-                    AllEnable(True)
+                    Catch ex As Exception
+                        lstAdd(">Err:" & ex.Message)
+                    Finally
+                        isRunning = False
+                        AllEnable(True)
+                    End Try
                 Else
                     lstAdd("!源数据库读取错误！")
                 End If
