@@ -154,7 +154,7 @@ Public Class AddFile
         End If
         Dim retText As Integer
         Dim ID As Long = Add_Catalog()
-        Dim Suffix As String = File.FileName.Substring(File.FileName.LastIndexOf("."))
+        Dim Suffix As String = If(File.FileName.LastIndexOf(".") >= 0, File.FileName.Substring(File.FileName.LastIndexOf(".")), String.Empty)
         Dim FileConn As System.Data.SqlClient.SqlConnection = DbConn.GetConn()
         retText = rsToBin(File.InputStream, ID, DbConn.UserID, Suffix, "files", FileConn)
         FileConn.Close()
@@ -185,6 +185,8 @@ Public Class AddFile
         Cls.SubItems = "0"
         Cls.Value = Value
         Cls.UpdateOtherField(UserConn)
+        UserConn.Close()
+        UserConn = Nothing
     End Sub
 
 End Class
