@@ -34,9 +34,10 @@ Namespace ASClass
         Public Sub SetPrivateVar()
 
             _Datatype = _Html_Control.Attributes("Datatype")
-            _CatId = (GetAttributesString("CatId"))
-            _TopNum = (GetAttributesString("TopNum"))
-            _PageSize = (GetAttributesString("PageSize"))
+            Long.TryParse(GetAttributesString("CatId"), _CatId)
+            Integer.TryParse(GetAttributesString("TopNum"), _TopNum)
+            Dim NumTemp As Integer
+            If Integer.TryParse(GetAttributesString("PageSize"), NumTemp) Then _PageSize = NumTemp
             If GetAttributesString("PageIndex") <> String.Empty Then
                 _PageIndex = (GetAttributesString("PageIndex"))
             End If
@@ -61,7 +62,7 @@ Namespace ASClass
                 _DbName = DbConn.DbName
             End If
             '或者点击过来的时候是点击的 搜索的时候，传过来的是空的，就用session里面的值
-            If _Datatype.ToUpper = "Search".ToUpper AndAlso GetAttributesString("SearchKey") Is Nothing Then
+            If _Datatype.ToUpper = "Search".ToUpper AndAlso String.IsNullOrEmpty(GetAttributesString("SearchKey")) Then
                 _SearchKey = HttpContext.Current.Session("Session_SearchKey")
             Else
                 If _Datatype.ToUpper = "Search".ToUpper Then
@@ -190,7 +191,7 @@ Namespace ASClass
                 If row.ColumnName = "Size" AndAlso Not IsDBNull(Rv(row.ColumnName)) Then
                     RvText = SizeToString(Rv(row.ColumnName))
                 End If
-                ItemTemplate = ItemTemplate.Replace("{" & row.ColumnName & "}", RvText)
+                ItemTemplate = ItemTemplate.Replace("{" & row.ColumnName & "}", HttpUtility.HtmlEncode(RvText))
             Next
             '图标地址。
             Dim CGet As New GARRAVEX.ICO.GetCreat()
@@ -300,9 +301,12 @@ Namespace ASClass
             Clstaf.Password = DbConn.UserPsw
 
             Dim conn As SqlConnection = DbConn.GetConn(_svName, _dbName)
-            Dim dtable As DataTable = Clstaf.GetCatalogList(conn)
-            conn.Close()
-            Return dtable
+            Try
+                Dim dtable As DataTable = Clstaf.GetCatalogList(conn)
+                Return dtable
+            Finally
+                conn.Close()
+            End Try
         End Function
         Public Function GetCatalogOne(ByVal CID As Long) As DataTable
             Dim ClsAcNe As New ZaltaTro.ClTo_G.Cls_GetCatalog
@@ -310,9 +314,12 @@ Namespace ASClass
             ClsAcNe.Password = DbConn.UserPsw
             ClsAcNe.CID = CID
             Dim conn As SqlConnection = DbConn.GetConn(_svName, _dbName)
-            Dim HelpReturn As DataTable = ClsAcNe.GetCatalog(conn)
-            conn.Close()
-            Return HelpReturn
+            Try
+                Dim HelpReturn As DataTable = ClsAcNe.GetCatalog(conn)
+                Return HelpReturn
+            Finally
+                conn.Close()
+            End Try
         End Function
 
         '打开目录。返回目录的信息
@@ -326,9 +333,12 @@ Namespace ASClass
             ClsOPenCat.XML = -888
             ClsOPenCat.StrOrder = StrOrder
             conn = DbConn.GetConn(_svName, _dbName)
-            Dim HelpReturn As DataTable = ClsOPenCat.OpenCategory(conn)
-            conn.Close()
-            Return HelpReturn
+            Try
+                Dim HelpReturn As DataTable = ClsOPenCat.OpenCategory(conn)
+                Return HelpReturn
+            Finally
+                conn.Close()
+            End Try
         End Function
     End Class
 End Namespace
