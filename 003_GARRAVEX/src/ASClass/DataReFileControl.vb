@@ -65,7 +65,7 @@ Public Class DataReFileControl
 
         For i As Int32 = 0 To dtShowFile.Rows.Count - 1
             If (i = 0) Then
-                If ShowSuffix.IndexOf(dtShowFile.Rows.Item(0).Item("Suffix").ToString.ToLower) > -1 AndAlso _BodyTemplate <> "" Then
+                If Array.IndexOf(ShowSuffix.Replace(".", " .").Split(" "c), dtShowFile.Rows.Item(0).Item("Suffix").ToString.ToLower) > 0 AndAlso _BodyTemplate <> "" Then
                     Dim dtShowContent As DataTable
                     dtShowContent = _FileList.GetFileContent(CID, 0)
                     If IsDBNull(dtShowContent.Rows.Item(0).Item("ConTent")) = False Then
