@@ -55,10 +55,13 @@ Public Class DbConn
             userpass.UserName = UserName
             userpass.Password = ""
             userpass.RPW = System.Web.Security.FormsAuthentication.HashPasswordForStoringInConfigFile("<ANYONE_RPW_SECRET>", "MD5")
-            RV = userpass.IsUserName(sqlc)
-            APsw = userpass.UPW
+            Try
+                RV = userpass.IsUserName(sqlc)
+                APsw = userpass.UPW
+            Finally
+                sqlc.Close()
+            End Try
             System.Web.HttpContext.Current.Application("AnyOnePassWord") = APsw
-            sqlc.Close()
             Return APsw
         Else
             Return System.Web.HttpContext.Current.Application("AnyOnePassWord").ToString
@@ -71,8 +74,11 @@ Public Class DbConn
         userpass.UserName = UserName
         userpass.Password = UserPsw
         Dim sqlc As SqlConnection = GetConn()
-        RV = userpass.IsUserName(sqlc)
-        sqlc.Close()
+        Try
+            RV = userpass.IsUserName(sqlc)
+        Finally
+            sqlc.Close()
+        End Try
         sqlc = Nothing
         Return RV
     End Function
@@ -107,8 +113,9 @@ Public Class DbConn
         Return System.Web.HttpContext.Current.Application(ValueName).ToString
     End Function
     Public Shared Function GetValue(ByVal SecName As String, ByVal ValueName As String) As String
+        Dim CacheKey As String = "[" & SecName & "]" & ValueName
 
-        If System.Web.HttpContext.Current.Application(ValueName) = Nothing Then
+        If System.Web.HttpContext.Current.Application(CacheKey) = Nothing Then
 
             Dim RTNStr As String
             RTNStr = New String(ChrW(32), 255)
@@ -118,12 +125,12 @@ Public Class DbConn
             N = GetPrivateProfileString(SecName, ValueName, String.Empty, RTNStr, 255, IniPath)
             RTNStr = RTNStr.Substring(0, N)
             System.Web.HttpContext.Current.Application.Lock()
-            System.Web.HttpContext.Current.Application(ValueName) = RTNStr
+            System.Web.HttpContext.Current.Application(CacheKey) = RTNStr
             System.Web.HttpContext.Current.Application.UnLock()
 
         End If
 
-        Return System.Web.HttpContext.Current.Application(ValueName).ToString
+        Return System.Web.HttpContext.Current.Application(CacheKey).ToString
     End Function
 
     Public Shared Function GetConn() As SqlConnection
