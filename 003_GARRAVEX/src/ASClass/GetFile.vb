@@ -28,8 +28,12 @@ Public Class GetFile
 
         clsGet.TableName = IIf(Sequence = 0, "Files", "Files_Ext")
         Dim Conn As SqlConnection = DbConn.GetConn(_svName, _dbName)
-        Dim dt As DataTable = clsGet.GetFileContent(Conn)
-        Conn.Close()
+        Dim dt As DataTable
+        Try
+            dt = clsGet.GetFileContent(Conn)
+        Finally
+            Conn.Close()
+        End Try
         Return dt
     End Function
     Public Function GetFileList(ByVal CID As Long) As DataTable
