@@ -12,8 +12,11 @@ Public Class GetPath
         start.OperationUid = DbConn.UserID
         start.Password = DbConn.UserPsw
         sqlcon = DbConn.GetConn()
-        Clpath = start.GetAllPath(sqlcon)
-        sqlcon.Close()
+        Try
+            Clpath = start.GetAllPath(sqlcon)
+        Finally
+            sqlcon.Close()
+        End Try
         sqlcon = Nothing
         Return Clpath
     End Function
