@@ -37,8 +37,11 @@ Public Class GetSysPara
         Cls_GetSysPara.SysPara = SysPara
 
         Dim tmpConn As SqlConnection = DbConn.GetConn
-        GetSysPara = Cls_GetSysPara.GetSysPara(tmpConn)
-        tmpConn.Close()
+        Try
+            GetSysPara = Cls_GetSysPara.GetSysPara(tmpConn)
+        Finally
+            tmpConn.Close()
+        End Try
 
     End Function
 
@@ -56,9 +59,13 @@ Public Class SvDb
         Cls_GetServers.Password = DbConn.UserPsw
         Cls_GetServers.LocalServerName = ""
         Cls_GetServers.Name = ""
-        Dim tmpDt As DataTable = Cls_GetServers.GetServers(tmpConn)
-        '---------------------
-        tmpConn.Close()
+        Dim tmpDt As DataTable = Nothing
+        Try
+            tmpDt = Cls_GetServers.GetServers(tmpConn)
+        Finally
+            '---------------------
+            tmpConn.Close()
+        End Try
         GetSvList = tmpDt
     End Function
     Public Function GetSv(ByVal SvName As String) As DataTable
@@ -69,9 +76,13 @@ Public Class SvDb
         Cls_GetServers.Password = DbConn.UserPsw
         Cls_GetServers.LocalServerName = ""
         Cls_GetServers.Name = SvName
-        Dim tmpDt As DataTable = Cls_GetServers.GetServers(tmpConn)
-        '---------------------
-        tmpConn.Close()
+        Dim tmpDt As DataTable = Nothing
+        Try
+            tmpDt = Cls_GetServers.GetServers(tmpConn)
+        Finally
+            '---------------------
+            tmpConn.Close()
+        End Try
         GetSv = tmpDt
     End Function
     ''' <summary>
@@ -87,6 +98,7 @@ Public Class SvDb
         Cls_GetDbName.Password = DbConn.UserPsw
         Cls_GetDbName.ServerName = SvName
         Cls_GetDbName.DatabaseName = ""
+        Try
         tmpDt = Cls_GetDbName.GetDbName(tmpConn)
         ' And evaluates both sides, so SvName must not be Nothing even when rows are found. The
         ' match ignores case, e.g. "SRV01" matches "srv01".
@@ -105,8 +117,10 @@ Public Class SvDb
             ' filters as the first read.
             tmpDt = Cls_GetDbName.GetDbName(tmpConn)
         End If
-        '---------------------
-        tmpConn.Close()
+        Finally
+            '---------------------
+            tmpConn.Close()
+        End Try
         GetDbList = tmpDt
     End Function
     ''' <summary>
@@ -121,9 +135,12 @@ Public Class SvDb
         Cls_GetDbName.Password = DbConn.UserPsw
         Cls_GetDbName.ServerName = SvName
         Cls_GetDbName.DatabaseName = DbName
-        tmpDt = Cls_GetDbName.GetDbName(tmpConn)
-        '---------------------
-        tmpConn.Close()
+        Try
+            tmpDt = Cls_GetDbName.GetDbName(tmpConn)
+        Finally
+            '---------------------
+            tmpConn.Close()
+        End Try
         GetDb = tmpDt
     End Function
 End Class
