@@ -74,8 +74,11 @@ Namespace ASClass
             Dim Mytb As DataTable = Nothing
             Dim MyConn As New SqlClient.SqlConnection
             MyConn = DbConn.GetConn(_svName, _dbName)
-            Mytb = al.AllFind(MyConn)
-            MyConn.Close()
+            Try
+                Mytb = al.AllFind(MyConn)
+            Finally
+                MyConn.Close()
+            End Try
             MyConn = Nothing
             Return Mytb
         End Function
@@ -89,14 +92,17 @@ Namespace ASClass
             _Get_FinMj.OperationUid = DbConn.UserID
             _Get_FinMj.Password = DbConn.UserPsw
             MyConn = DbConn.GetConn(_svName, _dbName)
-            MjId = _Get_FinMj.GetFindMj(MyConn)
-            If MjId <> 255 Then
-                _Get_MjName.MjID = MjId
-                Error_Str = _Get_MjName.GetMjName(MyConn)
-            Else
-                Error_Str = "你没有超级检索权"
-            End If
-            MyConn.Close()
+            Try
+                MjId = _Get_FinMj.GetFindMj(MyConn)
+                If MjId <> 255 Then
+                    _Get_MjName.MjID = MjId
+                    Error_Str = _Get_MjName.GetMjName(MyConn)
+                Else
+                    Error_Str = "你没有超级检索权"
+                End If
+            Finally
+                MyConn.Close()
+            End Try
             MyConn = Nothing
             Return Error_Str
         End Function
