@@ -58,7 +58,7 @@ Namespace ASClass
                     If i = CurrentPageIndex Then '当页码为i时
                         _strUri2 &= "<b>" & CurrentPageIndex + 1 & "</b> "
                     Else
-                        _strUri2 &= "<a href='" & _strSubValue & "?" & PageNoName & "=" & i & "&CID=" & _strChildValue & "'>[" & (i + 1).ToString & "]</a> "
+                        _strUri2 &= "<a href='" & _strSubValue & "?" & PageNoName & "=" & i & _strChildValue & "'>[" & (i + 1).ToString & "]</a> "
                     End If
                 Next
             End If
