@@ -12,6 +12,9 @@ Public Class Skin
     End Sub
     Public Function GetSkinPath(ByVal Var As String) As String
         Dim Xml As XmlDocument = GetXmlDocument("Web\Skin.xml")
+        If Xml Is Nothing Then
+            Return String.Empty
+        End If
         ' ChildNodes(1) skips the first document node, so the root element must come second, after
         ' an XML declaration.
         For Each item As XmlElement In Xml.ChildNodes(1)
@@ -26,6 +29,9 @@ Public Class Skin
     End Function
     Public Function GetSkinValue(ByVal var As String, ByVal key As String) As String
         Dim Xml As XmlDocument = GetXmlDocument("Web\Skin.xml")
+        If Xml Is Nothing Then
+            Return String.Empty
+        End If
         For Each item As XmlElement In Xml.ChildNodes(1)
             If item.Attributes("var").InnerXml = var Then
                 Return item.Attributes(key).InnerXml
@@ -152,7 +158,7 @@ Class Handler
         ' For example, "/app/web/Home.aspx" gives "Home". The text between the last "/" and the
         ' last "." is used.
         Dim pagename As String = url.Substring(url.LastIndexOf("/") + 1, url.LastIndexOf(".") - url.LastIndexOf("/") - 1)
-        url = req.Url.ToString
+        url = req.Url.AbsoluteUri
         ' The query string is everything after the last "?", or empty when there is none. An empty
         ' query still forms "Default.aspx?&pageName=Home".
         Dim para As String = IIf(url.LastIndexOf("?") = -1, "", url.Substring(url.LastIndexOf("?") + 1))
@@ -175,7 +181,7 @@ Class Handler_getImgData
     Public Sub ProcessRequest(ByVal Context As HttpContext) Implements System.Web.IHttpHandler.ProcessRequest
         Dim req As HttpRequest = Context.Request
         Dim url As String = req.Url.AbsolutePath
-        url = req.Url.ToString
+        url = req.Url.AbsoluteUri
         Dim para As String = IIf(url.LastIndexOf("?") = -1, "", url.Substring(url.LastIndexOf("?") + 1))
         Context.Server.Execute(req.ApplicationPath & "/Web/getImgData.aspx?" & para)
     End Sub
