@@ -138,6 +138,8 @@ Public Class loginCls
             Dim rolusr As String = ""
             Dim rolpsw As String = ""
             Dim t As String
+            Dim eusr As String
+            Dim epsw As String
             Dim YunSvName As String
             Dim YunPath As String
             Dim da_s As DataTable
@@ -162,16 +164,16 @@ Public Class loginCls
             db = EncryptDES(db, "<DESKEY>")
             rolusr = EncryptDES(rolusr, "<DESKEY>")
             rolpsw = EncryptDES(rolpsw, "<DESKEY>")
-            usr = EncryptDES(UserName, "<DESKEY>")
-            psw = EncryptDES(UserPsw, "<DESKEY>")
+            eusr = EncryptDES(UserName, "<DESKEY>")
+            epsw = EncryptDES(UserPsw, "<DESKEY>")
             YunSvName = System.Web.HttpUtility.UrlEncode(YunSvName)
             db = System.Web.HttpUtility.UrlEncode(db)
             rolusr = System.Web.HttpUtility.UrlEncode(rolusr)
             rolpsw = System.Web.HttpUtility.UrlEncode(rolpsw)
-            usr = System.Web.HttpUtility.UrlEncode(usr)
-            psw = System.Web.HttpUtility.UrlEncode(psw)
+            eusr = System.Web.HttpUtility.UrlEncode(eusr)
+            epsw = System.Web.HttpUtility.UrlEncode(epsw)
 
-            t = "svn=" & YunSvName & "&db=" & db & "&rolusr=" & rolusr & "&rolpsw=" & rolpsw & "&x1=" & usr & "&x2=" & psw & "&act=False&rpc=" & RePsw & "&lgt=" & "MM"
+            t = "svn=" & YunSvName & "&db=" & db & "&rolusr=" & rolusr & "&rolpsw=" & rolpsw & "&x1=" & eusr & "&x2=" & epsw & "&act=False&rpc=" & RePsw & "&lgt=" & "MM"
             System.Web.HttpContext.Current.Response.Redirect(YunPath & "/login1.aspx?" & t)
 
         Catch
@@ -223,7 +225,9 @@ Public Class loginCls
     ''验证码
     Public Sub ValidateCode()
         Dim CN As String = UCase(ChkCode)
-        If StrComp(CN, CStr(System.Web.HttpContext.Current.Session("numcode"))) <> 0 Then
+        Dim SC As String = CStr(System.Web.HttpContext.Current.Session("numcode"))
+        System.Web.HttpContext.Current.Session.Remove("numcode")
+        If String.IsNullOrEmpty(CN) OrElse String.IsNullOrEmpty(SC) OrElse StrComp(CN, SC) <> 0 Then
             System.Web.HttpContext.Current.Response.Redirect("err.ashx?err=9")
         End If
     End Sub
