@@ -71,8 +71,12 @@ Public Class DrFile
         ObjSL.OperationUid = ServerConn.UserUID
         ObjSL.Password = ServerConn.UserPsw
         ObjSL.Sequence = 0
-        Dim dt As DataTable = ObjSL.FilesDirInfo(SqlConn)
-        SqlConn.Close()
+        Dim dt As DataTable
+        Try
+            dt = ObjSL.FilesDirInfo(SqlConn)
+        Finally
+            SqlConn.Close()
+        End Try
         FilesDirInfo_GetCID = dt
     End Function
 
@@ -88,8 +92,12 @@ Public Class DrFile
         ObjSL.OperationUid = ServerConn.UserUID
         ObjSL.Password = ServerConn.UserPsw
         ObjSL.Sequence = Seq
-        Dim dt As DataTable = ObjSL.FilesDirInfo(SqlConn)
-        SqlConn.Close()
+        Dim dt As DataTable
+        Try
+            dt = ObjSL.FilesDirInfo(SqlConn)
+        Finally
+            SqlConn.Close()
+        End Try
         FilesDirInfo_GetCIDSeq = dt
     End Function
 
@@ -105,8 +113,11 @@ Public Class DrFile
         ObjSL.OperationUid = ServerConn.UserUID
         ObjSL.Password = ServerConn.UserPsw
         ObjSL.Sequence = 0
-        ObjSL.FilesDirInfo(SqlConn)
-        SqlConn.Close()
+        Try
+            ObjSL.FilesDirInfo(SqlConn)
+        Finally
+            SqlConn.Close()
+        End Try
         FilesDirInfo_GetDID = ObjSL.FileDir
     End Function
 
@@ -118,13 +129,16 @@ Public Class DrFile
         ObjSL.CID = Cid
         ObjSL.DID = 0
         ObjSL.Suffix = Suffix
-        ObjSL.FileDir = "/" & Now().Year.ToString & "/" & Now().Month.ToString & "/" & Now().Day.ToString & "/" & Now.ToString("yyyymmddhhmmss") & "_" & Cid.ToString & "_" & Seq.ToString
+        ObjSL.FileDir = "/" & Now().Year.ToString & "/" & Now().Month.ToString & "/" & Now().Day.ToString & "/" & Now.ToString("yyyyMMddHHmmss") & "_" & Cid.ToString & "_" & Seq.ToString
         ObjSL.Operation = "Add"
         ObjSL.OperationUid = ServerConn.UserUID
         ObjSL.Password = ServerConn.UserPsw
         ObjSL.Sequence = Seq
-        ObjSL.FilesDirInfo(SqlConn)
-        SqlConn.Close()
+        Try
+            ObjSL.FilesDirInfo(SqlConn)
+        Finally
+            SqlConn.Close()
+        End Try
     End Sub
 
     Sub FilesDirInfo_Update(ByVal Did As Integer, ByVal FileDir As String)
@@ -139,8 +153,11 @@ Public Class DrFile
         ObjSL.OperationUid = ServerConn.UserUID
         ObjSL.Password = ServerConn.UserPsw
         ObjSL.Sequence = 0
-        ObjSL.FilesDirInfo(SqlConn)
-        SqlConn.Close()
+        Try
+            ObjSL.FilesDirInfo(SqlConn)
+        Finally
+            SqlConn.Close()
+        End Try
     End Sub
 
     Sub FilesDirInfo_DeleteDID(ByVal Did As Integer)
@@ -155,8 +172,11 @@ Public Class DrFile
         ObjSL.OperationUid = ServerConn.UserUID
         ObjSL.Password = ServerConn.UserPsw
         ObjSL.Sequence = 0
-        ObjSL.FilesDirInfo(SqlConn)
-        SqlConn.Close()
+        Try
+            ObjSL.FilesDirInfo(SqlConn)
+        Finally
+            SqlConn.Close()
+        End Try
     End Sub
 
     Sub FilesDirInfo_DeleteCID(ByVal Cid As Integer)
@@ -171,8 +191,11 @@ Public Class DrFile
         ObjSL.OperationUid = ServerConn.UserUID
         ObjSL.Password = ServerConn.UserPsw
         ObjSL.Sequence = 0
-        ObjSL.FilesDirInfo(SqlConn)
-        SqlConn.Close()
+        Try
+            ObjSL.FilesDirInfo(SqlConn)
+        Finally
+            SqlConn.Close()
+        End Try
     End Sub
 
     Sub FilesDirInfo_DeleteCIDSeq(ByVal Cid As Integer, ByVal Seq As Integer)
@@ -187,8 +210,11 @@ Public Class DrFile
         ObjSL.OperationUid = ServerConn.UserUID
         ObjSL.Password = ServerConn.UserPsw
         ObjSL.Sequence = Seq
-        ObjSL.FilesDirInfo(SqlConn)
-        SqlConn.Close()
+        Try
+            ObjSL.FilesDirInfo(SqlConn)
+        Finally
+            SqlConn.Close()
+        End Try
     End Sub
 
 End Class
