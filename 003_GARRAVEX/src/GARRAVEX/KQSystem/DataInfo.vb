@@ -33,8 +33,12 @@ Public Class DataInfo : Inherits GARRAVEX.UserConn.UserConn
 
         DbDataInfo.Operation = "Add"
         Dim Ds As SqlConnection = GetSqlDBconn()
-        Dim Re As DataTable = DbDataInfo.SL_KQDataInfo(Ds)
-        Ds.Close()
+        Dim Re As DataTable = Nothing
+        Try
+            Re = DbDataInfo.SL_KQDataInfo(Ds)
+        Finally
+            Ds.Close()
+        End Try
         Return Re
     End Function
     Public Function DataInfoCheckin(ByVal InorOut As Integer, ByVal Mac As String) As String
@@ -88,8 +92,11 @@ Public Class DataInfo : Inherits GARRAVEX.UserConn.UserConn
         DbDataInfo.ID = Id
         DbDataInfo.Operation = "Delete"
         Dim Ds As SqlConnection = GetSqlDBconn()
-        DbDataInfo.SL_KQDataInfo(Ds)
-        Ds.Close()
+        Try
+            DbDataInfo.SL_KQDataInfo(Ds)
+        Finally
+            Ds.Close()
+        End Try
     End Sub
 
     ''' <summary>
@@ -99,8 +106,12 @@ Public Class DataInfo : Inherits GARRAVEX.UserConn.UserConn
         DbDataInfo.ID = Id
         DbDataInfo.Operation = "GetID"
         Dim Ds As SqlConnection = GetSqlDBconn()
-        Dim Re As DataTable = DbDataInfo.SL_KQDataInfo(Ds)
-        Ds.Close()
+        Dim Re As DataTable = Nothing
+        Try
+            Re = DbDataInfo.SL_KQDataInfo(Ds)
+        Finally
+            Ds.Close()
+        End Try
         Return Re
     End Function
     ''' <summary>
@@ -129,8 +140,12 @@ Public Class DataInfo : Inherits GARRAVEX.UserConn.UserConn
             End If
         End If
         Ds = GetSqlDBconn()
-        Dim Re As DataTable = DbDataInfo.SL_KQDataInfo(Ds)
-        Ds.Close()
+        Dim Re As DataTable = Nothing
+        Try
+            Re = DbDataInfo.SL_KQDataInfo(Ds)
+        Finally
+            Ds.Close()
+        End Try
         Return Re
     End Function
     ''' <summary>
@@ -140,8 +155,12 @@ Public Class DataInfo : Inherits GARRAVEX.UserConn.UserConn
         DbDataInfo.UID = Uid
         DbDataInfo.Operation = "GetType"
         Dim Ds As SqlConnection = GetSqlDBconn()
-        Dim Re As DataTable = DbDataInfo.SL_KQDataInfo(Ds)
-        Ds.Close()
+        Dim Re As DataTable = Nothing
+        Try
+            Re = DbDataInfo.SL_KQDataInfo(Ds)
+        Finally
+            Ds.Close()
+        End Try
         Return Re
     End Function
     ''' <summary>
@@ -156,8 +175,12 @@ Public Class DataInfo : Inherits GARRAVEX.UserConn.UserConn
 
         DbDataInfo.Operation = "GetType"
         Dim Ds As SqlConnection = GetSqlDBconn()
-        Dim Re As DataTable = DbDataInfo.SL_KQDataInfo(Ds)
-        Ds.Close()
+        Dim Re As DataTable = Nothing
+        Try
+            Re = DbDataInfo.SL_KQDataInfo(Ds)
+        Finally
+            Ds.Close()
+        End Try
         Return Re
     End Function
 
@@ -170,8 +193,12 @@ Public Class DataInfo : Inherits GARRAVEX.UserConn.UserConn
 
         DbDataInfo.Operation = "GetType7"
         Dim Ds As SqlConnection = GetSqlDBconn()
-        Dim Re As DataTable = DbDataInfo.SL_KQDataInfo(Ds)
-        Ds.Close()
+        Dim Re As DataTable = Nothing
+        Try
+            Re = DbDataInfo.SL_KQDataInfo(Ds)
+        Finally
+            Ds.Close()
+        End Try
         Return Re
     End Function
     ''' <summary>
@@ -183,8 +210,12 @@ Public Class DataInfo : Inherits GARRAVEX.UserConn.UserConn
 
         DbDataInfo.Operation = "GetType7"
         Dim Ds As SqlConnection = GetSqlDBconn()
-        Dim Re As DataTable = DbDataInfo.SL_KQDataInfo(Ds)
-        Ds.Close()
+        Dim Re As DataTable = Nothing
+        Try
+            Re = DbDataInfo.SL_KQDataInfo(Ds)
+        Finally
+            Ds.Close()
+        End Try
         Return Re
     End Function
 
