@@ -38,6 +38,7 @@ Public Class LeaveInfo
     End Sub
     Public Sub WiteDb()
         Dim con As SqlConnection = Me.GetSqlDBconn
+        Try
         '计算出天数
         Dim IntervalDay As Integer = (EndTime.Date - StartTime.Date).Days
         '去除时间
@@ -60,7 +61,9 @@ Public Class LeaveInfo
 
         Next
 
+        Finally
         con.Close()
+        End Try
 
     End Sub
     Public Function WiteDb_One() As DataTable
@@ -157,14 +160,14 @@ Public Class LeaveInfo
 
     End Function
     Public Sub LeaveInfoDeleteForDate(ByVal Uid As Integer, ByVal MyData As String)
-        Dim dt As DataTable = Me.LeaveInfoGetForUid(Me.DbLeaveInfo.UID, MyData)
+        Dim dt As DataTable = Me.LeaveInfoGetForUid(Uid, MyData)
         For Each row As DataRow In dt.Rows
             Me.LeaveInfoDeleteForId(row.Item("Id"))
         Next
 
     End Sub
     Public Sub LeaveInfoDeleteForDate(ByVal Uid As Integer, ByVal MyData As String, ByVal WName As String)
-        Dim dt As DataTable = Me.LeaveInfoGetForUid(Me.DbLeaveInfo.UID, MyData)
+        Dim dt As DataTable = Me.LeaveInfoGetForUid(Uid, MyData)
         For Each row As DataRow In dt.Rows
             If WName = row.Item("WName") Then
                 Me.LeaveInfoDeleteForId(row.Item("Id"))
