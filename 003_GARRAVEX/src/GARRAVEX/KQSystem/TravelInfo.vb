@@ -193,7 +193,7 @@ Public Class TravelInfo : Inherits GARRAVEX.UserConn.UserConn
     Public Sub TravelInfoDeleteForDate(ByVal Uid As Integer, ByVal MyData As String)
         Dim MyBase_Table As DataTable
         Dim MyBase_Row As DataRow
-        MyBase_Table = TravelInfoGetForUid(DbTravelInfo.UID, MyData)
+        MyBase_Table = TravelInfoGetForUid(Uid, MyData)
         For Each MyBase_Row In MyBase_Table.Rows
             TravelInfoDeleteForId(MyBase_Row("Id"))
         Next
@@ -201,7 +201,7 @@ Public Class TravelInfo : Inherits GARRAVEX.UserConn.UserConn
     Public Sub TravelInfoDeleteForDate(ByVal Uid As Integer, ByVal MyData As String, ByVal WName As String)
         Dim MyBase_Table As DataTable
         Dim MyBase_Row As DataRow
-        MyBase_Table = TravelInfoGetForUid(DbTravelInfo.UID, MyData)
+        MyBase_Table = TravelInfoGetForUid(Uid, MyData)
         For Each MyBase_Row In MyBase_Table.Rows
             ' Only rows whose WName equals the given name are deleted.
             If WName = MyBase_Row("WName") Then TravelInfoDeleteForId(MyBase_Row("Id"))
@@ -213,7 +213,7 @@ Public Class TravelInfo : Inherits GARRAVEX.UserConn.UserConn
         EndTime = MyEndTime
         ' The times pass through string parameters and are parsed back with CDate. Overlapping
         ' records are removed before the add, so the new record is not deleted with them.
-        Dim MyBase_Table As DataTable = TravelInfoGetForUid(DbTravelInfo.UID, MyStartTime, MyEndTime)
+        Dim MyBase_Table As DataTable = TravelInfoGetForUid(DbTravelInfo.UID, MyStartTime, MyEndTime.AddDays(-1).AddSeconds(1))
         For Each MyBase_Row As DataRow In MyBase_Table.Rows
             TravelInfoDeleteForId(MyBase_Row("Id"))
         Next
