@@ -29,8 +29,11 @@ Public Class UpdateInfo
         UpInfo.WorkDate = CDate(CheckTime.ToShortDateString)
         UpInfo.Operation = "Add"
         Dim SqlConn As SqlConnection = GetSqlDBconn()
-        UpInfo.SL_KQUpdateInfo(SqlConn)
-        SqlConn.Close()
+        Try
+            UpInfo.SL_KQUpdateInfo(SqlConn)
+        Finally
+            SqlConn.Close()
+        End Try
     End Sub
 
     Sub UpDateInfoEditHour(ByVal Id As Integer, ByVal Hour As Single)
