@@ -69,8 +69,11 @@ Namespace GARRAVEX.KQSystem
                 Me.DbWorkTypeInfo.Operation = "Update"
             End If
             Dim MyConn As SqlConnection = Me.GetSqlDBconn
-            Me.DbWorkTypeInfo.SL_KQWorkTypeInfo(MyConn)
-            MyConn.Close()
+            Try
+                Me.DbWorkTypeInfo.SL_KQWorkTypeInfo(MyConn)
+            Finally
+                MyConn.Close()
+            End Try
         End Sub
         Public Function WorkTypeInfoGetforUid(ByVal Uid As Integer) As DataTable
             Me.DbWorkTypeInfo.Operation = "Get"
