@@ -107,7 +107,7 @@ Public Class NewMail
         Dim s2 As String = String.Empty
         'Mail To
         For Each dr As DataRow In dt.Rows
-            If Not s2.Contains(dr("UserCName")) And dr("RightBZ").ToString.Contains("业务管理") And dr("UserName").ToString.ToLower <> "anyone" Then
+            If Not (";" & s2).Contains(";" & dr("UserCName").ToString & ";") And dr("RightBZ").ToString.Contains("业务管理") And dr("UserName").ToString.ToLower <> "anyone" Then
                 d1.Add("type", "BorrowConsent")
                 d1.Add("Readed", False)
                 AddMailTo(CID, ReBatch, 2, "null", 1, 11, "批准", dr("UserCName"), 24, 0, "", 0, "", "", d1.WiteTo, "批示同意")
