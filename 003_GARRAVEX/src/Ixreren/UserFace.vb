@@ -18,13 +18,15 @@ Public Class UserFace
     ''' <param name="thumbpath">保存的绝对路径,文件夹必须存在</param>
     Public Sub GetThumbImg(ByVal sourceImage As System.Drawing.Image, ByVal NewWidth As Integer, _
                            ByVal NewHeight As Integer, ByVal thumbpath As String)
+        Dim bmg As System.Drawing.Image = Nothing
+        Dim g As Graphics = Nothing
         Try
 
 
             Dim sw As Integer = sourceImage.Width  '取资源图片宽
             Dim sh As Integer = sourceImage.Height  '取资源图片高
-            Dim bmg As System.Drawing.Image = New System.Drawing.Bitmap(NewWidth, NewHeight)
-            Dim g As Graphics = Graphics.FromImage(bmg)      'Graphics类提供将对象绘制到显示设备的方法
+            bmg = New System.Drawing.Bitmap(NewWidth, NewHeight)
+            g = Graphics.FromImage(bmg)      'Graphics类提供将对象绘制到显示设备的方法
             g.InterpolationMode = Drawing2D.InterpolationMode.HighQualityBicubic
             g.Clear(Color.White)         '清除整个绘图面并以指定背景色填充
 
@@ -37,7 +39,9 @@ Public Class UserFace
             bmg.Save(thumbpath, Imaging.ImageFormat.Jpeg)
 
             bmg.Dispose()
-        Catch
+        Finally
+            If g IsNot Nothing Then g.Dispose()
+            If bmg IsNot Nothing Then bmg.Dispose()
         End Try
 
 
