@@ -99,7 +99,7 @@ Public Class OnlineService
 
         '在线服务不在线处理方式
         If Not AnyOne_OnLine Then
-            HTML_control.InnerHtml = _ItemTemplate_Offline
+            HTML_control.InnerHtml &= _ItemTemplate_Offline
         End If
 
 
@@ -174,6 +174,7 @@ Public Class OnlineService
 
             Psw = System.Web.Security.FormsAuthentication.HashPasswordForStoringInConfigFile("", "MD5")
         End If
+        SqlConn.Close()
 
         OBJ.UserUID = UId
         OBJ.UserName = UserName
