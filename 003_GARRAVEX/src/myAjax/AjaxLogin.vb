@@ -128,6 +128,7 @@ Public Class AjaxLogin
             Clas.Password = ""
             Clas.RPW = HashPasswordForStoringInConfigFile("ANYONE_SECRET_PLACEHOLDER", "MD5")
             Dim retu As Integer = Clas.IsUserName(myConn)
+            myConn.Close()
             Dim uPw As String = Clas.UPW
             If conns.Check_UID("anyone", uPw) > 0 Then
                 conns.UserName = "anyone"
