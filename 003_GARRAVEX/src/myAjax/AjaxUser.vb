@@ -48,6 +48,7 @@ Public Class AjaxUser
 
         AllResultTb = GetUserList()
         Key = Replace(Key, "'", "''")
+        Key = EscapeLikeWildcards(Key)
         SearRS = "CName like '*" & Key & "*' or Name like '*" & Key & "*' or Address like '*" & Key & "*' or SZBM like '*" & Key & "*' or DRZW like '*" & Key & "*'"
         MyDv = New DataView(AllResultTb, SearRS, "", DataViewRowState.CurrentRows)
 
@@ -59,6 +60,19 @@ Public Class AjaxUser
         Next
         SearchUserList = StTr
 
+    End Function
+
+    Private Function EscapeLikeWildcards(ByVal Value As String) As String
+        If String.IsNullOrEmpty(Value) Then Return Value
+        Dim sb As New StringBuilder(Value.Length)
+        For Each c As Char In Value
+            If c = "["c OrElse c = "]"c OrElse c = "*"c OrElse c = "%"c Then
+                sb.Append("[").Append(c).Append("]")
+            Else
+                sb.Append(c)
+            End If
+        Next
+        Return sb.ToString()
     End Function
 
 
@@ -97,7 +111,7 @@ Public Class AjaxUser
         oDT = ObjSL.GetFileContent(ObjSqlconn)
         ObjSqlconn.Close()
         Dim StrSz As String = String.Empty
-        If Not IsDBNull(oDT.Rows(0).Item("Content")) Then
+        If oDT.Rows.Count > 0 AndAlso Not IsDBNull(oDT.Rows(0).Item("Content")) Then
             Dim Bs() As Byte
             Dim gb As Text.Encoding
             Bs = oDT.Rows(0).Item("Content")
@@ -110,13 +124,13 @@ Public Class AjaxUser
 
     Function checkStr(ByVal html As String) As String
         Dim regex1 As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex("<script[\s\S]+</script *>", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
-        Dim regex2 As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex(" href *= *[\s\S]*script *:", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
-        Dim regex3 As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex(" no[\s\S]*=", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+        Dim regex2 As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex("\b(href|src|action|formaction)\s*=\s*[""']?\s*\w*script\s*:", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+        Dim regex3 As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex("(?<=[\s/""'])on\w+\s*=", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
         Dim regex4 As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex("<iframe[\s\S]+</iframe *>", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
         Dim regex5 As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex("<frameset[\s\S]+</frameset *>", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
         html = regex1.Replace(html, "")
         html = regex2.Replace(html, "")
-        html = regex3.Replace(html, " _disibledevent=")
+        html = regex3.Replace(html, "_disibledevent=")
         html = regex4.Replace(html, "")
         html = regex5.Replace(html, "")
         checkStr = html
