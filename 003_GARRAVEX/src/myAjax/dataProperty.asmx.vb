@@ -69,6 +69,7 @@ Public Class AjaxProperty
 
 
         Dim UID As Integer = objIsUser.IsUserName(conn)
+        conn.Close()
         Dim strPWD As String = objIsUser.UPW
         Return UID
     End Function
