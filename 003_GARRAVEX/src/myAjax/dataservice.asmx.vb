@@ -78,7 +78,7 @@ Public Class AjaxPreview
         Dim dt As DataTable = oGetFileContent.GetFileContent(conn)
         conn.Close()
         Dim strFileContent As String = String.Empty
-        If Not IsDBNull(dt.Rows(0)("Content")) Then
+        If dt.Rows.Count > 0 AndAlso Not IsDBNull(dt.Rows(0)("Content")) Then
             Dim Bytcontent() As Byte = dt.Rows(0)("Content")
             Dim ByteEncoding As System.Text.Encoding = System.Text.Encoding.GetEncoding("gb2312")
             strFileContent = ByteEncoding.GetString(Bytcontent)
@@ -101,6 +101,7 @@ Public Class AjaxPreview
         clsGOC.OperationUid = ordb.UserUID
         clsGOC.Password = ordb.UserPsw
         Dim dtCat As DataTable = clsGOC.GetOrgCategory(conn)
+        conn.Close()
         Dim drs() As DataRow = dtCat.Select("GDBH='mireMexUser'")
         Dim OrgID As Long = drs(0)("Id")
         OrgID = OrgID
