@@ -261,6 +261,7 @@ Partial Class Property_Card_TZH
 
                 If SubItems IsNot Nothing Then
                     Dim fts() As String = SubItems.ToString.Split(",")
+                    If IsDBNull(Val) Then Val = ""
                     With dl
                         Dim i As Short
                         For i = 0 To fts.Length - 1 Step 1
@@ -534,7 +535,7 @@ Partial Class Property_Card_TZH
                         Case "Rela"
                             tV = IIf(uCa.Rela = "", " | # *", uCa.Rela)
                             '前缀 分隔符#后缀 [*信息]
-                            .Rela = tV.Split("#")(0) & "#" & Request.Form("txt" & sFcn(i)) & "*" & tV.Split("*")(1)
+                            .Rela = tV.Split("#")(0) & "#" & Request.Form("txt" & sFcn(i)) & "*" & (tV & "*").Split("*")(1)
                         Case "QMax"
                             If uGQ Is Nothing Then
                                 uGQ = New ZaltaTro.ClTo_U.Cls_UpdateGoodsMaxMin
