@@ -71,9 +71,14 @@ Partial Public Class Client_Management_CMSearch
 
         If Request.QueryString("Key") <> String.Empty Then
             Me.SeachKey.Value = Request("Key")
-            Me.SeachData.Attributes.Add("src", "CMMessage.aspx?Key=" & Request("Key"))
+            Me.SeachData.Attributes.Add("src", "CMMessage.aspx?Key=" & KeyArg(Request("Key")))
         End If
 
     End Sub
+
+    ' The key goes into the frame's query string: escape what would end or split its value.
+    Private Shared Function KeyArg(ByVal key As String) As String
+        Return key.Replace("%", "%25").Replace("&", "%26").Replace("#", "%23").Replace("+", "%2B")
+    End Function
 
 End Class
