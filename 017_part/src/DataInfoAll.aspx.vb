@@ -29,6 +29,7 @@ Partial Public Class QKSystem_DataInfoAll
                 Us.OperationUid = Uc.UserUID
                 Us.Password = Uc.UserPsw
                 dtus = Us.GetUsers(sqlcon)
+                sqlcon.Close()
 
                 Select1.Items.Clear()
 
