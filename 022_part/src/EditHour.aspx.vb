@@ -7,10 +7,11 @@ Partial Class QKSystem_EditHour
     Inherits System.Web.UI.Page
     Protected Sub Button1_ServerClick(ByVal sender As Object, ByVal e As EventArgs) Handles Button1.ServerClick
         Dim PlanHour As Single
-        PlanHour = Text1.Value
+        If Not Single.TryParse(Text1.Value, PlanHour) Then Exit Sub
         Dim OHour As Single
-        OHour = Text2.Value
-        Dim VHour As Single = Text3.Value
+        If Not Single.TryParse(Text2.Value, OHour) Then Exit Sub
+        Dim VHour As Single
+        If Not Single.TryParse(Text3.Value, VHour) Then Exit Sub
 
         Dim T_AtOt As Single = PlanHour + OHour - VHour
         Dim kq As New GARRAVEX.KQSystem.UpdateInfo
