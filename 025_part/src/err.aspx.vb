@@ -13,6 +13,10 @@ Class errm
         ' non-numeric one throws InvalidCastException, and one beyond ±32767 throws
         ' OverflowException.
         err = Request.QueryString("err")
+        ' The referrer of the first request is the page to go back to; a postback's referrer is this page.
+        If Not IsPostBack AndAlso Request.UrlReferrer IsNot Nothing Then
+            ViewState("back") = Request.UrlReferrer.AbsolutePath
+        End If
         ' Codes outside 1 to 10 match no case, so meg stays Nothing.
         Select Case err
             Case 1
@@ -55,17 +59,17 @@ Class errm
         Select Case err
             Case 1
                 ' AbsolutePath drops the referrer's query string.
-                Response.Redirect(Request.UrlReferrer.AbsolutePath)
+                Response.Redirect(BackUrl())
             Case 2
-                Response.Redirect(Request.UrlReferrer.AbsolutePath)
+                Response.Redirect(BackUrl())
             Case 3
                 Response.Redirect("login.aspx")
             Case 4
                 Response.Redirect("login.aspx")
             Case 5
-                Response.Redirect(Request.UrlReferrer.AbsolutePath)
+                Response.Redirect(BackUrl())
             Case 6
-                Response.Redirect(Request.UrlReferrer.AbsolutePath)
+                Response.Redirect(BackUrl())
             Case 7
                 Response.Redirect("login.aspx")
             Case 8
@@ -76,4 +80,10 @@ Class errm
                 Response.Redirect("login.aspx")
         End Select
     End Sub
+
+    Private Function BackUrl() As String
+        Dim back As Object = ViewState("back")
+        If back Is Nothing Then Return "login.aspx"
+        Return CStr(back)
+    End Function
 End Class
