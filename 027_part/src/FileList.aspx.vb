@@ -159,6 +159,7 @@ Partial Public Class File_Filelist
                 ds.Tables(0).Rows(i).Item("HeaderText") = str
             End If
         Next
+        dbconn.Close()
         Return ds
     End Function
 
@@ -319,7 +320,8 @@ Partial Public Class File_Filelist
     End Function
 
     Function SetAllowCustomPaging(ByVal PageCount As Integer, ByVal CurrentPageIndex As Integer) As String
-        Dim strUrl As String = Request.RawUrl.Substring(0, Request.RawUrl.IndexOf("?"))
+        Dim strUrl As String = Request.RawUrl
+        If strUrl.IndexOf("?") >= 0 Then strUrl = strUrl.Substring(0, strUrl.IndexOf("?"))
         Dim FB As New GARRAVEX_UserConn
         Dim u As String = "&SV=" & HttpUtility.UrlEncode(FB.SerSVName) & "&DB=" & HttpUtility.UrlEncode(FB.SerDBName) & "&Xml=xml" & "&Type=" & HttpUtility.UrlEncode(Request.QueryString("Type")) & "&Gdbh=" & HttpUtility.UrlEncode(Request.QueryString("Gdbh"))
         Dim cid As String = HttpUtility.UrlEncode(Request.QueryString("CID"))
