@@ -34,6 +34,7 @@ Partial Public Class Forum_Subject
     Public Sub GetForumData()
         Dim garravex As New GARRAVEX_UserConn
         Dim conn As SqlConnection = garravex.U_GetSqlDBconn
+        Try
         '取目录
         Dim ClsC As New Cls_GetCatalog
         ClsC.CID = CLng(Request.QueryString("CID"))
@@ -63,6 +64,9 @@ Partial Public Class Forum_Subject
         Dim CS As New PageCh.AllowCoustomPaging
         PageText.Text = CS.SetAllowCustomPaging(pds.PageCount, pds.CurrentPageIndex, "")
         Me.PageMeg.Text = "共" & pds.PageCount & "页/" & pds.DataSourceCount & "条评论"
+        Finally
+            conn.Close()
+        End Try
 
     End Sub
     Public Function GetMJ(ByVal Mjj As Integer) As String
@@ -150,8 +154,8 @@ Partial Public Class Forum_Subject
                     Dim s As String
                     encoding = System.Text.Encoding.GetEncoding("gb2312")
                     str = encoding.GetString(bytes)
-                    s = str.IndexOf("SCRIPT")
-                    If s > 0 Then
+                    s = str.IndexOf("SCRIPT", System.StringComparison.OrdinalIgnoreCase)
+                    If s >= 0 Then
                         str = "<font color='#990000'>附件&nbsp;[" & dt.Rows(0).Item("subject") & "]&nbsp;内容包含JavaScript!</font><br><br><a href='../file/ReadFile.aspx?CID=" & CID & "&Sequence=" & Sequence & "' target='_blank'>点击打开一个新窗口查看!</a>"
                     End If
                 End If
@@ -193,9 +197,9 @@ Partial Public Class Forum_Subject
             t += "							<tr>"
             t += "								<td height='18' align='center' bgcolor='#FFFFFF' style='border-bottom: 1px " & _
              "dashed #E4EBF9; '>" & i.ToString & "</td>"
-            t += "								<td bgcolor='#FFFFFF' style='border-bottom: 1px dashed #E4EBF9; '><img src='" & ImgPath & "' width='16' height='16'><a href=" & _
-                                    "Javascript:AJAXmainconternt(" & CID & ",'" & suffix & "'," & Sequence & ");>" & _
-                                    subject & "</a></td>"
+            t += "								<td bgcolor='#FFFFFF' style='border-bottom: 1px dashed #E4EBF9; '><img src=""" & Server.HtmlEncode(ImgPath) & """ width='16' height='16'><a href=""" & _
+                                    "Javascript:AJAXmainconternt(" & CID & ",'" & JsArg(suffix) & "'," & Sequence & ");"">" & _
+                                    Server.HtmlEncode(Convert.ToString(subject)) & "</a></td>"
             t += "							</tr>"
 
         Next
@@ -208,6 +212,9 @@ Partial Public Class Forum_Subject
 
         conn.Close()
         GetAtt = t
+    End Function
+    Private Function JsArg(ByVal v As Object) As String
+        Return Server.HtmlEncode(Convert.ToString(v).Replace("\", "\\").Replace("'", "\'").Replace(vbCr, "\r").Replace(vbLf, "\n"))
     End Function
     Public Function GetR() As Boolean
         Dim [MyClass] As New ZaltaTro.ClTo_G.Cls_GetRight
