@@ -103,11 +103,7 @@ Public Class PublicFile_login
                 txtPsw = ClsPub.DecryptDES(Password, "KEY_HERE")
                 fpsw = txtPsw
             Else
-                If txtPsw.Length < 32 Then
-                    fpsw = HashPasswordForStoringInConfigFile(txtPsw, "MD5")
-                Else
-                    fpsw = txtPsw
-                End If
+                fpsw = HashPasswordForStoringInConfigFile(txtPsw, "MD5")
             End If
         Else
             fpsw = HashPasswordForStoringInConfigFile(txtPsw, "MD5")
@@ -122,13 +118,14 @@ Public Class PublicFile_login
                 .Password = fpsw & ",###LOGIN"
                 UserIDTp = .IsUserName(conn)
                 TbUserTp = clPub.getRightMenu(conn, UserIDTp, .Password, "DB,1", 999, False)
-                If Not (TbUserTp Is Nothing) And TbUserTp.Rows.Count > 0 Then
+                If Not (TbUserTp Is Nothing) AndAlso TbUserTp.Rows.Count > 0 Then
                     ClsPub.nUserVer = CShort(TbUserTp.Rows(0).Item("Sequence"))
                 End If
             End With
 
         Catch ex As Exception
             JavaScriptText.Text = AddJavaScript("alert(""数据库设置错误"");")
+            If Not conn Is Nothing Then conn.Close()
             Exit Sub
         End Try
 
@@ -140,6 +137,7 @@ Public Class PublicFile_login
         End With
         If res = 0 Then
             JavaScriptText.Text = AddJavaScript("alert(""用户名或密码错误"");")
+            If Not conn Is Nothing Then conn.Close()
             Exit Sub
         End If
 
