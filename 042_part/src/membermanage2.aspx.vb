@@ -75,6 +75,10 @@ Public Class UserManager_MemberManage2
         End If
     End Sub
 
+    Private Shared Function HtmlText(ByVal s As String) As String
+        Return System.Web.HttpUtility.HtmlEncode(s).Replace("'", "&#39;")
+    End Function
+
     Public Function SearchUserList(ByVal Key As String, ByVal mUid As Integer, ByVal nDIV As String) As DataTable
         cnn = clpub.cnQuatatix
         Dim gLst As New ClTo_G.Cls_GetGroupMembers
@@ -129,9 +133,9 @@ Public Class UserManager_MemberManage2
             If CInt(Udb(i)("Uid")) > 10000 Then
                 Dim IsMem As Integer = CInt(Udb(i)("IsMember"))
                 Dim nId As Integer = CInt(Udb(i)("Uid"))
-                Dim nCname As String = CStr(Udb(i)("CName"))
-                Dim Szbm As String = clpub.TrimNullEmpty(Udb(i)("SZBM"), "")
-                Dim nYddh As String = clpub.TrimNullEmpty(Udb(i)("YDDH"), "")
+                Dim nCname As String = HtmlText(CStr(Udb(i)("CName")))
+                Dim Szbm As String = HtmlText(clpub.TrimNullEmpty(Udb(i)("SZBM"), ""))
+                Dim nYddh As String = HtmlText(clpub.TrimNullEmpty(Udb(i)("YDDH"), ""))
                 Dim strightnessAdd As String = IIf(IsMem = 0, "", "color:#0066CC;")
                 Dim jpg As String = IIf(IsMem = 0, "<img src='images/Author_OK.gif'/>&nbsp;", "<img src='images/Author_OK2.gif'/>&nbsp;")
 
@@ -143,7 +147,7 @@ Public Class UserManager_MemberManage2
                 Sb.Append("Uid='" & nId.ToString & "' ")
                 Sb.Append("CName='" & nCname & "' ")
                 Sb.Append("BM='" & Szbm & "' ")
-                Sb.Append("ZW='" & clpub.TrimNullEmpty(Udb(i)("DRZW"), "") & "' ")
+                Sb.Append("ZW='" & HtmlText(clpub.TrimNullEmpty(Udb(i)("DRZW"), "")) & "' ")
                 Sb.Append("Phone='" & nYddh & "' >")
 
                 Sb.Append("<td width=50%>")
@@ -159,7 +163,7 @@ Public Class UserManager_MemberManage2
                 Sb.Append("<td width=50%>")
                 Sb.Append("<div style='margin-bottom:2px; margin-top:2px;color:#808080;'>")
                 Sb.Append(Szbm)
-                Sb.Append("<br>" & clpub.TrimNullEmpty(Udb(i)("DRZW"), ""))
+                Sb.Append("<br>" & HtmlText(clpub.TrimNullEmpty(Udb(i)("DRZW"), "")))
                 Sb.Append("</div></td></tr>")
                 Sb.Append("<tr><td colspan='2' hight='1' align='center'><img src='images/indexin_33.jpg' ></img></td></tr>")
 
