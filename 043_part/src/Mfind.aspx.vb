@@ -67,9 +67,10 @@ Partial Public Class Search_Mfind
     Public Sub SelectBing()
         Dim CID As Int64
         If Request.QueryString("CID") = "" Then Exit Sub
-        CID = CType(Request.QueryString("CID"), Long)
+        If Not Long.TryParse(Request.QueryString("CID"), CID) Then Exit Sub
         Dim CaTalogBase As GARRAVEX.Catalog.CatalogBase = New GARRAVEX.Catalog.CatalogBase
         Dim Ca As DataTable = CaTalogBase.GetCatalog(CID)
+        If Ca.Rows.Count = 0 Then Exit Sub
         Dim Kind As Short = Ca.Rows(0)("Kind")
         Dim UserConn As GARRAVEX.UserConn.UserConn = New GARRAVEX.UserConn.UserConn
         Dim DBconn As SqlClient.SqlConnection = UserConn.GetSqlDBconn
@@ -89,7 +90,7 @@ Partial Public Class Search_Mfind
                         ByVal onlyArchiveChecked As Boolean, ByVal onlyNOArchiveChecked As Boolean, _
                         ByVal categoryChecked As Boolean, ByVal entryChecked As Boolean, ByVal Text2Value As String, ByVal Text3Value As String)
         Try
-            TEXTAREA1Value.Replace("[", "[[]")
+            TEXTAREA1Value = TEXTAREA1Value.Replace("[", "[[]")
             Dim GARRAVEX_File As GARRAVEXLibrary.GARRAVEX_File = New GARRAVEXLibrary.GARRAVEX_File
             Dim SS As String = String.Empty
             SS = SS & "###" & TEXTAREA1Value
