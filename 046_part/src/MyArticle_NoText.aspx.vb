@@ -132,10 +132,13 @@ Partial Class blog_MyArticle_NoText
         Dim ClassPub As New ClsPub
         Dim cn As SqlClient.SqlConnection = ClassPub.cnQuatatix
         Dim aMyArt As New Cls_GetRight
-        aMyArt.ID = CID
-        aMyArt.GetRight(cn)
-        ' The page closes the connection it got from ClsPub once the rights are read.
-        cn.Close()
+        Try
+            aMyArt.ID = CID
+            aMyArt.GetRight(cn)
+        Finally
+            ' The page closes the connection it got from ClsPub once the rights lookup ends.
+            cn.Close()
+        End Try
         ' Only bit value 16 of RightCode decides the result; other set bits are ignored, and any
         ' nonzero And result converts to True.
         Dim Rv As Boolean = 16 And aMyArt.RightCode
