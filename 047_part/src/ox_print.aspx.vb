@@ -69,8 +69,12 @@ Partial Public Class PropertyTest_oX_Print
         End If
         Dim Conn As SqlClient.SqlConnection
         Conn = DrpOpe.GetSqlDBconn()
-        Dim DTA As DataTable = My.AutoTotalF(Conn)
-        Conn.Close()
+        Dim DTA As DataTable = Nothing
+        Try
+            DTA = My.AutoTotalF(Conn)
+        Finally
+            Conn.Close()
+        End Try
         ' An empty result still binds, so the alert shows over an empty grid.
         If DTA.Rows.Count = 0 Then
             Response.Write("<script>alert(""没找到任何统计信息!"");</script>")
