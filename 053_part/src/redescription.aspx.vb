@@ -147,8 +147,10 @@ Public Class Def_ReDescription
             Text2.Value = pramSV
             Text3.Value = pramDB
 
+        Catch ex As System.Threading.ThreadAbortException
+            Throw
         Catch ex As Exception
-
+            Response.Write("<script>alert('读取失败,请于管理员联系');</script>")
         Finally
             ' The connection is closed on every path, including a failed load.
             If myconn Is Nothing Then
@@ -184,7 +186,7 @@ Public Class Def_ReDescription
 
             ' Each level sends a different code to the opener: -2 for the network, -1 for a
             ' server, 0 for a database.
-            Select Case ty
+            Select Case UCase(ty)
                 Case "NET"
                     ty = "#NET"
                     Net.InfoName = "gAllNet"
@@ -233,7 +235,7 @@ Public Class Def_ReDescription
                     strDb = Request.Item("Text3")
 
 
-                Case "ReTier"
+                Case "RETIER"
                     Dim tier As New ZaltaTro.ClTo_R.Cls_ReTier
 
                     tier.ReTier(myconn)
@@ -258,8 +260,11 @@ Public Class Def_ReDescription
             ' script.
             Response.End()
 
+        Catch ex As System.Threading.ThreadAbortException
+            Throw
         Catch ex As Exception
-
+            Response.Write("<script>alert('修改失败,请于管理员联系');</script>")
+            Response.Write("<script>window.close();</script>")
         Finally
             If myconn Is Nothing Then
             Else
