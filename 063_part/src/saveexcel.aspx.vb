@@ -16,11 +16,13 @@ Public Class TWInfoManagement_Recount_SaveExcel
         Response.ContentType = "application/vnd.ms-excel"
         Response.Write(sw)
         Response.Flush()
+        Response.End()
     End Sub
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         Ajax.Utility.RegisterTypeForAjax(GetType(TWInfoManagement_Recount_SaveExcel))
 
+        If IsPostBack Then Return
         Dim SysInfo As New GARRAVEX.System.GetQuatatix_Sys
         Dim CId As Int64 = SysInfo.GetSysPara("mireMexTWInfoRid")
         Dim Catalog As New GARRAVEX.Catalog.CatalogBase()
