@@ -18,10 +18,12 @@ Partial Class TWInfoManagement_Print_TaiBanRpt002
             Dim PUB As New ClsPub
 
             Dim cn As SqlClient.SqlConnection = PUB.cnQuatatix
+            Try
             PUB.Gca.CID = CID
 
             Dim da As DataTable
             da = PUB.Gca.GetCatalog(cn)
+            If da.Rows.Count > 0 Then
             With da.Rows(0)
                 Me.LabFileDate1.Text = FormatDateTime(.Item("FileDate"), DateFormat.ShortDate)
                 If da.Columns("台商或台胞") Is Nothing = False AndAlso .Item("台商或台胞").ToString = "" = False Then
@@ -72,8 +74,11 @@ Partial Class TWInfoManagement_Print_TaiBanRpt002
                 End If
 
             End With
+            End If
             da.Dispose()
+            Finally
             cn.Close()
+            End Try
 
         End If
 
