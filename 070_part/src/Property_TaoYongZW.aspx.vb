@@ -20,6 +20,7 @@ Public Class Property_TaoYongZW
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim cnMy As SqlClient.SqlConnection
         cnMy = clpub.cnQuatatix()
+        Try
         If Page.IsPostBack = True Then
             ' An empty TaoCID means no template was chosen, so the postback copies nothing and
             ' writes no script.
@@ -57,9 +58,11 @@ Public Class Property_TaoYongZW
             End If
         End If
 
+        Finally
         If Not cnMy Is Nothing Then
             cnMy.Close()
         End If
+        End Try
 
     End Sub
 End Class
