@@ -14,6 +14,7 @@ Public Class File_ToArcBox
         Dim FileMoveClass As New ZaltaTro.ClTo_M.Cls_MoveCatalog
         Dim sqlConn As SqlClient.SqlConnection = clpub.cnQuatatix
 
+        Try
         SysPara.SysPara = "gARCpreID"
 
         ARCpreID = SysPara.GetSysPara(sqlConn)
@@ -30,8 +31,9 @@ Public Class File_ToArcBox
                 .MoveCatalog(sqlConn)
             Next
         End With
-
-        sqlConn.Close()
+        Finally
+            sqlConn.Close()
+        End Try
         Response.Write("<script>window.dialogArguments.GetRightWindow().document.all('AddFlag').value = 1;</script>")
         Response.Write("<script>window.dialogArguments.GetRightWindow().document.forms[0].submit();</script>")
         Response.Write("<script>window.close();</script>")
