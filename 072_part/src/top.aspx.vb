@@ -263,6 +263,7 @@ Public Class MisFrame_Top
         Dim CMid As Object = GetPara.GetSysPara(CN)
         If CMid = "" Then
             ''无客户资料
+            CN.Close()
             Return 2
         End If
 
