@@ -12,7 +12,7 @@ Partial Class QKSystem_TravelInfo_Add
             Dim dt As DataTable = BindUserDt()
             Dim ed As Date = CDate(Me.EndDate.Value & " " & Me.EndTime.Value)
             Dim sd As Date = CDate(Me.StartDate.Value & " " & Me.StartTime.Value)
-            Dim doffset As Short = CShort(ed.DayOfYear - sd.DayOfYear)  '出差天数
+            Dim doffset As Short = CShort((ed.Date - sd.Date).Days)  '出差天数
             Dim sd1 As Date = CDate(sd.ToShortDateString)  '开始日期
             For num As Short = 0 To doffset
                 Dim s As Date  '时间段
@@ -192,7 +192,7 @@ Partial Class QKSystem_TravelInfo_Add
         Dim dt As DataTable = BindUserDt()
         Dim ed As Date = CDate(Me.EndDate.Value & " " & Me.EndTime.Value)
         Dim sd As Date = CDate(Me.StartDate.Value & " " & Me.StartTime.Value)
-        Dim doffset As Short = CShort(ed.DayOfYear - sd.DayOfYear)  '出差天数
+        Dim doffset As Short = CShort((ed.Date - sd.Date).Days)  '出差天数
         Dim sd1 As Date = CDate(sd.ToShortDateString)  '开始日期
         For num As Short = 0 To doffset
             Dim s As Date  '时间段
