@@ -35,6 +35,7 @@ Partial Public Class UserManager_usrList4
             Me.gUsr.Mode = 0
         End If
         Dim DB_cn As SqlConnection = pub.cnQuatatix
+        Try
         gUsrDt = gUsr.GetUsers(DB_cn)
         If Not (gUsrDt Is Nothing) Then
             '排序
@@ -75,7 +76,9 @@ Partial Public Class UserManager_usrList4
                 DataList1.DataBind()
             End If
         End If
-        DB_cn.Close()
+        Finally
+            DB_cn.Close()
+        End Try
     End Sub
 
     <Ajax.AjaxMethod(HttpSessionStateRequirement.Read)> _
@@ -94,6 +97,7 @@ Partial Public Class UserManager_usrList4
             Dim gdv As New DataView(gUsrDt)
             If gdv.Count > 0 Then
                 rt = gdv(0)(FieldName)
+                DB_cn.Close()
                 GoTo StepReturn
             End If
         End If
