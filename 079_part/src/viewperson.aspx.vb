@@ -1,4 +1,5 @@
 Imports System.Data.SqlClient
+Imports System.Web
 
 Class UserManager_ViewPerson
     Inherits System.Web.UI.Page
@@ -13,6 +14,10 @@ Class UserManager_ViewPerson
             cnn = cnpub.cnQuatatix
         End If
     End Sub
+    Private Function JsUrl(ByVal v As Object) As String
+        Return HttpUtility.UrlEncode(Convert.ToString(v)).Replace("'", "%27")
+    End Function
+
     Private Sub resh(ByVal uid As Integer)
         Call Getcnn(cnn)
         Dim clsob As New ZaltaTro.ClTo_G.Cls_GetUsers
@@ -79,12 +84,12 @@ Class UserManager_ViewPerson
                             If rs.Rows.Count > 0 Then
                                 Me.PhoImage.ImageUrl = "../File/ReadFile.aspx?CID=" & tempcid & "&Sequence=1"
                             End If
+                            rs.Dispose()
                         End If
-                        rs.Dispose()
                     End If
                 End If
 
-                butUpdate.Attributes.Add("onclick", "javascript:fGhzw('ChMeg.aspx?UID=" & uid & "&UName=" & darr("Name") & "',660,740)")
+                butUpdate.Attributes.Add("onclick", "javascript:fGhzw('ChMeg.aspx?UID=" & uid & "&UName=" & JsUrl(darr("Name")) & "',660,740)")
                 Me.butPhoto.Disabled = False
                 Me.butMima.Disabled = False
                 If (tempcid > 0) Then
@@ -92,7 +97,7 @@ Class UserManager_ViewPerson
                 Else
                     butPhoto.Attributes.Add("onclick", "javascript:alert('非组织用户不用引入照片！')")
                 End If
-                butMima.Attributes.Add("onclick", "javascript:fGhzw('PswSet.aspx?UID=" & uid & "&UName=" & darr("Name") & "',260,210)")
+                butMima.Attributes.Add("onclick", "javascript:fGhzw('PswSet.aspx?UID=" & uid & "&UName=" & JsUrl(darr("Name")) & "',260,210)")
             Else
                 LabType.Text = "组"
 
@@ -127,7 +132,7 @@ Class UserManager_ViewPerson
                 rs.Dispose()
                 Me.cmdYl.SelectedIndex = 0
                 Me.cmdYl.Enabled = False
-                Me.butUpdate.Attributes.Add("onclick", "javascript:fGhzw('usergroup.aspx?UID=" & uid & "&Usrn=" & LabUserCName.Text & "&action=2',470,340)")
+                Me.butUpdate.Attributes.Add("onclick", "javascript:fGhzw('usergroup.aspx?UID=" & uid & "&Usrn=" & JsUrl(LabUserCName.Text) & "&action=2',470,340)")
                 Me.butPhoto.Disabled = True
                 Me.butMima.Disabled = True
             End If
@@ -137,6 +142,7 @@ Class UserManager_ViewPerson
     End Sub
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        Try
         If Not Page.IsPostBack Then
             Call Getcnn(cnn)
 
@@ -217,7 +223,9 @@ Class UserManager_ViewPerson
                     End If
                 End If
         End Select
-        If Not (cnn Is Nothing) Then cnn.Close()
+        Finally
+            If Not (cnn Is Nothing) Then cnn.Close()
+        End Try
     End Sub
 
 
