@@ -20,6 +20,7 @@ Public Class QKSystem_UserInfoControl
             All.Visible = True
         Else
             Dim Xtb As DataTable = (New GARRAVEX.UserConn.UserConn).GetUser(Request.QueryString("XUID"))
+            If Xtb.Rows.Count = 0 Then Exit Sub
 
             If Xtb.Rows(0).Item("IsMember") = 1 Then
                 GroupSub()
