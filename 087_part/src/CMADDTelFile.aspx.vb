@@ -47,7 +47,7 @@ Public Class Client_Management_CMADDTelFile
         Path.Attributes.Add("title", Path.Value)
         Me.ImageButton1.Attributes.Add("onclick", "AttachSubmit();" & Page.ClientScript.GetPostBackEventReference(ImageButton1, "Click") & ";this.disabled=true; this.value='提交中...';")
         dtable = myGARRAVEX.P_GetCatalog(Request.QueryString("PID"))
-        If dtable.Rows.Count = 0 Then Exit Sub
+        If IsPostBack OrElse dtable.Rows.Count = 0 Then Exit Sub
 
         drow = dtable.Rows(0)
 
