@@ -36,7 +36,7 @@ Partial Public Class organization
     Public Gmore2 As String = "[更多]"
     Public Mcount As String = 0
     Public MWcount As String = 0
-    Public Mmore As String = "<a href='../ProcessMail/MailBox.aspx?sv=" & SV & "&db" & DB & "ckid=1'>[更多]</a>"
+    Public Mmore As String
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Try
             SV = Request.QueryString("SV")
@@ -50,6 +50,7 @@ Partial Public Class organization
                 SV = ClsPub.curSV
                 DB = ClsPub.curDB
             End If
+            Mmore = "<a href='../ProcessMail/MailBox.aspx?sv=" & SV & "&db=" & DB & "&ckid=1'>[更多]</a>"
 
             Dim DBCpub = New GARRAVEXLibrary.GARRAVEX_Public
             Patch.Text = DBCpub.P_GetPath(cid)
@@ -72,7 +73,8 @@ Partial Public Class organization
             Bindl2()
             Bindl3()
             Me.Cat_Name.Text = getTitle()
-        Catch
+        Catch ex As Exception
+            System.Diagnostics.Trace.TraceError(ex.ToString())
         Finally
             If Not tempDBcon Is Nothing Then
                 tempDBcon.Close()
@@ -114,7 +116,7 @@ Partial Public Class organization
     Public Function StrSubMail(ByVal Str As String, ByVal CID As String, ByVal BID As String, ByVal seq As String) As String
         If Str.Length > 99 Then
             StrSubMail = Left(Str, 10) + "..."
-            StrSubMail = "<a href='MailProcessingView.aspx?CID=" + CID & "&BatChID=" & BID & "&Sequence=" & seq & "' target='_blank' title='" & Str & "'>" & Str & "</a>"
+            StrSubMail = "<a href='MailProcessingView.aspx?CID=" + CID & "&BatChID=" & BID & "&Sequence=" & seq & "' target='_blank' title='" & Str & "'>" & StrSubMail & "</a>"
         Else
             StrSubMail = "<a href='MailProcessingView.aspx?CID=" + CID & "&BatChID=" & BID & "&Sequence=" & seq & "' target='_blank' title='" & Str & "'>" & Str & "</a>"
         End If
