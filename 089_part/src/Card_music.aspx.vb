@@ -107,7 +107,7 @@ Public Class Property_Card_MuSie
         End If
         arr = Cls_ProName.strWich(Kind).Split(New Char() {","c})
         For i = 0 To arr.Length - 1 - IIf(Kind = 0, 3, 0)
-            If strCZ.IndexOf(arr(i)) < 0 Then
+            If strCZ.IndexOf("," & arr(i) & ",") < 0 Then
                 Ob = New Web.UI.WebControls.ListItem(tName.GetTName(arr(i), 2) & "-" & arr(i), arr(i))
                 Ob.Attributes.Add("class", "sfblue")
                 ListBZ.Items.Add(Ob)
@@ -117,7 +117,7 @@ Public Class Property_Card_MuSie
         FD.CID = CID
         Dim Rs1 As DataTable = FD.GetOtherField(cnn)
         For i = 0 To Rs1.Rows.Count - 1
-            If strCZ.IndexOf(Rs1.Rows(i).Item("Name")) < 0 Then
+            If strCZ.IndexOf("," & Rs1.Rows(i).Item("Name").ToString & ",") < 0 Then
                 Ob = New Web.UI.WebControls.ListItem(Rs1.Rows(i).Item("Name"))
                 Ob.Attributes.Add("class", "sfgreen")
                 ListOF.Items.Add(Ob)
@@ -179,12 +179,14 @@ Public Class Property_Card_MuSie
             End If
             pdI.PropDispInfo(cnn)
             Response.Write("<script>window.returnValue='显示样式的修改下次显示时才有效!';window.close()</script>")
+            cnn.Close()
             Response.End()
         Else
 
             Dim Rs As DataTable = pdI.PropDispInfo(cnn)
             If Rs Is Nothing Then
                 Response.Write("<script>alert('错误:可能没有存储过程PropDispInfo...');window.close()</script>")
+                cnn.Close()
                 Response.End()
             Else
 
