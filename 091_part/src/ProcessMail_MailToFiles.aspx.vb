@@ -17,8 +17,13 @@ Public Class ProcessMail_MailToFiles
       ' Ends the response so only the scripts are sent and the page markup is never rendered.
       Response.End()
 
+    Catch ex As System.Threading.ThreadAbortException
+      Throw
     Catch ex As Exception
-
+      System.Diagnostics.Trace.TraceError(ex.ToString())
+      Response.Write("<script>alert('操作失败');</script>")
+      Response.Write("<script>parent.closeWin();</script>")
+      Response.End()
     End Try
   End Sub
 End Class
