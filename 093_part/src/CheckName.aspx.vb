@@ -107,10 +107,12 @@ Partial Class Web_ValmenixWeb_CheckName
         MysqlDa_1 = New SqlDataAdapter
         MysqlDa_1.SelectCommand = MySqlCmd
         MysqlDt = New DataTable
-        MysqlDa_1.Fill(MysqlDt)
-
-        ' Fill leaves a connection open if it was already open when called, so it is closed here.
-        ConnectTo_02.Close()
+        Try
+            MysqlDa_1.Fill(MysqlDt)
+        Finally
+            ' Fill leaves a connection open if it was already open when called, so it is closed here.
+            ConnectTo_02.Close()
+        End Try
 
         ' Any returned row means the name is already taken. Only an empty result reports it as
         ' available.
