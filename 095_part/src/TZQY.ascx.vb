@@ -117,6 +117,8 @@ Public Class TWInfoManagement_Recount_TZQY
         Dim conn_Dwtz As SqlConnection
         c = New GARRAVEX.UserConn.UserConn
         conn_Dwtz = c.GetSqlDBconn()
+        Dim Ds As DataTable
+        Try
         With dat
             .OperationUid = c.UserUID
             .Password = c.UserPsw
@@ -127,10 +129,11 @@ Public Class TWInfoManagement_Recount_TZQY
             .Desc3 = ""
             .CID = GetCID(_Area, _OrgName)
         End With
-        Dim Ds As DataTable
         Ds = dat.DwtzTj_GDtzqytjb(conn_Dwtz)
-        ' The table is already filled, so the grid binds without the connection.
-        conn_Dwtz.Close()
+        Finally
+            ' The table is already filled, so the grid binds without the connection.
+            conn_Dwtz.Close()
+        End Try
         '绑定
         Dim dv As DataView
         ' An empty filter and sort keep every current row in the order the statistics call
