@@ -98,6 +98,7 @@ Partial Public Class Web_ActionPage
         CeShiDoc.User_uid = ASClass.DbConn.RoleName
         CeShiDoc.User_Pwd = ASClass.DbConn.RolePsw
         temp_SqlConn = CeShiDoc.Connect(Nothing)
+        Try
 
         Dim CeShiCmd As New SqlClient.SqlCommand
         CeShiCmd.CommandText = "MingChengInfo"
@@ -155,6 +156,11 @@ Partial Public Class Web_ActionPage
         Mess(Ico.Err, "提交名称已重复！")
 
         temp_SqlConn.Close()
+        Catch ex As Exception
+            Mess(Ico.Err, ex.Message)
+        Finally
+            temp_SqlConn.Close()
+        End Try
     End Sub
 
 
@@ -181,7 +187,7 @@ Partial Public Class Web_ActionPage
             AddFileFile.Cat_Suffix = ".htm"
             AddFileFile.Cat_Subject = "[技术支持]" & OnlineSericeName & "[IP:" & Request.UserHostAddress & "]"
             AddFileFile.Catalog.Description = OnlineSericeDes
-            outID = AddFileFile.NewFile_Html(OnlineSericeDes, Request.Files)
+            outID = AddFileFile.NewFile_Html(HttpUtility.HtmlEncode(OnlineSericeDes), Request.Files)
 
 
             Dim newMailList() As String
@@ -203,7 +209,7 @@ Partial Public Class Web_ActionPage
             Dim newDaybook As Long
             newDaybook = ObjMailBase.NewDayBook(outID, newMailList(0), newMailList(1), newMailList(2))
 
-            ObjMailBase.DayBookFile(newDaybook, OnlineSericeDes, "")
+            ObjMailBase.DayBookFile(newDaybook, HttpUtility.HtmlEncode(OnlineSericeDes), "")
 
 
             Mess(Ico.OK, "你的申请已提交！")
@@ -364,6 +370,7 @@ Partial Public Class Web_ActionPage
         Dim sb As New StringBuilder()
 
         sb.Append(sr.ReadToEnd())
+        sr.Close()
 
         Return sb.ToString()
     End Function
@@ -378,6 +385,7 @@ Partial Public Class Web_ActionPage
         Dim sb As New StringBuilder()
 
         sb.Append(sr.ReadToEnd())
+        sr.Close()
 
         Return sb.ToString()
     End Function
