@@ -45,6 +45,10 @@ Public Class QKSystem_UserInfo
             End If
         End If
 
+        If uid <> SessionConn.UserUID AndAlso Not (New KQSystem.UserInfo).HasQuanXian_Uid(uid) Then
+            Exit Sub
+        End If
+
         If canEditRights Then
             Select Case Request.Form("UserType")
                 Case "0"
@@ -67,10 +71,11 @@ Public Class QKSystem_UserInfo
             End Select
         End If
         Try
-            UserInfoC.DbUserInfo.RuZhiShiJian = CDate(TextBox1.Text)
-            UserInfoC.DbUserInfo.NianJia = CInt(TextBox2.Text)
+            If TextBox1.Text.Trim() <> "" Then UserInfoC.DbUserInfo.RuZhiShiJian = CDate(TextBox1.Text)
+            If TextBox2.Text.Trim() <> "" Then UserInfoC.DbUserInfo.NianJia = CInt(TextBox2.Text)
         Catch ex As Exception
-
+            Response.Write("<script>alert('入职时间或年假天数格式不正确');</script>")
+            Exit Sub
         End Try
         UserInfoC.UserInfoAddUpdate()
         Response.Write("<script>dialogArguments.document.forms[0].submit();window.close();</script>")
@@ -131,8 +136,8 @@ Public Class QKSystem_UserInfo
         End If
 
         Try
+            TextBox2.Text = GetRowStr(tmpDatatable.Rows(0)("NianJia"))
             TextBox1.Text = CDate(tmpDatatable.Rows(0)("ruzhishijian")).ToShortDateString
-            TextBox2.Text = CStr(tmpDatatable.Rows(0)("NianJia"))
         Catch ex As Exception
 
         End Try
