@@ -94,30 +94,34 @@ Partial Class validate2
 
         Dim int_Width As Integer = str_ValidateCode.Length * 16    'The length of image
 
-        Dim objbmp As New Bitmap(int_Width, 20)    'Structure new bitmap
+        Using objbmp As New Bitmap(int_Width, 20)    'Structure new bitmap
 
         Dim random As New Random()
 
         '实例化新的画布
-        Dim graphics As Graphics = Graphics.FromImage(objbmp)
+        Using graphics As Graphics = Graphics.FromImage(objbmp)
         graphics.Clear(Color.White)
 
-        graphics.DrawRectangle(New Pen(Color.LightGray, 1), 0, 0, int_Width - 1, 19)
+        Using pen_Border As New Pen(Color.LightGray, 1)
+            graphics.DrawRectangle(pen_Border, 0, 0, int_Width - 1, 19)
+        End Using
 
         ' 实例化新的字体
-        Dim font_ValidateCode As New Font("Arial", 10)
+        Using font_ValidateCode As New Font("Arial", 10)
 
         For i As Integer = 0 To str_ValidateCode.Length - 1
             Dim str_Char As String = str_ValidateCode.Substring(i, 1)
 
-            Dim br As Brush = New SolidBrush(GetRandomColor())
+            Using br As Brush = New SolidBrush(GetRandomColor())
 
             Dim point1 As New PointF(i * 16 + 1, 1 + random.Next(3))
 
 
             ' 画出字符串
             graphics.DrawString(str_Char, font_ValidateCode, br, point1)
+            End Using
         Next
+        End Using
 
         Dim ms As New IO.MemoryStream()
 
@@ -131,8 +135,10 @@ Partial Class validate2
 
         ' 释放占用的所有资源
         graphics.Dispose()
+        End Using
 
         objbmp.Dispose()
+        End Using
         Response.End()
     End Sub
 
