@@ -46,12 +46,15 @@ Public Class UserManager_UserFind2
 
   Function SearchUserList(ByVal Key As String) As DataTable
     cnn = clpub.cnQuatatix
-    gUsr.Mode = IIf(Key = "", 2, 0)
-    ' A non-empty key is wrapped in % so any name containing it matches.
-    gUsr.Name = IIf(Key = "", "", "%" & Key & "%")
-    Dim myDataTable As DataTable = gUsr.GetUsers(cnn)
-    cnn.Close()
-    Return myDataTable
+    Try
+      gUsr.Mode = IIf(Key = "", 2, 0)
+      ' A non-empty key is wrapped in % so any name containing it matches.
+      gUsr.Name = IIf(Key = "", "", "%" & Key & "%")
+      Dim myDataTable As DataTable = gUsr.GetUsers(cnn)
+      Return myDataTable
+    Finally
+      cnn.Close()
+    End Try
   End Function
 
 
