@@ -99,9 +99,9 @@ Public Class QKSystem_DateInfo_Edit
         If RTable.Rows.Count = 0 Then Exit Sub
         Des.Text = "<b>管理员提示:</b><br><div style='margin-left:20px;'>"
         For Each Dr As DataRow In RTable.Rows
-            Des.Text = Des.Text + Dr.Item("HHMM").ToString + "，"
-            Des.Text = Des.Text + Dr.Item("JiaName").ToString + "，"
-            Des.Text = Des.Text + Dr.Item("Description").ToString + "<br />"
+            Des.Text = Des.Text + HttpUtility.HtmlEncode(Dr.Item("HHMM").ToString) + "，"
+            Des.Text = Des.Text + HttpUtility.HtmlEncode(Dr.Item("JiaName").ToString) + "，"
+            Des.Text = Des.Text + HttpUtility.HtmlEncode(Dr.Item("Description").ToString) + "<br />"
         Next
         Des.Text = Des.Text + "</div>"
 
