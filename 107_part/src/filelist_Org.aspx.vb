@@ -52,11 +52,11 @@ Public Class Filelist_Org
             If IsDBNull(bindtable.Rows(j).Item("GDBH")) = False Then
 
                 If bindtable.Rows(j).Item("GDBH").ToString = "mireMexOrg" Then
-                    bindtable.Rows(j).Item("Html_Subject") = "<a href='organization.aspx?CID=" + bindtable.Rows(j).Item("ID").ToString + "' title='点击阅读'>" + bindtable.Rows(j).Item("Subject") + "</a>"
+                    bindtable.Rows(j).Item("Html_Subject") = "<a href='organization.aspx?CID=" + bindtable.Rows(j).Item("ID").ToString + "' title='点击阅读'>" + Server.HtmlEncode(bindtable.Rows(j).Item("Subject").ToString) + "</a>"
                 ElseIf bindtable.Rows(j).Item("GDBH").ToString = "mireMexUser" Then
-                    bindtable.Rows(j).Item("Html_Subject") = "<a href='personal_Out.aspx?CID=" + bindtable.Rows(j).Item("ID").ToString + "' title='点击阅读'>" + bindtable.Rows(j).Item("Subject") + "</a>"
+                    bindtable.Rows(j).Item("Html_Subject") = "<a href='personal_Out.aspx?CID=" + bindtable.Rows(j).Item("ID").ToString + "' title='点击阅读'>" + Server.HtmlEncode(bindtable.Rows(j).Item("Subject").ToString) + "</a>"
                 Else
-                    bindtable.Rows(j).Item("Html_Subject") = bindtable.Rows(j).Item("Subject")
+                    bindtable.Rows(j).Item("Html_Subject") = Server.HtmlEncode(bindtable.Rows(j).Item("Subject").ToString)
                 End If
 
             Else
@@ -250,32 +250,32 @@ Public Class Filelist_Org
         str = str & " <td colspan='2' valign='top'><table border='0' cellpadding='0' cellspacing='1' width='100%' height='73'>"
         str = str & "  <tr>"
         str = str & "   <td width='25%' bgcolor='#ffffff' align='left' height='17'>&nbsp;姓名</td>"
-        str = str & "  <td width='53%' bgcolor='#ffffff' height='17'>" & uname & "</td>"
+        str = str & "  <td width='53%' bgcolor='#ffffff' height='17'>" & Server.HtmlEncode(uname) & "</td>"
         str = str & "  <td width='22%' bgcolor='#ffffff' height='1' rowspan='7' valign='top'>" & GetPic(cId) & "</td>"
         str = str & "  </tr>"
         str = str & " <tr>"
         str = str & "  <td width='25%' bgcolor='#ffffff' align='left' height='17'>&nbsp;性别</td>"
-        str = str & "  <td width='53%' bgcolor='#ffffff' height='17'>" & Mproject & "</td>"
+        str = str & "  <td width='53%' bgcolor='#ffffff' height='17'>" & Server.HtmlEncode(Mproject) & "</td>"
         str = str & " </tr>"
         str = str & " <tr>"
         str = str & "  <td width='25%' bgcolor='#ffffff' align='left' height='17'>&nbsp;担任职务</td>"
-        str = str & "  <td width='53%' bgcolor='#ffffff' height='17'>" & ZhiW & "</td>"
+        str = str & "  <td width='53%' bgcolor='#ffffff' height='17'>" & Server.HtmlEncode(ZhiW) & "</td>"
         str = str & " </tr>"
         str = str & " <tr>"
         str = str & "   <td width='25%' bgcolor='#ffffff' align='left' height='17'>&nbsp;所在部门</td>"
-        str = str & "  <td width='53%' bgcolor='#ffffff' height='17'>" & szbm & "</td>"
+        str = str & "  <td width='53%' bgcolor='#ffffff' height='17'>" & Server.HtmlEncode(szbm) & "</td>"
         str = str & "  </tr>"
         str = str & " <tr>"
         str = str & "  <td width='25%' bgcolor='#ffffff' align='left' height='17'>&nbsp;工作单位</td>"
-        str = str & "  <td width='53%' bgcolor='#ffffff' height='17'>" & gzdw & "</td>"
+        str = str & "  <td width='53%' bgcolor='#ffffff' height='17'>" & Server.HtmlEncode(gzdw) & "</td>"
         str = str & "  </tr>"
         str = str & "  <tr>"
         str = str & "  <td width='25%' bgcolor='#ffffff' align='left' height='17'>&nbsp;联系电话</td>"
-        str = str & "  <td width='53%' bgcolor='#ffffff' height='17'>" & Mcontact & "</td>"
+        str = str & "  <td width='53%' bgcolor='#ffffff' height='17'>" & Server.HtmlEncode(Mcontact) & "</td>"
         str = str & "  </tr>"
         str = str & " <tr>"
         str = str & "   <td width='25%' bgcolor='#ffffff' align='left' height='1'>&nbsp;联系地址</td>"
-        str = str & "   <td width='53%' bgcolor='#ffffff' height='1'>" & DWDz & "</td>"
+        str = str & "   <td width='53%' bgcolor='#ffffff' height='1'>" & Server.HtmlEncode(DWDz) & "</td>"
         str = str & " </tr>"
         str = str & "  </table></td>"
         str = str & "   <td valign='top' background='images/fuwutd_41.jpg' width='22'>&nbsp;</td>"
