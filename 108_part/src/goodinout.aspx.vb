@@ -42,12 +42,15 @@ Public Class Property_GoodInOut
         End If
         butSubmit.Attributes.Add("class", "forbutton")
         txtUserName.Text = HttpContext.Current.Session("cur_CName")
-        txtFileDate.Text = Now()
+        If Not IsPostBack Then
+            txtFileDate.Text = Now()
+        End If
     End Sub
 
     Protected Sub butSubmit_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles butSubmit.Click
         Dim ClsPub As New ClsPub
         Dim cn As SqlConnection = ClsPub.cnQuatatix
+        Try
 
         If Card = "进货" Then
             Dim GoodsIn As New ZaltaTro.ClTo_A.Cls_AddGoodsIn
@@ -82,9 +85,11 @@ Public Class Property_GoodInOut
             Response.Write("txtQNum.value='" & table2.Rows(0).Item("Quantity") - IIf(IsDBNull(table2.Rows(0).Item("Pages")), 0, table2.Rows(0).Item("Pages")) & "';")
             Response.Write("}</script>")
         End If
+        Finally
         If Not (cn Is Nothing) Then
             cn.Close()
         End If
+        End Try
 
         Response.Write("<script>parent.GetdialogArguments().parent.frames('MyProCard_IFRAME_Img').document.Form_Img.submit()</script>")
         Response.Write("<Script>parent.returnValue=" & CID & ";parent.closeWin();</Script>")
