@@ -7,6 +7,8 @@ Public Class QKSystem_LeaveInfo_add
     Inherits System.Web.UI.Page
 
     Protected Sub Button1_ServerClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button1.ServerClick
+        Dim hourValue As Single
+        If Not Single.TryParse(Hour1.Value, hourValue) Then Return
         Dim type As String
         type = Request.QueryString("Type")
         If type = "Add" Then
@@ -14,7 +16,7 @@ Public Class QKSystem_LeaveInfo_add
             LeaveInfoAdd.DbLeaveInfo.WName = WName.Value
             LeaveInfoAdd.DbLeaveInfo.Category = Select1.Value
             LeaveInfoAdd.DbLeaveInfo.EndTime = EndDate.Value & " " & EndTime.Value
-            LeaveInfoAdd.DbLeaveInfo.WHour = Convert.ToSingle(Hour1.Value)
+            LeaveInfoAdd.DbLeaveInfo.WHour = hourValue
             LeaveInfoAdd.DbLeaveInfo.StartTime = StartDate.Value & " " & StartTime.Value
             LeaveInfoAdd.DbLeaveInfo.UID = Request.QueryString("XUID")
             LeaveInfoAdd.DbLeaveInfo.Category = Select1.Value
@@ -28,7 +30,7 @@ Public Class QKSystem_LeaveInfo_add
             LeaveInfoEdit.DbLeaveInfo.WName = WName.Value
             LeaveInfoEdit.DbLeaveInfo.Category = Select1.Value
             LeaveInfoEdit.DbLeaveInfo.EndTime = EndDate.Value & " " & EndTime.Value
-            LeaveInfoEdit.DbLeaveInfo.WHour = Convert.ToSingle(Hour1.Value)
+            LeaveInfoEdit.DbLeaveInfo.WHour = hourValue
             LeaveInfoEdit.DbLeaveInfo.StartTime = StartDate.Value & " " & StartTime.Value
             LeaveInfoEdit.DbLeaveInfo.UID = Request.QueryString("XUID")
             LeaveInfoEdit.DbLeaveInfo.Category = Select1.Value
