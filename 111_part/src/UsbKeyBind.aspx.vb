@@ -75,7 +75,7 @@ Public Class UsbKey_UsbKeyBind
         Dim UName2 As String
         Dim userid As Integer
         CookieQq = UCase(Text2.Value)
-        If StrComp(CookieQq, Request.Cookies("CheckCode").Value) <> 0 Then
+        If Request.Cookies("CheckCode") Is Nothing OrElse StrComp(CookieQq, Request.Cookies("CheckCode").Value) <> 0 Then
             JavaScriptText.Text = AddJavaScript("alert(""验证码错误"");")
             CheckUser = False
             Exit Function
@@ -127,6 +127,9 @@ Public Class UsbKey_UsbKeyBind
         If LoginFlag = 0 Then
             JavaScriptText.Text = AddJavaScript("alert(""用户名或密码错误"");")
             CheckUser = False
+            If Not (SqlConn Is Nothing) Then
+                SqlConn.Close()
+            End If
             Exit Function
         End If
 
