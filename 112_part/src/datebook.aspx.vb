@@ -23,7 +23,7 @@ Public Class File_DateBook
         conn.Close()
         ' Only the first returned row is read; a DBNull SZBM leaves bumen's markup untouched, so
         ' the department shows only when the record has one.
-        If Not IsDBNull(FileManage.Rows(0)("SZBM")) Then
+        If FileManage.Rows.Count > 0 AndAlso Not IsDBNull(FileManage.Rows(0)("SZBM")) Then
             bumen.InnerHtml = FileManage.Rows(0)("SZBM")
         End If
 
