@@ -44,7 +44,7 @@ Public Class Control_HtmlEditor_MediaEditor_blankpage
             End With
         End If
         If Request.QueryString("Text") <> "" Then
-            EditBody.InnerHtml = Request.QueryString("Text")
+            EditBody.InnerHtml = Server.HtmlEncode(Request.QueryString("Text"))
         End If
     End Sub
     Public Function Cstring(ByRef by() As Byte) As String
@@ -53,7 +53,7 @@ Public Class Control_HtmlEditor_MediaEditor_blankpage
             Dim EncodingUtf As Encoding = Encoding.GetEncoding("gb2312")
             Dim chars() As Char = EncodingUtf.GetChars(by, 0, by.Length)
             Dim s As New String(chars)
-            s = System.Text.RegularExpressions.Regex.Replace(s, "^<script[^>]*>[\S\s]*</script>$", "", System.Text.RegularExpressions.RegexOptions.IgnoreCase Or System.Text.RegularExpressions.RegexOptions.Multiline)
+            s = System.Text.RegularExpressions.Regex.Replace(s, "<script\b[^>]*>[\S\s]*?</script\s*>", "", System.Text.RegularExpressions.RegexOptions.IgnoreCase Or System.Text.RegularExpressions.RegexOptions.Multiline)
             Return s
         Else
             Return ""
