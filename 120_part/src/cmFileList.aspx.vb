@@ -38,12 +38,15 @@ Partial Public Class Client_Management_CMFileList
         Dim GasDBconn As SqlConnection
         Dim GARRAVEX_user As New GARRAVEXLibrary.GARRAVEX_UserConn
         GasDBconn = GARRAVEX_user.U_GetSqlDBconn()
-        AcRight.ID = BDC
-        AcRight.OperationUid = GARRAVEX_user.UserUID
-        AcRight.Password = GARRAVEX_user.UserPsw
-        '对象转换
-        AcRight.GetRight(GasDBconn)
-        GasDBconn.Close()
+        Try
+            AcRight.ID = BDC
+            AcRight.OperationUid = GARRAVEX_user.UserUID
+            AcRight.Password = GARRAVEX_user.UserPsw
+            '对象转换
+            AcRight.GetRight(GasDBconn)
+        Finally
+            GasDBconn.Close()
+        End Try
         If AcRight.CanWrite = True Then
             Return True
         Else
@@ -112,13 +115,17 @@ Partial Public Class Client_Management_CMFileList
 
 #Region "删除操作"
     Private Sub Datagrid1_DeleteCommand(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridCommandEventArgs) Handles Datagrid1.DeleteCommand
+        If Not CanWrit Then Exit Sub
         Dim cls_Del As New ZaltaTro.ClTo_D.Cls_DeleteCatalog
         Dim GARRAVEX_user As New GARRAVEXLibrary.GARRAVEX_UserConn
         Dim conn As SqlConnection
         conn = GARRAVEX_user.U_GetSqlDBconn()
-        cls_Del.CID = e.Item.Cells(2).Text 'CID
-        cls_Del.DeleteCatalog(conn)
-        conn.Close()
+        Try
+            cls_Del.CID = e.Item.Cells(2).Text 'CID
+            cls_Del.DeleteCatalog(conn)
+        Finally
+            conn.Close()
+        End Try
         DataList_File_bind(IIf(Request.QueryString("Type") = "Search", "Search", "CID"))
     End Sub
 #End Region
