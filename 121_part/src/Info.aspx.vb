@@ -107,7 +107,7 @@ Partial Class QKSystem_TimeInfo_Info
                 Request.QueryString("XUID") _
                 & "&EditType=DellTime&Id=" _
                 & CStr(Id) & "&Date=" & DateInput.Value _
-                & "&Type=" & Request.QueryString("Type") _
+                & "&Type=" & Server.UrlEncode(Request.QueryString("Type") & "").Replace("'", "%27") _
                 & "'>[删除]</a>"
     End Function
 
