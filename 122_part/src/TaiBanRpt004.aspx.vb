@@ -24,6 +24,11 @@ Partial Public Class TWInfoManagement_Print_TaiBanRpt004
             CType(clPub.Gca, ZaltaTro.ClToMod.ClsAcNec).CID = CID
             daTab = clPub.Gca.GetCatalog(cnQuatatix)
 
+            If daTab.Rows.Count = 0 Then
+                daTab.Dispose()
+                cnQuatatix.Close()
+                Exit Sub
+            End If
             Dim daRow As DataRow = daTab.Rows(0)
             If daTab.Columns("台商或台胞") IsNot Nothing Then
                 If daRow.Item("台商或台胞").ToString <> "" Then
