@@ -109,7 +109,9 @@ Partial Public Class _HtmlFile
             imgID = m.Groups("src").Value 'file://localhost/服务端图片的全路径(D:\CCC.jpg)
             sqlTmp = imgID.Substring(imgID.LastIndexOf(".")) '.jpg
             imgName = imgID.Substring(imgID.LastIndexOf("\")) '\CCC.jpg
-            imgF = Request.Files.Item(filesNO(imgName)).InputStream
+            Dim fNo As Int32 = filesNO(imgName)
+            If fNo < 0 Then Continue For
+            imgF = Request.Files.Item(fNo).InputStream
             rsToBin2(imgF, cid, uid, sqlTmp, "DAYBOOKIMG", tempCon, "DBRmtimgNo." & CStr(b), bid)
             imgurl = "getImgData.aspx?SV=" & tempCon.DataSource & "&DB=" & tempCon.Database & "&dayBookID=" & cid & "&BID=" & bid & "&Xtype=ReadDBImg&ImgID=DBRmtimgNo." & CStr(b)
             str = str.Replace(imgID, imgurl)
@@ -122,10 +124,11 @@ Partial Public Class _HtmlFile
         Dim i As Int32 = 0
         While (i < Request.Files.Count)
             Dim f As String = Request.Files.Item(i).FileName
-            f = f.Substring(f.LastIndexOf("\"))
+            f = "\" & f.Substring(f.LastIndexOf("\") + 1)
             If strImg = f Then Return i
             i = i + 1
         End While
+        Return -1
     End Function
     Public Sub rsToBin2(ByVal iFile As System.IO.Stream, ByVal iID As Integer, ByVal iUid As Integer, ByVal Suffix As String, ByVal fileTable As String, ByVal cn_Quatatix As SqlConnection, ByVal temp As String, ByVal BatChID As Int32)
         Dim by() As Byte
