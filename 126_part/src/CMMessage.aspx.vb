@@ -7,7 +7,7 @@ Partial Public Class Client_Management_CMMessage
     Public IsTopId As Boolean
     Protected Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         CanWrit = SetRight()
-        IsTopId = IIf(GetTopId() = Request.QueryString("CID"), True, False)
+        IsTopId = IIf(Request.QueryString("CID") <> "" AndAlso GetTopId() = Request.QueryString("CID"), True, False)
         If Me.Page.IsPostBack Then
         Else
             If Request.QueryString("CID") <> "" Then
@@ -15,7 +15,7 @@ Partial Public Class Client_Management_CMMessage
                     Call Getkehu(Request.QueryString("CID"))
                 End If
             Else
-                Call Search(Request("Key"))
+                Call Search("" & Request("Key"))
             End If
 
         End If
@@ -27,12 +27,14 @@ Partial Public Class Client_Management_CMMessage
         Conn = DBCpublic.U_GetSqlDBconn
         Dim GetParaClass As New ZaltaTro.ClTo_G.Cls_GetSysPara
         Dim RetPara As Long
-        GetParaClass.OperationUid = DBCpublic.UserUID
-        GetParaClass.Password = DBCpublic.UserPsw
-        GetParaClass.SysPara = "mireMexCMid"
-        RetPara = GetParaClass.GetSysPara(Conn)
-
-        Conn.Close()
+        Try
+            GetParaClass.OperationUid = DBCpublic.UserUID
+            GetParaClass.Password = DBCpublic.UserPsw
+            GetParaClass.SysPara = "mireMexCMid"
+            RetPara = GetParaClass.GetSysPara(Conn)
+        Finally
+            Conn.Close()
+        End Try
         Return RetPara
     End Function
 
