@@ -114,6 +114,7 @@ Public Class File_ExchangeZW
         Dim Cls_GetMail_Attach As New Cls_GetMail_Attach
         Dim DClient As New GARRAVEX_Public
         Dim SqlConn As SqlConnection = DClient.U_GetSqlDBconn
+        Try
 
         '不一定是同一个FileKB上传：当Batch=0且UploadFile.aspx上传
         If BatchNo > 0 Then
@@ -142,7 +143,9 @@ Public Class File_ExchangeZW
         ExtFildKey = String.Empty
         FileName = String.Empty
         Data = Request.Files.Item(0).InputStream
-        FileName = Request.Files.Item(0).FileName.Substring(Request.Files.Item(0).FileName.LastIndexOf("."))
+        If Request.Files.Item(0).FileName.LastIndexOf(".") >= 0 Then
+            FileName = Request.Files.Item(0).FileName.Substring(Request.Files.Item(0).FileName.LastIndexOf("."))
+        End If
         Select Case TypeX
             Case "Files"
                 ExtFildKey = "Files"
@@ -156,7 +159,9 @@ Public Class File_ExchangeZW
                 ExtFildKey = "Mail_Attach"
         End Select
         rsToBin(Data, ItemID, DClient.UserUID, FileName, ExtFildKey, SqlConn, , CShort(Sequence))
-        SqlConn.Close()
+        Finally
+            SqlConn.Close()
+        End Try
 
         Dim fd_GARRAVEX_Pic As New UserFace
         If TypeX = "Files_Pic" Then
