@@ -35,9 +35,12 @@ Partial Class File_FileList_FileList
         Dim CGR As New ZaltaTro.ClTo_G.Cls_GetRight
         Dim DC As New GARRAVEX.UserConn.UserConn
         Dim MyConnDB As SqlClient.SqlConnection = DC.GetSqlDBconn()
-        CGR.ID = id
-        CGR.GetRight(MyConnDB)
-        MyConnDB.Close()
+        Try
+            CGR.ID = id
+            CGR.GetRight(MyConnDB)
+        Finally
+            MyConnDB.Close()
+        End Try
         GetRightCode = CGR.CanBorrow
     End Function
 
@@ -113,8 +116,11 @@ Partial Class File_FileList_FileList
         DIC.Password = DC.UserPsw
         DIC.Operation = "GetNextT"
         Dim MyConnDB As SqlClient.SqlConnection = DC.GetSqlDBconn()
-        GetDisp = DIC.PropDispInfo(MyConnDB)
-        MyConnDB.Close()
+        Try
+            GetDisp = DIC.PropDispInfo(MyConnDB)
+        Finally
+            MyConnDB.Close()
+        End Try
     End Function
 
     <Ajax.AjaxMethod(Ajax.HttpSessionStateRequirement.ReadWrite)>
@@ -148,8 +154,11 @@ Partial Class File_FileList_FileList
             End If
         Catch ex As Exception
         End Try
-        Cn.reshName(CShort(Kind), CInt(CId), MyConnDB, Typ)
-        MyConnDB.Close()
+        Try
+            Cn.reshName(CShort(Kind), CInt(CId), MyConnDB, Typ)
+        Finally
+            MyConnDB.Close()
+        End Try
 
         Dim RowTmp As DataRow
         Dim firstOrder As String
@@ -284,8 +293,11 @@ Partial Class File_FileList_FileList
         GC.CIDs = Cids
         GC.OperationUid = Uc.UserUID
         GC.Password = Uc.UserPsw
-        CatDt = GC.GetCatalogFromCID(MyConnDB)
-        MyConnDB.Close()
+        Try
+            CatDt = GC.GetCatalogFromCID(MyConnDB)
+        Finally
+            MyConnDB.Close()
+        End Try
         Return HtmlDt(CatDt, XmlCol)
     End Function
 
@@ -395,8 +407,11 @@ Partial Class File_FileList_FileList
             C.Password = D.UserPsw
             C.ServerName = D.SerSVName
             C.DatabaseName = D.SerDBName
-            DTtemp = C.GetDbName(MyConnDB)
-            MyConnDB.Close()
+            Try
+                DTtemp = C.GetDbName(MyConnDB)
+            Finally
+                MyConnDB.Close()
+            End Try
             st = ""
             If Not DTtemp Is Nothing AndAlso DTtemp.Rows.Count > 0 AndAlso Not IsDBNull(DTtemp.Rows(0)("Description")) Then
                 st = CStr(DTtemp.Rows(0)("Description"))
@@ -580,15 +595,15 @@ Partial Class File_FileList_FileList
         H.RenderBeginTag(System.Web.UI.HtmlTextWriterTag.Div)
         H.AddAttribute("class", "FileMeg_Title")
         H.RenderBeginTag(System.Web.UI.HtmlTextWriterTag.Span)
-        H.Write("人员：" & CatDt.Rows(0)("Subject").ToString)
+        H.Write("人员：" & HttpUtility.HtmlEncode(CatDt.Rows(0)("Subject").ToString))
         H.RenderEndTag()
         H.RenderEndTag()
 
         H.AddAttribute("class", "FileMeg_body")
         H.RenderBeginTag(System.Web.UI.HtmlTextWriterTag.Div)
-        H.Write("工作单位：" & CatDt.Rows(0)("Author").ToString & "<br />")
-        H.Write("单位地址：" & CatDt.Rows(0)("GeogID").ToString & "<br />")
-        H.Write("移动电话：" & CatDt.Rows(0)("FLH").ToString & "<br />")
+        H.Write("工作单位：" & HttpUtility.HtmlEncode(CatDt.Rows(0)("Author").ToString) & "<br />")
+        H.Write("单位地址：" & HttpUtility.HtmlEncode(CatDt.Rows(0)("GeogID").ToString) & "<br />")
+        H.Write("移动电话：" & HttpUtility.HtmlEncode(CatDt.Rows(0)("FLH").ToString) & "<br />")
         H.RenderEndTag()
         H.AddAttribute("class", "FileMeg_body")
         H.RenderBeginTag(System.Web.UI.HtmlTextWriterTag.Div)
@@ -809,10 +824,10 @@ Partial Class File_FileList_FileList
                 If Not IsDBNull(DR("size")) Then
                     Size = CType(DR("size"), Long)
                 End If
-                H.AddAttribute("href", "javascript:void(openfile('" & Dc.SerSVName & "','" & Dc.SerDBName & "','" & Id & "|" & DR("Sequence").ToString & "','" & DR("Suffix") & "',window))")
+                H.AddAttribute("href", "javascript:void(openfile('" & Dc.SerSVName & "','" & Dc.SerDBName & "','" & Id & "|" & HttpUtility.JavaScriptStringEncode(DR("Sequence").ToString) & "','" & HttpUtility.JavaScriptStringEncode(DR("Suffix").ToString) & "',window))")
                 H.AddAttribute("Title", DR("Subject").ToString & DR("Suffix").ToString & "(Size:" & SizeToString(Size) & ")")
                 H.RenderBeginTag(System.Web.UI.HtmlTextWriterTag.A)
-                H.Write(DR("Subject").ToString() & DR("Suffix").ToString)
+                H.Write(HttpUtility.HtmlEncode(DR("Subject").ToString() & DR("Suffix").ToString))
                 H.Write("&nbsp;&nbsp;(Size:" & SizeToString(Size) & ")")
                 H.RenderEndTag()
                 H.AddAttribute("target", "_self")
@@ -879,8 +894,12 @@ Partial Class File_FileList_FileList
         CMR.Password = DC.UserPsw
         CMR.RightCode = 0
 
-        Dim DT As DataTable = CMR.MenuRight(MyConnDB)
-        MyConnDB.Close()
+        Dim DT As DataTable = Nothing
+        Try
+            DT = CMR.MenuRight(MyConnDB)
+        Finally
+            MyConnDB.Close()
+        End Try
         Return DT
     End Function
 
@@ -906,8 +925,12 @@ Partial Class File_FileList_FileList
         CMR.Password = DC.UserPsw
         CMR.RightCode = 0
 
-        Dim R As DataTable = CMR.MenuRight(MyConnDB)
-        MyConnDB.Close()
+        Dim R As DataTable = Nothing
+        Try
+            R = CMR.MenuRight(MyConnDB)
+        Finally
+            MyConnDB.Close()
+        End Try
 
         Dim DR As DataRow
         For Each DR In DT.Rows
