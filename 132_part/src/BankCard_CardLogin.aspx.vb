@@ -26,6 +26,8 @@ Partial Class BankCard_CardLogin
             aa.ReSet(SerSV, SerDBName)
             Dim vCC As New System.Web.HttpCookie("CardLogin")
             vCC.Expires = Now.AddHours(24)
+            vCC.HttpOnly = True
+            vCC.Secure = Request.IsSecureConnection
             vCC.Values.Add("SerDBName", DES.EncryptDES(SerDBName, "CardLogin"))
             vCC.Values.Add("SerRoleName", DES.EncryptDES(SerRoleName, "CardLogin"))
             vCC.Values.Add("SerRolePsw", DES.EncryptDES(SerRolePsw, "CardLogin"))
