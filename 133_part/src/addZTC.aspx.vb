@@ -30,14 +30,18 @@ Public Class addZTC
             Dim DbT As New GARRAVEX_Table
             Dim idt As DataTable
             idt = DbT.T_ZTC_Get(Request.QueryString("ZTCID"))
-            Seq_No.Value = idt.Rows(0).Item("ZTCID").ToString
-            ' When editing, the number is the key being updated, so it is made read-only.
-            Seq_No.Attributes.Add("readonly", "readonly")
-            Name.Value = idt.Rows(0).Item("ZTC").ToString
-            Des.Value = idt.Rows(0).Item("Description").ToString
-            FLC.Value = idt.Rows(0).Item("FLH").ToString
-            FWC.Value = idt.Rows(0).Item("Gfc").ToString
-            Text_H.Text = "主题词修改"
+            If idt.Rows.Count > 0 Then
+                Seq_No.Value = idt.Rows(0).Item("ZTCID").ToString
+                ' When editing, the number is the key being updated, so it is made read-only.
+                Seq_No.Attributes.Add("readonly", "readonly")
+                Name.Value = idt.Rows(0).Item("ZTC").ToString
+                Des.Value = idt.Rows(0).Item("Description").ToString
+                FLC.Value = idt.Rows(0).Item("FLH").ToString
+                FWC.Value = idt.Rows(0).Item("Gfc").ToString
+                Text_H.Text = "主题词修改"
+            Else
+                Text_H.Text = "增加主题词"
+            End If
         Else
             Text_H.Text = "增加主题词"
 
