@@ -8,7 +8,7 @@ Partial Class UserManager_ChMeg
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Response.Expires = -1
         Response.AddHeader("Pragma", "no-cache")
-        Response.AddHeader("cache-ctrol", "no-cache")
+        Response.AddHeader("Cache-Control", "no-cache")
         If Not Page.IsPostBack Then
             Dim Tb As DataTable
             Dim ClT As New ZaltaTro.ClTo_G.Cls_GetRegUser
@@ -21,8 +21,11 @@ Partial Class UserManager_ChMeg
 
             With ClT
                 Dim tmpcn As SqlConnection = Me.clpub.cnQuatatix
-                Tb = .GetRegUser(tmpcn)
-                tmpcn.Close()
+                Try
+                    Tb = .GetRegUser(tmpcn)
+                Finally
+                    tmpcn.Close()
+                End Try
             End With
             If Not IsDBNull(Tb.Rows(0).Item("UserCName")) Then UCName.Value = CType(Tb.Rows(0).Item("UserCName"), String)
             If Not IsDBNull(Tb.Rows(0).Item("YDDH")) Then YDDH.Value = CType(Tb.Rows(0).Item("YDDH"), String)
@@ -41,7 +44,9 @@ Partial Class UserManager_ChMeg
             If Not IsDBNull(Tb.Rows(0).Item("Description")) Then Discription.Value = CType(Tb.Rows(0).Item("Description"), String)
 
             '考勤卡号取得
-            Dim kqUserinfo As New GARRAVEX.KQSystem.UserInfo(CType(Request.QueryString("UID"), Integer))
+            Dim kqUid As Integer = clpub.Gca.OperationUid
+            If Request.QueryString("UID") <> "" Then kqUid = CType(Request.QueryString("UID"), Integer)
+            Dim kqUserinfo As New GARRAVEX.KQSystem.UserInfo(kqUid)
             If Not IsDBNull(kqUserinfo.DbUserInfo.WorkerID) Then
                 WorkId.Value = kqUserinfo.DbUserInfo.WorkerID
             End If
@@ -79,12 +84,14 @@ Partial Class UserManager_ChMeg
         Try
             With CUp
                 Dim tmpcn As SqlConnection = Me.clpub.cnQuatatix
-                .UpdateRegUserInfo(tmpcn)
-
-                tmpcn.Close()
+                Try
+                    .UpdateRegUserInfo(tmpcn)
+                Finally
+                    tmpcn.Close()
+                End Try
             End With
             '_{8D69CEC1-DDC6-4EBC-9BB9-C60CFCE50385}(新增:考勤工号)_
-            Dim kqUserinfo As New GARRAVEX.KQSystem.UserInfo(CType(Request.QueryString("UID"), Integer))
+            Dim kqUserinfo As New GARRAVEX.KQSystem.UserInfo(CUp.UpdateUID)
             kqUserinfo.DbUserInfo.WorkerID = Me.WorkId.Value
             kqUserinfo.UserInfoAddUpdate()
             Response.Write("<script>alert('资料更新成功!');window.returnValue='ok';</script>")
