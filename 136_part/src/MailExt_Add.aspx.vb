@@ -35,11 +35,14 @@ Public Class ProcessMail_MailExt_Add
             .Suffix = suffix
             .Batch = Batch
             Dim sqlconnObj As SqlClient.SqlConnection = userconn.GetSqlDBconn
-            Dim DtResult As DataTable = .AddMail_Attach(sqlconnObj)
-            ' The new row's ID links the stored file content to this record.
-            Dim newRowID As Long = DtResult.Rows(0).Item("ID")
-            rsToBin(FileStr, newRowID, .OperationUid, suffix, "Mail_Attach", sqlconnObj, "", 0)
-            sqlconnObj.Close()
+            Try
+                Dim DtResult As DataTable = .AddMail_Attach(sqlconnObj)
+                ' The new row's ID links the stored file content to this record.
+                Dim newRowID As Long = DtResult.Rows(0).Item("ID")
+                rsToBin(FileStr, newRowID, .OperationUid, suffix, "Mail_Attach", sqlconnObj, "", 0)
+            Finally
+                sqlconnObj.Close()
+            End Try
             ' Clicks Submit on the dialog's caller to refresh it, then closes the dialog.
             Response.Write("<script>parent.GetdialogArguments().document.getElementById('Submit').click();parent.closeWin();</script>")
             Response.End()
