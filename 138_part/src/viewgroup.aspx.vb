@@ -48,9 +48,12 @@ Public Class QKSystem_ViewGroup
         cm.OperationUid = uc.UserUID
         cm.Password = uc.UserPsw
         cm.GroupUid = GroupId
-        GetMeMber = cm.GetGroupMembers(conn)
-        ' Closes the connection only after GetGroupMembers returns.
-        conn.Close()
+        Try
+            GetMeMber = cm.GetGroupMembers(conn)
+        Finally
+            ' Closes the connection once GetGroupMembers returns or throws.
+            conn.Close()
+        End Try
     End Function
 
 End Class
