@@ -69,13 +69,12 @@ Partial Class BankCard_CardSearch
 
         Try
             UID = MyGARRAVEX.Get_UID()
-            If UID = 0 Then
-                Response.Redirect("CardLogin.aspx")
-            End If
-
         Catch ex As Exception
-
+            UID = 0
         End Try
+        If UID = 0 Then
+            Response.Redirect("CardLogin.aspx")
+        End If
 
 
         If Request.UrlReferrer IsNot Nothing AndAlso Request.UrlReferrer.ToString().IndexOf("CardLogin.aspx") <> -1 AndAlso Session("Referrer") IsNot Nothing AndAlso Not (Session("Referrer") = String.Empty) Then
