@@ -46,11 +46,10 @@ Partial Public Class File_RptLink
         Else
             Dim dts As DataTable = ff.F_OpenCategory(CLng(Me.CID.Value))
             Dim tbs As New DataView(dts, "suffix = '.xls' or suffix like '#*'", "", DataViewRowState.CurrentRows)
-            If Not tbs Is Nothing Then
-                Cache("tb") = tbs
-                DataGrid2.DataSource = tbs
-                DataGrid2.DataBind()
-            Else
+            Session("tb") = tbs
+            DataGrid2.DataSource = tbs
+            DataGrid2.DataBind()
+            If tbs.Count = 0 Then
                 Response.Write("<script>alert('没有可显示的文件');</script>")
             End If
         End If
@@ -142,9 +141,9 @@ Partial Public Class File_RptLink
         Select Case intres
             Case 1
                 '类别
-                strImgPath = strImgPath & "<a href='#' onclick=document.all('CID').value=" & id & ";document.getElementById('Button3').click();> " & Subject
+                strImgPath = strImgPath & "<a href='#' onclick=document.all('CID').value=" & id & ";document.getElementById('Button3').click();> " & Server.HtmlEncode(Subject)
             Case 2
-                strImgPath = strImgPath & "<a href='#' onclick=document.all('RtpID').value=" & id & ";add();> " & Subject
+                strImgPath = strImgPath & "<a href='#' onclick=document.all('RtpID').value=" & id & ";add();> " & Server.HtmlEncode(Subject)
         End Select
         strImgPath = strImgPath & "</a>"
 
@@ -175,7 +174,7 @@ Partial Public Class File_RptLink
     Private Sub DataGrid2_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DataGrid2.PageIndexChanged
 
         DataGrid2.CurrentPageIndex = e.NewPageIndex
-        DataGrid2.DataSource = Cache("tb")
+        DataGrid2.DataSource = Session("tb")
         DataGrid2.DataBind()
     End Sub
 
@@ -309,9 +308,9 @@ Partial Public Class File_RptLink
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         If RtpID2.Value <> "" Then
+            Dim dtx As SqlClient.SqlConnection = Nothing
             Try
                 Dim cc As New GARRAVEXLibrary.GARRAVEX_UserConn
-                Dim dtx As SqlClient.SqlConnection
                 Dim GetRpt As New ZaltaTro.ClTo_U.Cls_UpdateRpt
                 dtx = cc.U_GetSqlDBconn()
                 GetRpt.CID = 0
@@ -328,6 +327,10 @@ Partial Public Class File_RptLink
                 Response.Write("<script>alert('修改成功!');</script>")
             Catch ex As Exception
                 Response.Write("<script>alert('修改失败!');</script>")
+            Finally
+                If dtx IsNot Nothing Then
+                    dtx.Close()
+                End If
             End Try
         Else
             Response.Write("<script>alert('没选中模板!');</script>")
@@ -345,8 +348,8 @@ Partial Public Class File_RptLink
         GetRpt.CID = 0
         GetRpt.DelRpt(dtx)
 
-        If Me.DataGrid3.PageCount - Me.DataGrid3.CurrentPageIndex = 1 And Me.DataGrid3.Items.Count = 1 Then
-            DataGrid3.CurrentPageIndex -= 0
+        If Me.DataGrid3.PageCount - Me.DataGrid3.CurrentPageIndex = 1 And Me.DataGrid3.Items.Count = 1 And Me.DataGrid3.CurrentPageIndex > 0 Then
+            DataGrid3.CurrentPageIndex -= 1
         End If
 
         BingDG2()
