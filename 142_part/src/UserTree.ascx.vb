@@ -29,8 +29,12 @@ Public Class Control_UserTree_UserTree
         GetUsers.Password = UserConn.UserPsw
         GetUsers.Mode = 1
         Dim SqlDBconn As SqlConnection = UserConn.GetSqlDBconn
-        Dim dt As DataTable = GetUsers.GetUsers(SqlDBconn)
-        SqlDBconn.Close()
+        Dim dt As DataTable
+        Try
+            dt = GetUsers.GetUsers(SqlDBconn)
+        Finally
+            SqlDBconn.Close()
+        End Try
         Return dt
     End Function
     Public Function GetMemberList(ByVal Uid As Integer) As DataTable
@@ -41,8 +45,12 @@ Public Class Control_UserTree_UserTree
         GetUsers.Mode = Uid
         GetUsers.Name = "MemberList"
         Dim SqlDBconn As SqlConnection = UserConn.GetSqlDBconn
-        Dim dt As DataTable = GetUsers.GetUsers(SqlDBconn)
-        SqlDBconn.Close()
+        Dim dt As DataTable
+        Try
+            dt = GetUsers.GetUsers(SqlDBconn)
+        Finally
+            SqlDBconn.Close()
+        End Try
         Return dt
     End Function
     Private Function EscapeFilterValue(ByVal Value As String) As String
