@@ -84,12 +84,12 @@ Public Class TW_GetPageData
             PageCount += 1
         End If
 
-        ' Negative indexes become 0 first, then indexes past the end become the last page.
-        If PageIndex < 0 Then
-            PageIndex = 0
-        End If
+        ' Indexes past the end become the last page first, then negative indexes become 0.
         If PageIndex > PageCount - 1 Then
             PageIndex = PageCount - 1
+        End If
+        If PageIndex < 0 Then
+            PageIndex = 0
         End If
 
         '得到起始值
@@ -129,7 +129,7 @@ Public Class TW_GetPageData
         If Result.Length > 0 Then
             For i As Integer = 0 To Result.Length - 1
                 CIDS += Result(i).Item("ID").ToString
-                If i <> Result.Length Then
+                If i <> Result.Length - 1 Then
                     CIDS += ","
                 End If
             Next
