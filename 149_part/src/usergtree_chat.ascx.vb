@@ -30,8 +30,12 @@ Partial Class Control_UserTree_UserTree_chat
         TOGroupMembers.OperationUid = OPconn.UserUID
         TOGroupMembers.Password = OPconn.UserPsw
 
-        Dim DtGroup As DataTable = TOGroupMembers.GetGroupMembers(mycn)
-        mycn.Close()
+        Dim DtGroup As DataTable = Nothing
+        Try
+            DtGroup = TOGroupMembers.GetGroupMembers(mycn)
+        Finally
+            mycn.Close()
+        End Try
 
         If GroupId = 0 Then
             Dim drGroup As DataRow
@@ -63,8 +67,12 @@ Partial Class Control_UserTree_UserTree_chat
         TOGetUsers.OperationUid = OPconn.UserUID
         TOGetUsers.Password = OPconn.UserPsw
 
-        Dim DTUsers As DataTable = TOGetUsers.GetUsers(mycn)
-        mycn.Close()
+        Dim DTUsers As DataTable = Nothing
+        Try
+            DTUsers = TOGetUsers.GetUsers(mycn)
+        Finally
+            mycn.Close()
+        End Try
 
         Dim dvUser As New DataView(DTUsers, RowFilter, "", DataViewRowState.CurrentRows)
         SearchUser = dvUser
