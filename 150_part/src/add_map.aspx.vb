@@ -14,6 +14,7 @@ Partial Class GeogMap_Add_Map
         Dim path As String = "Map/" & filename
         Dim width As Integer = img.Width
         Dim height As Integer = img.Height
+        img.Dispose()
         Dim objMap As New GARRAVEX.Map.MapBase
         ' The map row is added first because WriteMap stores the bytes under the returned id.
         Dim mapid As Integer = objMap.AddMap(mapname, path, width, height)
