@@ -187,7 +187,7 @@ Public Class ProcessMail_ProcessForm
                 Dim TControl As HtmlInputText = HControl
                 TControl.Value = Value
                 '多行文本
-            Case 5
+            Case 5, 8
                 Dim TControl As HtmlTextArea = HControl
                 TControl.InnerText = Value
                 '下拉 
@@ -214,7 +214,7 @@ Public Class ProcessMail_ProcessForm
             Case 99
                 Dim TControl As HtmlGenericControl = HControl
                 TControl.Attributes.Add("class", "divCon")
-                TControl.InnerHtml = Dr("Value").Replace(Chr(13), "<br />")
+                TControl.InnerHtml = System.Web.HttpUtility.HtmlEncode(Value).Replace(Chr(13), "<br />")
         End Select
     End Sub
 
