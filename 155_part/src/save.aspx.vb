@@ -111,8 +111,11 @@ Partial Public Class ProcessMail_ProcessModel_save
         strX.UID = UID
         Dim MyCon As System.Data.SqlClient.SqlConnection
         MyCon = UserFn.GetSqlDBconn
-        strX.SaveToProcessModel(MyCon)
-        MyCon.Close()
+        Try
+            strX.SaveToProcessModel(MyCon)
+        Finally
+            MyCon.Close()
+        End Try
     End Sub
 
     Public Function UpDateMode(ByVal PMId As Int64) As Int64()
@@ -150,8 +153,12 @@ Partial Public Class ProcessMail_ProcessModel_save
         strX.UID = UID
         Dim MyCon As System.Data.SqlClient.SqlConnection
         MyCon = UserFn.GetSqlDBconn
-        Dim UpDatedTable As DataTable = strX.UpdateProcessModel(MyCon)
-        MyCon.Close()
+        Dim UpDatedTable As DataTable = Nothing
+        Try
+            UpDatedTable = strX.UpdateProcessModel(MyCon)
+        Finally
+            MyCon.Close()
+        End Try
         Dim Rtn(1) As Int64
         Rtn(0) = Convert.ToInt64(UpDatedTable.Rows(0)("PMID"))
         Rtn(1) = Convert.ToInt64(UpDatedTable.Rows(0)("Prop"))
@@ -173,6 +180,7 @@ Partial Public Class ProcessMail_ProcessModel_save
         '需要引用 Imports ZaltaTro.ClTo_G  'Cls_GetProcessModel 
         Dim UserFn As New GARRAVEX.UserConn.UserFunction    '默认构造函数
         Dim MyCon As System.Data.SqlClient.SqlConnection = UserFn.GetSqlDBconn
+        Try
         Cls0.OperationUid = UserFn.UserUID
         Cls0.Password = UserFn.UserPsw
         Cls0.PMID = Me.Request.QueryString("PMid")
@@ -205,7 +213,9 @@ Partial Public Class ProcessMail_ProcessModel_save
         End If
         Author.Value = UserFn.CTo_CName(MyTable.Rows(0)("PMUID"))
         Me.MailToList.Attributes.Add("src", "ProcessModel_MailToList.aspx?type=edit&PMid=" & Me.Request.QueryString("pmid"))
-        MyCon.Close()
+        Finally
+            MyCon.Close()
+        End Try
     End Sub
 
     Public Function GetStr(ByVal Value As Object) As String
