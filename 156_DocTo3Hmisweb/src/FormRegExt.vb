@@ -47,13 +47,14 @@ Public Class FormRegExt
                     commd = subkey.GetValue(Mlist(i), "")
                     lt.SubItems.Add(commd)
                     ' And binds tighter than Or here.
-                    If Mlist(i) = Ext Or Ext = "" And i = 0 Then
+                    If Mlist(i) = Ext Or Ext = "" And ListVExt.Items.Count = 1 Then
                         ListVExt.FocusedItem = lt
                         lt.Selected = True
                         Ext = Mlist(i)
                     End If
                 End If
             Next
+            subkey.Close()
         End If
         Return Ext
     End Function
@@ -104,6 +105,7 @@ Public Class FormRegExt
             Dim subkey As RegistryKey = Registry.CurrentUser.OpenSubKey("Software\Valmenix\mireMexWeb\Extension", True)
             If Not subkey Is Nothing Then
                 subkey.DeleteValue(ListVExt.FocusedItem.Text)
+                subkey.Close()
             End If
             isExtChange = False
             ReshLstExt()
