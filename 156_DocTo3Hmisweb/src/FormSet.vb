@@ -54,6 +54,7 @@ Public Class FormSet
         If reg IsNot Nothing Then
             ' The value name is the suffix itself; a missing value leaves the box empty.
             txtExtPath.Text = CStr(reg.GetValue(_Suffix, ""))
+            reg.Close()
         Else
             txtExtPath.Text = ""
         End If
