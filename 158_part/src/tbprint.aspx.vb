@@ -30,7 +30,7 @@ Public Class Print_TbPrint
         Call SetPageNoCache()
         ' A missing or zero PID falls back to the first id in CIDS.
         PID = Request.QueryString("PID")
-        If PID = 0 Then PID = CIDS.Split(",")(0)
+        If PID = 0 AndAlso Not String.IsNullOrEmpty(CIDS) Then PID = CIDS.Split(",")(0)
 
         ButSubmit.Attributes.Add("onclick", "javascript:SubPrint('" + ClsPub.SV + "','" + ClsPub.DB + "'," + CStr(ClsPub.OperationUid) + "," + CStr(PID) + ")")
         isTV = Request.QueryString("IsTV")
