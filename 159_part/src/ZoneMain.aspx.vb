@@ -53,7 +53,7 @@ Partial Public Class blog_ZoneMain
             End If
             IsTextF = StrTextIn.ToUpper.IndexOf("SCRIPT")
 
-            If IsTextF >= 0 Then
+            If IsTextF >= 0 OrElse System.Text.RegularExpressions.Regex.IsMatch(StrTextIn, "<[^>]*[\s/""']on[a-z]+\s*=", System.Text.RegularExpressions.RegexOptions.IgnoreCase) Then
                 StrTextIn = ""
             End If
         Catch ex As Exception
@@ -76,6 +76,7 @@ Partial Public Class blog_ZoneMain
         Cat_Text.Text = GetFileText(Request.QueryString("CID")) & "<br><br>" & GetAtt(Request.QueryString("CID"))
 
         Dim dbconS As SqlConnection = cp.U_GetSqlDBconn
+        Try
         '-以下藉用数据权限检查-
         Dim cls As New ZaltaTro.ClTo_G.Cls_GetDaybook
         cls.CID = Request.QueryString("CID")
@@ -106,7 +107,9 @@ Partial Public Class blog_ZoneMain
         DataList_Att.DataSource = PageDs
         DataList_Att.DataBind()
 
-        dbconS.Close()
+        Finally
+            dbconS.Close()
+        End Try
     End Sub
 
     Function Cstring(ByVal reID As Long) As String
