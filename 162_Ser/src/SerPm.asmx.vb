@@ -27,6 +27,13 @@ Public Class SerPm
         GetSysIni = lpReturnedString.Substring(0, i)
     End Function
 
+    Private Function SafeConnPart(ByVal SV As String, ByVal DB As String) As String
+        Dim csb As New SqlClient.SqlConnectionStringBuilder
+        csb.DataSource = SV & ""
+        csb.InitialCatalog = DB & ""
+        Return csb.ConnectionString
+    End Function
+
     <WebMethod()> _
     Public Function ReshSer() As Boolean
         Dim strPath As String = System.Web.HttpContext.Current.Request.PhysicalApplicationPath + "SysInitVal.ini"
@@ -57,16 +64,16 @@ Public Class SerPm
 
     Function Getcnn(ByRef SV As String, ByRef DB As String) As SqlClient.SqlConnection
         Dim sConnStr As String
-        sConnStr = "packet size=4096;user id=" + m_sRoleUsr + ";pwd=""" + m_sRolePwd + """;data source=" + SV + ";persist security info=False;initial catalog=" + DB
+        sConnStr = "packet size=4096;user id=" + m_sRoleUsr + ";pwd=""" + m_sRolePwd + """;persist security info=False;" + SafeConnPart(SV, DB)
         Try
             Dim cn As New SqlClient.SqlConnection(sConnStr)
             cn.Open()
             Getcnn = cn
         Catch
             SV = Now
-            WritePrivateProfileStringw(SV, "web服务中ConnectDb连接错误", Err.Description, System.Web.HttpContext.Current.Request.PhysicalApplicationPath + "\ErrLog\Err_" + Now.ToShortDateString + ".err")
+            WritePrivateProfileStringw(SV, "web服务中ConnectDb连接错误", Err.Description, System.Web.HttpContext.Current.Request.PhysicalApplicationPath + "\ErrLog\Err_" + Now.ToString("yyyy-MM-dd") + ".err")
             Dim sLogStr As String = Replace(sConnStr, ";pwd=""" + m_sRolePwd + """", ";pwd=""***""")
-            WritePrivateProfileStringw(SV, "连接字符串", sLogStr, System.Web.HttpContext.Current.Request.PhysicalApplicationPath + "\ErrLog\Err_" + Now.ToShortDateString + ".err")
+            WritePrivateProfileStringw(SV, "连接字符串", sLogStr, System.Web.HttpContext.Current.Request.PhysicalApplicationPath + "\ErrLog\Err_" + Now.ToString("yyyy-MM-dd") + ".err")
             Getcnn = Nothing
         End Try
     End Function
@@ -90,7 +97,7 @@ Public Class SerPm
                 Dim ID As Long = sValue(2)
                 Dim TableName As String = sValue(3)
                 Dim CTC As Integer = sValue(4)
-                If TableName.ToLower = "files" Or TableName = "files_ext" Then
+                If TableName.ToLower = "files" Or TableName.ToLower = "files_ext" Then
                     UserCon.SvName = SV
                     UserCon.DbName = DB
                     If FileSysSW(UserCon) Then
@@ -182,7 +189,7 @@ Public Class SerPm
         Dim FileExt As String
 
         Try
-            If Suffix.IndexOf("|") > 0 Then
+            If Suffix.IndexOf("|") >= 0 Then
                 FileExt = Suffix.Split("|")(0)
                 Fnum = Suffix.Split("|")(1)
                 CurSize = Suffix.Split("|")(2)
@@ -195,9 +202,11 @@ Public Class SerPm
                 If FileSysSW(UserCon) Then
                     '从磁盘中读取 
                     Dim dirtble As DataTable = FilesDirInfo_GetCIDSeq(UserCon, ID, 0)
-                    Dim FullName As String = dirtble.Rows(0)("FileDir")
-                    Dim SW As System.IO.FileStream = System.IO.File.Create(FullName)
-                    SW.Write(buf, SW.Length, buf.Length)
+                    Dim FullName As String = FileSysDir(UserCon) & dirtble.Rows(0)("FileDir")
+                    Dim FMode As System.IO.FileMode = System.IO.FileMode.Append
+                    If Fnum = 1 Or CurSize = buf.Length Then FMode = System.IO.FileMode.Create
+                    Dim SW As New System.IO.FileStream(FullName, FMode)
+                    SW.Write(buf, 0, buf.Length)
                     SW.Close()
                     upDataFile = 1
                     Exit Function
@@ -421,6 +430,7 @@ Public Class SerPm
         Dim conn As SqlClient.SqlConnection = cls.GetSqlConn(UserCon.SvName, UserCon.DbName)
 
         Dim F As New ClassTo_F.Cls_FilesDirInfo
+        Try
         With F
             .Operation = "GetCIDSeq"
             .CID = ID
@@ -450,7 +460,9 @@ Public Class SerPm
                 End If
             End If
         End With
-        conn.Close()
+        Finally
+            conn.Close()
+        End Try
         upDataFileDir = Batch
     End Function
 
@@ -531,7 +543,7 @@ Public Class SerPm
             Dim Row As DataRow
             For Each Row In DT.Rows
                 '按照 ID和ID_Ext表从文件系统中读取 
-                Dim dir As DataTable = FilesDirInfo_GetCIDSeq(UserCon, Id, DT.Rows.IndexOf(Row))
+                Dim dir As DataTable = FilesDirInfo_GetCIDSeq(UserCon, Id, Seq + DT.Rows.IndexOf(Row))
                 If dir.Rows.Count > 0 Then
                     If System.IO.File.Exists(FileSysDir(UserCon) & dir.Rows(0)("FileDir")) Then
                         Dim fw As New System.IO.FileStream(FileSysDir(UserCon) & dir.Rows(0)("FileDir"), System.IO.FileMode.Open, System.IO.FileAccess.Read)
