@@ -35,7 +35,7 @@ Partial Class PublicFile_Default
         Dim Dir_D As New IO.DirectoryInfo(System.Web.HttpContext.Current.Request.PhysicalPath)
         Dim path As String = Dir_D.FullName.Replace(Dir_D.Name, "")
         Dim StrCatalog As String = ClToMod.sGetINI(path & "\Set.ini", strClassName, "Catalog", String.Empty) ''获取默认值的类型
-        Dim StrCID As String = ClToMod.sGetINI(path & "\Set.ini", strClassName, "Cid", String.Empty)
+        Dim StrCID As String = ClToMod.sGetINI(path & "\Set.ini", strClassName, "Cid", "0")
         Dim Title As String = ClToMod.sGetINI(path & "\Set.ini", strClassName, "Title", String.Empty)
 
         Dim TitleImg As String = ClToMod.sGetINI(path & "\Set.ini", strClassName, "TitleImg", String.Empty)
@@ -272,8 +272,12 @@ Partial Class PublicFile_Default
         CID.OperationUid = obj.UserUID
         CID.Password = obj.UserPsw
 
-        Dim dt As DataTable = CID.GetCatalogFromCID(SqlConn)  '获取到的基础数据
-        SqlConn.Close()
+        Dim dt As DataTable = Nothing
+        Try
+            dt = CID.GetCatalogFromCID(SqlConn)  '获取到的基础数据
+        Finally
+            SqlConn.Close()
+        End Try
 
         Dim table As DataTable = HtmlDt(dt, XmlCol)  '获取多添加一列的 DT
 
@@ -328,17 +332,17 @@ Partial Class PublicFile_Default
                 row.Item("HtmlDate") = Date_d.ToShortDateString
                 row.Item("HtmlSubject") = IsNew(Date_d)
                 row.Item("Des") += "<div style='color:Gray;'>"  '消息提示工具条样式
-                row.Item("Des") += IIf(r.Item("Tag").ToString = "", "", "-" & r.Item("Tag").ToString)  'tag 信息
-                row.Item("Des") += IIf(r.Item("Author").ToString = "", "", "/" & r.Item("Author").ToString)  '创建者信息
+                row.Item("Des") += IIf(r.Item("Tag").ToString = "", "", "-" & System.Web.HttpUtility.HtmlEncode(r.Item("Tag").ToString))  'tag 信息
+                row.Item("Des") += IIf(r.Item("Author").ToString = "", "", "/" & System.Web.HttpUtility.HtmlEncode(r.Item("Author").ToString))  '创建者信息
                 row.Item("Des") += IIf(row.Item("HtmlDate").ToString = "", "", ".-" & row.Item("HtmlDate").ToString)  '时间
-                row.Item("Des") += IIf(row.Item("GDBH").ToString = "", "", "【" & row.Item("GDBH").ToString & "】")
+                row.Item("Des") += IIf(row.Item("GDBH").ToString = "", "", "【" & System.Web.HttpUtility.HtmlEncode(row.Item("GDBH").ToString) & "】")
 
                 '获取显示字段
                 Dim request As System.Web.HttpRequest = System.Web.HttpContext.Current.Request
                 Dim ds_2 As New DataSet
                 ds_2.ReadXml(request.PhysicalApplicationPath & "/Search/XML/DesColumns.xml")
                 For Each rr As DataRow In ds_2.Tables(0).Rows
-                    row.Item("Des") += IIf(r.Item(rr.Item("DataField").ToString).ToString = "", "", "-" & r.Item(rr.Item("DataField").ToString).ToString)
+                    row.Item("Des") += IIf(r.Item(rr.Item("DataField").ToString).ToString = "", "", "-" & System.Web.HttpUtility.HtmlEncode(r.Item(rr.Item("DataField").ToString).ToString))
                 Next
                 row.Item("Des") += "</div>" '消息提示工具条样式
 
@@ -368,7 +372,7 @@ Partial Class PublicFile_Default
             Select Case Row.Item("Rela").ToString.Substring(0, 1)
                 Case "1"
                     Return "color:#990000;"
-                Case "2 " '还不确定  设置字体颜色
+                Case "2" '还不确定  设置字体颜色
                     Return "color:#000099;"
             End Select
         End If
@@ -400,8 +404,12 @@ Partial Class PublicFile_Default
             GetDB.Password = cat.UserPsw
             GetDB.ServerName = cat.SerSVName
             GetDB.DatabaseName = cat.SerDBName
-            Dim table As DataTable = GetDB.GetDbName(sqlConn)
-            sqlConn.Close()
+            Dim table As DataTable = Nothing
+            Try
+                table = GetDB.GetDbName(sqlConn)
+            Finally
+                sqlConn.Close()
+            End Try
             Dim strDesc As String = ""
             If Not table Is Nothing AndAlso table.Rows.Count > 0 AndAlso Not IsDBNull(table.Rows(0).Item("Description")) Then
                 strDesc = table.Rows(0).Item("Description")
@@ -447,8 +455,12 @@ Partial Class PublicFile_Default
             GetDB.Password = user.UserPsw
             GetDB.ServerName = user.SerSVName
             GetDB.DatabaseName = user.SerDBName
-            Dim Table As DataTable = GetDB.GetDbName(sqlConn)
-            sqlConn.Close()
+            Dim Table As DataTable = Nothing
+            Try
+                Table = GetDB.GetDbName(sqlConn)
+            Finally
+                sqlConn.Close()
+            End Try
             Dim strDesc As String = ""
 
             If Not Table Is Nothing AndAlso Table.Rows.Count > 0 AndAlso Not IsDBNull(Table.Rows(0).Item("Description")) Then
@@ -722,12 +734,12 @@ Partial Class PublicFile_Default
 
                 ht.Write("&nbsp;&nbsp;")
 
-                ht.AddAttribute("href", "javascript:void(openfile('" & user.SerSVName & "','" & user.SerDBName & "','" & Id & "|" & row.Item("Sequence").ToString & "','" & row.Item("Suffix") & "',window))")
+                ht.AddAttribute("href", "javascript:void(openfile('" & user.SerSVName & "','" & user.SerDBName & "','" & Id & "|" & row.Item("Sequence").ToString & "','" & JsStr(row.Item("Suffix").ToString) & "',window))")
 
                 ht.AddAttribute("Title", row.Item("Subject").ToString & row.Item("Suffix").ToString & "(Size:" & SizeToString(row.Item("Size")) & ")")
                 ht.RenderBeginTag(Web.UI.HtmlTextWriterTag.A)      '创建a 标签
 
-                ht.Write(row.Item("Subject").ToString & (row.Item("Suffix").ToString))
+                ht.Write(System.Web.HttpUtility.HtmlEncode(row.Item("Subject").ToString & (row.Item("Suffix").ToString)))
                 ht.Write("&nbsp;&nbsp;(Size:" & SizeToString(row.Item("Size")) & ")")
 
                 ht.RenderEndTag()   '关闭a 标签
@@ -748,6 +760,10 @@ Partial Class PublicFile_Default
         If Psate >= 1 And Psate <= 98 Then Return "font-weight:bold;"
         Return ""
     End Function
+    Private Function JsStr(ByVal Value As String) As String
+        Return Value.Replace("\", "\\").Replace("'", "\'").Replace("""", "\x22").Replace("%", "\x25").Replace("<", "\x3c").Replace(">", "\x3e")
+    End Function
+
     Function SizeToString(ByVal Size As Long) As String
         If Size < 1024 Then
             Return Size.ToString & " Byte"
