@@ -61,7 +61,10 @@ Public Class Property_Card_OT
 
         Select Case Card
             Case "wjqd"
-                If Val(PSeq.Value) > 0 Then
+                Grt = New ClTo_G.Cls_GetRight
+                Grt.ID = CID
+                Grt.GetRight(cnn)
+                If Val(PSeq.Value) > 0 AndAlso Grt.CanWrite Then
                     SetPageNoCache()
                     Dim DelFle_Ext As New ClTo_D.Cls_DelFile_Ext_No
                     DelFle_Ext.CID = CID
@@ -258,7 +261,10 @@ Public Class Property_Card_OT
                     db_rs.Rows(0).Item("Suffix") = "^"
                 End If
             Case "lswj"
-                If Val(PSeq.Value) > 0 Then
+                Grt = New ClTo_G.Cls_GetRight
+                Grt.ID = CID
+                Grt.GetRight(cnn)
+                If Val(PSeq.Value) > 0 AndAlso ((Grt.RightCode And 1024) > 0 Or (Grt.RightCode And 2048) > 0) Then
                     SetPageNoCache()
                     Dim DelFleVer As New ClTo_D.Cls_DelFileVers
                     DelFleVer.ID = Val(PSeq.Value)
