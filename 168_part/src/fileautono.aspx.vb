@@ -49,7 +49,7 @@ Public Class Property_FileAutoNo
                 dataTmp = .QuatatixFWbh(cnn)
                 ' Pads the number to four digits, e.g. 7 gives "0007" and 123 gives "0123". Values
                 ' of 9999 and up are used as they are.
-                TypeX.Value = IIf(.Bh < 9999, Left("0000", 4 - Len(CStr(.Bh))) & .Bh, .Bh)
+                TypeX.Value = If(.Bh < 9999, Left("0000", 4 - Len(CStr(.Bh))) & .Bh, CStr(.Bh))
                 TypeX.Value = ToJsString(.Wjz & "[" & yearText & "]" & TypeX.Value & "号")
                 ' With no dialogArguments the page is not a modal dialog, so the result goes to
                 ' the parent window instead.
