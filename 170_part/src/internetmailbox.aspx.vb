@@ -62,6 +62,7 @@ Public Class ProcessMail_InterNetMailBox
 #End Region
     Private _popClient As POPClient = New POPClient()
     Private clpub As ClsPub = New ClsPub()
+    Private Shared ReadOnly UserConfigLock As New Object()
     Dim MailAddress As String
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load, Me.Load
 
@@ -109,7 +110,7 @@ Public Class ProcessMail_InterNetMailBox
         LabelDate.Text = FormatDate(myMessage.Date)
         LabelForm.Text = Server.HtmlEncode(myMessage.From)
         LabelFormMail.Text = Server.HtmlEncode(myMessage.FromEmail)
-        LabelText.Text = myMessage.MessageBody(myMessage.MessageBody.Count - 1)
+        LabelText.Text = Server.HtmlEncode(myMessage.MessageBody(myMessage.MessageBody.Count - 1))
         If UCase(Left(myMessage.ContentType, myMessage.ContentType.IndexOf("/"))) = "TEXT" Then
             LabelText.Text = LabelText.Text.Replace(vbCr, "<br>")
         Else
@@ -128,9 +129,12 @@ Public Class ProcessMail_InterNetMailBox
                 MailBox.Text = "(" & dr(0)("Address") & "的收件箱)"
                 Dim MyDs As New DataSet
                 connect()
-                MyDs = GetMailList()
-                Bind_MailList(MyDs, 1)
-                _popClient.Disconnect()
+                Try
+                    MyDs = GetMailList()
+                    Bind_MailList(MyDs, 1)
+                Finally
+                    _popClient.Disconnect()
+                End Try
             Else '没有设置账号
                 Div_W.Attributes.Add("style", "display:none ")
                 MailList.Attributes.Add("style", "display:none")
@@ -148,7 +152,12 @@ Public Class ProcessMail_InterNetMailBox
         Dim Mc As Integer
         If IO.File.Exists(Request.PhysicalApplicationPath & "MailXML/UserConfig.XML") Then
             tempds.ReadXml(Request.PhysicalApplicationPath & "MailXML/UserConfig.XML")
-            Mc = tempds.Tables(0).Rows(0)("MC")
+            Dim udr As DataRow() = tempds.Tables(0).Select("UID='" & clpub.Gca.OperationUid & "'")
+            If udr.Length > 0 Then
+                Mc = udr(0)("MC")
+            Else
+                Mc = tempds.Tables(0).Rows(0)("MC")
+            End If
         End If
         Dim ds As New System.Web.UI.WebControls.PagedDataSource
         Dim dv As DataView = MyDs.Tables(0).DefaultView
@@ -479,6 +488,7 @@ Public Class ProcessMail_InterNetMailBox
     End Function
     '保存设置
     Private Sub SetMail_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SetMail.Click
+        SyncLock UserConfigLock
         Dim UserDs As New DataSet
         If IO.File.Exists(Request.PhysicalApplicationPath & "MailXML/UserConfig.XML") Then
             UserDs.ReadXml(Request.PhysicalApplicationPath & "MailXML/UserConfig.XML")
@@ -515,6 +525,7 @@ Public Class ProcessMail_InterNetMailBox
             UserDs.Tables(0).Rows.Add(tmp)
         End If
         UserDs.WriteXml(Request.PhysicalApplicationPath & "MailXML/UserConfig.XML")
+        End SyncLock
         JavaScript.Text = "<Script>var hand=setTimeout('ClickSubtim()',0);</Script>"
     End Sub
     '计算分页
@@ -558,6 +569,7 @@ Public Class ProcessMail_InterNetMailBox
             _popClient.Disconnect()
             JavaScript.Text = "<script>alert('" & ck.Split(",").Length & "个文件移动成功!');</script>"
         Else
+            _popClient.Disconnect()
             Dim NewDs As New DataSet
             MailAddress = Session("MailAddress")
             NewDs.ReadXml(Request.PhysicalApplicationPath & "MailXML/" & MailAddress & ".XML")
