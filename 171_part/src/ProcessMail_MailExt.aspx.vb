@@ -231,7 +231,7 @@ Public Class ProcessMail_MailExt
                 TmpSave.Target = "_self"
 
             End If
-            If ".htm.html".IndexOf(e.Item.DataItem("Suffix").ToString.ToLower) <> -1 Then
+            If System.Array.IndexOf(".htm.html".Split(New Char() {"."c}, System.StringSplitOptions.RemoveEmptyEntries), e.Item.DataItem("Suffix").ToString.ToLower.TrimStart("."c)) <> -1 Then
                 Dim ConnTmp As New GARRAVEX.UserConn.UserConn
                 Dim ThisMailBase As New GARRAVEX.ProcessMail.MailBase_More
                 Dim Rig() As Integer = ThisMailBase.GetProcessRight(strProcess)
@@ -246,7 +246,7 @@ Public Class ProcessMail_MailExt
         End If
     End Sub
     Public Function gOType(ByVal suf As String) As String
-        If ".html.gif.ico.mht.gd.sep.lst.bat.xml.png.vb.cs.xml.docx".IndexOf(suf.ToLower) > -1 Then
+        If System.Array.IndexOf(".htm.html.gif.ico.mht.gd.sep.lst.bat.xml.png.vb.cs.xml.docx".Split(New Char() {"."c}, System.StringSplitOptions.RemoveEmptyEntries), suf.ToLower.TrimStart("."c)) > -1 Then
             Return "_blank"
         Else
             Return "_self"
