@@ -52,7 +52,10 @@ Public Class Property_Card_OT
         colName = Nothing : colKey = Nothing : Widths = Nothing
         Select Case Card
             Case "wjqd"
-                If Val(PSeq.Value) > 0 Then
+                Grt = New Cls_GetRight
+                Grt.ID = CID
+                Grt.GetRight(cnn)
+                If Val(PSeq.Value) > 0 AndAlso Grt.CanWrite Then
                     SetPageNoCache()                                       '不允许缓存这个页面
                     Dim DelFile_Ext_No As New Cls_DelFile_Ext_No          'ClTo_D
                     DelFile_Ext_No.CID = CID
@@ -237,16 +240,16 @@ Public Class Property_Card_OT
                     db_rs.Rows(0)("Subject") = "上层目录..." : db_rs.Rows(0)("Suffix") = "^"
                 End If
             Case "lswj"
-                If Val(PSeq.Value) > 0 Then
+                Grt = New Cls_GetRight
+                Grt.ID = CID
+                Grt.GetRight(cnn)
+                If Val(PSeq.Value) > 0 AndAlso ((Grt.RightCode And 1024) > 0 Or (Grt.RightCode And 2048) > 0) Then
                     SetPageNoCache()                                       '不允许缓存这个页面
                     Dim DelFileVers As New Cls_DelFileVers
                     DelFileVers.ID = Val(PSeq.Value)
                     DelFileVers.DelFileVers(cnn)
                 End If
 
-                Grt = New Cls_GetRight
-                Grt.ID = CID
-                Grt.GetRight(cnn)
                 colName = New String() {"主题", "责任者", "文件日期", "加入时间", ""}
                 colKey = New String() {"Subject", "Author", "FileDate", "UpdateTime", ""}
                 Widths = New String() {"45%", "19%", "15%", "15%", "6%"}
@@ -381,7 +384,7 @@ Public Class Property_Card_OT
                         ElseIf size < 2147483647 Then
                             span.InnerText = "(" & Math.Round((size / 1048576), 2) & " MB)"
                         Else
-                            span.InnerText = "(" & Math.Round((size / 2147483647), 2) & " GB)"
+                            span.InnerText = "(" & Math.Round((size / 1073741824), 2) & " GB)"
                         End If
                         .Cells(2).Controls.Add(span)
 
@@ -495,7 +498,7 @@ Public Class Property_Card_OT
                                 tNa.InnerText = "-"
                             Else
                                 tNa.InnerText = "归还"
-                                tNa.HRef = "javascript:fOtdo('Ret&" & db_rs.Rows(Sequence)("borrowid") & "'," & db_rs.Rows(Sequence)("Sequence") & ",'" & db_rs.Rows(Sequence)("Borrower") & "')"
+                                tNa.HRef = "javascript:fOtdo('Ret&" & db_rs.Rows(Sequence)("borrowid") & "'," & db_rs.Rows(Sequence)("Sequence") & ",'" & JsStr(db_rs.Rows(Sequence)("Borrower")) & "')"
                             End If
                         End If
                         .Cells(7).Controls.Add(tNa)
@@ -578,7 +581,7 @@ Public Class Property_Card_OT
                         ElseIf size < 2147483647 Then
                             span.InnerText = "(" & Math.Round((size / 1048576), 2) & " MB)"
                         Else
-                            span.InnerText = "(" & Math.Round((size / 2147483647), 2) & " GB)"
+                            span.InnerText = "(" & Math.Round((size / 1073741824), 2) & " GB)"
                         End If
                         .Cells(0).Controls.Add(span)
 
@@ -598,6 +601,12 @@ Public Class Property_Card_OT
                 Next
         End Select
     End Sub
+
+    Private Function JsStr(ByVal s As Object) As String
+        Dim t As String = Convert.ToString(s)
+        Return t.Replace("\", "\\").Replace("'", "\'").Replace("""", "\x22").Replace("%", "\x25") _
+                .Replace("<", "\x3c").Replace(">", "\x3e").Replace(vbCr, "\r").Replace(vbLf, "\n")
+    End Function
 
     Private Sub Page_Unload(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Unload
         If Not cnn Is Nothing Then cnn.Close()
