@@ -30,8 +30,8 @@ Public Module ClsMod
 
         Dim iLen As Integer 'Length of the returned string (result)
         ' The buffer holds at most 254 characters plus the terminating null, so longer values are
-        ' cut. iLen is the count copied, which trims off the padding. A missing key yields
-        ' sDefault.
+        ' cut. A key's value ends at the first null or at iLen, which trims off the padding; with no
+        ' key, the key names stay null-separated up to iLen. A missing key yields sDefault.
         sGetINI = New String(" "c, 255)
         iLen = GetPrivateProfileString(sSection, _
                    skey, _
@@ -39,7 +39,9 @@ Public Module ClsMod
                    sGetINI, _
                    255, _
                    sINIFile)
-        sGetINI = sGetINI.Substring(0, iLen)
+        Dim iNull As Integer = sGetINI.IndexOf(Chr(0))
+        If skey IsNot Nothing AndAlso iNull >= 0 AndAlso iNull < iLen Then iLen = iNull
+        sGetINI = sGetINI.Substring(0, Math.Min(iLen, sGetINI.Length))
     End Function
     ''' <summary>
     ''' An INI value must stay on one line. An embedded line break would split the entry, and the
