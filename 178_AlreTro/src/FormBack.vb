@@ -118,7 +118,7 @@ Public Class FormBack
 
     Public Sub BACKUP(ByVal DATABASENAME As String, ByVal backfilename As String)
         '----------------------MSSQL备份数据库------------------------------------------
-        Dim myServer As Server
+        Dim myServer As Server = Nothing
         Dim bkDI As BackupDeviceItem
         Try
             ' The SMO path always targets localhost, whatever server PubMod.cunn uses.
@@ -157,6 +157,10 @@ Public Class FormBack
 
             Label2.Text = "备份文件路径："
             ProgressBar1.Visible = False
+        Finally
+            If myServer IsNot Nothing AndAlso myServer.ConnectionContext.IsOpen Then
+                myServer.ConnectionContext.Disconnect()
+            End If
         End Try
     End Sub
 End Class

@@ -11,7 +11,7 @@ using Microsoft.SqlServer.Management.Common;
 
 namespace Microsoft.SqlServer.Management.Common
 {
-    /// <summary>The connection of a Server: opened by Connect with the Windows login.</summary>
+    /// <summary>The connection of a Server: opened by Connect with the Windows login, closed by Disconnect.</summary>
     public class ServerConnection
     {
         readonly string _server;
@@ -26,6 +26,14 @@ namespace Microsoft.SqlServer.Management.Common
             var cn = new SqlConnection(new SqlConnectionStringBuilder { DataSource = _server, IntegratedSecurity = true, ConnectTimeout = ConnectTimeout }.ConnectionString);
             cn.Open();
             SqlConnectionObject = cn;
+        }
+
+        public bool IsOpen => SqlConnectionObject != null && SqlConnectionObject.State == System.Data.ConnectionState.Open;
+
+        public void Disconnect()
+        {
+            SqlConnectionObject?.Close();
+            SqlConnectionObject = null;
         }
     }
 
