@@ -69,10 +69,12 @@ Public Class FormFujia
             FullTextSearch.OperationUid = 10001 '作为服务器端
             FullTextSearch.Password = "<PASSWORD_HASH>"
             If FullTextSearch.FullTextSearch(cunn_down) = 0 Then
-                sEnd = sEnd & MessageBox.Show("但执行全文检索失败!")
+                sEnd = sEnd & "但执行全文检索失败!"
             End If
         Catch ex As Exception
-            sEnd = sEnd & MessageBox.Show("但执行全文检索数据库'" & txtfjDbname.Text & "'错误!" & vbCrLf & "Err:" & Err.Description)
+            sEnd = sEnd & "但执行全文检索数据库'" & txtfjDbname.Text & "'错误!" & vbCrLf & "Err:" & Err.Description
+        Finally
+            cunn_down.Dispose()
         End Try
 
         Me.Close()
