@@ -115,8 +115,8 @@ Public Class FormRstore
     Public sEnd As String
 
     Public Sub RSTORE(ByVal DATABASENAME As String, ByVal restfilename As String)
+        Dim srv As New Microsoft.SqlServer.Management.Smo.Server
         Try
-            Dim srv As New Microsoft.SqlServer.Management.Smo.Server
             srv.ConnectionContext.ConnectTimeout = 500
             srv.ConnectionContext.Connect()
 
@@ -149,6 +149,10 @@ Public Class FormRstore
             Label2.Text = "进度"
             Label2.Text = "恢复文件路径："
             ProgressBar1.Visible = False
+        Finally
+            If srv.ConnectionContext.IsOpen Then
+                srv.ConnectionContext.Disconnect()
+            End If
         End Try
     End Sub
 
@@ -167,8 +171,10 @@ Public Class FormRstore
             Label2.Text = "恢复完成！"
         End If
         ProgressBar1.Value = e.Percent
-        Label2.Text = "恢复文件路径："
-        ProgressBar1.Visible = False
+        If (e.Percent = 100) Then
+            Label2.Text = "恢复文件路径："
+            ProgressBar1.Visible = False
+        End If
     End Sub
 
 End Class
