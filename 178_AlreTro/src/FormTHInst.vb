@@ -16,6 +16,7 @@ Public Class FormTHInst
     End Sub
 
     Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
+        Dim cunn2 As SqlConnection = Nothing
         Try
             ' Empty name, path or role stops here, before any folder or file is touched.
             If txtDbName.Text = "" Or txtDbPath.Text = "" Or txtROleName.Text = "" Then
@@ -30,7 +31,6 @@ Public Class FormTHInst
             Dim PathStar As String = Application.StartupPath
             Dim cls As ClsMod.Cls_AttachDatabase
             Dim csl As ClsMod.Cls_LinkDB
-            Dim cunn2 As SqlConnection
             Dim DbDataFileSource As String
             Dim DbLogFileSource As String
             Dim tempdbPath As String
@@ -138,6 +138,8 @@ Public Class FormTHInst
         Catch ex As Exception
             MessageBox.Show(Err.Description)
 
+        Finally
+            If cunn2 IsNot Nothing Then cunn2.Dispose()
         End Try
 
     End Sub
