@@ -140,10 +140,11 @@ Public Class MisFrame_login
             clIn.Password = mpass & ",###LOGIN"
             NameUID = clIn.IsUserName(csql)
             Dtemp = clPub.getRightMenu(csql, NameUID, clIn.Password, "DB,1", 999, False)
-            If Not Dtemp Is Nothing And Dtemp.Rows.Count > 0 Then
+            If Not Dtemp Is Nothing AndAlso Dtemp.Rows.Count > 0 Then
                 ClsPub.nUserVer = CType(Dtemp.Rows(0)("Sequence"), Int16)
             End If
         Catch
+            If csql IsNot Nothing Then csql.Close()
             Response.Redirect("err.aspx?err=7")
         End Try
 
@@ -152,6 +153,7 @@ Public Class MisFrame_login
         clUid.Password = mpass
         Dim vInt As Integer = clUid.IsUser(csql)
         If vInt = 0 Then
+            csql.Close()
             Response.Redirect("err.aspx?err=8")
         Else
 
@@ -220,6 +222,7 @@ Public Class MisFrame_login
                 'USB KEY 登录标识
                 Session("USBKEYLOGIN") = "true"
             End If
+            csql.Close()
             Response.Redirect(pgPage)
         End If
 
@@ -256,7 +259,7 @@ Public Class MisFrame_login
             Response.Redirect(redirect)
         Else
             ' Validate the Service Ticket
-            Dim validateUrl As String = CASHOST + "serviceValidate?ticket=" + ticket + "&service=" + service
+            Dim validateUrl As String = CASHOST + "serviceValidate?ticket=" + HttpUtility.UrlEncode(ticket) + "&service=" + service
             Dim net As System.Net.WebClient = New System.Net.WebClient()
             Dim sr As StreamReader = New StreamReader(net.OpenRead(validateUrl))
 
@@ -348,10 +351,11 @@ Public Class MisFrame_login
             clIn.Password = NamePass & ",###LOGIN"
             Dim MenuUID As Integer = clIn.IsUserName(csql)
             Dtemp = clPub.getRightMenu(csql, MenuUID, clIn.Password, "DB,1", 999, False)
-            If Not Dtemp Is Nothing And Dtemp.Rows.Count > 0 Then
+            If Not Dtemp Is Nothing AndAlso Dtemp.Rows.Count > 0 Then
                 ClsPub.nUserVer = CType(Dtemp.Rows(0)("Sequence"), Int16)
             End If
         Catch
+            csql.Close()
             Response.Redirect("err.aspx?err=7")
         End Try
 
