@@ -55,7 +55,7 @@ Public Class Web_Control_Seachl
                 .T1 = gValDT(Text2.Value, True)
                 .T2 = gValDT(Text3.Value, False)
                 ' Response.Redirect ends the current response, so nothing after this line runs.
-                Response.Redirect("Archiverad.ashx?Type=Search&key=" & searchKey.Value & entry.Checked & fulltext.Checked & onlyArchive.Checked & onlyNOArchive.Checked & AnxAtr.Checked & .T1 & .T2)
+                Response.Redirect("Archiverad.ashx?Type=Search&key=" & Server.UrlEncode(searchKey.Value) & entry.Checked & fulltext.Checked & onlyArchive.Checked & onlyNOArchive.Checked & AnxAtr.Checked & .T1 & .T2)
             End With
         Else
             Response.Write("<script>alert('你没有超级检索权');</script>")
@@ -80,8 +80,10 @@ Public Class Web_Control_Seachl
     ''' uses the typed date, or today when the date is empty or unparseable.
     ''' </summary>
     Private Function gValDT(ByVal strDate As String, ByVal SoE As Boolean) As DateTime
-        ' SearchYear must hold a number, because CInt throws on an empty or non-numeric value.
-        If CInt(SearchYear.Value) = 0 Then
+        ' An empty or non-numeric SearchYear is treated as zero.
+        Dim years As Integer
+        Integer.TryParse(SearchYear.Value, years)
+        If years = 0 Then
             If strDate <> "" Then
                 If validateDatetime(strDate) Then
                     gValDT = DateTime.Parse(strDate)
@@ -92,7 +94,7 @@ Public Class Web_Control_Seachl
                 gValDT = DateTime.Today
             End If
         Else
-            Dim intTmp As Integer = SearchYear.Value
+            Dim intTmp As Integer = years
             If SoE = True Then
                 gValDT = DateTime.Now.AddYears(-1 * intTmp)
             Else
