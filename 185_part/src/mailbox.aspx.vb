@@ -14,6 +14,7 @@ Partial Class ProcessMail_InterNetMail_MailBox
     Public UserPsw As String = String.Empty
     Public Mc As Integer = 10
     Public ssl As Boolean = False
+    Private dlFailed As Boolean = False
 
     Public Sub SetpubValue(ByVal Uid As Integer)
         If Not System.IO.File.Exists(Request.PhysicalApplicationPath & "MailXML/UserConfig.XML") Then
@@ -69,7 +70,7 @@ Partial Class ProcessMail_InterNetMail_MailBox
             ConnPop.Authenticate(UserName, uPsw)
             Return ConnPop
         Catch ex As Exception
-            Response.Write("<script>alert('" & ex.ToString & "');</script>")
+            Response.Write("<script>alert('" & ex.Message.Replace("\", "\\").Replace("'", "\'").Replace(vbCr, " ").Replace(vbLf, " ").Replace("<", "\x3c") & "');</script>")
             Return Nothing
         End Try
     End Function
@@ -120,6 +121,7 @@ Partial Class ProcessMail_InterNetMail_MailBox
         End Try
 
         Dim mid As Short
+        Try
         For mid = 0 To uids.Count - 1
             If MailListDs.Tables.Count > 0 Then
                 Dim rw As DataRow()
@@ -177,7 +179,9 @@ Partial Class ProcessMail_InterNetMail_MailBox
                 ds.Tables(0).Rows.Add(myrow)
             End If
         Next
-        ClientPop.Disconnect()
+        Finally
+            If ClientPop IsNot Nothing Then ClientPop.Disconnect()
+        End Try
         ds.WriteXml(Request.PhysicalApplicationPath & "MailXML/" & Me.MailAddress.Replace(".", "_") & ".XML")
         Return ds
     End Function
@@ -287,6 +291,7 @@ Partial Class ProcessMail_InterNetMail_MailBox
         Dim scID As String = Request.Form("checkbox")
         If Not scID = "" Then
             Dim ClientPop As POPClient = GetConnect(Me.PopServer, Me.UserName, Me.UserPsw)
+            If ClientPop Is Nothing Then Exit Sub
             For i As Integer = 0 To scID.Split(","c).Length - 1
                 If Not scID.Split(","c)(i).Trim = "" Then
                     ClientPop.DeleteMessage(CInt(scID.Split(","c)(i)))
@@ -318,8 +323,9 @@ Partial Class ProcessMail_InterNetMail_MailBox
                 If Not scID.Split(","c)(i).Trim = "" Then
 
                     Try
+                        dlFailed = False
                         DLMail(scID.Split(","c)(i))
-                        ClientPop.DeleteMessage(CInt(scID.Split(","c)(i)))
+                        If Not dlFailed Then ClientPop.DeleteMessage(CInt(scID.Split(","c)(i)))
                     Catch ex As Exception
 
                     End Try
@@ -331,6 +337,7 @@ Partial Class ProcessMail_InterNetMail_MailBox
             Bind_MailList(MailListDs, CInt(PageID.Text))
             Response.Write("<script defer>alert('" & scID.Split(","c).Length & "个文件移动成功!');</script>")
         Else
+            If ClientPop IsNot Nothing Then ClientPop.Disconnect()
             Dim MailListDs As New DataSet
             MailListDs.ReadXml(Request.PhysicalApplicationPath & "MailXML/" & Me.MailAddress.Replace(".", "_") & ".XML")
             Bind_MailList(MailListDs, CInt(PageID.Text))
@@ -340,9 +347,10 @@ Partial Class ProcessMail_InterNetMail_MailBox
 
     Public Sub DLMail(ByVal ID As String)
 
+        Dim connPop As POPClient = Nothing
         Try
             Dim MID As Integer = CInt(ID)
-            Dim connPop As POPClient = GetConnect(Me.PopServer, Me.UserName, Me.UserPsw)
+            connPop = GetConnect(Me.PopServer, Me.UserName, Me.UserPsw)
             Dim mime As OpenPOP.MIMEParser.Message = connPop.GetMessage(MID, False)
 
             Dim MailClass As New AddFile(GetMailBoxId())
@@ -408,7 +416,9 @@ Partial Class ProcessMail_InterNetMail_MailBox
             Next
 
         Catch ex As Exception
-
+            dlFailed = True
+        Finally
+            If connPop IsNot Nothing Then connPop.Disconnect()
         End Try
     End Sub
 
@@ -429,13 +439,12 @@ Partial Class ProcessMail_InterNetMail_MailBox
         Dim scID As String = Request.Form("checkbox")
         If Not scID = "" Then
             Dim ClientPop As POPClient = GetConnect(Me.PopServer, Me.UserName, Me.UserPsw)
-
+            If ClientPop IsNot Nothing Then ClientPop.Disconnect()
             For i As Integer = 0 To scID.Split(","c).Length - 1
                 If Not scID.Split(","c)(i) = "" Then
                     DLMail(scID.Split(","c)(i))
                 End If
             Next
-            ClientPop.Disconnect()
             Dim MailListDs As New DataSet
             MailListDs.ReadXml(Request.PhysicalApplicationPath & "MailXML/" & Me.MailAddress.Replace(".", "_") & ".XML")
             Bind_MailList(MailListDs, CInt(PageID.Text))
