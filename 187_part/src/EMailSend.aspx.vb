@@ -76,8 +76,8 @@ Public Class TWInfoManagement_EMailSend
         End If
         Ajax.Utility.RegisterTypeForAjax(GetType(TWInfoManagement_EMailSend))
 
-        Address = Request.QueryString("Cids").ToString()
-        MailTo.Value &= getAddress(Address)
+        Address = Convert.ToString(Request.QueryString("Cids"))
+        If Address <> String.Empty Then MailTo.Value &= getAddress(Address)
     End Sub
 
     Function GetCidsCatalog(ByVal Cids As String) As System.Data.DataTable
@@ -129,9 +129,12 @@ Public Class TWInfoManagement_EMailSend
                 If Not (FileName = String.Empty) And Not (Path = String.Empty) Then
                     Dim Fs As System.IO.FileStream
                     Fs = System.IO.File.Open(Path, System.IO.FileMode.Open, IO.FileAccess.Read)
-                    Dim FileAttach As New Attachment(Fs, FileName)
-                    Upatt(NewFileID, FileName, Fs)
-                    Fs.Close()
+                    Try
+                        Dim FileAttach As New Attachment(Fs, FileName)
+                        Upatt(NewFileID, FileName, Fs)
+                    Finally
+                        Fs.Close()
+                    End Try
                 End If
             Next
         End If
@@ -247,6 +250,7 @@ Public Class TWInfoManagement_EMailSend
         Dim UserConn1 As New GARRAVEX.UserConn.UserConn
         With UserConn1
             cnQuatatix = .GetSqlDBconn()
+            Try
             a_OtherField.CID = Id
             a_OtherField.OperationUid = .UserUID
             a_OtherField.Password = .UserPsw
@@ -268,7 +272,9 @@ Public Class TWInfoManagement_EMailSend
             a_OtherField.SubItems = "0"
             a_OtherField.Value = BC
             a_OtherField.UpdateOtherField(cnQuatatix)
-            cnQuatatix.Close()
+            Finally
+                cnQuatatix.Close()
+            End Try
         End With
     End Sub
     '------------------------------------------------------------------------------
@@ -285,6 +291,7 @@ Public Class TWInfoManagement_EMailSend
         Dim cnQuatatix As System.Data.SqlClient.SqlConnection
         With UserConn1
             cnQuatatix = .GetSqlDBconn()
+            Try
             '获取附件主题
             strSubject = System.IO.Path.GetFileNameWithoutExtension(FileName)
             '获取附件后缀
@@ -309,7 +316,9 @@ Public Class TWInfoManagement_EMailSend
             strfg.Read(bytes, 0, CInt(strfg.Length))
             strfg = Nothing
             ZaltaTro.ClToMod.rsToBin(bytes, ItemID, a_AddFile_Ext.OperationUid, Suffix, "Files_Ext," & ID, cnQuatatix, "", 0)
-            cnQuatatix.Close()
+            Finally
+                cnQuatatix.Close()
+            End Try
         End With
     End Sub
 
