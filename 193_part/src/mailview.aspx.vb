@@ -95,9 +95,9 @@ Public Class ProcessMail_MailView
         If Not dt Is Nothing AndAlso dt.Rows.Count > 0 AndAlso dt.Rows(0)("Description").ToString.IndexOf("转发_") > -1 Then
             Me.IMG1.Src = "images/mess_03c.jpg"
             MailTitle.InnerHtml = "流程邮件处理单(转发邮件)"
-            Me.MailTitle.Attributes.Add("onmouseover", "ShowMeeBox(this,'" & dt.Rows(0)("Description") & "');")
+            Me.MailTitle.Attributes.Add("onmouseover", "ShowMeeBox(this,'" & System.Web.HttpUtility.JavaScriptStringEncode(dt.Rows(0)("Description").ToString) & "');")
             Me.MailTitle.Attributes.Add("onmouseout", "HidMessBox();")
-            Me.IMG1.Attributes.Add("onmouseover", "ShowMeeBox(this,'" & dt.Rows(0)("Description") & "');")
+            Me.IMG1.Attributes.Add("onmouseover", "ShowMeeBox(this,'" & System.Web.HttpUtility.JavaScriptStringEncode(dt.Rows(0)("Description").ToString) & "');")
             Me.IMG1.Attributes.Add("onmouseout", "HidMessBox();")
         End If
         If tel.MyItem("ZFright") = "0" Or tel.MyItem("ZFright") = "1" Or tel.MyItem("ZFright") = "" Then
@@ -204,7 +204,7 @@ Public Class ProcessMail_MailView
         Dim str As String
         str = Me.HTML.Value
 
-        If CurrentProcess = "提交" Then
+        If CurrentProcess = "提交" And MailEmy.Visible Then
             Dim dt As DataTable = mb.GetMailTo(ItemCid, ItemBatChID)
             Dim dr As DataRow
 
