@@ -15,9 +15,12 @@ Public Class Right_UsrRightLIst
             Dim [LIB] As New GARRAVEX_UserConn
             Dim CNstr As SqlClient.SqlConnection = [LIB].U_GetSqlDBconn
             Dim dt As DataTable
-            clsOBJ.UID = CInt(HiddenField1.Value)
-            dt = clsOBJ.GetUserAllRight(CNstr)
-            CNstr.Close()
+            Try
+                clsOBJ.UID = CInt(HiddenField1.Value)
+                dt = clsOBJ.GetUserAllRight(CNstr)
+            Finally
+                CNstr.Close()
+            End Try
             If dt Is Nothing Then
                 dt = New DataTable
             End If
@@ -57,7 +60,7 @@ Public Class Right_UsrRightLIst
     End Sub
 
     Private Sub lastp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lastp.Click
-        DataGrid1.CurrentPageIndex = DataGrid1.PageCount - 1
+        DataGrid1.CurrentPageIndex = Math.Max(DataGrid1.PageCount - 1, 0)
         getdata()
     End Sub
 
