@@ -55,9 +55,14 @@ Public Class ProcessMail_Process_Add
         If dr(0).Item("MailType").ToString = "11" Then Checkbox1.Checked = True
         For I As Integer = 0 To dr.Length - 1
             Dim info As New ArrayValue(dr(I).Item("Tel").ToString)
-            Setuist += "AddUserTo('" & dr(I).Item("Process").ToString & "','" & dr(I).Item("receiver").ToString & "'," & dr(I).Item("SMS").ToString & ",'" & dr(I).Item("Mphone").ToString & "','" & dr(I).Item("ProcessDesc").ToString & "'," & dr(I).Item("Days").ToString & "," & dr(I).Item("IsAnswer").ToString & "," & IIf(info.MyItem("ZFright").ToString <> "", info.MyItem("ZFright"), 0) & "," & dr(I).Item("MailId").ToString & ");"
+            Setuist += "AddUserTo('" & JsStr(dr(I).Item("Process").ToString) & "','" & JsStr(dr(I).Item("receiver").ToString) & "'," & dr(I).Item("SMS").ToString & ",'" & JsStr(dr(I).Item("Mphone").ToString) & "','" & JsStr(dr(I).Item("ProcessDesc").ToString) & "'," & Val(dr(I).Item("Days").ToString).ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & dr(I).Item("IsAnswer").ToString & "," & IIf(info.MyItem("ZFright").ToString <> "", info.MyItem("ZFright"), 0) & "," & dr(I).Item("MailId").ToString & ");"
         Next
         Return Setuist & "</script>"
+    End Function
+
+    Private Function JsStr(ByVal s As String) As String
+        If s Is Nothing Then Return ""
+        Return s.Replace("\", "\\").Replace("'", "\'").Replace("""", "\""").Replace(vbCr, "\r").Replace(vbLf, "\n").Replace("<", "\x3c").Replace(">", "\x3e")
     End Function
 
     <AjaxMethod(HttpSessionStateRequirement.ReadWrite)> _
@@ -100,6 +105,7 @@ Public Class ProcessMail_Process_Add
 
     Function SearchUserList(ByVal Key As String) As DataTable
         Dim Alldt As DataTable = GetUserList()
+        Key = Replace(Key, "'", "''")
         Dim RowFilter As String = "CName like '*" & Key & "*' or Name like '*" & Key & "*' or Address like '*" & Key & "*' or SZBM like '*" & Key & "*' or DRZW like '*" & Key & "*'"
         Dim myView As New DataView(Alldt, RowFilter, "seq", DataViewRowState.CurrentRows)
         Dim dt1 As DataTable = Alldt.Clone
@@ -159,6 +165,7 @@ Public Class ProcessMail_Process_Add
         End If
         set1.UpdateMailTo.IsAnswer = IsAnswer : set1.UpdateMailTo.MailType = MailType
         set1.UpdateMailTo.Process = Process : set1.UpdateMailTo.Days = Days : set1.UpdateMailTo.SMS = SMS
+        set1.UpdateMailTo.Tel = ArryStrTo.WiteTo()
         set1.UpdateMailTo.Mphone = Mphone : set1.UpdateMailTo.ProcessDesc = Pdesc : set1.Update()
         Return 0
     End Function
@@ -225,7 +232,7 @@ Public Class ProcessMail_Process_Add
                     If GetStr(myView(i).Item("SZBM")) = "" Then
                         Imgstr = "-"
                     Else
-                        Imgstr = myView.Table.Select("SZBM='" & GetStr(myView(i).Item("SZBM")) & "'").Length
+                        Imgstr = myView.Table.Select("SZBM='" & Replace(GetStr(myView(i).Item("SZBM")), "'", "''") & "'").Length
                     End If
                     If IsOpen Then
                         html += "<ul style='PADDING-RIGHT: 0px; PADDING-LEFT: 0px; PADDING-BOTTOM: 0px; MARGIN: 0px; PADDING-TOP: 0px'>" & _
