@@ -52,10 +52,14 @@ Public Class Web_DotNetPage_Default
 
                 Dim objReader1 As StreamReader
                 objReader1 = File.OpenText(IO.Path.Combine(file1, PageName & ".htm"))
-                Dim HtmlString1 As Control = ParseControl(objReader1.ReadToEnd.Replace("@path@", "../Web/" & projectPath.Replace("\", "/") & "/@path@"))
+                Dim HtmlString1 As Control = Nothing
+                Try
+                    HtmlString1 = ParseControl(objReader1.ReadToEnd.Replace("@path@", "../Web/" & projectPath.Replace("\", "/") & "/@path@"))
+                Finally
+                    objReader1.Close()
+                End Try
 
                 Me.Controls.Add(HtmlString1)
-                objReader1.Close()
                 ss.AddControl(Me, strPorName, PageName)
             Else
                 Response.Write("Error:未找到指定的文件!<br>文件路径:" + IO.Path.Combine(file1, PageName))
@@ -78,10 +82,14 @@ Public Class Web_DotNetPage_Default
             If IsInsideFolder(file1, IO.Path.Combine(file1, PageName)) AndAlso File.Exists(IO.Path.Combine(file1, PageName)) Then
                 Dim objReader As StreamReader
                 objReader = File.OpenText(IO.Path.Combine(file1, PageName))
-                Dim HtmlString As Control = ParseControl(objReader.ReadToEnd)
+                Dim HtmlString As Control = Nothing
+                Try
+                    HtmlString = ParseControl(objReader.ReadToEnd)
+                Finally
+                    objReader.Close()
+                End Try
 
                 Me.Controls.Add(HtmlString)
-                objReader.Close()
                 ss.AddControl(Me)
             Else
                 Response.Write("Error:未找到指定的文件!<br>文件路径:" + IO.Path.Combine(file1, PageName))
