@@ -120,6 +120,10 @@ Partial Public Class Property_Card_TMB
             If Me.txtFileDate.Text = "" Then
                 Me.txtFileDate.Text = Now().ToShortDateString
             End If
+            If Not IsDate(Me.txtFileDate.Text) Then
+                Response.Write("<Script>alert('日期格式不正确')</Script>")
+                Exit Sub
+            End If
             .FileDate = CDate((Me.txtFileDate.Text))
             .Author = Me.txtAuthor.Text
             .MjID = Me.cmdMj.SelectedValue
