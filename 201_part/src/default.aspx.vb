@@ -46,14 +46,18 @@ Public Class GeogMap_Default
         Response.AddHeader("Pragma", "No-Cache")
         Ajax.Utility.RegisterTypeForAjax(GetType(GeogMap_Default))
 
-        If Request.QueryString("DelMapId") <> "" Then
-            DelMap(Request.QueryString("DelMapId"))
-        End If
-        If Request.QueryString("DelPointId") <> "" Then
-            DelPoint(Request.QueryString("DelPointId"))
+        Dim DelUser As New GARRAVEX.UserConn.UserConn
+        If DelUser.IsAdmin() Then
+            If Request.QueryString("DelMapId") <> "" Then
+                DelMap(Request.QueryString("DelMapId"))
+            End If
+            If Request.QueryString("DelPointId") <> "" Then
+                DelPoint(Request.QueryString("DelPointId"))
+            End If
         End If
 
         BingMapSelect()
+        QX()
         If MapId.Value <> "" Then
             MapFrame.Attributes.Add("src", "ShowMap.aspx?MapId=" & MapId.Value)
         Else
@@ -140,10 +144,10 @@ Public Class GeogMap_Default
 
         For i = FRint To Toint
 
-            ReturnStr = ReturnStr & "<div><span style='filter:progid:DXImageTransform.Microsoft.AlphaImageLoader(src=Images/p2.png);width:16px; height:16px;display: inline-block ;'></span>" & "<a href='#' title='" & b.getMapName(DK.Rows(i)("MapId")) & "' onclick=Search_Str('" & DK.Rows(i)("GeogStr").ToString & "'); >" & DK.Rows(i)("GeogStr").ToString() & "</a></div>"
+            ReturnStr = ReturnStr & "<div><span style='filter:progid:DXImageTransform.Microsoft.AlphaImageLoader(src=Images/p2.png);width:16px; height:16px;display: inline-block ;'></span>" & "<a href='#' title='" & HtmlAttr(Convert.ToString(b.getMapName(DK.Rows(i)("MapId")))) & "' onclick=""Search_Str('" & JsAttr(DK.Rows(i)("GeogStr").ToString) & "');"" >" & HtmlAttr(DK.Rows(i)("GeogStr").ToString()) & "</a></div>"
 
         Next
-        ReturnStr = ReturnStr & "<div align='right'><img align='absmiddle' title='" & PageIndex.ToString() & "' style='cursor:hand' src='Images/left2.gif'  border='0' onclick=SearchMeg('" & Key & "'," & (PageIndex - 1).ToString() & ") />" & (PageIndex + 1).ToString() & "<img align='absmiddle' title='" & (PageIndex + 2).ToString() & "' style='cursor:hand' src='Images/right1.gif' border='0' onclick=SearchMeg('" & Key & "'," & (PageIndex + 1).ToString() & ") /></div>"
+        ReturnStr = ReturnStr & "<div align='right'><img align='absmiddle' title='" & PageIndex.ToString() & "' style='cursor:hand' src='Images/left2.gif'  border='0' onclick=""SearchMeg('" & JsAttr(Key) & "'," & (PageIndex - 1).ToString() & ")"" />" & (PageIndex + 1).ToString() & "<img align='absmiddle' title='" & (PageIndex + 2).ToString() & "' style='cursor:hand' src='Images/right1.gif' border='0' onclick=""SearchMeg('" & JsAttr(Key) & "'," & (PageIndex + 1).ToString() & ")"" /></div>"
         Return "共找到符合条件的地图标记" & t.ToString & "个<div style=''>" & ReturnStr & "</div>"
 
     End Function
@@ -202,5 +206,13 @@ Public Class GeogMap_Default
     Protected Sub DelMapLink_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles DelMapLink.Click
         Response.Redirect("Default.aspx?DelMapId=" & MapId.Value)
     End Sub
+
+    Private Shared Function HtmlAttr(ByVal s As String) As String
+        Return System.Web.HttpUtility.HtmlEncode(s).Replace("'", "&#39;")
+    End Function
+
+    Private Shared Function JsAttr(ByVal s As String) As String
+        Return HtmlAttr(s.Replace("\", "\\").Replace("'", "\'").Replace(vbCr, "\r").Replace(vbLf, "\n"))
+    End Function
 
 End Class
