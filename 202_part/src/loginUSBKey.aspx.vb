@@ -47,10 +47,10 @@ Public Class MisFrame_USBKeyLogin
                     CheckBox1.Checked = Request.Cookies("login")("ActiveX")
                 End If
             End If
-            CheckBox1.Attributes.Add("onclick", "javascript:AxThridLoad()")
-            Button1.Attributes.Add("onclick", "ChPin();" & ClientScript.GetPostBackEventReference(Button1, "Click") & ";this.disabled=true; ;")
         Catch
         End Try
+        CheckBox1.Attributes.Add("onclick", "javascript:AxThridLoad()")
+        Button1.Attributes.Add("onclick", "ChPin();" & ClientScript.GetPostBackEventReference(Button1, "Click") & ";this.disabled=true; ;")
     End Sub
 
     Function AddJavaScript(ByVal Script As String) As String
@@ -86,7 +86,7 @@ Public Class MisFrame_USBKeyLogin
             Case "true"
                 Dim strCode As String
                 strCode = UCase(Text2.Value)
-                If StrComp(strCode, Request.Cookies("CheckCode").Value) <> 0 Then
+                If Request.Cookies("CheckCode") Is Nothing OrElse StrComp(strCode, Request.Cookies("CheckCode").Value) <> 0 Then
                     JavaScriptText.Text = AddJavaScript("alert(""验证码错误"");")
                     Exit Sub
                 End If
@@ -119,11 +119,15 @@ Public Class MisFrame_USBKeyLogin
                     UserName.Password = PassWord & ",###LOGIN"
                     uid = UserName.IsUserName(MyCnn)
                     lDt = pubObj.getRightMenu(MyCnn, uid, UserName.Password, "DB,1", 999, False)
-                    If Not lDt Is Nothing And lDt.Rows.Count > 0 Then
+                    If Not lDt Is Nothing AndAlso lDt.Rows.Count > 0 Then
                         ClsPub.nUserVer = lDt.Rows(0).Item("Sequence")
                     End If
                 Catch
                     JavaScriptText.Text = AddJavaScript("alert(""数据库设置错误"");")
+                    If Not MyCnn Is Nothing Then
+                        MyCnn.Close()
+                    End If
+                    Exit Sub
                 End Try
                 Dim ClUserIs As New ZaltaTro.ClTo_I.Cls_IsUser
                 Dim userFound As Integer
@@ -133,6 +137,9 @@ Public Class MisFrame_USBKeyLogin
                 userFound = ClUserIs.IsUser(MyCnn)
                 If userFound = 0 Then
                     JavaScriptText.Text = AddJavaScript("alert(""用户名或密码错误"");")
+                    If Not MyCnn Is Nothing Then
+                        MyCnn.Close()
+                    End If
                     Exit Sub
                 End If
                 Dim clgetusername As New ZaltaTro.ClTo_G.Cls_GetUserName
