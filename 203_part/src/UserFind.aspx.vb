@@ -64,12 +64,15 @@ Public Class UserManager_UserFind2
     End Sub
     Public Function SearchUserList(ByVal Key As String) As DataTable
         cnn = clpub.cnQuatatix
-        ' An empty key loads all users. Otherwise the key is wrapped in % for a pattern match.
-        gUsr.Mode = IIf(Key = "", 2, 0) '模糊查询
-        gUsr.Name = IIf(Key = "", "", "%" & Key & "%") '关键字
         Dim dt As DataTable = Nothing
-        dt = gUsr.GetUsers(cnn)
-        cnn.Close()
+        Try
+            ' An empty key loads all users. Otherwise the key is wrapped in % for a pattern match.
+            gUsr.Mode = IIf(Key = "", 2, 0) '模糊查询
+            gUsr.Name = IIf(Key = "", "", "%" & Key & "%") '关键字
+            dt = gUsr.GetUsers(cnn)
+        Finally
+            cnn.Close()
+        End Try
         Return dt
     End Function
     <Ajax.AjaxMethod(Ajax.HttpSessionStateRequirement.ReadWrite)> _
