@@ -103,9 +103,12 @@ Public Class Migrated_GDBH
         cs.CID = Request.QueryString("CID")
         cs.Mode = intMode
         cs.OperationUid = garravexUserConn.UserUID
-        cs.UpdateMode(sqlDBConn)
-        ' The connection is closed only when UpdateMode returns without throwing.
-        sqlDBConn.Close()
+        Try
+            cs.UpdateMode(sqlDBConn)
+        Finally
+            ' The connection is closed whether or not UpdateMode throws.
+            sqlDBConn.Close()
+        End Try
         sqlDBConn = Nothing
         Response.Write("<script>alert('已重新编制归档编号,请检查所编制的归档编号是否符合你的要求,若不符合要求,可修改相关信息后,再重新执行该功能 ！')</script>")
         ' If the opener's right window can be reached, AddFlag is set and its form resubmitted to
