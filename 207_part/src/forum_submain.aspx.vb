@@ -51,6 +51,7 @@ Public Class Forum_SubMain
 	Private Sub GetForumData()
 		Dim myconn As New GARRAVEXLibrary.GARRAVEX_UserConn
 		Dim sqlconn As SqlConnection = myconn.U_GetSqlDBconn()
+		Try
 		Dim dataView1 As DataTable
 		Dim myCategoryDataView As DataView
 		'已知类别求出该类别下所有文件的主摘要ID及类别
@@ -123,6 +124,9 @@ Public Class Forum_SubMain
 		Dim a As New AllowCoustomPaging
 		pageText.Text = a.SetAllowCustomPaging(pagedDataSource.PageCount, pagedDataSource.CurrentPageIndex, "")
 		PageMeg.Text = "共" & CType(pagedDataSource.PageCount, String) & "页/" & CType(pagedDataSource.DataSourceCount, String) & "个主题" '共多少页／共多少个主题
+		Finally
+			sqlconn.Close()
+		End Try
 
 	End Sub
 	Public Function FlieList(ByVal CID As Long)
