@@ -112,6 +112,7 @@ Public Class File_mireMexAddCategory
     ''' request.
     ''' </summary>
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load, Me.Load
+        Js.Text = ""
         If Not Page.IsPostBack Then
             SetValue()
         End If
@@ -271,10 +272,12 @@ Public Class File_mireMexAddCategory
         AddCaTegory.AC_ToID = CType(Request.QueryString("PID"), Long)
 
         ' The node is inserted here, and later steps update it by the returned ID. From this point
-        ' an early exit leaves the node in place. CInt needs txtCategory_No to hold a number.
+        ' an early exit leaves the node in place. An empty or non-numeric txtCategory_No skips the
+        ' Category_No update.
         MyLong = AddCaTegory.AC_AddCategory()
         ' Category_No is written as a separate field update, and only for values above 0.
-        If CInt(txtCategory_No.Value) > 0 Then
+        Dim CaNo As Integer
+        If Integer.TryParse(txtCategory_No.Value, CaNo) AndAlso CaNo > 0 Then
             Dim ReFieldValue As New ZaltaTro.ClTo_R.Cls_ReFieldValue
             ReFieldValue.ID = MyLong
             ReFieldValue.FieldName = "Category_No"
@@ -416,7 +419,8 @@ Public Class File_mireMexAddCategory
         AddCaTegory.AC_ToID = CType(Request.QueryString("PID"), Long)
 
         MyLong = AddCaTegory.AC_AddCategory()
-        If CInt(txtCategory_No.Value) > 0 Then
+        Dim CaNo As Integer
+        If Integer.TryParse(txtCategory_No.Value, CaNo) AndAlso CaNo > 0 Then
             Dim ReFieldValue As New ZaltaTro.ClTo_R.Cls_ReFieldValue
             ReFieldValue.ID = MyLong
             ReFieldValue.FieldName = "Category_No"
