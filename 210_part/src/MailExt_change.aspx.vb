@@ -15,7 +15,8 @@ Partial Class ProcessMail_MailExt_change
         Dim fStream As System.IO.Stream = file.PostedFile.InputStream
         dt = M.GetMail_Attach(Convert.ToInt64(Request.QueryString("ItemID")), CInt(Request.QueryString("BatchX")), CInt(Request.QueryString("SequenceX")))
         Dim ItemX As Integer = Convert.ToInt64(dt.Rows(0)("Id"))
-        Dim ExtendName As String = file.PostedFile.FileName.Substring(file.PostedFile.FileName.LastIndexOf("."))
+        Dim DotIndex As Integer = file.PostedFile.FileName.LastIndexOf(".")
+        Dim ExtendName As String = If(DotIndex < 0, "", file.PostedFile.FileName.Substring(DotIndex))
         Dim conn = M.GetSqlDBconn
         ClToMod.rsToBin(fStream, ItemX, M.UserUID, ExtendName, "Mail_Attach", conn, "", CShort(Request.QueryString("SequenceX")))
         conn.Close()
@@ -37,7 +38,7 @@ Partial Class ProcessMail_MailExt_change
             Dim M As New MailBase
             Dim dt As DataTable
             dt = M.GetMail_Attach(Convert.ToInt64(Request.QueryString("ItemID")), CInt(Request.QueryString("BatchX")), CInt(Request.QueryString("SequenceX")))
-            Subjecttext.Text = dt.Rows(0)("Subject")
+            Subjecttext.Text = Server.HtmlEncode(CStr(dt.Rows(0)("Subject")))
             Fdatetext.Text = CDate(dt.Rows(0)("FileDate")).ToLongDateString
         End If
 
