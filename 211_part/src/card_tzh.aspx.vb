@@ -465,6 +465,7 @@ Loop0:
         For i = 0 To sFcn.Length - 1
             If ClToMod.Cls_ProName.strWich(Kind).IndexOf(sFcn(i)) > -1 Then
                 ' 分析所有打开方式所定的属性项需要的更新的条件状态
+                If Request.Form("txt" & sFcn(i)) Is Nothing Then Continue For
                 IsUpdateCl = True
 
                 Select Case CStr(sFcn(i))
@@ -502,6 +503,7 @@ Loop0:
                         mUpdCa.BGQX = Request.Form("txt" & sFcn(i))
                     Case "Rela"
                         rS = IIf(mUpdCa.Rela = "", " | # *", mUpdCa.Rela)
+                        If rS.IndexOf("*"c) = -1 Then rS = rS & "*"
                         mUpdCa.Rela = rS.Split("#")(0) & "#" & Request.Form("txt" & sFcn(i)) & "*" & rS.Split("*")(1)
                     Case "QMax" ' 物品件数上限
                         If MaxMin Is Nothing Then
