@@ -21,6 +21,7 @@ Partial Public Class Property_tjxinxi : Inherits System.Web.UI.Page
         Dim iCID As Long = Request.QueryString("CID")
         Dim reader As DataTable
         Dim cn As SqlConnection = clpub.cnQuatatix
+        Try
 
         clpub.Gca.CID = iCID
         reader = clpub.Gca.GetCatalog(cn)
@@ -50,7 +51,7 @@ Partial Public Class Property_tjxinxi : Inherits System.Web.UI.Page
                         Size.Text = iSize & " Byte"
                     ElseIf iSize < 1024 * 1024 Then
                         Size.Text = Math.Round(iSize / 1024, 2) & " KB"
-                    ElseIf iSize < 2147483647 Then
+                    ElseIf iSize < 1024L * 1024 * 1024 Then
                         Size.Text = Math.Round(iSize / (1024 * 1024), 2) & " MB"
                     Else
                         Size.Text = Math.Round(iSize / (1024 * 1024 * 1024), 2) & " GB"
@@ -59,7 +60,9 @@ Partial Public Class Property_tjxinxi : Inherits System.Web.UI.Page
             End If
         End If
 
-        cn.Close()
+        Finally
+            cn.Close()
+        End Try
 
         IFRAME_Img.Attributes.Add("src", "ProImage.aspx?ItemID=" & Request.QueryString("CID"))
     End Sub
