@@ -29,8 +29,12 @@ Partial Class UserManager_PswSet
                     uconn.ReSet(strPwServerName, strPwDatabaseName)
                     Dim sqlconn As SqlClient.SqlConnection = uconn.GetSqlDBconn
                     uSUser.Uid = uf.CTo_UID(WebID)
-                    Dim dtUPUser As DataTable = uSUser.UpdateUser(sqlconn)
-                    sqlconn.Close()
+                    Dim dtUPUser As DataTable = Nothing
+                    Try
+                        dtUPUser = uSUser.UpdateUser(sqlconn)
+                    Finally
+                        sqlconn.Close()
+                    End Try
                     If Not dtUPUser Is Nothing Then
                         sErr += "更新" & drDB("Description") & "密码(服务器:" & strPwServerName & ",数据库:" & strPwDatabaseName & "):成功!\n\r"
                     Else
@@ -40,8 +44,12 @@ Partial Class UserManager_PswSet
                 If dtPwSysDB.Rows.Count = 0 Then
                     uSUser.Uid = uf.CTo_UID(WebID)
                     Dim sqlconn As SqlClient.SqlConnection = uconn.GetSqlDBconn
-                    Dim dtUPUser As DataTable = uSUser.UpdateUser(sqlconn)
-                    sqlconn.Close()
+                    Dim dtUPUser As DataTable = Nothing
+                    Try
+                        dtUPUser = uSUser.UpdateUser(sqlconn)
+                    Finally
+                        sqlconn.Close()
+                    End Try
                     If Not dtUPUser Is Nothing Then
                         sErr += "更新密码(服务器:" + uconn.SerSVName + ",数据库:" + uconn.SerDBName + "):成功!\n\r"
                     Else
