@@ -39,12 +39,18 @@ Public Class Control_HtmlEditor_UploadImg
             '如果选择了文件，
             '就开始上传图片
             Dim tmpStream As Stream = Me.file.PostedFile.InputStream
-            Dim tmpNameEx As String = Me.file.PostedFile.FileName.Substring(Me.file.PostedFile.FileName.LastIndexOf("."))
+            Dim tmpNameEx As String = ""
+            If Me.file.PostedFile.FileName.LastIndexOf(".") >= 0 Then
+                tmpNameEx = Me.file.PostedFile.FileName.Substring(Me.file.PostedFile.FileName.LastIndexOf("."))
+            End If
 
             Dim UserLink As New GARRAVEXLibrary.GARRAVEX_UserConn
             Dim cn_User As SqlConnection = UserLink.U_GetSqlDBconn
-            rsToBin(tmpStream, UserLink.UserUID, UserLink.UserUID, tmpNameEx, "QuatatixUserScript", cn_User)
-            cn_User.Close()
+            Try
+                rsToBin(tmpStream, UserLink.UserUID, UserLink.UserUID, tmpNameEx, "QuatatixUserScript", cn_User)
+            Finally
+                cn_User.Close()
+            End Try
 
             '上传图片成功，并加入数据库中
             Response.Write("<script>parent.closeWin();</script>")
