@@ -54,13 +54,16 @@ Partial Class Property_Card_OW
             Dim sqlconn As System.Data.SqlClient.SqlConnection = pb.cnQuatatix
 
             clG.ID = CID
-            clG.GetRight(sqlconn)
-            If clG.CanWrite And clG.CanBorrow Then
-                AEdit.HRef = "javascript:fGhzw('Card_ZW.aspx?CID=" & CID & "&TAB=')"
-            Else
-                AEdit.Visible = False
-            End If
-            sqlconn.Close()
+            Try
+                clG.GetRight(sqlconn)
+                If clG.CanWrite And clG.CanBorrow Then
+                    AEdit.HRef = "javascript:fGhzw('Card_ZW.aspx?CID=" & CID & "&TAB=')"
+                Else
+                    AEdit.Visible = False
+                End If
+            Finally
+                sqlconn.Close()
+            End Try
         End If
     End Sub
 End Class
