@@ -77,12 +77,17 @@ Public Module ClsMod
         lsCnData.ServerName = ServerName
         lsCnData.DatabaseName = "master"
         cnnData = lsCnData.Connect()
+        If cnnData Is Nothing Then Return New String() {}
 
         ' Only databases whose status equals one of these two exact values are listed.
         sSQLS = "select name from sysdatabases where status=4194312 or status=1077936136"
 
         adp = New SqlDataAdapter(sSQLS, cnnData)
-        adp.Fill(dbTem)
+        Try
+            adp.Fill(dbTem)
+        Finally
+            cnnData.Dispose()
+        End Try
 
         ' With no rows this makes an empty array, since the upper bound is -1.
         Dim myServers(dbTem.Rows.Count - 1) As String
@@ -141,7 +146,7 @@ Public Module ClsMod
                 If Not System.IO.Directory.Exists(errPath) Then
                     System.IO.Directory.CreateDirectory(errPath)
                 End If
-                errPath &= "\Err_" & Now.ToShortDateString & ".ini"
+                errPath &= "\Err_" & Now.ToShortDateString.Replace("/", "-") & ".ini"
                 If cmmdata.Connection IsNot Nothing Then
                     WritePrivateProfileStringw(timeC, "服务器", cmmdata.Connection.DataSource, errPath)
                     WritePrivateProfileStringw(timeC, "数据库", cmmdata.Connection.Database, errPath)
