@@ -74,6 +74,7 @@ Public Class FrmDbTo
         da = New SqlDataAdapter(strSql, cnn)
         da.Fill(Dt)
 
+        If cnn IsNot Nothing Then cnn.Close()
         gcn.DatabaseName = comInputDB.Text
         cnn = gcn.Connect(Nothing)
         da = New SqlDataAdapter(strSql, cnn)
