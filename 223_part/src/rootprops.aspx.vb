@@ -60,6 +60,7 @@ Public Class Property_RootProp
 
                 ' From here on, settings are read from the database named in the query string, not
                 ' the session's current one.
+                If Not dbcon Is Nothing Then dbcon.Close()
                 dbcon = clpub.Getcn(urlsv, urldb)
                 _uid = clpub.getDBUID(dbcon, usr, psw)
 
@@ -103,6 +104,7 @@ Public Class Property_RootProp
                 ' Without both SV and DB, the suffix is looked up on the session's current
                 ' database connection.
                 If urlsv <> "" And urldb <> "" Then
+                    If Not dbcon Is Nothing Then dbcon.Close()
                     dbcon = clpub.Getcn(urlsv, urldb)
                     _uid = clpub.getDBUID(dbcon, usr, psw)
                 End If
