@@ -85,6 +85,7 @@ Public Class FileBox_Filelist
 
         Dim usr = New GARRAVEX.UserConn.UserConn
         Dim garravexConn As SqlClient.SqlConnection = usr.GetSqlDBconn
+        garravexConn.Close()
         Dim Dt As DataTable = reader.Tables(0)
 
 
@@ -126,9 +127,11 @@ Public Class FileBox_Filelist
         Cls_GetCatalogFromCID.OperationUid = user.UserUID
         Cls_GetCatalogFromCID.Password = user.UserPsw
         Dim dt As DataTable
-        dt = Cls_GetCatalogFromCID.GetCatalogFromCID(garravexConn)
-
-        garravexConn.Close()
+        Try
+            dt = Cls_GetCatalogFromCID.GetCatalogFromCID(garravexConn)
+        Finally
+            garravexConn.Close()
+        End Try
 
         '-------------转化成html所需数据表（添加几行对应关系）
         Dim HtmlDt As DataTable = Me.HtmlDt(dt, XmlCol)
@@ -218,7 +221,7 @@ Public Class FileBox_Filelist
     End Function
     Public Function GetRelaStyle(ByVal Row As DataRow) As String
 
-        If Row("Suffix").Substring(0, 1) = "#" And Row("Rela").ToString.Length > 1 Then
+        If Row("Suffix").ToString.StartsWith("#") And Row("Rela").ToString.Length > 1 Then
 
             Dim RelaStr As String = Row("Rela").ToString.Substring(0, 1)
             If RelaStr = "1" Then Return "color:#990000;"
@@ -377,11 +380,14 @@ Public Class FileBox_Filelist
         UnDelCatalog.OperationUid = User.UserUID '传递用户权限
         UnDelCatalog.Password = User.UserPsw '传递用户权限
         Dim Cid As Long
-        For Each Cid In Cids
-            UnDelCatalog.ID = Cid '这是组件所需参数
-            UnDelCatalog.UnDeleteCatalog(Conn) '调用组件执行
-        Next
-        Conn.Close()
+        Try
+            For Each Cid In Cids
+                UnDelCatalog.ID = Cid '这是组件所需参数
+                UnDelCatalog.UnDeleteCatalog(Conn) '调用组件执行
+            Next
+        Finally
+            Conn.Close()
+        End Try
         Return
     End Sub
 
