@@ -25,6 +25,7 @@ Partial Class Property_tjxinxi
         LngTemp = CLng(Request.QueryString("CID"))
         With clpub
             Cnn = .cnQuatatix
+            Try
             .Gca.CID = LngTemp
             Dim dt As DataTable = .Gca.GetCatalog(Cnn)
             If dt IsNot Nothing Then
@@ -60,8 +61,10 @@ Partial Class Property_tjxinxi
                     End With
                 End If
             End If
+            Finally
+                Cnn.Close()
+            End Try
         End With
-        Cnn.Close()
 
         '// 改变 Radiobutton 的样式
         RadioButton3.Attributes.Add("onclick", "Setdisabled()")
