@@ -38,7 +38,7 @@ Partial Class ProcessMail_ProcessModel
             MailId = CLng(Request.QueryString("MailID"))
             AddProcessForm(PMid, CID, MailId)
         Catch ex As Exception
-
+            Throw
         End Try
 
     End Sub
@@ -78,6 +78,7 @@ Partial Class ProcessMail_ProcessModel
         psLogic.PMID = PMID
         dt = psLogic.ProcessModelFormInfo(SQLConn)
         If dt.Rows.Count = 0 Then
+            SQLConn.Close()
             Exit Sub
         End If
         Content = dt.Rows(0)("Content")                         '表单内容3
@@ -128,8 +129,11 @@ Partial Class ProcessMail_ProcessModel
         psLogic.MailID = MailID
         psLogic.CID = CID
         SQLConn = Conn.GetSqlDBconn
-        psLogic.UpdatePModelForm(SQLConn)
-        SQLConn.Close()
+        Try
+            psLogic.UpdatePModelForm(SQLConn)
+        Finally
+            SQLConn.Close()
+        End Try
     End Sub
 
 #End Region
