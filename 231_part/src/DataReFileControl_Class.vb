@@ -33,7 +33,7 @@ Public Class DataReFileControl_Class
         Dim GF As New ASClass.GetFile(_SvName, _DbName)
         Dim DT As DataTable = GF.GetFileList(CID)
         For I As Integer = 0 To DT.Rows.Count - 1
-            If I = 0 AndAlso ShowSuffix.IndexOf(DT.Rows(0)("Suffix").ToString.ToLower) > -1 AndAlso _BodyTemplate <> "" Then
+            If I = 0 AndAlso DT.Rows(0)("Suffix").ToString.StartsWith(".") AndAlso (ShowSuffix & ".").IndexOf(DT.Rows(0)("Suffix").ToString.ToLower & ".") > -1 AndAlso _BodyTemplate <> "" Then
                 Dim DT_File As DataTable = GF.GetFileContent(CID, 0)
                 If Not IsDBNull(DT_File.Rows(0)("ConTent")) Then
                     pContent.InnerHtml &= ItemTemplateString(DT.DefaultView(0), _TitleTemplate)
