@@ -4,8 +4,13 @@ Partial Class Web_Control_ReadFile
     Inherits System.Web.UI.Page
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        Dim cidValue As Long
+        If Not Long.TryParse(Request.QueryString("CID"), cidValue) Then
+            Response.StatusCode = 400
+            Return
+        End If
         Dim FL As New DataReFileControl_Class(Me)
-        FL.CID = CLng(Request.QueryString("CID"))
+        FL.CID = cidValue
         FL._ContentClass = "data"
         FL._DownloadClass = "soft_down"
 
