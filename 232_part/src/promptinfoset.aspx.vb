@@ -52,6 +52,7 @@ Partial Class PromptInfo_PromptInfoSet_
             Users.Name = ""
             Dim SqlDBconn As SqlClient.SqlConnection = myCOM.U_GetSqlDBconn
             Dim MailTo As DataTable
+            Try
             TextArea1.Value = ""
             If Request.QueryString("Type") = "Chat" Then
                 ' Promptuids holds comma-separated numeric user IDs. Empty items, such as one left
@@ -61,6 +62,7 @@ Partial Class PromptInfo_PromptInfoSet_
                     Users.Mode = CInt(ob)
                     ' Rows(0) assumes the ID matches a user, so an empty result throws.
                     Dim user As DataTable = Users.GetUsers(SqlDBconn)
+                    If TextArea1.Value <> String.Empty Then TextArea1.Value += ","
                     TextArea1.Value += user.Rows(0)("CName")
                     If Not IsDBNull(user.Rows(0)("Tel")) Then
                         TextArea1.Value += "#" & user.Rows(0)("Tel")
@@ -76,9 +78,11 @@ Partial Class PromptInfo_PromptInfoSet_
                     TextArea1.Value += "#" & MailTo.Rows(0)("Tel")
                 End If
             End If
+            Finally
             ' This is closed before the helpers run because GetMail_To and Set_Value open their
             ' own connections.
             SqlDBconn.Close()
+            End Try
             '获取文件属性信息
             Get_File_Mes()
             Get_File_Ext()
@@ -235,6 +239,7 @@ Partial Class PromptInfo_PromptInfoSet_
 
 
         sqldbconn = myCOM.U_GetSqlDBconn
+        Try
 
         ' Each comma-separated entry is split on "#". Only entries with more than two parts are
         ' used: part 0 is the name passed to P_CTo_UID and part 1 is the phone. Every accepted
@@ -258,7 +263,9 @@ Partial Class PromptInfo_PromptInfoSet_
                 End If
             End If
         Next
+        Finally
         sqldbconn.Close()
+        End Try
     End Sub
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
