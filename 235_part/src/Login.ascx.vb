@@ -17,7 +17,7 @@ Public Class Web_Control_Login
         If Me.Page.IsPostBack = False Then
             Try
                 Dim savedName As String
-                savedName = Request.Cookies("login")("x1") : savedName = ClsPub.DecryptDES(savedName, "KEY-HERE") : savedName = Web.HttpUtility.UrlEncode(savedName, System.Text.Encoding.GetEncoding("GB2312"))
+                savedName = Request.Cookies("login")("x1") : savedName = ClsPub.DecryptDES(savedName, "KEY-HERE") : savedName = Web.HttpUtility.UrlDecode(savedName, System.Text.Encoding.GetEncoding("GB2312"))
                 If savedName <> "" Then
                     Me.username.Value = savedName
                 End If
