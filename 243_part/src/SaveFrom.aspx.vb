@@ -19,10 +19,11 @@ Partial Public Class ProcessMail_Test_SaveFrom
         Dim s As String = TextArea1.Value
         Dim dt As DataTable = NullControlTable()
         For Each ch As Control In PageForm.Controls
+            Dim dr As DataRow = Nothing
             Try
                 Dim HControl As HtmlControls.HtmlControl = ch
                 If HControl.Attributes("RalveVex") = "true" Then
-                    Dim dr As DataRow = dt.NewRow()
+                    dr = dt.NewRow()
                     dt.Rows.Add(dr)
                     dr("TbID") = TestMailID
                     dr("CID") = 0
@@ -35,6 +36,7 @@ Partial Public Class ProcessMail_Test_SaveFrom
                     dr("Sequence") = dt.Rows.IndexOf(dr)
                 End If
             Catch ex As Exception
+                If dr IsNot Nothing Then Throw
 
             End Try
 
@@ -49,7 +51,7 @@ Partial Public Class ProcessMail_Test_SaveFrom
         Select Case tOfType
             Case HformCtl.单行文本框, HformCtl.密码输入框, HformCtl.文件上传 _
                 , HformCtl.单选按钮, HformCtl.复选框
-                Dim html As HtmlInputText = HControl
+                Dim html As HtmlInputControl = HControl
                 Return html.Value
             Case HformCtl.多行文本框
                 Dim html As HtmlTextArea = HControl
@@ -90,6 +92,7 @@ Partial Public Class ProcessMail_Test_SaveFrom
     Private Sub UpdateControlTable(ByVal PMID As Int64, ByVal ControlTable As System.Data.DataTable)
         Dim cs As New GARRAVEX.UserConn.UserConn
         Dim cdn As SqlConnection = cs.GetSqlDBconn()
+        Try
         Dim sql As String = "DELETE FROM FormControl WHERE TbID=@PMID AND CID=0 AND BachId=0"
         Dim cmd1 As New SqlCommand(sql, cdn)
         cmd1.Parameters.Add("@PMID", SqlDbType.BigInt)
@@ -121,7 +124,9 @@ Partial Public Class ProcessMail_Test_SaveFrom
             cmd.Parameters("@Name").Value = dr("Name")
             cmd.ExecuteNonQuery()
         Next
-        cdn.Close()
+        Finally
+            cdn.Close()
+        End Try
 
     End Sub
 
@@ -131,6 +136,7 @@ Partial Public Class ProcessMail_Test_SaveFrom
         Dim sql As String = "update ProcessModel set Content=@buf,Size=@Size WHERE PMID=@PMID"
         Dim cdn As SqlConnection
         cdn = cs.GetSqlDBconn()
+        Try
         Dim cmd As New SqlCommand(sql, cdn)
         cmd.Parameters.Add("@buf", SqlDbType.Image)
         cmd.Parameters.Add("@PMID", SqlDbType.BigInt)
@@ -139,7 +145,9 @@ Partial Public Class ProcessMail_Test_SaveFrom
         cmd.Parameters("@PMID").Value = PMID
         cmd.Parameters("@Size").Value = PageString.Length
         cmd.ExecuteNonQuery()
-        cdn.Close()
+        Finally
+            cdn.Close()
+        End Try
 
     End Sub
 
