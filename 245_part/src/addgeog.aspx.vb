@@ -44,6 +44,11 @@ Public Class addGeog : Inherits System.Web.UI.Page
         If Request.QueryString("GeogID") <> "" Then
             Dim garravexT As New GARRAVEX_Table
             Dim dt As DataTable = garravexT.T_Geog_Get(Request.QueryString("GeogID"))
+            If dt.Rows.Count = 0 Then
+                Text_H.Text = "存放地点修改"
+                Response.Write("<script>alert('资料不存在');</script>")
+                Exit Sub
+            End If
             Seq_No.Value = dt.Rows(0)("GeogID").ToString
             Seq_No.Attributes.Add("readonly", "true")
             Name.Value = dt.Rows(0)("Zone").ToString
