@@ -40,8 +40,12 @@ Partial Public Class File_getImgData
                 xGetUserScript.Password = Psw
 
 
-                Dim dtb As DataTable = xGetUserScript.GetUserScript(Conn)
-                If Not Conn Is Nothing Then Conn.Close()
+                Dim dtb As DataTable = Nothing
+                Try
+                    dtb = xGetUserScript.GetUserScript(Conn)
+                Finally
+                    If Not Conn Is Nothing Then Conn.Close()
+                End Try
 
                 Dim dtbView As DataView = Nothing
                 If Not dtb Is Nothing Then
@@ -97,6 +101,11 @@ Partial Public Class File_getImgData
     End Sub
 
     Sub ResponseOut(ByVal dataV As DataView)
+
+        If dataV.Count = 0 Then
+            Me.Response.StatusCode = 404
+            Exit Sub
+        End If
 
         Dim dataSuffix As String = Trim(dataV(0)("Suffix"))
         Dim serverSuffix As String = String.Empty
