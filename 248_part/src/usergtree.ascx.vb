@@ -19,12 +19,16 @@ Public Class Control_UserTree_UserGTree
     Public Function GetGroup(ByVal GroupId As Integer, ByVal RowFilter As String) As DataView
         Dim UCls As New GARRAVEX.UserConn.UserConn
         Dim cn As SqlClient.SqlConnection = UCls.GetSqlDBconn
-        Dim clto_gm As New ZaltaTro.ClTo_G.Cls_GetGroupMembers
-        clto_gm.GroupUid = GroupId
-        clto_gm.OperationUid = UCls.UserUID
-        clto_gm.Password = UCls.UserPsw
-        Dim dtf As DataTable = clto_gm.GetGroupMembers(cn)
-        cn.Close()
+        Dim dtf As DataTable = Nothing
+        Try
+            Dim clto_gm As New ZaltaTro.ClTo_G.Cls_GetGroupMembers
+            clto_gm.GroupUid = GroupId
+            clto_gm.OperationUid = UCls.UserUID
+            clto_gm.Password = UCls.UserPsw
+            dtf = clto_gm.GetGroupMembers(cn)
+        Finally
+            cn.Close()
+        End Try
 
         If GroupId = 0 Then
             Dim row As DataRow = dtf.NewRow
