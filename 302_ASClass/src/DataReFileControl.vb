@@ -76,7 +76,7 @@ Public Class DataReFileControl
         Dim GetFile As New GetFile(_SvName, _DbName)
         Dim Dt As DataTable = GetFile.GetFileList(CID)
         For I As Integer = 0 To Dt.Rows.Count - 1
-            If I = 0 AndAlso ShowSuffix.IndexOf(Dt.Rows(0)("Suffix").ToString.ToLower) > -1 AndAlso _BodyTemplate <> "" Then
+            If I = 0 AndAlso Array.IndexOf(ShowSuffix.Replace(".", " .").Split(" "c), Dt.Rows(0)("Suffix").ToString.ToLower) > 0 AndAlso _BodyTemplate <> "" Then
                 Dim Dt1 As DataTable = GetFile.GetFileContent(CID, 0)
                 If Not IsDBNull(Dt1.Rows(0)("ConTent")) Then
                     Div_Con.InnerHtml += ItemTemplateString(Dt.DefaultView(0), _TitleTemplate)
