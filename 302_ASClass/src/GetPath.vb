@@ -8,8 +8,11 @@ Public Class GetPath
         GetP.OperationUid = DbConn.UserID
         GetP.Password = DbConn.UserPsw
         Conn = DbConn.GetConn()
-        strPath = GetP.GetAllPath(Conn)
-        Conn.Close()
+        Try
+            strPath = GetP.GetAllPath(Conn)
+        Finally
+            Conn.Close()
+        End Try
         Conn = Nothing
         Return strPath
     End Function
@@ -21,8 +24,11 @@ Public Class GetPath
         GetP.OperationUid = DbConn.UID(sv, db)
         GetP.Password = DbConn.UserPsw
         Conn = DbConn.GetConn(sv, db)
-        strPath = GetP.GetAllPath(Conn)
-        Conn.Close()
+        Try
+            strPath = GetP.GetAllPath(Conn)
+        Finally
+            Conn.Close()
+        End Try
         Conn = Nothing
         Return strPath
     End Function
