@@ -24,8 +24,11 @@ Public Class GetSysPara
         Cls_GetSysPara.Password = DbConn.UserPsw
         Cls_GetSysPara.SysPara = SysPara
         Dim tmpConn As SqlConnection = DbConn.GetConn(_svName, _dbName)
-        GetDbSysPara = Cls_GetSysPara.GetSysPara(tmpConn)
-        tmpConn.Close()
+        Try
+            GetDbSysPara = Cls_GetSysPara.GetSysPara(tmpConn)
+        Finally
+            tmpConn.Close()
+        End Try
     End Function
     Public Function GetSysPara(ByVal SysPara As String) As String
         'create class instance.
