@@ -91,8 +91,11 @@ Public Class DbConn
         userpass.UserName = UserName
         userpass.Password = UserPsw
         Dim sqlc As SqlConnection = GetConn(Sv, Db)
-        UID = userpass.IsUserName(sqlc)
-        sqlc.Close()
+        Try
+            UID = userpass.IsUserName(sqlc)
+        Finally
+            sqlc.Close()
+        End Try
     End Function
 
     Private Shared Function GetValue(ByVal ValueName As String) As String
