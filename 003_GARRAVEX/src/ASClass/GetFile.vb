@@ -42,8 +42,12 @@ Public Class GetFile
         clsGet.OperationUid = DbConn.UserID()
         clsGet.Password = DbConn.UserPsw()
         Dim Conn As SqlConnection = DbConn.GetConn(_svName, _dbName)
-        Dim dt As DataTable = clsGet.GetFileList(Conn)
-        Conn.Close()
+        Dim dt As DataTable
+        Try
+            dt = clsGet.GetFileList(Conn)
+        Finally
+            Conn.Close()
+        End Try
         Return dt
     End Function
 End Class
