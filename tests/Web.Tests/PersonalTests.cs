@@ -150,9 +150,9 @@ namespace Web.Tests
             return With(cn => add.AddCategory(ref cn));
         }
 
-        public static long AddFile(long folder, string subject, int uid = Admin, string password = "admin", string author = "test", DateTime? date = null)
+        public static long AddFile(long folder, string subject, int uid = Admin, string password = "admin", string author = "test", DateTime? date = null, string suffix = ".html")
         {
-            var add = new Cls_AddFile { OperationUid = uid, Password = Hash(password), Operation = "新建", ToFolderID = folder, Subject = subject, Suffix = ".html", Author = author, FileDate = (date ?? DateTime.Now).ToString() };
+            var add = new Cls_AddFile { OperationUid = uid, Password = Hash(password), Operation = "新建", ToFolderID = folder, Subject = subject, Suffix = suffix, Author = author, FileDate = (date ?? DateTime.Now).ToString() };
             return Convert.ToInt64(With(cn => add.AddFile(ref cn)).Rows[0]["ID"]);
         }
 

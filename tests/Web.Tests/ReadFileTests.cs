@@ -41,14 +41,28 @@ namespace Web.Tests
             StringAssert.Contains("<div id=\"pagediv\"><Div class=\"\"><Div class=\"soft_down\"><ol></ol></Div></Div></div>", page);
         }
 
-        /// <summary>Stores the text (gb2312) as the entry's content (0) or its extra file, as the program stores a file: through filetemp and WriteFile.</summary>
-        static void Store(long id, string text, short sequence)
+        /// <summary>A first file of no text suffix (none, or a part of one) is linked for download, not read into the page.</summary>
+        [Test]
+        public void AFirstFileOfNoTextSuffixIsLinkedNotShown()
+        {
+            foreach (string suffix in new[] { "", ".h" })
+            {
+                long entry = Data.AddFile(0, "说明", suffix: suffix);
+                Store(entry, "正文" + entry, 0, suffix);
+                string page = Site.Text(new Site().Get("/Web/Control/readfile.aspx?CID=" + entry));
+                StringAssert.DoesNotContain("正文" + entry, page);
+                StringAssert.Contains("<a href='Download.aspx?CID=" + entry + "&Sequence=0&", page);
+            }
+        }
+
+        /// <summary>Stores the text (gb2312), of the suffix given, as the entry's content (0) or its extra file, as the program stores a file: through filetemp and WriteFile.</summary>
+        static void Store(long id, string text, short sequence, string suffix = ".html")
         {
             using (var cn = new SqlConnection("Data Source=127.0.0.1,1433;uid=sa;pwd=sa;Initial Catalog=quatatix"))
             {
                 cn.Open();
                 var content = new MemoryStream(Encoding.GetEncoding("gb2312").GetBytes(text));
-                ClToMod.rsToBin(content, id, Data.Admin, ".html", sequence == 0 ? "Files" : "Files_Ext", cn, "", sequence);
+                ClToMod.rsToBin(content, id, Data.Admin, suffix, sequence == 0 ? "Files" : "Files_Ext", cn, "", sequence);
             }
         }
     }
