@@ -56,6 +56,16 @@ namespace Web.Tests
             StringAssert.Contains("var uid=10001", Site.Text(user.Get("/FileList/FileList.aspx?SV=127.0.0.1%2c1433&DB=quatatix")));
         }
 
+        /// <summary>An address in Url, escaped as 365's links give it, reaches the page whole: the handler passes the query on as it came.</summary>
+        [Test]
+        public void AnEscapedAddressInUrlReachesThePageWhole()
+        {
+            const string url = "http%3a%2f%2f127.0.0.1%2fread.aspx%3fk%3d1%26n%3d2";
+            string page = PortalPage("/web/Archiverad.ashx?Url=" + url + "&CID=", out string name, out long folder, out long section, new Site());
+            StringAssert.Contains("当前位置:\\门户" + name + "</span>", page);
+            StringAssert.Contains("&CID=" + section + "&Url=" + url + "' title='浏览更多'", page);
+        }
+
         [Test]
         public void TheGazettePageGoesOnToTheNewestIssueAsTheGuest()
         {
