@@ -66,6 +66,17 @@ namespace Web.Tests
             StringAssert.Contains("&CID=" + section + "&Url=" + url + "' title='浏览更多'", page);
         }
 
+        /// <summary>A folder of nine pages of sections: a middle page's links (003's SetAllow, which 365 calls) carry its CID once.</summary>
+        [Test]
+        public void AMiddlePagesLinksCarryTheFoldersCidOnce()
+        {
+            long folder = Convert.ToInt64(Data.AddCategory(0, "分页", "").Rows[0]["ID"]);
+            for (int i = 0; i < 45; i++)
+                Data.AddCategory(folder, "栏目" + i, "");
+            string page = Site.Text(new Site().Get("/web/Default.aspx?RFpageNo=4&CID=" + folder));
+            StringAssert.Contains("/web/Default.aspx?RFpageNo=3&amp;CID=" + folder + "'>[4]</a>", page);
+        }
+
         [Test]
         public void TheGazettePageGoesOnToTheNewestIssueAsTheGuest()
         {
