@@ -80,9 +80,9 @@ Partial Public Class QKSystem_PerSonDateInfo
         If dUpdate.Rows.Count = 0 Then Return
         Des.Text = "<b>管理员提示:</b><br><div style='margin-left:15px;'>"
         For Each dr As DataRow In dUpdate.Rows
-            Des.Text = Des.Text + dr("HHMM").ToString() + "，"
-            Des.Text = Des.Text + dr("JiaName").ToString() + "，"
-            Des.Text = Des.Text + dr("Description").ToString + "<br />"
+            Des.Text = Des.Text + Server.HtmlEncode(dr("HHMM").ToString()) + "，"
+            Des.Text = Des.Text + Server.HtmlEncode(dr("JiaName").ToString()) + "，"
+            Des.Text = Des.Text + Server.HtmlEncode(dr("Description").ToString) + "<br />"
         Next
         Des.Text = Des.Text + "</div>"
 
