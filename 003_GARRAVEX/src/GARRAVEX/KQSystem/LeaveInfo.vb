@@ -179,7 +179,7 @@ Public Class LeaveInfo
         StartTime = MyStartTime
         EndTime = MyEndTime
 
-        Dim dt As DataTable = Me.LeaveInfoGetForUid(Me.DbLeaveInfo.UID, MyStartTime, MyEndTime)
+        Dim dt As DataTable = Me.LeaveInfoGetForUid(Me.DbLeaveInfo.UID, MyStartTime, MyEndTime.AddDays(-1).AddSeconds(1))
         For Each row As DataRow In dt.Rows
             Me.LeaveInfoDeleteForId(row.Item("Id"))
         Next
