@@ -106,6 +106,7 @@ Public Class ProcessMail_Process_Add
     Function SearchUserList(ByVal Key As String) As DataTable
         Dim Alldt As DataTable = GetUserList()
         Key = Replace(Key, "'", "''")
+        Key = System.Text.RegularExpressions.Regex.Replace(Key & "", "[\[\]*%]", "[$0]")
         Dim RowFilter As String = "CName like '*" & Key & "*' or Name like '*" & Key & "*' or Address like '*" & Key & "*' or SZBM like '*" & Key & "*' or DRZW like '*" & Key & "*'"
         Dim myView As New DataView(Alldt, RowFilter, "seq", DataViewRowState.CurrentRows)
         Dim dt1 As DataTable = Alldt.Clone
