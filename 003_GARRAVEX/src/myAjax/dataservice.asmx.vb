@@ -110,7 +110,7 @@ Public Class AjaxPreview
     Function checkStr(ByVal html As String) As String
         Dim regex1 As New System.Text.RegularExpressions.Regex("<script[\s\S]+</script *>", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
         Dim regex2 As New System.Text.RegularExpressions.Regex(" href *= *[\s\S]*script *:", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
-        Dim regex3 As New System.Text.RegularExpressions.Regex(" no[\s\S]*=", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+        Dim regex3 As New System.Text.RegularExpressions.Regex("(?<=[\s/""'])on\w+\s*=", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
         Dim regex4 As New System.Text.RegularExpressions.Regex("<iframe[\s\S]+</iframe *>", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
         Dim regex5 As New System.Text.RegularExpressions.Regex("<frameset[\s\S]+</frameset *>", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
         Dim regex6 As New System.Text.RegularExpressions.Regex("\<img[^\>]+\>", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
@@ -120,7 +120,7 @@ Public Class AjaxPreview
 
         html = regex1.Replace(html, "")
         html = regex2.Replace(html, "")
-        html = regex3.Replace(html, " _disibledevent=")
+        html = regex3.Replace(html, "_disibledevent=")
         html = regex4.Replace(html, "")
         html = regex5.Replace(html, "")
         html = regex6.Replace(html, "")
