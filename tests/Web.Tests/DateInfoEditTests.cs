@@ -1,4 +1,5 @@
 using System;
+using System.Collections.Specialized;
 using NUnit.Framework;
 
 namespace Web.Tests
@@ -41,6 +42,19 @@ namespace Web.Tests
             string path = "/QKSystem/DateInfo_Edit.aspx?XUID=" + uid;
             using (var r = site.PostBack(path, Site.Text(site.Get(path)), "__EVENTTARGET", "LinkButton1"))
                 Assert.AreEqual("DateInfo_Edit.aspx?DateTime=" + DateTime.Today.AddDays(-1).ToShortDateString() + "&XUID=" + uid, r.Headers["Location"].Substring((Site.Dir + "/QKSystem/").Length));
+        }
+
+        [Test]
+        public void ANoteFromTheDialogShowsAsTypedWhenTheDialogPostsThePageBack()
+        {
+            int uid = Data.Register("pw", out string name);
+            long day = Attendance.Plan(uid, DateTime.Today.AddHours(9), DateTime.Today.AddHours(18));
+            var site = Admin();
+            string path = "/QKSystem/DateInfo_Edit.aspx?XUID=" + uid + "&DateTime=" + Attendance.Today;
+            string page = Site.Text(site.Get(path));
+            string edit = "/QKSystem/EditTime.aspx?Id=" + day + "&XUID=" + uid + "&Date=" + Attendance.Today + "&Time=11";
+            site.PostBack(edit, Site.Text(site.Get(edit)), "__EVENTTARGET", "Button1", new NameValueCollection { { "Text1", "08:55" }, { "TextArea1", "迟到<5分钟" } }).Close();
+            StringAssert.Contains("第一时段上班，迟到&lt;5分钟<br />", Site.Text(site.PostBack(path, page, "__EVENTTARGET", "")));
         }
 
         [Test]
