@@ -65,7 +65,7 @@ Partial Public Class Client_Management_CMSearch
         End If
         If Not Request.UrlReferrer Is Nothing AndAlso Request.UrlReferrer.ToString.IndexOf("Login.aspx") <> -1 AndAlso Not Session("Referrer") Is Nothing AndAlso Not Session("Referrer") = String.Empty Then
             Me.SeachKey.Value = Session("Referrer")
-            Me.SeachData.Attributes.Add("src", "CMMessage.aspx?Key=" & Session("Referrer"))
+            Me.SeachData.Attributes.Add("src", "CMMessage.aspx?Key=" & KeyArg(Session("Referrer")))
             Session("Referrer") = String.Empty
         End If
 
