@@ -264,6 +264,7 @@ Loop0:
                 Txt0 = T
                 If Not SubItems Is Nothing Then
                     Dim sSub() As String = SubItems.ToString.Split(",")
+                    If IsDBNull(Val) Then Val = ""
                     Dim i As Int16
                     With T
                         For i = 0 To sSub.Length - 1
