@@ -134,10 +134,8 @@ Partial Public Class MisFrame_loginbox
                     Dim Epsw As String = trimNullEmpty(Request.Cookies("login")("x2"), "")
                     Pswstr = ClsPub.DecryptDES(Epsw, "YOUR_KEY")
                     strpsw = Pswstr
-                ElseIf Pswstr.Length < 32 Then
-                    strpsw = FormsAuthentication.HashPasswordForStoringInConfigFile(Pswstr, "MD5")
                 Else
-                    strpsw = Pswstr
+                    strpsw = FormsAuthentication.HashPasswordForStoringInConfigFile(Pswstr, "MD5")
                 End If
             Else
                 strpsw = FormsAuthentication.HashPasswordForStoringInConfigFile(Pswstr, "MD5")
