@@ -31,7 +31,7 @@ Partial Public Class Def_ReDesc
         Dim type As String = Request.Form("Hidden1")
         aRedesc = Request.Form("Text1")
 
-        Select Case type
+        Select Case UCase(type)
             Case "NET"
                 type = "#NET"
                 UpdateSysP.InfoName = "gAllNet"
@@ -66,7 +66,7 @@ Partial Public Class Def_ReDesc
                     Response.Write("<script>window.close();</script>")
                     Response.End()
                 End Try
-            Case "ReTier"
+            Case "RETIER"
                 '重建当前数据库偏序索引
                 Dim ReTier As New ZaltaTro.ClTo_R.Cls_ReTier
                 ReTier.ReTier(Me.myconn)
