@@ -147,6 +147,7 @@ Partial Public Class usrList2
 
         Dim cnQuatatix As SqlConnection = pub.cnQuatatix
         Dim dt As DataTable = gUsr.GetUsers(cnQuatatix)
+        cnQuatatix.Close()
 
         If Not dt Is Nothing Then
             Dim dv As New DataView(dt)
@@ -156,7 +157,6 @@ Partial Public Class usrList2
                 getSpecifyFieldValue = ""
             End If
         Else
-            cnQuatatix.Close()
             getSpecifyFieldValue = ""
         End If
     End Function
