@@ -19,6 +19,14 @@ namespace Web.Tests
         }
 
         [Test]
+        public void AKeyWithAnAmpersandIsSearchedWhole()
+        {
+            var site = new Site();
+            site.LoginAsAdmin();
+            StringAssert.Contains("src=\"CMMessage.aspx?Key=甲%26乙\"", Site.Text(site.Get("/Client_Management/CMSearch.aspx?Key=甲%26乙")));
+        }
+
+        [Test]
         public void WithoutASessionOrCookieItSendsToItsLogin()
         {
             Assert.AreEqual("/Client_Management/Login.aspx", Site.Follow("/Client_Management/CMSearch.aspx", new Site().Get("/Client_Management/CMSearch.aspx")));
