@@ -32,5 +32,16 @@ namespace Web.Tests
             Assert.AreEqual(HttpStatusCode.Found, r.StatusCode);
             Assert.AreEqual(Site.Dir + "/MisFrame/login.aspx", r.Headers["Location"]);
         }
+
+        [Test]
+        public void ReturnGoesBackToThePageThatSentThere()
+        {
+            var request = (HttpWebRequest)WebRequest.Create(Site.Root + Page + "?err=1");
+            request.Referer = Site.Root + "/Forum/Forum_Subject.aspx?CID=1";
+            string page = Site.Text((HttpWebResponse)request.GetResponse());
+            HttpWebResponse r = new Site().PostBack(Page + "?err=1", page, "Button2", "返回");
+            Assert.AreEqual(HttpStatusCode.Found, r.StatusCode);
+            Assert.AreEqual(Site.Dir + "/Forum/Forum_Subject.aspx", r.Headers["Location"]);
+        }
     }
 }
