@@ -37,5 +37,17 @@ namespace Web.Tests
             Assert.AreEqual("统计表", kept.Rows[0]["Subject"]);
             Assert.AreEqual(".xls", kept.Rows[0]["Suffix"]);
         }
+
+        [Test]
+        public void TheExportHoldsTheTableAlone()
+        {
+            var site = new Site();
+            site.LoginAsAdmin();
+            long root = Convert.ToInt64(Data.AddCategory(0, "导出", "").Rows[0]["ID"]);
+            string page = "/TWInfoManagement/Recount/saveexcel.aspx";
+            using (Data.SysPara("mireMexTWInfoRid", root.ToString()))
+                Assert.AreEqual("<table><tr><td>3</td></tr></table>", Site.Text(site.PostBack(page, Site.Text(site.Get(page)), "Button1", "导出Excel",
+                    new NameValueCollection { { "TextArea1", "<table><tr><td>3</td></tr></table>" }, { "Select1", root.ToString() } })));
+        }
     }
 }
