@@ -97,7 +97,7 @@ Partial Public Class organization
                 Dim utf8 As System.Text.Encoding = System.Text.Encoding.GetEncoding("gb2312")
                 Description = utf8.GetString(Byt)
                 '去除没有效的HTML
-                Description = System.Text.RegularExpressions.Regex.Replace(Description, "^<script[^>]*>[\S\s]*</script>$", "", System.Text.RegularExpressions.RegexOptions.IgnoreCase Or System.Text.RegularExpressions.RegexOptions.Multiline)
+                Description = System.Text.RegularExpressions.Regex.Replace(Description, "<script\b[^>]*>[\S\s]*?</script\s*>", "", System.Text.RegularExpressions.RegexOptions.IgnoreCase Or System.Text.RegularExpressions.RegexOptions.Multiline)
                 If Description.Trim() = String.Empty Then
                     Description = ""
                 End If
