@@ -94,6 +94,7 @@ Public Class validate
             Dim temp As String = str_ValidateCode.Substring(i, 1) '每次循环输入一个数字,逐个写
             Dim fontBrush As Brush = New SolidBrush(GetRandomColor()) '创建Brush
             graphics_image.DrawString(temp, font, fontBrush, New PointF(i * 13, 0)) '按从左往右的顺序写字
+            fontBrush.Dispose()
 
             Math.Min(System.Threading.Interlocked.Increment(i), i - 1)
         End While
@@ -104,6 +105,7 @@ Public Class validate
         Response.ContentType = "image/Gif"
         Response.BinaryWrite(ms.ToArray)
         graphics_image.Dispose()
+        font.Dispose()
         bmp.Dispose()
         Response.End()
     End Sub
