@@ -37,5 +37,19 @@ namespace Web.Tests
             long file = Convert.ToInt64(Regex.Match(answer, "returnValue='(\\d+)'").Groups[1].Value);
             Assert.AreEqual("来电附图", Data.Entry(file)["Subject"]);
         }
+
+        [Test]
+        public void TheCallerAndNumberTypedInAreTheOnesLogged()
+        {
+            var site = new Site();
+            site.LoginAsAdmin();
+            long client = Convert.ToInt64(Data.AddCategory(0, "壬公司", "mireMexCM").Rows[0]["ID"]);
+            string path = "/Client_Management/CMADDTelFile.aspx?ID=" + client + "&PID=" + client;
+            string answer = Site.Text(site.PostBack(path, Site.Text(site.Get(path)), "__EVENTTARGET", "ImageButton1", new NameValueCollection { { "Subject", "来电改号" }, { "LDR", "李四" }, { "DH", "010-7654" } }));
+            long file = Convert.ToInt64(Regex.Match(answer, "returnValue='(\\d+)'").Groups[1].Value);
+            string fields = Site.Text(site.Get("/Property/Card_OF.aspx?CID=" + file));
+            StringAssert.Contains("李四", fields);
+            StringAssert.Contains("010-7654", fields);
+        }
     }
 }
