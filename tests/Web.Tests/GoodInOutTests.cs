@@ -27,5 +27,15 @@ namespace Web.Tests
             Assert.AreEqual(3, Convert.ToInt32(Data.Entry(entry)["Pages"]));
             StringAssert.Contains("赵六", Site.Text(site.Get("/Property/Card_OT.aspx?CID=" + entry + "&Card=lrjl")));
         }
+
+        [Test]
+        public void TheDateTypedInIsTheOneKept()
+        {
+            var site = new Site();
+            site.LoginAsAdmin();
+            long entry = Data.AddFile(Convert.ToInt64(Data.AddCategory(0, "物品类", null).Rows[0]["ID"]), "墨盒");
+            Save(site, entry, "JK", new NameValueCollection { { "txtNum", "2" }, { "txtUserName", "王五" }, { "txtFileDate", "2019-05-06" } });
+            StringAssert.Contains("2019", Site.Text(site.Get("/Property/Card_OT.aspx?CID=" + entry + "&Card=jkjl")));
+        }
     }
 }
