@@ -41,5 +41,30 @@ namespace Web.Tests
             StringAssert.Contains("value=\"" + new DateTime(2020, 3, 1).ToShortDateString() + "\"", page);
             StringAssert.Contains("value=\"[对所有组有全权限]\"", page);
         }
+
+        [Test]
+        public void TheLeaveDaysAreKeptWithoutAHireDate()
+        {
+            int uid = Data.Register("pw", out _);
+            var site = new Site();
+            site.LoginAsAdmin();
+            StringAssert.Contains("window.close();", Save(site, uid, "", "0", ""));
+            StringAssert.Contains("value=\"5\" name=\"TextBox2\"", Site.Text(site.Get("/QKSystem/UserInfo.aspx?XUID=" + uid)));
+        }
+
+        [Test]
+        public void AnAdministratorOfAllGroupsSetsAnotherUsersSettings()
+        {
+            int a = Data.Register("pw", out string nameA);
+            int b = Data.Register("pw", out _);
+            var admin = new Site();
+            admin.LoginAsAdmin();
+            DataInfoAllTests.SetLevel(admin, a, "1", "");
+            var site = new Site();
+            site.Login(nameA, "pw");
+            StringAssert.Contains("window.close();", Save(site, b, "2021-04-05", "0", ""));
+            StringAssert.Contains("value=\"W007\"", Site.Text(admin.Get("/QKSystem/UserInfo.aspx?XUID=" + b)));
+            StringAssert.Contains("value=\"W" + a + "\"", Site.Text(admin.Get("/QKSystem/UserInfo.aspx?XUID=" + a)));
+        }
     }
 }
