@@ -34,6 +34,8 @@ Partial Public Class Client_Management_Login
             uconn.ReSet(sn, dbn)
             Dim th As New System.Web.HttpCookie("CardLogin")
             th.Expires = Now.AddHours(24)
+            th.HttpOnly = True
+            th.Secure = Request.IsSecureConnection
             th.Values.Add("SerDBName", EncryptDES(dbn, "CardLogin"))
             th.Values.Add("SerRoleName", EncryptDES(sr, "CardLogin"))
             th.Values.Add("SerRolePsw", EncryptDES(pw, "CardLogin"))
