@@ -25,6 +25,14 @@ namespace Web.Tests
         }
 
         [Test]
+        public void ANumberNoTermHasOpensTheFormToAdd()
+        {
+            var site = new Site();
+            site.LoginAsAdmin();
+            StringAssert.Contains("增加主题词", Site.Text(site.Get("/addZTC.aspx?ZTCID=" + Guid.NewGuid().ToString("N").Substring(0, 8))));
+        }
+
+        [Test]
         public void ATermWithoutItsNameIsRefused()
         {
             var site = new Site();

@@ -31,6 +31,17 @@ namespace Web.Tests
         }
 
         [Test]
+        public void AFileWithoutAnExtensionReplacesTheBody()
+        {
+            var site = new Site();
+            site.LoginAsAdmin();
+            long entry = Data.AddFile(0, "说明");
+            byte[] body = { 5, 6 };
+            StringAssert.Contains("window.returnValue=" + entry + ";", Upload(site, "TypeX=Files_Ext&ItemID=" + entry + "&SequenceX=0", "README", body, "(文件正文)"));
+            CollectionAssert.AreEqual(body, Download(site, entry, 0));
+        }
+
+        [Test]
         public void WithoutAFileItAsksForOne()
         {
             var site = new Site();
