@@ -40,5 +40,26 @@ namespace Web.Tests
             StringAssert.Contains("alert('删除成功!')", page);
             StringAssert.DoesNotContain("借阅统计表", Site.Text(site.Get("/Print/TbPrint.aspx?PID=" + child)));
         }
+
+        [Test]
+        public void DeletingTheOnlyLinkOfTheLastPageShowsThePageBefore()
+        {
+            var site = new Site();
+            site.LoginAsAdmin();
+            long cid = Convert.ToInt64(Data.AddCategory(0, "报表" + Guid.NewGuid().ToString("N").Substring(0, 6), "").Rows[0]["ID"]);
+            string path = "/File/RptLink.aspx?CID=" + cid;
+            string page = Site.Text(site.Get(path));
+            for (int i = 1; i <= 11; i++)
+            {
+                long tpl = Convert.ToInt64(Data.AddCategory(Data.Templates("#RptTpls"), "分页表" + i, "", suffix: "#Tpls").Rows[0]["ID"]);
+                page = Site.Text(site.PostBack(path, page, "Button4", "", new NameValueCollection { { "RtpID", tpl.ToString() } }));
+            }
+            page = Site.Text(site.PostBack(path, page, "__EVENTTARGET", Regex.Match(page, @"__doPostBack\(&#39;(DataGrid3\$[^&]+)&#39;,&#39;&#39;\)"">&gt;<").Groups[1].Value));
+            StringAssert.Contains("分页表11</td>", page);
+            page = Site.Text(site.PostBack(path, page, "__EVENTTARGET", Regex.Match(page, @"__doPostBack\(&#39;(DataGrid3\$[^&]+)&#39;,&#39;&#39;\)""[^>]*>删除<").Groups[1].Value));
+            StringAssert.Contains("alert('删除成功!')", page);
+            StringAssert.Contains("分页表10</td>", page);
+            StringAssert.DoesNotContain("分页表11</td>", page);
+        }
     }
 }
