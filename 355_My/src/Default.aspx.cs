@@ -40,9 +40,9 @@ public class Web_DotNetPage_Default : System.Web.UI.Page, System.Web.SessionStat
         {
             System.Web.UI.Control objControl = null;
             System.IO.StreamReader objSR = System.IO.File.OpenText(System.IO.Path.Combine(strPath, strPageName));
-            objControl = ParseControl(objSR.ReadToEnd());
+            try { objControl = ParseControl(objSR.ReadToEnd()); }
+            finally { objSR.Close(); }
             this.Controls.Add(objControl);
-            objSR.Close();
             System.Web.UI.Page objPage = this;
             obSkin.AddControl(ref objPage);
         }
