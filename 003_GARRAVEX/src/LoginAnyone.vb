@@ -57,7 +57,7 @@ Public Class LoginAnyone
             objIsUser.Password = strPWD & ",###LOGIN" '修改密码 获取菜单
             Dim operationUid As Integer = objIsUser.IsUserName(conn)
             dt = clPub.getRightMenu(conn, operationUid, objIsUser.Password, "DB,1", 999)
-            If Not dt Is Nothing And dt.Rows.Count > 0 Then
+            If Not dt Is Nothing AndAlso dt.Rows.Count > 0 Then
                 ClsPub.nUserVer = dt.Rows(0)("Sequence")
             End If
         Catch ex As Exception

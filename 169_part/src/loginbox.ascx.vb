@@ -151,7 +151,7 @@ Partial Public Class MisFrame_loginbox
 
                 '判断用户版本号 2007.12.12
                 dt = clPub.getRightMenu(cnn, nUserUid, cIsUser.Password, "DB,1", 999, False)                      '获取用户权限中最高的版本号
-                If Not dt Is Nothing And dt.Rows.Count > 0 Then
+                If Not dt Is Nothing AndAlso dt.Rows.Count > 0 Then
                     ClsPub.nUserVer = CShort(dt.Rows(0)("Sequence"))
                 End If
             Catch
