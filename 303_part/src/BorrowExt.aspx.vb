@@ -105,7 +105,7 @@ Partial Class ProcessMail_BorrowExt
         Return str
     End Function
     Public Function gOType(ByVal suf As String) As String
-        If ".html.gif.ico.mht.gd.sep.lst.bat.xml.png.vb.cs.xml.docx".IndexOf(suf.ToLower) > -1 Then
+        If System.Array.IndexOf(".htm.html.gif.ico.mht.gd.sep.lst.bat.xml.png.vb.cs.xml.docx".Split(New Char() {"."c}, System.StringSplitOptions.RemoveEmptyEntries), suf.ToLower.TrimStart("."c)) > -1 Then
             Return "_blank"
         Else
             Return "_self"
