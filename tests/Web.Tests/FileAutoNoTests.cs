@@ -26,6 +26,15 @@ namespace Web.Tests
         }
 
         [Test]
+        public void ANumberOfFiveDigitsIsTakenAsItIs()
+        {
+            var site = new Site();
+            site.LoginAsAdmin();
+            string path = "/Property/fileautono.aspx?YearX=" + new Random().Next(3000, 9000), year = path.Substring(path.Length - 4);
+            StringAssert.Contains("window.returnValue='办[" + year + "]12345号'", Take(site, path, "办", "12345"));
+        }
+
+        [Test]
         public void TheCardsNumberBoxOpensIt()
         {
             var site = new Site();

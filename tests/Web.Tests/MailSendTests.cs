@@ -41,5 +41,21 @@ namespace Web.Tests
             site.Ajax(Type, "DelMailTo", "[" + mail + "," + batch + "," + next + "," + added.Groups[1].Value + "]");
             Assert.AreEqual(last, Value(site.Ajax(Type, "GetSeq", "[" + mail + "," + batch + "]")));
         }
+
+        [Test]
+        public void AnEditedReceiverKeepsItsNewForwardingRight()
+        {
+            var site = new Site();
+            site.LoginAsAdmin();
+            long mail = Data.AddFile(0, "转发权");
+            string view = Site.Follow("/ProcessMail/MailStart.aspx", site.Get("/ProcessMail/MailStart.aspx?type=NewMail&CID=" + mail));
+            var step = Regex.Match(view, @"BatChID=(\d+).*MailID=(\d+)", RegexOptions.IgnoreCase);
+            string batch = step.Groups[1].Value, edit = "/ProcessMail/Mail_Send.aspx?CID=" + mail + "&BatChID=" + batch + "&MailId=" + step.Groups[2].Value + "&Type=Ch&Sequence=";
+            string next = (int.Parse(Value(site.Ajax(Type, "GetSeq", "[" + mail + "," + batch + "]"))) + 1).ToString();
+            site.Ajax(Type, "AddProcess", "[" + mail + "," + batch + "," + next + ",1,10,\"审核\",\"系统管理员\",\"3\",0,\"\",\"\",0]");
+            string mailId = Regex.Match(Site.Text(site.Get(edit + next)), @"AddUserTo\('审核','系统管理员',0,'','',3,1,0,(\d+)\);").Groups[1].Value;
+            site.Ajax(Type, "EditProcess", "[" + mailId + ",1,10,\"审核\",\"系统管理员\",\"3\",0,\"\",\"\",2]");
+            StringAssert.Contains("AddUserTo('审核','系统管理员',0,'','',3,1,2," + mailId + ");", Site.Text(site.Get(edit + next)));
+        }
     }
 }

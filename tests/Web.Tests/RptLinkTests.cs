@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Specialized;
+using System.Net;
 using System.Text.RegularExpressions;
 using NUnit.Framework;
 
@@ -60,6 +61,14 @@ namespace Web.Tests
             StringAssert.Contains("alert('删除成功!')", page);
             StringAssert.Contains("分页表10</td>", page);
             StringAssert.DoesNotContain("分页表11</td>", page);
+        }
+
+        [Test]
+        public void ThePrintDialogOpensWithoutAnEntry()
+        {
+            var site = new Site();
+            site.LoginAsAdmin();
+            Assert.AreEqual(HttpStatusCode.OK, site.Get("/Print/TbPrint.aspx").StatusCode);
         }
     }
 }

@@ -44,5 +44,14 @@ namespace Web.Tests
             string page = Site.Text(site.Get(Page));
             StringAssert.Contains("<script>alert('请选择账号');</script>", Site.Text(site.PostBack(Page, page, "Button1", "查询")));
         }
+
+        [Test]
+        public void The尾页BeforeAnySearchAsksForAnAccount()
+        {
+            var site = new Site();
+            site.LoginAsAdmin();
+            string page = Site.Text(site.Get(Page));
+            StringAssert.Contains("<script>alert('请选择账号');</script>", Site.Text(site.PostBack(Page, page, "__EVENTTARGET", "lastp")));
+        }
     }
 }
