@@ -36,13 +36,16 @@ Partial Class UserManager_usrlist6
         gUsr.Mode = IIf(Key = "", 2, 0)
         gUsr.Name = IIf(Key = "", "", "%" & Key & "%")
 
-        Gdb = gUsr.GetUsers(cnn)
+        Try
+            Gdb = gUsr.GetUsers(cnn)
+        Finally
+            cnn.Close()
+        End Try
 
 
         If Gdb Is Nothing Then
             Gdb = New DataTable()
         End If
-        cnn.Close()
 
         Return Gdb
 
