@@ -234,7 +234,7 @@ Partial Public Class Property_Card_TJB
             Rx = cmdRela.Items.Count - 1
             strGL = cmdRela.Items(Rx).Value
             cmdRela.Items(Rx).Value = ""
-            .Rela = strGL.Split("#")(0) & "#" & cmdRela.SelectedValue & "*" & strGL.Split("*")(1)
+            .Rela = strGL.Split("#")(0) & "#" & cmdRela.SelectedValue & "*" & (strGL & "*").Split("*")(1)
 
             .UpdateCatalog(cnn)
             ClsPub.ActionKey = "UpdateProperty"
