@@ -366,7 +366,7 @@ Partial Class File_FileList_FileList
         End If
     End Function
     Function GetRelaStyle(ByVal Row As DataRow) As String
-        If Row("Suffix").Substring(0, 1) = "#" And (Row("Rela").ToString.Length > 1) Then
+        If Row("Suffix").ToString.StartsWith("#") And (Row("Rela").ToString.Length > 1) Then
             Select Case Row("Rela").ToString.Substring(0, 1)
                 Case "1"
                     Return "color:#990000;"
