@@ -84,8 +84,12 @@ Partial Public Class File_getImgData
 
                 xGetFileContent.CID = CLng(vSystemID)
                 xGetFileContent.ID = CLng(vBillDescID)
-                Dim dtb As DataTable = xGetFileContent.GetFileContent(Conn)
-                If Not Conn Is Nothing Then Conn.Close()
+                Dim dtb As DataTable = Nothing
+                Try
+                    dtb = xGetFileContent.GetFileContent(Conn)
+                Finally
+                    If Not Conn Is Nothing Then Conn.Close()
+                End Try
 
                 Dim dtbView As DataView = Nothing
                 If Not dtb Is Nothing Then

@@ -71,9 +71,10 @@ public class Web_getImgData : System.Web.UI.Page, System.Web.SessionState.IRequi
             System.Data.SqlClient.SqlConnection cn = ASClass.DbConn.GetConn(_svName, _dbName);
             oGUserScript.OperationUid = ASClass.DbConn.UserID;
             oGUserScript.Password = ASClass.DbConn.UserPsw;
-            System.Data.DataTable dt = oGUserScript.GetUserScript(ref cn);
+            System.Data.DataTable dt;
+            try { dt = oGUserScript.GetUserScript(ref cn); }
+            finally { cn.Close(); }
             System.Data.DataView dvw = new System.Data.DataView(dt, "", "", System.Data.DataViewRowState.CurrentRows);
-            cn.Close();
             ResponseOut(dvw);
         }
         else if (Microsoft.VisualBasic.CompilerServices.Operators.CompareString(XType, "ReadDBImg", false) == 0)
@@ -88,8 +89,9 @@ public class Web_getImgData : System.Web.UI.Page, System.Web.SessionState.IRequi
             string ImgID = Microsoft.VisualBasic.Strings.Trim(Request.QueryString["ImgID"]);
             oGFileContent.CID = Microsoft.VisualBasic.CompilerServices.Conversions.ToLong(dayBookID);
             oGFileContent.ID = checked((int)(Microsoft.VisualBasic.CompilerServices.Conversions.ToLong(BID)));
-            System.Data.DataTable dt = oGFileContent.GetFileContent(cn);
-            cn.Close();
+            System.Data.DataTable dt;
+            try { dt = oGFileContent.GetFileContent(cn); }
+            finally { cn.Close(); }
             System.Data.DataView dvw = new System.Data.DataView(dt, "ImgID='" + ImgID.Replace("'", "''") + "'", "", System.Data.DataViewRowState.CurrentRows);
             ResponseOut(dvw);           
         }
@@ -97,6 +99,11 @@ public class Web_getImgData : System.Web.UI.Page, System.Web.SessionState.IRequi
 
     public void ResponseOut(System.Data.DataView dataV)
     {
+        if (dataV.Count == 0)
+        {
+            Response.StatusCode = 404;
+            return;
+        }
         string suffix = Microsoft.VisualBasic.Strings.Trim(Microsoft.VisualBasic.CompilerServices.Conversions.ToString(dataV[0]["Suffix"]));
         string ContentType = string.Empty;
         string svr = Microsoft.VisualBasic.Strings.LCase(suffix);
