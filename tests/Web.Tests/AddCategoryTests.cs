@@ -53,6 +53,15 @@ namespace Web.Tests
             StringAssert.DoesNotContain("confirm(", answer);
         }
 
+        [Test]
+        public void ACategoryWithAnEmptyNumberIsAdded()
+        {
+            var site = new Site();
+            site.LoginAsAdmin();
+            long category = NewId(Add(site, 0, "Category", "无序号", new NameValueCollection { { "txtCategory_No", "" } }));
+            Assert.AreEqual("无序号", Data.Entry(category)["Subject"]);
+        }
+
         /// <summary>A new category under the top, added through the dialog; gives its ID.</summary>
         internal static long Category(Site site) { return NewId(Add(site, 0, "Category", "类" + Guid.NewGuid().ToString("N").Substring(0, 6))); }
 
