@@ -32,6 +32,19 @@ namespace Web.Tests
             StringAssert.Contains("value=\"test\" name=\"txtAuthor\"", Site.Text(site.Get(path)));
         }
 
+        [Test]
+        public void SavesTheRelationOfAnEntryWhoseStoredOneHasNoStar()
+        {
+            var site = new Site();
+            site.LoginAsAdmin();
+            string path = Card(site, out string page, "报告");
+            long cid = long.Parse(path.Substring(path.IndexOf('=') + 1));
+            Data.SetField(cid, "Rela", "1 | #");
+            var fields = new NameValueCollection { { "txtSubject", "报告" }, { "txtRela", "0" } };
+            StringAssert.Contains("<Script>window.parent.isClose++</Script>", Site.Text(site.PostBack(path, page, "__EVENTTARGET", "", fields)));
+            Assert.AreEqual("1 | #0*", Data.Entry(cid)["Rela"]);
+        }
+
         static string Card(Site site, out string page, string subject)
         {
             long folder = Convert.ToInt64(Data.AddCategory(0, "类", null).Rows[0]["ID"]);

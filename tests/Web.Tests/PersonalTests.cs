@@ -177,6 +177,13 @@ namespace Web.Tests
             return With(cn => get.GetCatalog(ref cn)).Rows[0];
         }
 
+        /// <summary>Sets column <paramref name="field"/> of entry <paramref name="id"/>, as 208's dialog sets its Category_No.</summary>
+        public static void SetField(long id, string field, string value)
+        {
+            var set = new ZaltaTro.ClTo_R.Cls_ReFieldValue { OperationUid = Admin, Password = Hash("admin"), ID = id, FieldName = field, FieldValue = value };
+            With(cn => set.ReFieldValue(ref cn));
+        }
+
         /// <summary>Adds an attachment (its content <paramref name="content"/>) to batch 1 of process mail <paramref name="mail"/>, as the mail's attachment dialog does; gives its Sequence.</summary>
         public static short AddMailAttach(long mail, string subject, byte[] content)
         {
