@@ -275,7 +275,8 @@ Public Module AToMod
                                     Exit For
                                 End If
                             Next
-                            DaTable.Rows.Remove(DaTable.Rows.Item(i))
+                            Dim drwMoved() As DataRow = DaTable.Select("ID = " & tNode.CID.ToString)
+                            If drwMoved.Length > 0 Then DaTable.Rows.Remove(drwMoved(0))
                         End If
                     Next
                     PaNode.Mode = 0
