@@ -45,7 +45,7 @@ Public Module PubFun
             cNode = RefreshTreeNode(cNode)
             PublicVar.frmWait.Value = 12
             Application.DoEvents()
-            cNode.Mode = 1
+            If Not cNode Is Nothing Then cNode.Mode = 1
         Else
             cNode = New Cls_TaNode(pRow!Subject, 0, pRow!Suffix)
             cNode.CID = pRow!ID
