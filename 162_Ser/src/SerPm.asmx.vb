@@ -349,7 +349,7 @@ Public Class SerPm
                             DS.Merge(DT)
                         Next
                     Catch ex As Exception
-                        WritePrivateProfileStringw(Now, "XML列表获取错误", Err.Description, System.Web.HttpContext.Current.Request.PhysicalApplicationPath + "Errlog\Ser_" + Now.ToShortDateString + ".err")
+                        WritePrivateProfileStringw(Now, "XML列表获取错误", Err.Description, System.Web.HttpContext.Current.Request.PhysicalApplicationPath + "Errlog\Ser_" + Now.ToShortDateString.Replace("/", "-") + ".err")
                     End Try
                 End If
             Else
@@ -361,7 +361,7 @@ Public Class SerPm
                         DS.Merge(DT)
                     Next
                 Catch ex As Exception
-                    WritePrivateProfileStringw(Now, "选中项列表获取错误", Err.Description, System.Web.HttpContext.Current.Request.PhysicalApplicationPath + "Errlog\Ser_" + Now.ToShortDateString + ".err")
+                    WritePrivateProfileStringw(Now, "选中项列表获取错误", Err.Description, System.Web.HttpContext.Current.Request.PhysicalApplicationPath + "Errlog\Ser_" + Now.ToShortDateString.Replace("/", "-") + ".err")
                 End Try
             End If
             readFormXML = DS

@@ -103,8 +103,8 @@ Public Class SerZaltatro
 
         Catch
             SV = Now
-            WritePrivateProfileStringw(SV, "web服务中ConnectDb连接错误", Err.Description, System.Web.HttpContext.Current.Request.PhysicalApplicationPath & "\ErrLog\Err_" & Now.ToShortDateString & ".err")
-            WritePrivateProfileStringw(SV, "连接字符串", Replace(cnnstr, ";pwd=""" & m_sRolePwd & """", ";pwd=""***"""), System.Web.HttpContext.Current.Request.PhysicalApplicationPath & "\ErrLog\Err_" & Now.ToShortDateString & ".err")
+            WritePrivateProfileStringw(SV, "web服务中ConnectDb连接错误", Err.Description, System.Web.HttpContext.Current.Request.PhysicalApplicationPath & "\ErrLog\Err_" & Now.ToString("yyyy-MM-dd") & ".err")
+            WritePrivateProfileStringw(SV, "连接字符串", Replace(cnnstr, ";pwd=""" & m_sRolePwd & """", ";pwd=""***"""), System.Web.HttpContext.Current.Request.PhysicalApplicationPath & "\ErrLog\Err_" & Now.ToString("yyyy-MM-dd") & ".err")
             Getcnn = Nothing
 
         End Try
@@ -411,7 +411,7 @@ Public Class SerZaltatro
                     Next
                 Catch ex As Exception
 
-                    WritePrivateProfileStringw(Now, "XML列表获取错误", Err.Description, System.Web.HttpContext.Current.Request.PhysicalApplicationPath & "Errlog\Ser_" & Now.ToShortDateString & ".err")
+                    WritePrivateProfileStringw(Now, "XML列表获取错误", Err.Description, System.Web.HttpContext.Current.Request.PhysicalApplicationPath & "Errlog\Ser_" & Now.ToShortDateString.Replace("/", "-") & ".err")
                 End Try
 
             End If
@@ -429,7 +429,7 @@ Public Class SerZaltatro
                 Next
             Catch ex As Exception
 
-                WritePrivateProfileStringw(Now, "选中项列表获取错误", Err.Description, System.Web.HttpContext.Current.Request.PhysicalApplicationPath & "Errlog\Ser_" & Now.ToShortDateString & ".err")
+                WritePrivateProfileStringw(Now, "选中项列表获取错误", Err.Description, System.Web.HttpContext.Current.Request.PhysicalApplicationPath & "Errlog\Ser_" & Now.ToShortDateString.Replace("/", "-") & ".err")
 
             End Try
 
