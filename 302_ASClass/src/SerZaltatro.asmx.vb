@@ -136,7 +136,7 @@ Public Class SerZaltatro
 
             sd = CLng(sValue(0)) : cd = sValue(1) : ld = CLng(sValue(2)) : TableNameOrFileFlag = (sValue(3)) : SeqOrFileNum = CInt(sValue(4))
 
-            If TableNameOrFileFlag.ToLower = "files" Or TableNameOrFileFlag = "files_ext" Then
+            If TableNameOrFileFlag.ToLower = "files" Or TableNameOrFileFlag.ToLower = "files_ext" Then
 
                 wsCon = New WebSerCon
                 wsCon.SvName = SV : wsCon.DbName = DB : wsCon.UserId = sd : wsCon.UserPsw = cd
