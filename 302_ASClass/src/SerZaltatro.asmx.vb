@@ -695,7 +695,7 @@ Public Class SerZaltatro
         Dim File_ContentBuf() As Byte
         For Each dr In DT.Rows
 
-            DtCid = FilesDirInfo_GetCIDSeq(UserCon, Id, DT.Rows.IndexOf(dr))
+            DtCid = FilesDirInfo_GetCIDSeq(UserCon, Id, Seq + DT.Rows.IndexOf(dr))
             If DtCid.Rows.Count > 0 AndAlso System.IO.File.Exists(FileSysDir(UserCon) & DtCid.Rows(0)("FileDir")) Then
 
                 FileInfo = New FileStream(FileSysDir(UserCon) & DtCid.Rows(0)("FileDir"), IO.FileMode.Open, FileAccess.Read)
