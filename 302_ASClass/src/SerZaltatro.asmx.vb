@@ -94,7 +94,7 @@ Public Class SerZaltatro
 
         Dim cnnstr As String
         Dim mycnn As SqlConnection
-        cnnstr = "packet size=4096;user id=" & m_sRoleUsr & ";pwd=""" & m_sRolePwd & """;data source=" & SV & ";persist security info=False;initial catalog=" & DB
+        cnnstr = "packet size=4096;user id=" & m_sRoleUsr & ";pwd=""" & m_sRolePwd & """;persist security info=False;" & (New SqlConnectionStringBuilder With {.DataSource = SV & "", .InitialCatalog = DB & ""}).ConnectionString
 
         Try
             mycnn = New SqlConnection(cnnstr)
