@@ -112,7 +112,6 @@ Public Class File_mireMexAddCategory
     ''' request.
     ''' </summary>
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load, Me.Load
-        Js.Text = ""
         If Not Page.IsPostBack Then
             SetValue()
         End If

@@ -48,7 +48,7 @@ Public Class AjaxUser
 
         AllResultTb = GetUserList()
         Key = Replace(Key, "'", "''")
-        Key = EscapeLikeWildcards(Key)
+        Key = System.Text.RegularExpressions.Regex.Replace(Key & "", "[\[\]*%]", "[$0]")
         SearRS = "CName like '*" & Key & "*' or Name like '*" & Key & "*' or Address like '*" & Key & "*' or SZBM like '*" & Key & "*' or DRZW like '*" & Key & "*'"
         MyDv = New DataView(AllResultTb, SearRS, "", DataViewRowState.CurrentRows)
 
@@ -60,19 +60,6 @@ Public Class AjaxUser
         Next
         SearchUserList = StTr
 
-    End Function
-
-    Private Function EscapeLikeWildcards(ByVal Value As String) As String
-        If String.IsNullOrEmpty(Value) Then Return Value
-        Dim sb As New StringBuilder(Value.Length)
-        For Each c As Char In Value
-            If c = "["c OrElse c = "]"c OrElse c = "*"c OrElse c = "%"c Then
-                sb.Append("[").Append(c).Append("]")
-            Else
-                sb.Append(c)
-            End If
-        Next
-        Return sb.ToString()
     End Function
 
 
