@@ -36,8 +36,11 @@ Partial Public Class FileBox_Download
         GetFileList.CID = Cid
         GetFileList.OperationUid = ConnF.UserUID
         GetFileList.Password = ConnF.UserPsw
-        dt = GetFileList.GetFileList(Conn)
-        Conn.Close()
+        Try
+            dt = GetFileList.GetFileList(Conn)
+        Finally
+            Conn.Close()
+        End Try
         dr = dt.Select("Sequence=" & Id.ToString)
         '文件总大小
         Dim strFileSize As Long = dr(0)("size")
@@ -45,6 +48,7 @@ Partial Public Class FileBox_Download
         Dim strFileName As String = dr(0)("Subject") & dr(0)("Suffix")
         '根据开始位置读取文件
         Dim startPos As Long = 0
+        Dim endPos As Long = strFileSize - 1
         '分割包尺寸
         Dim fileBuffer As Integer = 10 * 1024
         '分割包数
@@ -60,14 +64,21 @@ Partial Public Class FileBox_Download
             'Range头的格式为"Range","bytes=[文件块的开始字节]-",
             'web服务器必须处理bytes=0-这种情形
             _Response.StatusCode = 206
-            Dim range As String() = _Request.Headers("Range").Split(New Char() {"="c, "-"c})
-            startPos = Convert.ToInt64(range(1))
+            Dim range As String() = _Request.Headers("Range").Split(","c)(0).Split(New Char() {"="c, "-"c})
+            If range(1).Trim() = "" Then
+                startPos = Math.Max(0, strFileSize - Convert.ToInt64(range(2)))
+            Else
+                startPos = Convert.ToInt64(range(1))
+                If range.Length > 2 AndAlso range(2).Trim() <> "" Then
+                    endPos = Math.Min(Convert.ToInt64(range(2)), strFileSize - 1)
+                End If
+            End If
         End If
         '添加http头，支持多线程下载
-        _Response.AddHeader("Content-Length", (strFileSize - startPos).ToString())
+        _Response.AddHeader("Content-Length", (endPos + 1 - startPos).ToString())
 
-        If startPos <> 0 Then
-            _Response.AddHeader("Content-Range", String.Format(" bytes {0}-{1}/{2}", startPos, strFileSize - 1, strFileSize))
+        If _Request.Headers("Range") IsNot Nothing Then
+            _Response.AddHeader("Content-Range", String.Format(" bytes {0}-{1}/{2}", startPos, endPos, strFileSize))
         End If
 
         ' 设置其他header头
@@ -76,7 +87,7 @@ Partial Public Class FileBox_Download
         _Response.AddHeader("Content-Disposition", "attachment;filename=" + HttpUtility.UrlEncode(strFileName, System.Text.Encoding.UTF8))
 
         ' 按分割包传送文件到客户端
-        packOfFile = CInt(Math.Floor((strFileSize - startPos) / fileBuffer)) + 1
+        packOfFile = CInt(Math.Floor((endPos + 1 - startPos) / fileBuffer)) + 1
 
         For i As Integer = 0 To packOfFile - 1
             If _Response.IsClientConnected Then
@@ -84,7 +95,7 @@ Partial Public Class FileBox_Download
 
                 ' 如果是最后一个包 则重新计算大小
                 If i = packOfFile - 1 Then
-                    sendLenght = CInt((strFileSize - startPos) Mod fileBuffer)
+                    sendLenght = CInt((endPos + 1 - startPos) Mod fileBuffer)
                 End If
 
                 ' 传送部分文件内容
@@ -113,9 +124,12 @@ Partial Public Class FileBox_Download
         Cls.Password = ConnF.UserPsw
         Cls.StartOK = IIf(offset = 0, 9, 0)
         Cls.TableName = IIf(Id = 0, "Files", "Files_Ext")
-        dt = Cls.ReadFileContent(Conn)
-        cont = dt.Rows(0).Item(0)
-        Conn.Close()
+        Try
+            dt = Cls.ReadFileContent(Conn)
+            cont = dt.Rows(0).Item(0)
+        Finally
+            Conn.Close()
+        End Try
         Return cont
     End Function
     Public Sub Login()
