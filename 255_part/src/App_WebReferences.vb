@@ -128,14 +128,17 @@ Public Class TWInfoManagement_SMSSend
         Dim soapsms As New ZaltaTro.ClTo_S.Cls_SMSreceive
         Dim Conn As System.Data.SqlClient.SqlConnection
         Conn = c.GetSqlDBconn
-        soapsms.OperationUid = c.UserUID
-        soapsms.Password = c.UserPsw
-        soapsms.ID = ID
-        soapsms.Mphone = Mphone
-        soapsms.ToName = Mphone
-        soapsms.Subject = subject
-        soapsms.SMSreceive(Conn)
-        Conn.Close()
+        Try
+            soapsms.OperationUid = c.UserUID
+            soapsms.Password = c.UserPsw
+            soapsms.ID = ID
+            soapsms.Mphone = Mphone
+            soapsms.ToName = Mphone
+            soapsms.Subject = subject
+            soapsms.SMSreceive(Conn)
+        Finally
+            Conn.Close()
+        End Try
 
         '保存到内部邮箱发件箱
         Dim MailBox As Long = GetMailBoxId()
