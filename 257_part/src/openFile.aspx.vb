@@ -26,8 +26,11 @@ Public Class File_openFile
             Else
                 ca.CID = cid
             End If
-            strT = ca.GetCatalog(cn).Rows(0).Item("subject").ToString
-            cn.Close()
+            Try
+                strT = ca.GetCatalog(cn).Rows(0).Item("subject").ToString
+            Finally
+                cn.Close()
+            End Try
         End If
     End Sub
 
