@@ -136,16 +136,16 @@ Public Class personal_In
         Me.Size = Me.Size / 1048576
         Me.SizeCount = Me.SizeCount / 1048576
 
-        Me.strSize = IIf(Me.Size > 1, "<strong>" & Format(Me.Size, "f2") & "</strong>MB", "<strong>" & Format(Me.Size, "f0") & "</strong>KB")
+        Me.strSize = IIf(Me.Size > 1, "<strong>" & Format(Me.Size, "f2") & "</strong>MB", "<strong>" & Format(Me.Size * 1024, "f0") & "</strong>KB")
         If Me.SizeCount = 0 Then
             Me.strSizeCount = "未限制"
             Me.strSSize = "未限制"
             Me.percentSize = "0%"
         Else
-            Me.strSizeCount = IIf(Me.Size > 1, Format(Me.SizeCount, "f2") & "</strong>MB", "<strong>" & Format(Me.Size, "f0") & "</strong>KB")
+            Me.strSizeCount = IIf(Me.SizeCount > 1, "<strong>" & Format(Me.SizeCount, "f2") & "</strong>MB", "<strong>" & Format(Me.SizeCount * 1024, "f0") & "</strong>KB")
             Me.SSize = Me.SizeCount - Me.Size
             Me.percentSize = System.Convert.ToInt32(Me.Size / Me.SizeCount * 100) & "%"
-            Me.strSSize = IIf(Me.Size > 1, Format(Me.SSize, "f2") & "</strong>MB", "<strong>" & Format(Me.Size, "f0") & "</strong>KB")
+            Me.strSSize = IIf(Me.SSize > 1, "<strong>" & Format(Me.SSize, "f2") & "</strong>MB", "<strong>" & Format(Me.SSize * 1024, "f0") & "</strong>KB")
         End If
     End Sub
     Public Function EmgSec(ByVal tel) As String
@@ -169,6 +169,7 @@ Public Class personal_In
     End Function
     Public Function StrSubMail(ByVal Str As String, ByVal CID As String, ByVal MID As String, ByVal BID As String, ByVal seq As String, ByVal procs As String, ByVal ui As Integer) As String
         Dim _str As String
+        Str = Server.HtmlEncode(Str)
         If procs = "提醒" Then
             _str = "<a href='../PromptInfo/PromptInfoService.aspx?SV=" & Server.UrlEncode(SV) & "&DB=" & Server.UrlEncode(DB) & "&CID=" & CID & "&Id=" & ui & "&MailID=" & MID & "&BatChID=" & BID & "&Sequence=" & seq & "' target='_blank' title='" & Str & "'>" & Str & "</a>"
         Else
@@ -179,7 +180,7 @@ Public Class personal_In
     Public Function StrSubAid(ByVal SubjectTitle As String, ByVal CID As String) As String
         Dim _str As String
         _str = ""
-        _str = "<a href='../File/readfile.aspx?CID=" & CID & "' target='_blank' title='" & SubjectTitle & "'>" & Me.ellipsisStr(SubjectTitle, 19) & "</a>"
+        _str = "<a href='../File/readfile.aspx?CID=" & CID & "' target='_blank' title='" & Server.HtmlEncode(SubjectTitle) & "'>" & Server.HtmlEncode(Me.ellipsisStr(SubjectTitle, 19)) & "</a>"
         Return _str
     End Function
     Public Function DateShort(ByVal Time As DateTime) As String
