@@ -87,14 +87,16 @@ Public Class personal_Out
         End If
 
 
-        Bindl1()
-        Bindl2()
+        Try
+            Bindl1()
+            Bindl2()
 
-        Cat_Name.Text = getTitle()
-
-        If Not tempDBcon Is Nothing Then
-            tempDBcon.Close()
-        End If
+            Cat_Name.Text = getTitle()
+        Finally
+            If Not tempDBcon Is Nothing Then
+                tempDBcon.Close()
+            End If
+        End Try
 
     End Sub
     Public Function getTitle() As String
@@ -180,8 +182,8 @@ Public Class personal_Out
             Gmore1 = "<img border=""0"" src=""images/indexbbs_18.jpg"" width=""16"" height=""16""><a href='../Blog/MyArticle.aspx?CID=" + cid.ToString + "' target='_self'><font color=""#808080"">更多</font></a>"
             Dim cx As New ZaltaTro.ClTo_O.Cls_OpenCategory
             cx.CID = subCid
-            cx.OperationUid = clpub.Gca.OperationUid
-            cx.Password = clpub.Gca.Password
+            cx.OperationUid = uid
+            cx.Password = psw
             dt = cx.OpenCategory(tempDBcon)
             If Not dt Is Nothing Then
                 dv = New Data.DataView(dt, "suffix NOT LIKE '#%'", "filedate DESC", Data.DataViewRowState.CurrentRows)
