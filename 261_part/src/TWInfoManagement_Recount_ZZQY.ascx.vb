@@ -85,6 +85,8 @@ Partial Public Class TWInfoManagement_Recount_ZZQY
         Dim pTwtz As New ZaltaTro.ClTo_D.Cls_DwtzTj_TWZztz
         Dim puConn As New GARRAVEX.UserConn.UserConn
         Dim mConn As SqlClient.SqlConnection = puConn.GetSqlDBconn
+        Dim pDt As DataTable
+        Try
         pTwtz.NianDu = CShort(Me._Year)
         pTwtz.OperationUid = puConn.UserUID
         pTwtz.Password = puConn.UserPsw
@@ -92,9 +94,10 @@ Partial Public Class TWInfoManagement_Recount_ZZQY
         pTwtz.Desc2 = ""
         pTwtz.Desc3 = ""
         pTwtz.CID = Me.GetCID(Me._Area, _OrgName)
-        Dim pDt As DataTable
         pDt = pTwtz.DwtzTj_TWZztz(mConn)
-        mConn.Close()
+        Finally
+            mConn.Close()
+        End Try
         Me.DataGrid1.DataSource = pDt
         Me.DataGrid1.DataBind()
     End Sub
