@@ -96,6 +96,12 @@ Module ModStart
 		start.cb = Len(start)
 		' Start the shelled application:
 		ret = CreateProcessA(0, cmdline, 0, 0, 1, NORMAL_PRIORITY_CLASS, 0, 0, start, proc)
+		If ret = 0 Then
+			retval = False
+			GoTo ps_exit
+		End If
+		' The thread handle is not needed; only the process handle is waited on.
+		CloseHandle(proc.hThread)
 
 		' Wait for the shelled application to finish:
 		Dim Delay As Integer = 100
