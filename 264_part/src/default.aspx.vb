@@ -31,6 +31,8 @@ Partial Public Class Text_Default
     Const SHGFI_ICON As Short = &H100S            '    /* get icon */ 
     Const SHGFI_USEFILEATTRIBUTES As Short = &H10S
 
+    Private Declare Function DestroyIcon Lib "user32.dll" (ByVal hIcon As IntPtr) As Boolean
+
     Private Function recolorGif(ByVal image As Drawing.Image) As Drawing.Bitmap
         'IMPORTANT: For a recolored 8bpp gandf image only 255 different colors are possible - so don't expect that every existing color in the original truecolor image will be in the recolored image
         Dim desiredWidth As Integer = image.Width
@@ -40,7 +42,7 @@ Partial Public Class Text_Default
 
         Dim ccr As Integer = 16 'number of ccr should be a multiple of 2 - so e.g. 0, 2, 4, 8, 16, 32, 64,... 256
 
-        Dim palette As Drawing.Imaging.ColorPalette = GetColorPalette()
+        Dim palette As Drawing.Imaging.ColorPalette = GetColorPalette(256)
 
         ' Entries 5 to ccr - 2 are never chosen below but still get a defined grey.
         For i As Integer = 0 To ccr - 1
@@ -82,15 +84,15 @@ Partial Public Class Text_Default
         Dim scan0 As System.IntPtr = bmpData.Scan0
 
         'Declerate image pointer
-        Dim imgptr As Integer
+        Dim imgptr As IntPtr
 
         ' Use negative stride if needed
         If bmpData.Stride > 0 Then
-            imgptr = scan0.ToInt32()
+            imgptr = scan0
         Else
             ' The block copy writes upward from one address, so with a negative stride the start
             ' moves to the lowest address of the locked block, which is the last row.
-            imgptr = scan0.ToInt32() + bmpData.Stride * (desiredHeight - 1)
+            imgptr = New IntPtr(scan0.ToInt64() + bmpData.Stride * (desiredHeight - 1))
         End If
 
         ' Rows are padded, so a row holds Stride bytes, not Width; at 8bpp a width of 10 gives a
@@ -133,7 +135,7 @@ Partial Public Class Text_Default
         Dim mycopy1 As win32api = New win32api
         ' Copies exactly Height * Stride bytes, the size of the locked block; the array's one
         ' extra byte is never copied.
-        win32api.CopyArrayTo(imgptr, p, desiredHeight * nFilb)
+        System.Runtime.InteropServices.Marshal.Copy(p, 0, imgptr, desiredHeight * nFilb)
         ' The bitmap must stay locked until the copy is done; unlocking commits the written bytes.
         newimage.UnlockBits(bmpData)
         ' The working copy is disposed here; the returned indexed bitmap is the caller's to
@@ -163,7 +165,9 @@ Partial Public Class Text_Default
     End Function
 
     Public Function GetImg(ByRef Pattern As String, Optional ByRef Icon_Size As Byte = 0) As System.Drawing.Image
-        Return GetIcon(Pattern, Icon_Size).ToBitmap
+        Using ico As System.Drawing.Icon = GetIcon(Pattern, Icon_Size)
+            Return ico.ToBitmap
+        End Using
     End Function
 
     Public Function GetIcon(ByRef Pattern As String, Optional ByRef Icon_Size As Byte = 0) As System.Drawing.Icon
@@ -173,7 +177,11 @@ Partial Public Class Text_Default
         ' not contain the &H100 or &H10 bits.
         SHGetFileInfo(Pattern, 128, i, Len(i), SHGFI_ICON + Icon_Size + SHGFI_USEFILEATTRIBUTES)
         Dim hIcon As New System.IntPtr(i.hIcon)
-        Return System.Drawing.Icon.FromHandle(hIcon)
+        Dim ico As System.Drawing.Icon = System.Drawing.Icon.FromHandle(hIcon)
+        Dim owned As System.Drawing.Icon = CType(ico.Clone(), System.Drawing.Icon)
+        ico.Dispose()
+        DestroyIcon(hIcon)
+        Return owned
     End Function
 
     Private Function BindIco32(ByVal Suffix As String) As System.Drawing.Icon
@@ -227,8 +235,14 @@ Partial Public Class Text_Default
     Private Function SaveGIF(ByVal image As Drawing.Image) As Drawing.Bitmap
         Dim desiredWidth As Integer = image.Width
         Dim desiredHeight As Integer = image.Height
-        Dim newimage As New Drawing.Bitmap(image.Width, image.Height, Drawing.Imaging.PixelFormat.Format32bppPArgb)
-        Dim palette As Drawing.Imaging.ColorPalette = GetColorPalette()
+        Dim newimage As New Drawing.Bitmap(image.Width, image.Height, Drawing.Imaging.PixelFormat.Format8bppIndexed)
+        Dim palette As Drawing.Imaging.ColorPalette = GetColorPalette(256)
+        palette.Entries(0) = Drawing.Color.FromArgb(255, 0, 0, 0) 'black
+        palette.Entries(1) = Drawing.Color.FromArgb(255, 255, 0, 0) 'red
+        palette.Entries(2) = Drawing.Color.FromArgb(255, 0, 255, 0) 'green
+        palette.Entries(3) = Drawing.Color.FromArgb(255, 0, 0, 255) 'blue
+        palette.Entries(4) = Drawing.Color.FromArgb(255, 204, 204, 204) '40% gray
+        palette.Entries(255) = Drawing.Color.FromArgb(0, 255, 255, 255) 'transparent
 
         newimage.Palette = palette
 
@@ -246,7 +260,7 @@ Partial Public Class Text_Default
 
         'New rectangle for locking the image into a gandf format
         Dim rect = New Drawing.Rectangle(0, 0, image.Width, image.Height)
-        Dim bmpData As System.Drawing.Imaging.BitmapData = newimage.LockBits(rect, Drawing.Imaging.ImageLockMode.WriteOnly, Drawing.Imaging.PixelFormat.Format32bppPArgb)
+        Dim bmpData As System.Drawing.Imaging.BitmapData = newimage.LockBits(rect, Drawing.Imaging.ImageLockMode.WriteOnly, Drawing.Imaging.PixelFormat.Format8bppIndexed)
 
         'Declerate scan0 as a integer pointer
         Dim scan0 As System.IntPtr = bmpData.Scan0
@@ -294,6 +308,7 @@ Partial Public Class Text_Default
         'Copy the array p inside the locked image
         win32api.CopyArrayTo(imgptr, p, desiredHeight * nFilb)
         newimage.UnlockBits(bmpData)
+        bmp32bitOrg.Dispose()
 
         Return newimage
 
@@ -401,6 +416,7 @@ Partial Public Class Text_Default
 
         ' Unlock the bitmap.
         newimage.UnlockBits(bmpData)
+        bmp32bitOrg.Dispose()
         Return newimage
 
     End Function
