@@ -50,10 +50,27 @@ Public Class ZTCTab
     Sub DG1()
         Dim dbclass As New GARRAVEX_Table
         Dim ft As DataTable = dbclass.T_ZTC_Get("")
+        ViewState("ZTCFilter") = Nothing
         DataGrid1.DataSource = ft
         DataGrid1.DataBind()
         count.Text = DataGrid1.PageCount.ToString
         nowno.Text = (DataGrid1.CurrentPageIndex + 1).ToString
+    End Sub
+
+    Private Sub BindCurrent()
+        If ViewState("ZTCFilter") Is Nothing Then
+            DG1()
+            Return
+        End If
+        Dim dbclass As New GARRAVEX_Table
+        Dim ft As DataTable = dbclass.T_ZTC_Get("")
+        Dim tt As DataTable = ft.Clone
+        For Each dr As DataRow In ft.Select(CStr(ViewState("ZTCFilter")))
+            tt.Rows.Add(dr.ItemArray)
+        Next
+        DataGrid1.DataSource = tt
+        DataGrid1.DataBind()
+        pageno()
     End Sub
     Function mch(ByVal ZTCID As String) As String
         Dim str As String = "<a href='#' onclick=""fGhzw('addZTC.aspx?&ZTCID=" & ZTCID & "',450,290);"">修改</a>"
@@ -66,7 +83,7 @@ Public Class ZTCTab
 
     Private Sub homep_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles homep.Click
         DataGrid1.CurrentPageIndex = 0
-        DG1()
+        BindCurrent()
     End Sub
     Sub pageno()
         count.Text = DataGrid1.PageCount.ToString
@@ -75,21 +92,21 @@ Public Class ZTCTab
     Private Sub upp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles upp.Click
         If DataGrid1.CurrentPageIndex > 0 Then
             DataGrid1.CurrentPageIndex -= 1
-            DG1()
+            BindCurrent()
         End If
     End Sub
 
     Private Sub nextp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles nextp.Click
         If DataGrid1.CurrentPageIndex + 1 < DataGrid1.PageCount Then
             DataGrid1.CurrentPageIndex += 1
-            DG1()
+            BindCurrent()
         End If
     End Sub
 
 
     Private Sub lastp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lastp.Click
         DataGrid1.CurrentPageIndex = DataGrid1.PageCount - 1
-        DG1()
+        BindCurrent()
     End Sub
 
 
@@ -142,6 +159,7 @@ Public Class ZTCTab
         key + "*' or Gfc like '*" + key + "*' or FLH like '*" + key + "*'"
 
         Dim drs() As DataRow = ft.Select(filter)
+        ViewState("ZTCFilter") = filter
         For Ri As Integer = 0 To drs.Length - 1
             tt.Rows.Add(drs(Ri).ItemArray)
         Next
