@@ -28,7 +28,7 @@ Partial Public Class soacsharp_ExcelEdit
                 officetype = soaWorkMode.WebSaveAsExcel
                 sTitle = "Excel.Sheet"
             Case "pptx", "ppt"
-                officetype = soaWorkMode.WebSaveAsExcel
+                officetype = soaWorkMode.WebSaveAsPPT
                 sTitle = "PowerPoint.Show"
         End Select
         oOffice.Server = Request.Url.Authority
