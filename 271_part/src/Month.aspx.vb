@@ -52,6 +52,7 @@ Partial Public Class QKSystem_Month
                 sg_users.OperationUid = sg_conn.UserUID
                 sg_users.Password = sg_conn.UserPsw
                 UserList2 = sg_users.GetUsers(SlConn)
+                SlConn.Close()
                 Me.Select1.Items.Clear()
 
                 For Each row As DataRow In UserList2.Rows
