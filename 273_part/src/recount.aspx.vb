@@ -142,6 +142,7 @@ Public Class TWInfoManagement_Recount_recount
         htmlWrite.Write(GetTableHTML(Select1.Value, StartTime.Value, EndTime.Value, Select2.Value, Select3.Value).ToString())
         ' The browser hands the HTML table to Excel instead of rendering it.
         Response.ContentType = "application/vnd.ms-excel"
+        Response.AppendHeader("Content-Disposition", "attachment;filename=" & HttpUtility.UrlEncode(filename, System.Text.Encoding.UTF8))
         EnableViewState = False
         Response.Write(stringWrite)
         ' Ending the response keeps the page's own markup out of the download, so only the table
