@@ -15,7 +15,7 @@ Partial Class UserManager_usrlist6
         Utility.RegisterTypeForAjax(GetType(UserManager_usrlist6))
         Dim _type As String = Request.QueryString("type")
         Dim _rowFilter As String = ""
-        Select Case _type.ToLower
+        Select Case ("" & _type).ToLower
             Case "author"
                 _rowFilter = "IsMember=0"
             Case "group"
@@ -119,6 +119,7 @@ Partial Class UserManager_usrlist6
         cls.GroupUid = gupUid
         cls.MemberUid = memUid
         Dim i As Integer = cls.AddGroupMembers(cnn)
+        cnn.Close()
         If i <> 0 Then
             Return "ok"
         Else
