@@ -16,6 +16,7 @@ Partial Class PromptInfo_PromptInfoService
             Dim SqlDBConn As SqlConnection = U_Conn.GetSqlDBconn
             C.ID = Request.QueryString("CID")
             C.GetRight(SqlDBConn)
+            SqlDBConn.Close()
             If C.CanBorrow = False Then
                 Me.ReSet.Visible = False
             End If
