@@ -234,7 +234,7 @@ Public Class ProcessMail_ProcessMail_BdEdit
                                 ben.PMMID = hcontrol.Attributes("PMMID")
                                 ben.PMFcID = dt.Rows(0)("PMFcID")
                                 ben.ProcessMcDInfo(cnn)
-                            ElseIf pfci.OfType = 20 And pfci.CanWrite.IndexOf("-") > 0 Then
+                            ElseIf pfci.OfType = 20 AndAlso pfci.CanWrite.IndexOf("-") > 0 Then
                                 ben.PMMID = pfci.CanWrite.Split("-")(0)
                                 ben.PMFcID = dt.Rows(0)("PMFcID")
                                 ben.ProcessMcDInfo(cnn)
