@@ -129,7 +129,7 @@ Partial Class Property_ProImage
                         If tfile.Value <> "" Then
                             Dim iStream As System.IO.Stream
                             iStream = tfile.PostedFile.InputStream
-                            rsToBin(iStream, CID, _Belnezo.Gca.OperationUid, tfile.Value.Substring(tfile.Value.LastIndexOf(".")), "personphoto", cnn, "", 0)
+                            rsToBin(iStream, CID, _Belnezo.Gca.OperationUid, If(tfile.Value.LastIndexOf(".") >= 0, tfile.Value.Substring(tfile.Value.LastIndexOf(".")), ""), "personphoto", cnn, "", 0)
                         End If
                         TD_Img.Attributes.Add("onchange", "InPhoto(this)")
                     Case CByte("2")
@@ -139,16 +139,16 @@ Partial Class Property_ProImage
                     Case CByte("4")
                         LabSuffix.Text = "物品"
                         LabSize.ForeColor = System.Drawing.Color.Red
-                        iMdl = CShort(Val(IIf(IsDBNull(_Grd.Rows(0).Item("Quantity")), 0, _Grd.Rows(0).Item("Quantity"))) - Val(IIf(IsDBNull(_Grd.Rows(0).Item("Pages")), 0, _Grd.Rows(0).Item("Pages"))))
+                        Dim iQty As Short = CShort(Val(IIf(IsDBNull(_Grd.Rows(0).Item("Quantity")), 0, _Grd.Rows(0).Item("Quantity"))) - Val(IIf(IsDBNull(_Grd.Rows(0).Item("Pages")), 0, _Grd.Rows(0).Item("Pages"))))
                         ' 超过上限、下限提示
                         Dim _GmaxQ As New ZaltaTro.ClTo_G.Cls_GetGoodsMaxMin
                         _GmaxQ.CID = CID
                         _Grd = _GmaxQ.GetGoodsMaxMin(cnn)
                         If _Grd IsNot Nothing AndAlso _Grd.Rows.Count > 0 Then
-                            If iMdl > Val(_Grd.Rows(0).Item("maxquantity")) Then
-                                LabSize.Text = "超过高限:" & CStr(iMdl - Val(_Grd.Rows(0).Item("maxquantity")))
-                            ElseIf iMdl < Val(_Grd.Rows(0).Item("minquantity")) Then
-                                LabSize.Text = "少于低限:" & CStr(Val(_Grd.Rows(0).Item("minquantity")) - iMdl)
+                            If iQty > Val(_Grd.Rows(0).Item("maxquantity")) Then
+                                LabSize.Text = "超过高限:" & CStr(iQty - Val(_Grd.Rows(0).Item("maxquantity")))
+                            ElseIf iQty < Val(_Grd.Rows(0).Item("minquantity")) Then
+                                LabSize.Text = "少于低限:" & CStr(Val(_Grd.Rows(0).Item("minquantity")) - iQty)
                             End If
                         End If
                     Case Else
