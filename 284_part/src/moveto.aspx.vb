@@ -63,6 +63,7 @@ Public Class Moveto
         Dim conn As SqlClient.SqlConnection
 
         conn = cc.U_GetSqlDBconn()
+        Try
         srcMOVE.OperationUid = cc.UserUID
         srcMOVE.Password = cc.UserPsw
         srcMOVE.FromServerName = cc.SerSVName
@@ -75,7 +76,9 @@ Public Class Moveto
         If Not Cache(ClsPub.curUID & "'s TreeView") Is Nothing Then
             Cache.Remove(ClsPub.curUID & "'s TreeView")
         End If
-        conn.Close()
+        Finally
+            conn.Close()
+        End Try
         Response.Write("<script>try{")
         Response.Write("window.dialogArguments.document.forms[0].submit();")
         Response.Write("window.dialogArguments.top.left.frames[0].subHide(" & srcMOVE.FromCID & "," & "'" & ClsPub.SV & "'" & "," & "'" & ClsPub.DB & "'" & ")}catch(e){}")
