@@ -95,7 +95,7 @@ Partial Class Property_Card_Of_SetRight
                     Case 4
                         CBox1.Checked = False
                         CBox2.Checked = False
-                        CBox3.Checked = True
+                        CBox3.Checked = False
                         CBox4.Checked = True
                 End Select
             End With

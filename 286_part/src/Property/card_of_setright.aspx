@@ -6,17 +6,16 @@
     <base target="_self" />
     <script type="text/javascript">
         var boxes = ["CBox1", "CBox2", "CBox3", "CBox4"], rids = [0, 1, 2, 4];
-        // The boxes show a right (0, 1, 2, 4): one box, and 4 with the box of 2.
+        // The boxes show a right (0, 1, 2, 4): its one box.
         function showRight(rid) {
-            for (var i = 0; i < 4; i++) document.getElementById(boxes[i]).checked = rids[i] == rid || (rid == 4 && i == 2);
+            for (var i = 0; i < 4; i++) document.getElementById(boxes[i]).checked = rids[i] == rid;
         }
         // A user with a right picked: his right in the boxes.
         function Hrchange(v) { document.getElementById("td_Check").disabled = false; showRight(parseInt(v.split("*")[1], 10)); }
-        // A box clicked: the picked user's right becomes rid (unticking 4 leaves 2).
+        // A box clicked: the picked user's right becomes rid.
         function fCheckBox(cb, rid) {
             var sel = document.getElementById("SelHasRight");
             if (sel.selectedIndex < 0) { cb.checked = !cb.checked; return; }
-            if (!cb.checked) rid = rid == 4 ? 2 : rid;
             var o = sel.options[sel.selectedIndex], v = o.value.split("*");
             o.value = v[0] + "*" + rid + "*" + v[2];
             showRight(rid);
