@@ -85,7 +85,7 @@ Partial Class Property_Card_Mu
             Dim suffix As String = DC.Get_Catalog_Columns_Value(id, "Suffix")
             Select Case suffix.ToLower
                 Case "#archive"
-                    Type = "#`"
+                    Type = "#Archive"
                 Case "#folder"
                     Type = "#Folder"
                 Case Else
