@@ -55,11 +55,12 @@ Partial Public Class File_Append_Attach
             Subjectx = subject.Text
         Else
             Subjectx = file.PostedFile.FileName.Substring(file.PostedFile.FileName.LastIndexOf("\") + 1)
-            Subjectx = Left(Subjectx, Subjectx.LastIndexOf("."))
+            If Subjectx.LastIndexOf(".") >= 0 Then Subjectx = Left(Subjectx, Subjectx.LastIndexOf("."))
         End If
 
         Dim FileStream As System.IO.Stream = file.PostedFile.InputStream
-        Dim fSuffix As String = file.PostedFile.FileName.Substring(file.PostedFile.FileName.LastIndexOf("."))
+        Dim fSuffix As String = ""
+        If file.PostedFile.FileName.LastIndexOf(".") >= 0 Then fSuffix = file.PostedFile.FileName.Substring(file.PostedFile.FileName.LastIndexOf("."))
         Dim tableName As String
 
         Select Case type
@@ -97,11 +98,11 @@ Partial Public Class File_Append_Attach
                 End With
         End Select
 
+        MyCn.Close()
         If toID > 0 Then
             Response.Write("<Script>parent.refreshPgee();</Script>")
             Response.End()
         End If
-        MyCn.Close()
     End Sub
 
 End Class
