@@ -65,8 +65,11 @@ Partial Class PromptInfo_PromptSet
         With PromptInfoset
 
             Dim myconn As SqlConnection = SDYDB.U_GetSqlDBconn()
-            Mydataset = .PromptInfo(myconn)
-            myconn.Close()
+            Try
+                Mydataset = .PromptInfo(myconn)
+            Finally
+                myconn.Close()
+            End Try
 
             txzqValue = Mydataset.Rows(0)("Promint1")
             Me.TXZQ.Value = txzqValue
@@ -136,8 +139,11 @@ Partial Class PromptInfo_PromptSet
             .EndTime = CDate(Me.EndDate.Value + Chr(32) + Me.EndTime.Value)
             .Promint1 = Me.TXZQ.Value
             Dim myconn As SqlConnection = SDYDB.U_GetSqlDBconn()
-            .PromptInfo(myconn)
-            myconn.Close()
+            Try
+                .PromptInfo(myconn)
+            Finally
+                myconn.Close()
+            End Try
         End With
     End Sub
 
