@@ -79,9 +79,13 @@ Public Class TW_Property_GetPageData
         Cls.Password = mPubConn.UserPsw
         Cls.Operation = "GetCID"
         Dim sqlConn As System.Data.SqlClient.SqlConnection = mPubConn.GetSqlDBconn
-        Dim Dt As DataTable = Cls.DwtzInfo(sqlConn)
-        ' The DataTable is already filled, so it stays usable after the connection closes.
-        sqlConn.Close()
+        Dim Dt As DataTable = Nothing
+        Try
+            Dt = Cls.DwtzInfo(sqlConn)
+        Finally
+            ' The DataTable is already filled, so it stays usable after the connection closes.
+            sqlConn.Close()
+        End Try
         ' The leading row with Seq 0 is removed before numbering, so it never counts toward
         ' DataCount or a page.
         If Dt IsNot Nothing AndAlso Dt.Rows.Count > 0 Then     '删除Seq的记录
@@ -101,8 +105,12 @@ Public Class TW_Property_GetPageData
         Dim Cls As New ZaltaTro.ClTo_G.Cls_GetFileList
         Cls.CID = CID
         Dim sqlConn As System.Data.SqlClient.SqlConnection = mPubConn.GetSqlDBconn
-        Dim Dt As DataTable = Cls.GetFileList(sqlConn)
-        sqlConn.Close()
+        Dim Dt As DataTable = Nothing
+        Try
+            Dt = Cls.GetFileList(sqlConn)
+        Finally
+            sqlConn.Close()
+        End Try
         If Dt IsNot Nothing AndAlso Dt.Rows.Count > 0 AndAlso Dt.Rows(0)("Sequence") = 0 Then
             Dt.Rows.Remove(Dt.Rows(0))
             Dt.AcceptChanges()
