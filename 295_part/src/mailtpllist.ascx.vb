@@ -71,7 +71,13 @@ Partial Class ProcessMail_MailTplList
             .PMID = pmid
             .Para = para
         End With
-        Dim isadmin As Boolean = ClsPub.IsAdmin(cn, ClsPub.OperationUid, ClsPub.Password)
+        Dim isadmin As Boolean
+        Try
+            isadmin = ClsPub.IsAdmin(cn, ClsPub.OperationUid, ClsPub.Password)
+        Catch
+            If Not cn Is Nothing Then cn.Close()
+            Throw
+        End Try
         ' The edit column is shown only when the caller asked for it and the user is an admin or
         ' tplType is 2. For example, a non-admin with tplType 0 and veBtn True gets False. The
         ' result goes back through ByRef.
@@ -170,20 +176,19 @@ Partial Class ProcessMail_MailTplList
                     LiString = GenerateLI(strbd, dr, veBtn)
                     htw.Write(LiString)
                 Else
-                    ' Grouping assumes the rows of one UID come one after another. If a UID turns
-                    ' up again after another UID, it starts a new run and overwrites that UID's
-                    ' earlier row and list items.
+                    ' Rows are grouped by UID. A UID that turns up again after another UID adds
+                    ' its list items to its earlier group.
                     curUid = dr("UID")
                     LiString = GenerateLI(strbd, dr, veBtn)
-                    If lastUid <> curUid Then
+                    If Not uidDt.ContainsKey(curUid) Then
                         uidHt(curUid) = dr
                         uidDt(curUid) = LiString
-                        lastUid = curUid
                     Else
-                        Dim tmps As String = uidDt(lastUid)
+                        Dim tmps As String = uidDt(curUid)
                         tmps += LiString
-                        uidDt(lastUid) = tmps
+                        uidDt(curUid) = tmps
                     End If
+                    lastUid = curUid
                     ' Groups are written only after the last row. Hashtable key order is not
                     ' insertion order, so groups can come out in any order.
                     If i = tplDt.Rows.Count - 1 Then
