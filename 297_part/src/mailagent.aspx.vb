@@ -37,7 +37,6 @@ Public Class ProcessMail_MailAgent
     Private Sub Button1_ServerClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button1.ServerClick
         Dim clspub As New ClsPub()
 
-        Dim cnQuatatix As SqlConnection = clspub.cnQuatatix()
         Dim add_MailAgent As New ZaltaTro.ClTo_A.Cls_AddMailAgent
         add_MailAgent.CUID = clspub.Gca.OperationUid
         add_MailAgent.AUID = CHID(Text1.Value)
@@ -48,6 +47,7 @@ Public Class ProcessMail_MailAgent
         ' throws if either is empty or unreadable.
         add_MailAgent.FromTime = CDate(BTime.Value + " " + Text2.Value)
         add_MailAgent.ToTime = CDate(ETime.Value + " " + Text3.Value)
+        Dim cnQuatatix As SqlConnection = clspub.cnQuatatix()
         add_MailAgent.AddMailAgent(cnQuatatix)
         cnQuatatix.Close()
         ' Response.End stops the page after the popup-closing script, so nothing else renders.
