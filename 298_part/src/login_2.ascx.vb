@@ -37,13 +37,13 @@ Public Class Web_Control_Login_2
         Dim strTemp As String
 
         If Not Page.IsPostBack Then
+            Session.Remove("logined")
             Try
                 strTemp = Request.Cookies("login")("x1")
                 strTemp = ClsPub.DecryptDES(strTemp, "KEY_HERE")
                 If strTemp <> "" Then
                     username.Value = HttpUtility.UrlDecode(strTemp, System.Text.Encoding.GetEncoding("GB2312"))
                 End If
-                Session.Remove("logined")
             Catch
             End Try
         Else
