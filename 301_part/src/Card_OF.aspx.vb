@@ -242,7 +242,7 @@ HH:
 
         For i = 0 To db_rs.Rows.Count - 1
             With db_rs.Rows(i)
-                otRight = IIf(.Item("otright") > 16384, .Item("otright") - 16384, .Item("otright"))
+                otRight = IIf(.Item("otright") > 1000, .Item("otright") - 16384, .Item("otright"))
                 If otRight <> 0 Then
                     upOF.Sequence = .Item("Sequence")
                     v = Request.Form(f_Name & i)
