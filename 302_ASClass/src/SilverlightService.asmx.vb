@@ -37,19 +37,25 @@ Public Class SilverlightService
         End If
 
         _file = File.Open(tempPath, FileMode.Append)
-        _file.Write(Data, 0, DataLength)
-        _file.Close()
+        Try
+            _file.Write(Data, 0, DataLength)
+        Finally
+            _file.Close()
+        End Try
 
         If LastChunk Then
             _file = File.Open(tempPath, FileMode.Open)
-            Dim AddFile As New GARRAVEX.Catalog.AddFile
-            AddFile.Cat_ToFolderID = toFolderId
-            AddFile.Cat_Subject = Subject
-            AddFile.Catalog.FileDate = Now.ToString()
-            AddFile.Catalog.Size = CInt(_file.Length())
-            AddFile.Catalog.Suffix = Suffix
-            AddFile.NewFile_Stream(_file)
-            _file.Close()
+            Try
+                Dim AddFile As New GARRAVEX.Catalog.AddFile
+                AddFile.Cat_ToFolderID = toFolderId
+                AddFile.Cat_Subject = Subject
+                AddFile.Catalog.FileDate = Now.ToString()
+                AddFile.Catalog.Size = CInt(_file.Length())
+                AddFile.Catalog.Suffix = Suffix
+                AddFile.NewFile_Stream(_file)
+            Finally
+                _file.Close()
+            End Try
             If System.IO.File.Exists(tempPath) Then
                 System.IO.File.Delete(tempPath)
             End If
@@ -84,8 +90,12 @@ Public Class SilverlightService
         cls.OperationUid = UserConn.UserUID
         cls.Password = UserConn.UserPsw
 
-        Dim dt As DataTable = cls.GetFile2Disk(dbconn)
-        dbconn.Close()
+        Dim dt As DataTable = Nothing
+        Try
+            dt = cls.GetFile2Disk(dbconn)
+        Finally
+            dbconn.Close()
+        End Try
 
         Return dt
     End Function
