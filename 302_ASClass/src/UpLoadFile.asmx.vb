@@ -70,8 +70,11 @@ Partial Public Class UpLoadFile
         Dim filePath As String = Path.Combine(Server.MapPath("~/FileTemp"), filename)
         Dim s As String = "../FileTemp/" & filename
         fs = File.Create(filePath)
-        fs.Write(buff, 0, buff.Length)
-        fs.Close()
+        Try
+            fs.Write(buff, 0, buff.Length)
+        Finally
+            fs.Close()
+        End Try
         Return s
 
     End Function
