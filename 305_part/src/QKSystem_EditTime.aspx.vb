@@ -9,7 +9,7 @@ Partial Class QKSystem_EditTime
         Dim dTmp As Date
 
         iTmp = Select1.Value + Select2.Value
-        dTmp = Request.QueryString("Date") + " " + Text1.Value
+        If Not Date.TryParse(Request.QueryString("Date") + " " + Text1.Value, dTmp) Then Return
         InfoTmp.UpdateInfoAdd(iTmp, Request.QueryString("Id"), Request.QueryString("XUID"), dTmp, TextArea1.Value)
 
         Response.Write("<script>dialogArguments.document.forms[0].submit();window.close();</script>")
