@@ -144,8 +144,11 @@ Public Class PostManage
         Return sb.ToString()
     End Function
 
-    <Ajax.AjaxMethod()> _
+    <Ajax.AjaxMethod(Ajax.HttpSessionStateRequirement.Read)> _
     Public Function IsPostExist(ByVal newPostn As String) As Boolean
+        Dim cn As SqlConnection = New GARRAVEX_UserConn().U_GetSqlDBconn
+        Dim pEnum As System.Collections.IEnumerator = New DataView(clPub.getRole(cn, 0)).GetEnumerator
+        cn.Close()
         pEnum.Reset()
         Dim existName As String
         While pEnum.MoveNext
@@ -160,11 +163,7 @@ Public Class PostManage
 
     Private Sub Datagrid2_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles Datagrid2.PageIndexChanged
         getPara()
-        If Datagrid2.Items.Count = 1 And Datagrid2.CurrentPageIndex > 0 Then
-            Datagrid2.CurrentPageIndex = Datagrid2.CurrentPageIndex - 1
-        Else
-            Datagrid2.CurrentPageIndex = e.NewPageIndex
-        End If
+        Datagrid2.CurrentPageIndex = e.NewPageIndex
         Post_Name.Value = ""
         Post_Desc.Value = ""
         DataGridBind()
