@@ -113,6 +113,7 @@ Module ClsMode
             iFile.Close()
         Catch
             MsgBox(Err.Description)
+            Return 0
         End Try
         Return Rw("Batch")
 
@@ -1446,12 +1447,20 @@ Module ClsMode
             Try
                 ' The comparison ignores case. Windows authentication is used only when the server
                 ' name equals this machine's name, so "." or "(local)" takes the SQL login branch.
+                Dim cb As New SqlConnectionStringBuilder()
+                cb.PacketSize = 4096
+                cb.DataSource = m_sServerName
+                cb.PersistSecurityInfo = False
+                cb.InitialCatalog = m_sDatabaseName & ""
                 If SystemInformation.ComputerName.ToUpper = m_sServerName.ToUpper Then
-                    c = "workstation id=" & m_sServerName & ";packet size=4096;integrated security=SSPI;data source=" & m_sServerName & ";persist security info=False;initial catalog=" & m_sDatabaseName
+                    cb.WorkstationID = m_sServerName
+                    cb.IntegratedSecurity = True
                 Else
-                    ' The double quotes keep a password containing ';' as one value.
-                    c = "packet size=4096;user id=" & m_sUser_Uid & ";pwd=" + Chr(34) + m_sUser_Pwd + Chr(34) & ";data source=" & m_sServerName & ";persist security info=False;initial catalog=" & m_sDatabaseName
+                    ' The builder quotes each value, so a password containing ';' or quotes stays one value.
+                    cb.UserID = m_sUser_Uid & ""
+                    cb.Password = m_sUser_Pwd & ""
                 End If
+                c = cb.ConnectionString
                 cndata = New SqlConnection(c)
                 cndata.Open()
                 Connect = cndata
@@ -1682,7 +1691,7 @@ Module ClsMode
                     dF.SubItems = ""
                     ' swxz and zxbz are checked only when the name is in none of the lists above.
                     If Espl(i) = "swxz" Then
-                        If Rs.Rows.Count > 0 Then
+                        If Rs IsNot Nothing AndAlso Rs.Rows.Count > 0 Then
                             dF.Value = Rs.Rows(0)("swxz2")
                         End If
                     ElseIf Espl(i) = "zxbz" Then
@@ -1691,11 +1700,11 @@ Module ClsMode
                         ' Codes 0, 1 and 2 map to the three labels in SubItems, in the same order.
                         ' Other values are kept.
                         Select Case dF.Value
-                            Case 0
+                            Case "0"
                                 dF.Value = "正在执行"
-                            Case 1
+                            Case "1"
                                 dF.Value = "已完成"
-                            Case 2
+                            Case "2"
                                 dF.Value = "尚未执行"
                         End Select
                     End If
