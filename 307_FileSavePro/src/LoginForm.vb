@@ -55,11 +55,17 @@ Public Class LoginForm
             IsSysAdmin.OperationUid = Login.IsUserName(cnQuatatix)
             If IsSysAdmin.OperationUid <= 0 Then
                 MsgBox("3hmis登陆的用户名或密码不正确!")
+                cnQuatatix.Close()
+                cnQuatatix.Dispose()
+                cnQuatatix = Nothing
                 Exit Sub
             End If
             IsSysAdmin.Password = strPassword
             If IsSysAdmin.IsSysAdmin(cnQuatatix) = 0 Then
                 MsgBox("不是系统管理员或系统管理员密码有错,没权限转数据!")
+                cnQuatatix.Close()
+                cnQuatatix.Dispose()
+                cnQuatatix = Nothing
                 Exit Sub
             End If
 
@@ -86,6 +92,16 @@ Public Class LoginForm
         Me.PictureBox1.SendToBack()
         Me.LabServerName.Text = System.Windows.Forms.SystemInformation.ComputerName
         If Me.StartConnect() Then Me.butOK.Enabled = True
+    End Sub
+
+    Private Sub LoginForm_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles MyBase.FormClosed
+        If Me.gsqlserver IsNot Nothing Then
+            Try
+                Me.gsqlserver.DisConnect()
+            Catch ex As Exception
+            End Try
+            Me.gsqlserver = Nothing
+        End If
     End Sub
 
     Private Sub Label1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Label1.Click

@@ -20,6 +20,12 @@ namespace SQLDMO
             _connection = cs.ConnectionString;
         }
 
+        /// <summary>Ends the connection to the server; Databases needs Connect again after it.</summary>
+        public void DisConnect()
+        {
+            _connection = null;
+        }
+
         /// <summary>The server's databases, as sysdatabases lists them.</summary>
         public IEnumerable<Database> Databases
         {
