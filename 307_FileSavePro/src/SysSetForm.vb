@@ -54,8 +54,10 @@ Public Class SysSetForm
             sDbInfoS("FileSysSW", "OFF")
         End If
 
-        ' The folder path is saved in both modes, empty if none was chosen.
-        sDbInfoS("FileSysDir", Me.Filepath.Text) '设置文件存放路径
+        ' The folder path is saved in both modes; with folder storage an empty path keeps the stored one.
+        If Me.Filepath.Text <> "" OrElse Me.FileType.Text <> "文件服务器" Then
+            sDbInfoS("FileSysDir", Me.Filepath.Text) '设置文件存放路径
+        End If
 
         ' Reloading re-reads both settings and re-checks that the saved folder exists.
         FormLoad()
