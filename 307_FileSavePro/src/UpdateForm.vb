@@ -261,14 +261,15 @@ Public Class UpdateForm
                             ' The id is a 14-digit timestamp followed by Smx padded to six digits,
                             ' so Smx = 42 ends it in "000042".
                             daRow("file_id") = Now.ToString("yyyyMMddhhmmss") & Smx.ToString("000000")
+                            Smx += 1
                             daRow("tble_name") = tablename
                             daRow("field_name") = "recid"
                             daRow("rec_id") = RECID
-                            daRow("file_name") = IIf(dt.Rows(0)("Subject") Is DBNull.Value, "附件", dt.Rows(0)("Subject")) & dt.Rows(0)("Suffix")
+                            daRow("file_name") = IIf(dt.Rows(i)("Subject") Is DBNull.Value, "附件", dt.Rows(i)("Subject")) & dt.Rows(i)("Suffix")
                             daRow("page_no") = i + 1
                             ' This drops the first character of the suffix, so ".doc" is stored as
                             ' "doc".
-                            daRow("file_type") = dt.Rows(0)("Suffix").ToString.Substring(1)
+                            daRow("file_type") = dt.Rows(i)("Suffix").ToString.Substring(1)
                             ' Length is in KB, rounded down and never below 1: 500 bytes gives 1,
                             ' 2500 bytes gives 2.
                             daRow("file_len") = IIf(buf.Length \ 1024 = 0, 1, buf.Length \ 1024)
@@ -282,15 +283,18 @@ Public Class UpdateForm
 
                             ' The full path is the chosen root, then "\tablename\fTime\", then the
                             ' id and the suffix.
-                            Dim f As New FileInfo(txtDirPath.Text & daRow("file_loc") & daRow("file_id") & dt.Rows(0)("Suffix"))
+                            Dim f As New FileInfo(txtDirPath.Text & daRow("file_loc") & daRow("file_id") & dt.Rows(i)("Suffix"))
                             If f.Directory.Exists = False Then
                                 f.Directory.Create()
                             End If
-                            Dim fstr As FileStream = f.OpenWrite()
-                            fstr.Position = 0
-                            fstr.Write(buf, 0, buf.Length)
-                            fstr.Flush()
-                            fstr.Close()
+                            Dim fstr As FileStream = f.Open(FileMode.Create, FileAccess.Write)
+                            Try
+                                fstr.Position = 0
+                                fstr.Write(buf, 0, buf.Length)
+                                fstr.Flush()
+                            Finally
+                                fstr.Close()
+                            End Try
                         End If
                         ObjDt.Dispose()
                         buf = Nothing
@@ -307,7 +311,8 @@ Public Class UpdateForm
     ''' </summary>
     Private Function Update_file_table(ByRef MsRow As DataRow) As Boolean
         Try
-            daRow("recid") = "recid" & Now.ToString("yyyyMMddhhmmss") & Smx.ToString("000000")
+            daRow("recid") = "recid" & Now.ToString("yyyyMMddHHmmss") & Smx.ToString("000000")
+            Smx += 1
             daRow("file_time") = CDate(MsRow("filedate")).ToShortDateString
             If Not IsDBNull(MsRow("bgqx")) Then
                 ' Codes 0 and 1 both mean permanent. A code outside 0 to 8 leaves retention as it
@@ -416,15 +421,18 @@ Public Class UpdateForm
             End If
             ' FileMode.Create truncates an existing file, so writing to the same path replaces it.
             Dim fstr As FileStream = dif.Open(FileMode.Create, FileAccess.ReadWrite)
-            fstr.Position = 0
-            fstr.Write(Buf, 0, Buf.Length)
-            fstr.Flush()
-            fstr.Close()
+            Try
+                fstr.Position = 0
+                fstr.Write(Buf, 0, Buf.Length)
+                fstr.Flush()
+            Finally
+                fstr.Close()
+            End Try
             writeFileSer = True
         Catch e As Exception
             ' Failures go to a per-day log file under ErrLog next to the executable, and the
             ' caller gets False.
-            WritePrivateProfileStringw(Now.ToString, "函数writeFileSer错误", Err.Description & Chr(13) & Chr(10) & fullName & Chr(13) & Chr(10), Application.StartupPath & "\ErrLog\Err_" & Now.ToShortDateString & ".err")
+            WritePrivateProfileStringw(Now.ToString, "函数writeFileSer错误", Err.Description & Chr(13) & Chr(10) & fullName & Chr(13) & Chr(10), Application.StartupPath & "\ErrLog\Err_" & Now.ToString("yyyyMMdd") & ".err")
             writeFileSer = False
             Exit Function
         End Try
@@ -465,8 +473,8 @@ Public Class UpdateForm
                                     ' rewritten only if the suffix changed.
                                     If ObjDS.Rows.Count > 0 Then '有文件
                                         writeFileSer(Pub3HmisToZenteNia.zdPath & Pub3HmisToZenteNia.fsDir.FileDir, buf)
-                                        If Pub3HmisToZenteNia.fsDir.Suffix <> dt.Rows(0)("Suffix") Then
-                                            Pub3HmisToZenteNia.fsDir.Suffix = dt.Rows(0)("Suffix")
+                                        If Pub3HmisToZenteNia.fsDir.Suffix <> dt.Rows(i)("Suffix") Then
+                                            Pub3HmisToZenteNia.fsDir.Suffix = dt.Rows(i)("Suffix")
                                             Pub3HmisToZenteNia.fsDir.Operation = "Update"
                                             Pub3HmisToZenteNia.fsDir.FilesDirInfo(Pub3HmisToZenteNia.cnQuatatix)
                                         End If
@@ -477,7 +485,7 @@ Public Class UpdateForm
                                         Pub3HmisToZenteNia.fsDir.Operation = "Add"
                                         Pub3HmisToZenteNia.fsDir.DID = 0
                                         Pub3HmisToZenteNia.fsDir.FileDir = GetNewFileDir(CID, i)
-                                        Pub3HmisToZenteNia.fsDir.Suffix = dt.Rows(0)("Suffix")
+                                        Pub3HmisToZenteNia.fsDir.Suffix = dt.Rows(i)("Suffix")
                                         Dim ObjDS1 As DataTable = Pub3HmisToZenteNia.fsDir.FilesDirInfo(Pub3HmisToZenteNia.cnQuatatix)
                                         If ObjDS1 Is Nothing Then
                                         Else
@@ -505,8 +513,11 @@ Public Class UpdateForm
                             ' the Catch logs it, and the next attachment still runs.
                             If f.Directory.Exists Then
                                 Dim fstr As FileStream = f.OpenRead
-                                rsToBin(fstr, CID, 10001, Pub3HmisToZenteNia.fsDir.Suffix, IIf(i = 0, "Files", "Files_Ext"), Pub3HmisToZenteNia.cnQuatatix, "", i)
-                                fstr.Close()
+                                Try
+                                    rsToBin(fstr, CID, 10001, Pub3HmisToZenteNia.fsDir.Suffix, IIf(i = 0, "Files", "Files_Ext"), Pub3HmisToZenteNia.cnQuatatix, "", i)
+                                Finally
+                                    fstr.Close()
+                                End Try
                                 FileDirToDo += 1
                             End If
                         End If
