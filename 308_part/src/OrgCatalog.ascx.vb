@@ -22,6 +22,7 @@ Public Class Web_Control_OrgCatalog
             OrgCatUrl = Split(Url, ",")
         End If
 
+        OrgCat.Text = String.Empty
         For i As Integer = 0 To OrgCatIds.Length - 1
             Dim GetCatalog As ASClass.GetCatalog = New ASClass.GetCatalog()
             ' Each id must be numeric text, because CInt throws on anything else.
