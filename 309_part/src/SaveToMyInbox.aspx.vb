@@ -11,14 +11,17 @@ Public Class ProcessMail_SaveToMyInbox
         Dim MyCls As New ClTo_M.Cls_MailToInbox
         Dim MyConn As New GARRAVEX.UserConn.UserConn()
         Dim rCn As SqlConnection
-        rCn = MyConn.GetSqlDBconn()
-        MyCls.OperationUid = MyConn.UserUID
-        MyCls.Password = MyConn.UserPsw
-        MyCls.CID = Request.QueryString("CID")
-        MyCls.Batch = Request.QueryString("BID")
         Dim iDt As DataTable
-        iDt = MyCls.MailToInbox(rCn)
-        rCn.Close()
+        rCn = MyConn.GetSqlDBconn()
+        Try
+            MyCls.OperationUid = MyConn.UserUID
+            MyCls.Password = MyConn.UserPsw
+            MyCls.CID = Request.QueryString("CID")
+            MyCls.Batch = Request.QueryString("BID")
+            iDt = MyCls.MailToInbox(rCn)
+        Finally
+            rCn.Close()
+        End Try
 
 
         Dim DrFs As New GARRAVEX.DbFun.DrFile
