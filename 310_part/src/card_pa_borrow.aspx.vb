@@ -125,11 +125,13 @@ Public Class Property_Card_Pa_Borrow
 
     Function ArrayToString(ByVal Arr As ArrayList, ByVal DeliMiter As String) As String
         Dim tempString As String = String.Empty
+        Dim index As Integer = 0
         For Each obj As String In Arr
-            tempString = tempString + obj
-            If Arr.LastIndexOf(obj) <> 0 Then
+            If index <> 0 Then
                 tempString = tempString + DeliMiter
             End If
+            tempString = tempString + obj
+            index += 1
         Next
         Return tempString
     End Function
@@ -199,6 +201,10 @@ Public Class Property_Card_Pa_Borrow
 
             End If
         Catch ex As Exception
+            If Not cnn Is Nothing Then
+                cnn.Close()
+            End If
+            Throw
         End Try
 
         If Not cnn Is Nothing Then
