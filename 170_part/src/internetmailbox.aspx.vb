@@ -62,7 +62,7 @@ Public Class ProcessMail_InterNetMailBox
 #End Region
     Private _popClient As POPClient = New POPClient()
     Private clpub As ClsPub = New ClsPub()
-    Private Shared ReadOnly UserConfigLock As New Object()
+    Friend Shared ReadOnly UserConfigLock As New Object()
     Dim MailAddress As String
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load, Me.Load
 

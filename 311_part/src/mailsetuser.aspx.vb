@@ -5,6 +5,7 @@ Partial Class ProcessMail_InterNetMail_MailSetUser
         Dim User As New GARRAVEX.UserConn.UserConn
         Dim dRows() As DataRow
         Dim mDs As New DataSet
+        SyncLock ProcessMail_InterNetMailBox.UserConfigLock
         If IO.File.Exists(Request.PhysicalApplicationPath + "MailXML/UserConfig.XML") Then
             mDs.ReadXml(Request.PhysicalApplicationPath + "MailXML/UserConfig.XML")
         Else
@@ -43,6 +44,7 @@ Partial Class ProcessMail_InterNetMail_MailSetUser
         End If
 
         mDs.WriteXml(Request.PhysicalApplicationPath + "MailXML/UserConfig.XML")
+        End SyncLock
         Response.Redirect("MailBox.aspx")
     End Sub
 
