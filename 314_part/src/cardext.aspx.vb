@@ -78,8 +78,11 @@ Public Class BankCard_CardExt
         cls.ID = CatalogId
         cls.OperationUid = DBuserconn.UserUID
         cls.Password = DBuserconn.UserPsw
-        cls.GetRight(conn)
-        conn.Close()
+        Try
+            cls.GetRight(conn)
+        Finally
+            conn.Close()
+        End Try
         If cls.CanWrite = True Then
             Java.Text &= "<script>" & "openEdit();" & "</script>"
         Else
@@ -118,6 +121,7 @@ Public Class BankCard_CardExt
         Dim dtkId As Short = dtkind.Rows(0).Item("Kind")
         Dim usc As New GARRAVEX.UserConn.UserConn
         sqlconn = usc.GetSqlDBconn
+        Try
         ' For example, Pid 0 with Kind 0 gives 2; any other combination gives 1.
         Dim kkk As Short = IIf(Pid = 0 And dtkId = 0, 2, 1)
         Dim pn As New ZaltaTro.ClToMod.Cls_ProName
@@ -134,7 +138,9 @@ Public Class BankCard_CardExt
         ' The Quantity field is labelled by the "Pages" column, which is also where its value
         ' comes from.
         Me.QuantityName.Text = pn.GetTName("Pages", 2)
-        sqlconn.Close()
+        Finally
+            sqlconn.Close()
+        End Try
 
         If IsDBNull(dt.Rows(0).Item("Description")) = False Then
             Description.Value = dt.Rows(0).Item("Description")
