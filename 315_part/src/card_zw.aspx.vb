@@ -77,8 +77,11 @@ Public Class Property_Card_ZW
             End If
             Dim PicConn As System.Data.SqlClient.SqlConnection
             PicConn = SqlConnection.GetSqlDBconn
-            ClToMod.rsToBin(rtf, CID, SqlConnection.UserUID, ".htm", tabName, PicConn, "", 0)
-            PicConn.Close()
+            Try
+                ClToMod.rsToBin(rtf, CID, SqlConnection.UserUID, ".htm", tabName, PicConn, "", 0)
+            Finally
+                PicConn.Close()
+            End Try
             If tabName = "FILES" Then
                 Response.Write("<script>parent.isClose++;</script>")
                 Response.End()
