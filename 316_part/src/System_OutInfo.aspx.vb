@@ -42,8 +42,11 @@ Public Class QKSystem_OutInfo
         sq.WorkDate = Now
         Dim conn As SqlConnection
         conn = cmd.GetSqlDBconn()
-        sq.SL_KQUpdateInfo(conn)
-        conn.Close()
+        Try
+            sq.SL_KQUpdateInfo(conn)
+        Finally
+            conn.Close()
+        End Try
         Response.Write("<script>dialogArguments.document.forms[0].submit();window.close();</script>")
         Response.End()
     End Sub
