@@ -78,6 +78,7 @@ Partial Class TWInfoManagement_Recount_TSAJ
         Dim DtAc As New ZaltaTro.ClTo_T.Cls_TW_TsajTjb()
         Dim DtConn As New GARRAVEX.UserConn.UserConn()
         Dim Connect As SqlClient.SqlConnection = DtConn.GetSqlDBconn()
+        Try
         DtAc.OperationUid = DtConn.UserUID
         DtAc.Password = DtConn.UserPsw
 
@@ -88,7 +89,9 @@ Partial Class TWInfoManagement_Recount_TSAJ
         DtAc.Desc3 = ""
         DtAc.CID = GetCID(_Area, _OrgName)
         Dt = DtAc.TW_TsajTjb(Connect)
-        Connect.Close()
+        Finally
+            Connect.Close()
+        End Try
         Dim table As New DataView(Dt, "", "", DataViewRowState.CurrentRows)
     End Sub
 End Class
