@@ -99,6 +99,7 @@ Function GetSubject(ByVal Id As Integer) As String
     Function CheakV(ByVal ZZID As String, ByVal UserName As String, ByVal UserCName As String, ByVal Psw1 As String, ByVal Psw2 As String, ByVal BDay As String, ByVal Inforbox As Boolean) As String
         Dim GARRAVEX_Public As New GARRAVEXLibrary.GARRAVEX_Public, UserSqlConn As System.Data.SqlClient.SqlConnection = GARRAVEX_Public.U_GetSqlDBconn
         Dim Rvalue As Boolean = True, Msg As String = "你输入的信息有以下问题:" & vbCr & vbCr
+        Try
 
         If Inforbox Then
             If ZZID = "" Then
@@ -161,6 +162,9 @@ Function GetSubject(ByVal Id As Integer) As String
         Else
             Return Msg
         End If
+        Finally
+            UserSqlConn.Close()
+        End Try
     End Function
 
 #End Region
@@ -209,9 +213,10 @@ Function GetSubject(ByVal Id As Integer) As String
 
         '更新所有数据库,再把当前数据库重新连接
         For Each CRow As DataRow In DBDT.Rows
+            Dim UserSqlConn As System.Data.SqlClient.SqlConnection = Nothing
             Try
                 UserConn.ReSet(CType(CRow("ServerName"), String), CType(CRow("DataBaseName"), String))
-                Dim UserSqlConn As System.Data.SqlClient.SqlConnection = UserConn.GetSqlDBconn
+                UserSqlConn = UserConn.GetSqlDBconn
                 If Request.Item("UserType") = "0" _
                 Or UserConn.SerSVName.ToLower <> SerSVName.ToLower _
                 Or UserConn.SerDBName.ToLower <> SerDBName.ToLower Then
@@ -240,10 +245,12 @@ Function GetSubject(ByVal Id As Integer) As String
                 KqUser.DbUserInfo.WorkerID = Me.WorkId.Value
                 KqUser.UserInfoAddUpdate()
                 UserSqlConn.Close()
-                Msg += "  -" & CRow("Description") & "(" & CRow("DataBaseName") & "):成功!\n\r"
+                Msg += "  -" & JsEsc(CRow("Description")) & "(" & JsEsc(CRow("DataBaseName")) & "):成功!\n\r"
             Catch ex As Exception
-                Msg += "  -" & CRow("Description") & "(" & CRow("DataBaseName") & "):失败!\n\r"
-                Msg += "错误信息:" & ex.Message & "\n\r"
+                Msg += "  -" & JsEsc(CRow("Description")) & "(" & JsEsc(CRow("DataBaseName")) & "):失败!\n\r"
+                Msg += "错误信息:" & JsEsc(ex.Message) & "\n\r"
+            Finally
+                If Not UserSqlConn Is Nothing Then UserSqlConn.Close()
             End Try
         Next
         UserConn.ReSet(SerSVName, SerDBName)
@@ -254,5 +261,10 @@ Function GetSubject(ByVal Id As Integer) As String
         Response.Write("<script>window.close();</script>")
         Response.End()
     End Sub
+
+    Private Function JsEsc(ByVal o As Object) As String
+        Dim s As String = Convert.ToString(o)
+        Return s.Replace("\", "\\").Replace("'", "\'").Replace("""", "\""").Replace("<", "\x3c").Replace(">", "\x3e").Replace(vbCr, "\r").Replace(vbLf, "\n")
+    End Function
 
 End Class
