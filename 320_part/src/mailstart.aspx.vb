@@ -9,7 +9,9 @@ Partial Class ProcessMail_MailStart
     End Sub
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
-        AddNewMail()
+        If Not IsPostBack Then
+            AddNewMail()
+        End If
 
     End Sub
     Sub Get_cat_mes()
