@@ -160,9 +160,9 @@ Partial Class ProcessMail_MailToList
                     Dim Exco As String = IIf(GetStr(dr5(i).Item("ProcessDesc")) = String.Empty, "", "：")
                     If MailId = dr5(i).Item("MailId") Then '不能有 if dr(i).item("Sequence")=Sequence and 将（.item("Sequence")=.item(Sequence)）修改.item("Sequence")就控制了正确的Sequence对应 的人有没有
                         Center = dr5(i).Item("Sequence")
-                        Tr += "<tr style='color:#FF6600;'><td>" & dr5(i).Item("Receiver") & "</td><td>" & "&nbsp;&nbsp;" & dr5(i).Item("Process") & Exco & dr5(i).Item("ProcessDesc") & "</td></tr>"
+                        Tr += "<tr style='color:#FF6600;'><td>" & System.Web.HttpUtility.HtmlEncode(GetStr(dr5(i).Item("Receiver"))) & "</td><td>" & "&nbsp;&nbsp;" & System.Web.HttpUtility.HtmlEncode(GetStr(dr5(i).Item("Process"))) & Exco & System.Web.HttpUtility.HtmlEncode(GetStr(dr5(i).Item("ProcessDesc"))) & "</td></tr>"
                     Else
-                        Tr += "<tr><td>" & dr5(i).Item("Receiver") & "</td><td>" & "&nbsp;&nbsp;" & dr5(i).Item("Process") & Exco & dr5(i).Item("ProcessDesc") & "</td></tr>"
+                        Tr += "<tr><td>" & System.Web.HttpUtility.HtmlEncode(GetStr(dr5(i).Item("Receiver"))) & "</td><td>" & "&nbsp;&nbsp;" & System.Web.HttpUtility.HtmlEncode(GetStr(dr5(i).Item("Process"))) & Exco & System.Web.HttpUtility.HtmlEncode(GetStr(dr5(i).Item("ProcessDesc"))) & "</td></tr>"
                     End If
                 Next
                 Tr += "<tr><td colspan='2'>" & dot & "</td></tr>"
@@ -240,17 +240,17 @@ Partial Class ProcessMail_MailToList
 
                 Dim BZstr As String = String.Empty
                 If GetStr(Dr(c).Item("ProcessDesc")) <> "" Then
-                    BZstr = "：" & GetStr(Dr(c).Item("ProcessDesc"))
+                    BZstr = "：" & System.Web.HttpUtility.HtmlEncode(GetStr(Dr(c).Item("ProcessDesc")))
                 End If
                 sb.AppendLine(String.Format("<div style=""padding:3px;"" >"))
                 sb.AppendLine("<table border=""0"" cellspacing=""0"" cellpadding=""0"" width=""100%"" style=""margin-top:8px;"">")
                 sb.AppendLine("<tr height=""21"">")
-                sb.AppendLine(String.Format("<td style="" "" style=""{0}"" >", StyleBack))
+                sb.AppendLine(String.Format("<td style=""{0}"" >", StyleBack))
                 sb.AppendLine(String.Format("<img src=""images/Tree/minus.gif"" align=""absmiddle"" onclick=""MailMessBox(this,'Kt" & Dr(c).Item("MailID") & "');"" style=""cursor:hand;""/>"))
-                sb.AppendLine(String.Format("<img src=""images/Author_OK.gif"" align=""absmiddle""/><b>{0}</b>", Dr(c).Item("Receiver")))
+                sb.AppendLine(String.Format("<img src=""images/Author_OK.gif"" align=""absmiddle""/><b>{0}</b>", System.Web.HttpUtility.HtmlEncode(GetStr(Dr(c).Item("Receiver")))))
                 sb.AppendLine("</td>")
                 sb.AppendLine("<td style="" "">")
-                sb.AppendLine(String.Format("【{1}{2}】", Dr(c).Item("Receiver"), Dr(c).Item("Process"), BZstr))
+                sb.AppendLine(String.Format("【{1}{2}】", Dr(c).Item("Receiver"), System.Web.HttpUtility.HtmlEncode(GetStr(Dr(c).Item("Process"))), BZstr))
                 sb.AppendLine("</td>")
                 sb.AppendLine("<td style="""">")
                 sb.AppendLine(String.Format("<span>短信:{0}</span>", SmsStr(Dr(c).Item("SMS"))))
@@ -292,12 +292,12 @@ Partial Class ProcessMail_MailToList
                     CounterSign = "" & DayCn.GetDayBookFileStr(CId, GetStr(Dr(c).Item("DayBookID")))
                     If Dr(c).Item("AUID").ToString <> "" Then
                         Dim Us As New GARRAVEX.UserConn.UserFunction
-                        CounterSign = "<font color=""red"" >由 " & Us.CTo_CName(Dr(c).Item("AUID")) & " 代理批注：</font><br>" & CounterSign
+                        CounterSign = "<font color=""red"" >由 " & System.Web.HttpUtility.HtmlEncode(Us.CTo_CName(Dr(c).Item("AUID"))) & " 代理批注：</font><br>" & CounterSign
                     End If
                 End If
                 sb.AppendLine(CounterSign)
                 sb.AppendLine("</div>")
-                sb.Append("</tr><td valign=""bottom"" width=""30""><img src=""Images/fuhao22.gif"" align=""right""></td></tr>")
+                sb.Append("</td><td valign=""bottom"" width=""30""><img src=""Images/fuhao22.gif"" align=""right""></td></tr>")
                 sb.Append("<tr><td colspan=""3"">")
                 sb.AppendLine("<div style=""text-align:right;color:#999999;"" width=""100%"""">")
                 sb.AppendLine(String.Format("<span style=""margin-right:20px;"">收到时间:{0}</span>", Time))
@@ -520,11 +520,16 @@ Partial Class ProcessMail_MailToList
     End Sub
 
     Protected Sub StopProcess_ServerClick(ByVal sender As Object, ByVal e As EventArgs) Handles StopProcess.ServerClick
+        Dim StopTask As New GARRAVEX.ProcessMail.MailSession
+        Dim StopMailId As Long = CLng(Request.QueryString("MailID"))
+        If Not HasStopRig(StopMailId, StopTask.GetProcess(StopMailId), StopTask.GetProcessState(StopMailId)) Then
+            Exit Sub
+        End If
         Dim Maillist As New GARRAVEX.ProcessMail.MailBase
         Dim dt As DataTable = Maillist.GetMailTo(Request.QueryString("CID"), Request.QueryString("BatChID"))
         For i = 0 To dt.Rows.Count - 1
             If dt.Rows(i).Item("ProcessState").ToString = "0" Or dt.Rows(i).Item("ProcessState").ToString = "1" Then
-                Maillist.UpdateProcessState(Request.QueryString("CID"), Request.QueryString("BatChID"), i + 1, 4)
+                Maillist.UpdateProcessState(Request.QueryString("CID"), Request.QueryString("BatChID"), dt.Rows(i).Item("Sequence"), 4)
             End If
         Next
         Response.Write("<script>alert('流程成功终止!');</script>")
