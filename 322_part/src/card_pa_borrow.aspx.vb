@@ -92,6 +92,8 @@ Public Class Property_Card_Pa_Borrow
                 clc.StartTime = CDate(Re_Time.Text & " " & Now.ToLongTimeString)
                 ' The reminder window stays open for three months after it falls due.
                 clc.EndTime = clc.StartTime.AddMonths(3)
+                Dim defPromint2 As Object = clc.Promint2
+                Dim defPromCHR2 As Object = clc.PromCHR2
                 If cekJB1.Checked Then
                     U = GetUsr(ClsPub.OperationUid)
                     ' Without the clerk's account, only the clerk reminder is skipped. The
@@ -121,6 +123,9 @@ Public Class Property_Card_Pa_Borrow
                         If cekBO2.Checked Then
                             clc.Promint2 = 1
                             clc.PromCHR2 = IIf(IsDBNull(U("YDDH")), "", U("YDDH"))
+                        Else
+                            clc.Promint2 = defPromint2
+                            clc.PromCHR2 = defPromCHR2
                         End If
                         clc.PromptInfo(cnn)
                     End If
