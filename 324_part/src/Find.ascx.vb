@@ -21,7 +21,7 @@ Public Class Find1
         ' Hiding depends on an exact match with this returned message; any other text leaves the
         ' box visible.
         If FinMj = "你没有超级检索权" Then
-            Find.Attributes.Add("style", "display='none';")
+            Find.Attributes.Add("style", "display:none;")
         End If
     End Sub
 
