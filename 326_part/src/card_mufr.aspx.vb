@@ -134,7 +134,7 @@ Public Class Property_Card_MuFr
 
         Dim Fld2() As String = Cls_ProName.strWich(Kind).Split(",") '这里没有最后加"，"
         For itmp = 0 To Fld2.Length - 1 - IIf(Kind = 0, 3, 0)
-            If classN.IndexOf(Fld2(itmp)) < 0 Then
+            If classN.IndexOf("," & Fld2(itmp) & ",") < 0 Then
                 item = New ListItem(ProNameC.GetTName(Fld2(itmp), 2) & "-" & Fld2(itmp), Fld2(itmp))
                 item.Attributes.Add("lang", item.Text.Split("-")(0))
                 item.Attributes.Add("class", "sfblue")
@@ -148,7 +148,7 @@ Public Class Property_Card_MuFr
         Dim or_Ot As DataTable = GetOtherFieldc.GetOtherField(Me.cnn)
         For itmp = 0 To or_Ot.Rows.Count - 1
 
-            If classN.IndexOf(or_Ot.Rows(itmp)("Name")) < 0 Then
+            If classN.IndexOf("," & or_Ot.Rows(itmp)("Name") & ",") < 0 Then
 
                 item = New ListItem(or_Ot.Rows(itmp)("Name"))
                 item.Attributes.Add("lang", item.Text)
@@ -187,6 +187,7 @@ Public Class Property_Card_MuFr
         Kind = Request.QueryString("Kind")
 
         cnn = clpub.cnQuatatix
+        Try
 
         If Me.IsPostBack Then
 
@@ -276,7 +277,9 @@ Public Class Property_Card_MuFr
                 Me.tdp2.Controls.Add(realMrq)
             End If
         End If
-        cnn.Close()
+        Finally
+            cnn.Close()
+        End Try
         Me.EnableViewState = False
     End Sub
     Private Function newMrq() As System.Web.UI.HtmlControls.HtmlGenericControl
