@@ -1,4 +1,5 @@
 Imports System.Data
+Imports System.Web
 
 Partial Class ProcessMail_ProcessControl
     Inherits System.Web.UI.UserControl
@@ -49,10 +50,13 @@ Partial Class ProcessMail_ProcessControl
             conn = New GARRAVEX.UserConn.UserConn
             Dim cnn As System.Data.SqlClient.SqlConnection
             cnn = conn.GetSqlDBconn
-            [Get].CID = 0
-            table = [Get].GetState(cnn)
-            ' The table is used after the connection closes.
-            cnn.Close()
+            Try
+                [Get].CID = 0
+                table = [Get].GetState(cnn)
+            Finally
+                ' The table is used after the connection closes.
+                cnn.Close()
+            End Try
 
             Dim _str As New System.Text.StringBuilder
             dview = New DataView(table, _RowFilter, "", DataViewRowState.CurrentRows)
@@ -65,7 +69,7 @@ Partial Class ProcessMail_ProcessControl
                 ' control's ClientID.
                 _str.AppendLine("<td>" & _
                                 "<a href=""" & _
-                                "JavaScript:" & Me.ClientID & ".SetValue('" & dview(i2).Item("StateName") & "','" & GetStr(dview(i2).Item("Description")) & "')"" title=""" & GetStr(dview(i2).Item("Description")) & """>" & dview(i2).Item("StateName") & "</a>" & _
+                                "JavaScript:" & Me.ClientID & ".SetValue('" & HttpUtility.HtmlAttributeEncode(HttpUtility.JavaScriptStringEncode(GetStr(dview(i2).Item("StateName")))) & "','" & HttpUtility.HtmlAttributeEncode(HttpUtility.JavaScriptStringEncode(GetStr(dview(i2).Item("Description")))) & "')"" title=""" & HttpUtility.HtmlAttributeEncode(GetStr(dview(i2).Item("Description"))) & """>" & Server.HtmlEncode(GetStr(dview(i2).Item("StateName"))) & "</a>" & _
                                 "</td>")
                 ' Closes a row after every _Lines cells, or at the last cell: 14 states with
                 ' _Lines = 6 give rows of 6, 6 and 2.
@@ -86,7 +90,7 @@ Partial Class ProcessMail_ProcessControl
             If _value = "" Then _value = dview(0).Item("StateName")
             If _Des = "" Then _Des = dview(0).Item("Description")
 
-            Me.Input_Text.InnerHtml = _value
+            Me.Input_Text.InnerText = _value
             Me.Input_hidden.Value = _value
             Me.Input_hidden.Attributes.Add("title", _Des)
         End If
