@@ -200,10 +200,12 @@ Partial Public Class HtmlEdit_EditControl
             UsualphraseGrid.InnerHtml = ""
         End If
 
-        For Each xe As XmlElement In tempXmlNodeList
+        For Each xe As XmlNode In tempXmlNodeList
+            If TypeOf xe Is XmlElement Then
             Dim tempStr As String = xe.Attributes("value").Value
 
             UsualphraseGrid.InnerHtml = UsualphraseGrid.InnerHtml + "<A class=""n""  onClick=""insertText(this);this.parentNode.parentNode.style.display='none'"" href=""javascript:void(0)"">" & tempStr & "</A>"
+            End If
         Next xe
 
     End Sub
@@ -244,7 +246,7 @@ Partial Public Class HtmlEdit_EditControl
             If System.IO.File.Exists(temppath) = True Then
                 Dim BID As Integer = SaveImg(temppath, nId, pic_i)
 
-                content_innerHTML = content_innerHTML.Replace(m.Groups(3).Value, ImageP + "getImgData.aspx?dayBookID=" + nId.ToString + "&BID=" & BID & "&Xtype=ReadDBImg&ImgID=DBRmtimgNo." + pic_i.ToString)
+                content.Value = System.Web.HttpUtility.UrlEncode(content_innerHTML.Replace(m.Groups(3).Value, ImageP + "getImgData.aspx?dayBookID=" + nId.ToString + "&BID=" & BID & "&Xtype=ReadDBImg&ImgID=DBRmtimgNo." + pic_i.ToString))
 
                 pic_i = pic_i + 1
             End If
@@ -268,6 +270,7 @@ Partial Public Class HtmlEdit_EditControl
             ClsGetScript.OperationUid = Conn.UserUID
             ClsGetScript.Password = Conn.UserPsw
             Dim DBConn As SqlClient.SqlConnection = Conn.GetSqlDBconn
+            Try
 
             Dim Tb As DataTable = ClsGetScript.GetUserScript(DBConn)
             If Tb.Rows.Count > 0 Then
@@ -281,14 +284,16 @@ Partial Public Class HtmlEdit_EditControl
                                                                 0 _
                                                                 )
 
-                content_innerHTML = content_innerHTML.Replace(m.Groups(3).Value, ImageP + "getImgData.aspx?dayBookID=" + nId.ToString + "&BID=" & BID & "&Xtype=ReadDBImg&ImgID=DBRmtimgNo." + pic_i.ToString)
+                content.Value = System.Web.HttpUtility.UrlEncode(content_innerHTML.Replace(m.Groups(3).Value, ImageP + "getImgData.aspx?dayBookID=" + nId.ToString + "&BID=" & BID & "&Xtype=ReadDBImg&ImgID=DBRmtimgNo." + pic_i.ToString))
 
                 pic_i = pic_i + 1
             Else
-                content_innerHTML = content_innerHTML.Replace(m.Groups(3).Value, ImageP + "getImgData.aspx?dayBookID=" + nId.ToString + "&BID=99999&Xtype=ReadDBImg&ImgID=DBRmtimgNo." + pic_i.ToString)
+                content.Value = System.Web.HttpUtility.UrlEncode(content_innerHTML.Replace(m.Groups(3).Value, ImageP + "getImgData.aspx?dayBookID=" + nId.ToString + "&BID=99999&Xtype=ReadDBImg&ImgID=DBRmtimgNo." + pic_i.ToString))
             End If
 
+            Finally
             DBConn.Close()
+            End Try
         Next
         Return content_innerHTML
     End Function
@@ -297,16 +302,21 @@ Partial Public Class HtmlEdit_EditControl
     Private Function SaveImg(ByVal Filepath As String, ByVal DayBookID As Int64, ByVal i As Int16) As Integer
         Dim Conn As New GARRAVEX.UserConn.UserConn
         Dim fileStream As System.IO.FileStream = System.IO.File.OpenRead(Filepath)
-        Dim DBConn As SqlClient.SqlConnection = Conn.GetSqlDBconn
-        Dim BID As Integer = ZaltaTro.ClToMod.rsToBin(fileStream, DayBookID, Conn.UserUID, System.IO.Path.GetExtension(Filepath), _
+        Dim DBConn As SqlClient.SqlConnection = Nothing
+        Dim BID As Integer
+        Try
+        DBConn = Conn.GetSqlDBconn
+        BID = ZaltaTro.ClToMod.rsToBin(fileStream, DayBookID, Conn.UserUID, System.IO.Path.GetExtension(Filepath), _
                                                          "DAYBOOKIMG", _
                                                           DBConn, _
                                                            "DBRmtimgNo." + i.ToString, _
                                                             0 _
                                                             )
+        Finally
         fileStream.Close()
+        If DBConn IsNot Nothing Then DBConn.Close()
+        End Try
         System.IO.File.Delete(Filepath)
-        DBConn.Close()
         DBConn = Nothing
         Return BID
     End Function
@@ -322,8 +332,12 @@ Partial Public Class HtmlEdit_EditControl
         i.TableName = "DayBookImg"
         i.OperationUid = Conn.UserUID
         i.Password = Conn.UserPsw
-        Dim Tb As DataTable = i.GetFileContent(DBConn)
+        Dim Tb As DataTable = Nothing
+        Try
+        Tb = i.GetFileContent(DBConn)
+        Finally
         DBConn.Close()
+        End Try
 
         Return Tb.Rows.Count
     End Function
