@@ -50,6 +50,7 @@ Partial Class ArchiveNoUpdate
             updateArchiveNO.UpdateArchiveNO(Conn)
             Response.Write("<script>window.dialogArguments.parent.top.left.frames[0].subHide(" & updateArchiveNO.CID & ",'" & GARRAVEXPublic.SerSVName & "','" & GARRAVEXPublic.SerDBName & "');</script>")
             Response.Write("<script>window.close();</script>")
+            Conn.Close()
             Response.End()
         Else
             Response.Write("<script>alert('新档号不能为空');</script>")
@@ -72,6 +73,7 @@ Partial Class ArchiveNoUpdate
             updateArchiveNO.UpdateArchiveNO(Conn)
             Response.Write("<script>window.dialogArguments.parent.top.left.frames[0].subHide(" & updateArchiveNO.CID & ",'" & GARRAVEXPublic.SerSVName & "','" & GARRAVEXPublic.SerDBName & "');</script>")
             Response.Write("<script>window.close();</script>")
+            Conn.Close()
             Response.End()
         Else
             Response.Write("<script>alert('新档号不能为空');</script>")
