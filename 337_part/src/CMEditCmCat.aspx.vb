@@ -79,6 +79,7 @@ Public Class Client_Management_CMEditCmCat
             Dim GARRAVEX As New GARRAVEXLibrary.GARRAVEX_Public
             Dim dt As DataTable
             dt = GARRAVEX.P_GetCatalog(Request.QueryString("CID"))
+            If dt.Rows.Count = 0 Then Exit Sub
             If IsDBNull(dt.Rows(0).Item("Subject")) = False Then
                 Subject.Value = dt.Rows(0).Item("Subject")
             End If
