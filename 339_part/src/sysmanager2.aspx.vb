@@ -156,6 +156,7 @@ Public Class UserManager_SysManager2
     <Ajax.AjaxMethodAttribute(Ajax.HttpSessionStateRequirement.ReadWrite)> _
     Public Function AddUser(ByVal gupUid As Integer, ByVal memUid As Integer) As String
         cnn = clpub.cnQuatatix
+        Try
         Dim gAdd As New Cls_AddGroupMembers
         gAdd.GroupUid = gupUid
         gAdd.MemberUid = memUid
@@ -165,12 +166,18 @@ Public Class UserManager_SysManager2
         Else
             Return "对象不能添加,可能没有权限!"
         End If
+        Finally
+            If Not cnn Is Nothing Then
+                cnn.Close()
+            End If
+        End Try
     End Function
 
 
     <Ajax.AjaxMethodAttribute(Ajax.HttpSessionStateRequirement.ReadWrite)> _
     Public Function DelUser(ByVal gupUid As Integer, ByVal memUid As Integer) As String
         cnn = clpub.cnQuatatix
+        Try
         ' Checked before any delete, so the signed-in user can never remove their own membership.
         If ClsPub.OperationUid = memUid Then
             Return "你不能删除当前使用中的用户的管理员权限!"
@@ -183,6 +190,11 @@ Public Class UserManager_SysManager2
         Else
             Return "对象能删除,可能没有权限!"
         End If
+        Finally
+            If Not cnn Is Nothing Then
+                cnn.Close()
+            End If
+        End Try
     End Function
 
 End Class
