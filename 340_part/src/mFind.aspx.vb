@@ -122,7 +122,7 @@ Public Class File_Find_mFind
             Dim CbDt As DataTable = CatBase.GetCatalog(Cid)
             Dim SJkind As Int16 = CbDt.Rows(0).Item("Kind")
             Dim DBCon As New GARRAVEX.UserConn.UserConn
-            Dim conn As SqlClient.SqlConnection = DBCon.GetSqlDBconn
+            Using conn As SqlClient.SqlConnection = DBCon.GetSqlDBconn
             Dim VWTG As Int16 = IIf(Cid = 0 And SJkind = 0, 2, 1)
             Dim RName As New ZaltaTro.ClToMod.Cls_ProName
             Call RName.reshName(SJkind, Cid, conn, VWTG) ''SJkind 数据库种类 Cid 目录号 VWTG 1从对照表  0对照表
@@ -132,6 +132,7 @@ Public Class File_Find_mFind
                 End If
 
             Next
+            End Using
         End If
     End Sub
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
