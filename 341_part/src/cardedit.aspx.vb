@@ -91,18 +91,21 @@ Partial Public Class CardEdit
 
         Dim HoldingType As Int16 = IIf(Pid = 0 And Kind = 0, 2, 1)
         Dim getname As New ZaltaTro.ClToMod.Cls_ProName
-        getname.reshName(Kind, Pid, SqlDBConn, HoldingType)
-        TagName.Text = getname.GetTName("Tag")
-        FLHName.Text = getname.GetTName("FLH")
-        AuthorName.Text = getname.GetTName("Author")
-        FileDateName.Text = getname.GetTName("FileDate")
-        SubjectName.Text = getname.GetTName("Subject")
-        GeogIdName.Text = getname.GetTName("GeogId")
-        DescriptionName.Text = getname.GetTName("Description")
-        GDBHName.Text = getname.GetTName("GDBH")
-        ArchiveNoName.Text = getname.GetTName("ArchiveNo")
-        QuantityName.Text = getname.GetTName("Pages")
-        SqlDBConn.Close()
+        Try
+            getname.reshName(Kind, Pid, SqlDBConn, HoldingType)
+            TagName.Text = getname.GetTName("Tag")
+            FLHName.Text = getname.GetTName("FLH")
+            AuthorName.Text = getname.GetTName("Author")
+            FileDateName.Text = getname.GetTName("FileDate")
+            SubjectName.Text = getname.GetTName("Subject")
+            GeogIdName.Text = getname.GetTName("GeogId")
+            DescriptionName.Text = getname.GetTName("Description")
+            GDBHName.Text = getname.GetTName("GDBH")
+            ArchiveNoName.Text = getname.GetTName("ArchiveNo")
+            QuantityName.Text = getname.GetTName("Pages")
+        Finally
+            SqlDBConn.Close()
+        End Try
 
         If Not IsDBNull(t.Rows(0)("Description")) Then
             Description.Value = t.Rows(0)("Description")
@@ -192,8 +195,11 @@ Partial Public Class CardEdit
         Del.OperationUid = UserConn.UserUID
         Del.Password = UserConn.UserPsw
         Del.Sequence = CInt(e.Item.Cells(7).Text)
-        Del.DelFile_Ext_No(SqlDBConn)
-        SqlDBConn.Close()
+        Try
+            Del.DelFile_Ext_No(SqlDBConn)
+        Finally
+            SqlDBConn.Close()
+        End Try
         BIng(Id)
     End Sub
 
@@ -273,6 +279,7 @@ Partial Public Class CardEdit
         Try
             DBCP.P_ReFieldValue(CIDint, "FileDate", CDate(FileDate).ToShortDateString())
         Catch ex As Exception
+            Return "日期格式有误,更新日期失败!"
         End Try
         Return ""
     End Function
@@ -328,8 +335,11 @@ Partial Public Class CardEdit
         C.Author = ""
         C.Emergency = ""
         C.Rela = ""
-        C.UpdateCatalog(SqlDBConn)
-        SqlDBConn.Close()
+        Try
+            C.UpdateCatalog(SqlDBConn)
+        Finally
+            SqlDBConn.Close()
+        End Try
     End Sub
     Public Sub UpdateExt(ByVal ID As Long, ByVal Seq As Integer, ByVal Subject As String, ByVal Filedate As Date)
         Dim Id1 As Long = GetCID()
@@ -355,8 +365,11 @@ Partial Public Class CardEdit
         Gr.ID = CInt(Id)
         Gr.OperationUid = UserConn.UserUID
         Gr.Password = UserConn.UserPsw
-        Gr.GetRight(SqlDBConn)
-        SqlDBConn.Close()
+        Try
+            Gr.GetRight(SqlDBConn)
+        Finally
+            SqlDBConn.Close()
+        End Try
         If Gr.CanWrite = False Then
             Response.Redirect("CardExt.aspx?CID=" & Id.ToString)
         End If
