@@ -32,9 +32,12 @@ Partial Public Class Control_UserTree_Default
             .Password = vUserConn.UserPsw
             .Mode = 1
             Dim vConn As SqlClient.SqlConnection = vUserConn.GetSqlDBconn
-            GetUserList = .GetUsers(vConn)
-            ' Closed only after GetUsers has produced the result.
-            vConn.Close()
+            Try
+                GetUserList = .GetUsers(vConn)
+            Finally
+                ' Closed after GetUsers returns or throws.
+                vConn.Close()
+            End Try
         End With
     End Function
 
