@@ -79,6 +79,12 @@ Partial Public Class ProcessMail_InterNetMail_ReadMail
 
             Return client
         Catch ex As Exception
+            If client IsNot Nothing Then
+                Try
+                    client.Disconnect()
+                Catch
+                End Try
+            End If
             Return Nothing
         End Try
     End Function
@@ -94,14 +100,20 @@ Partial Public Class ProcessMail_InterNetMail_ReadMail
         Dim Att_FS As FileStream
         Dim AddFile As AddFile
         Dim AttText As String
+        Dim TempDir As String = Guid.NewGuid().ToString("N")
+        If client Is Nothing Then
+            LabelText.Text = "连接失败,请检查设置"
+            Exit Sub
+        End If
+        Try
         msg = client.GetMessage(i, False)
 
-        LabelSubject.Text = msg.Subject
+        LabelSubject.Text = Server.HtmlEncode(msg.Subject)
 
-        FormMail.Text = "" & msg.From & "," & msg.FromEmail & ""
+        FormMail.Text = Server.HtmlEncode("" & msg.From & "," & msg.FromEmail & "")
 
         DateTime.Text = msg.Date
-        LabelText.Text = msg.MessageBody.Item(msg.MessageBody.Count - 1)
+        LabelText.Text = Server.HtmlEncode(msg.MessageBody.Item(msg.MessageBody.Count - 1))
 
         If UCase(Left(msg.ContentType, msg.ContentType.IndexOf("/"))) = "TEXT" Then
             LabelText.Text = LabelText.Text.Replace(Chr(13), "<br>")
@@ -145,11 +157,12 @@ Partial Public Class ProcessMail_InterNetMail_ReadMail
 
                 FileName = Path.GetFileName(FileName)
 
-                Att_FS = File.Create(Request.PhysicalApplicationPath & "FileTemp/" & FileName)
+                Directory.CreateDirectory(Request.PhysicalApplicationPath & "FileTemp/" & TempDir)
+                Att_FS = File.Create(Request.PhysicalApplicationPath & "FileTemp/" & TempDir & "/" & FileName)
                 Att_FS.Write(DecodeBytes, 0, DecodeBytes.Length)
                 Att_FS.Close()
                 AttCount = AttCount + 1
-                AttText = AttText & "<tr><td><img src='" & GetIco(Path.GetExtension(FileName)) & "'><a href='../../FileTemp/" & FileName & "' target='_blank'>" & FileName & "</a></td></tr>"
+                AttText = AttText & "<tr><td><img src='" & GetIco(Path.GetExtension(FileName)) & "'><a href=""../../FileTemp/" & TempDir & "/" & Server.HtmlEncode(Uri.EscapeDataString(FileName)) & """ target='_blank'>" & Server.HtmlEncode(FileName) & "</a></td></tr>"
             End If
         Next
         AttText = AttText & "</table>"
@@ -160,7 +173,9 @@ Partial Public Class ProcessMail_InterNetMail_ReadMail
             MailAtt.Visible = True
         End If
 
+        Finally
         client.Disconnect()
+        End Try
     End Sub
 
     <Ajax.AjaxMethod(Ajax.HttpSessionStateRequirement.ReadWrite)> _

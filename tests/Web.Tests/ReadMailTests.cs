@@ -18,8 +18,9 @@ namespace Web.Tests
             string page = Site.Text(site.Get("/ProcessMail/InterNetMail/ReadMail.aspx?ID=1"));
             StringAssert.Contains("读" + key, page);
             StringAssert.Contains("正文读" + key, page);
-            StringAssert.Contains("<a href='../../FileTemp/a.bin' target='_blank'>a.bin</a>", page);
-            Assert.AreEqual("\u0001\u0002\u0003", Site.Text(site.Get("/FileTemp/a.bin")));
+            var link = System.Text.RegularExpressions.Regex.Match(page, "<a href=\"\\.\\./\\.\\./(FileTemp/[0-9a-f]{32}/a\\.bin)\" target='_blank'>a\\.bin</a>");
+            Assert.IsTrue(link.Success, page);
+            Assert.AreEqual("\u0001\u0002\u0003", Site.Text(site.Get("/" + link.Groups[1].Value)));
         }
     }
 }
