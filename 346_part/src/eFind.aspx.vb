@@ -79,8 +79,11 @@ Public Class Search_Efind
         u.OperationUid = c.UserUID
         u.Password = c.UserPsw
         u.RightCode = 4096
-        u.UpdateQuatatix_Sys(iDB)
-        iDB.Close()
+        Try
+            u.UpdateQuatatix_Sys(iDB)
+        Finally
+            iDB.Close()
+        End Try
     End Sub
 
     Public Function gDbInfo(ByVal InfoName As String) As Boolean
