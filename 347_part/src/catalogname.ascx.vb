@@ -49,9 +49,12 @@ Partial Public Class Web_Control_CatalogName
             ElseIf Request.RawUrl.IndexOf("Search.ashx") <> -1 Then
                 CatName.Text = "检&nbsp;&nbsp;索"
             ElseIf Request.QueryString("CID") = "" = False Then
-                Dim _gc As New ASClass.GetCatalog, gc As DataTable = _gc.GetCatalogOne(CType(Request.QueryString("CID"), Long))
-                If Not gc Is Nothing AndAlso gc.Rows.Count > 0 Then
-                    CatName.Text = gc.Rows(0).Item("Subject").ToString
+                Dim cid As Long
+                If Long.TryParse(Request.QueryString("CID"), cid) Then
+                    Dim _gc As New ASClass.GetCatalog, gc As DataTable = _gc.GetCatalogOne(cid)
+                    If Not gc Is Nothing AndAlso gc.Rows.Count > 0 Then
+                        CatName.Text = gc.Rows(0).Item("Subject").ToString
+                    End If
                 End If
             Else
                 CatName.Text = "首&nbsp;&nbsp;页"
