@@ -203,12 +203,20 @@ Public Class PromptInfo_PromptInfoSet
             ' 'I will delete it. This Line.. But I'd like choose Who will do this Prompting.. :)
             .AdminUID = (GARRAVEX.P_CTo_UID(text1.Value))
             .Decription = Des.Value
-            .StartTime = CDate(StDate.Value & " " & StTime.Value)
-            .EndTime = CDate(EndDate.Value & " " & EndTime.Value)
+            Dim StVal, EndVal As Date
+            If Not Date.TryParse(StDate.Value & " " & StTime.Value, StVal) OrElse Not Date.TryParse(EndDate.Value & " " & EndTime.Value, EndVal) Then
+                Response.Write("<script>alert('日期或时间格式不正确');</script>")
+                Response.End()
+            End If
+            .StartTime = StVal
+            .EndTime = EndVal
             .Promint1 = TXZQ.Value
             Dim conn = GARRAVEX.U_GetSqlDBconn()
-            .PromptInfo(conn)
-            conn.Close()
+            Try
+                .PromptInfo(conn)
+            Finally
+                conn.Close()
+            End Try
         End With
     End Sub
 
