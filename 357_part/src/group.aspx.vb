@@ -46,8 +46,11 @@ Public Class UserManager_Group
         cls_DelGroupMember.MemberUid = CInt(id)
         cls_DelGroupMember.OperationUid = UserCon.UserUID
         cls_DelGroupMember.Password = UserCon.UserPsw
-        cls_DelGroupMember.ClearGroupMembers(localConnection)
-        localConnection.Close()
+        Try
+            cls_DelGroupMember.ClearGroupMembers(localConnection)
+        Finally
+            localConnection.Close()
+        End Try
     End Sub
 
     ''' <summary>
@@ -64,8 +67,11 @@ Public Class UserManager_Group
         cls_AddGroupMember.OperationUid = UserCon.UserUID
         cls_AddGroupMember.Password = UserCon.UserPsw
         cls_AddGroupMember.Seq = Seq
-        cls_AddGroupMember.AddGroupMembers(localConnection)
-        localConnection.Close()
+        Try
+            cls_AddGroupMember.AddGroupMembers(localConnection)
+        Finally
+            localConnection.Close()
+        End Try
     End Sub
 
     ''' <summary>
