@@ -23,6 +23,7 @@ Partial Class Property_Card_MuDy
             Dim cn As System.Data.SqlClient.SqlConnection
             Dim Dt As System.Data.DataTable
             cn = SDC.cnQuatatix
+            Try
             Dim CID As Long
             '得到CID
             CID = Request.QueryString("CID")
@@ -84,8 +85,10 @@ Partial Class Property_Card_MuDy
 
             End If
 
+            Finally
             '关闭对象
             cn.Close()
+            End Try
             '增加事件
             Rb_file.Attributes.Add("onclick", "javascript:rbclick(this)")
             Rb_Archive.Attributes.Add("onclick", "javascript:rbclick(this)")
