@@ -11,9 +11,11 @@ Partial Public Class CardExt
         Ajax.Utility.RegisterTypeForAjax(GetType(CardExt))
 
         dim lId as long
-        lid= Convert.ToInt64(Request.QueryString("CID").ToString.Trim())
-        BIng(lid)
-        Me.SetRight()
+        If Request.QueryString("CID") <> "" Then
+            lid= Convert.ToInt64(Request.QueryString("CID").ToString.Trim())
+            BIng(lid)
+            Me.SetRight()
+        End If
 
         Ajax.Utility.RegisterTypeForAjax(GetType(CMTreeView))
         If Request.QueryString("CID") <> "" Then
@@ -126,6 +128,7 @@ Partial Public Class CardExt
         Dim No As New GARRAVEXLibrary.GARRAVEX_File
         Dim Dt As DataTable
         Dt = No.P_GetCatalog(ID)
+        If Dt Is Nothing OrElse Dt.Rows.Count = 0 Then Return String.Empty
 
         Dim Name As String = String.Empty
         Dim Tag As String = String.Empty
@@ -175,6 +178,15 @@ Partial Public Class CardExt
         Dim Dt As DataTable
         Dim PID As Long = No.P_GetCatalog(ID).Rows(0).Item("PID")
         Dim Conn As SqlClient.SqlConnection = No.U_GetSqlDBconn
+        Dim Rt As New ClTo_G.Cls_GetRight
+        Rt.ID = ID
+        Rt.OperationUid = No.UserUID
+        Rt.Password = No.UserPsw
+        Rt.GetRight(Conn)
+        If Not Rt.CanWrite Then
+            Conn.Close()
+            Return "-1"
+        End If
         DelCat.CID = ID
 
         Dt = DelCat.DeleteCatalog(Conn)
