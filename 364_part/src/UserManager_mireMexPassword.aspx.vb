@@ -31,10 +31,13 @@ Partial Class UserManager_mireMexPassword
                 Dim cn As SqlClient.SqlConnection
                 Dim UP As New ZaltaTro.ClTo_U.Cls_UpdatePassword
                 cn = Pub.cnQuatatix
-                Str = FormsAuthentication.HashPasswordForStoringInConfigFile(Password2.Value, "MD5")
-                UP.NewPassword = Str '密码
-                UP.UpdatePassword(cn)
-                cn.Close()
+                Try
+                    Str = FormsAuthentication.HashPasswordForStoringInConfigFile(Password2.Value, "MD5")
+                    UP.NewPassword = Str '密码
+                    UP.UpdatePassword(cn)
+                Finally
+                    cn.Close()
+                End Try
                 ClsPub.Password = Str
                 Response.Write("<script language='javascript' src='../Resources/js/ActiveX.js'></script><script>setpsw(window.dialogArguments,'" & Str & "');alert('密码修改成功');window.close();</script>")
             End If
