@@ -127,7 +127,7 @@ Partial Class Web_Control_ReadFileList
             Dim GcT As DataTable = gc.GetCatalogOne(CID)
             If Not GcT Is Nothing Then
                 If GcT.Rows.Count > 0 Then
-                    CatT = GcT.Rows(0)("Subject").ToString
+                    CatT = System.Web.HttpUtility.HtmlEncode(GcT.Rows(0)("Subject").ToString)
                 End If
             End If
         End If
@@ -219,12 +219,14 @@ Partial Class Web_Control_ReadFileList
             OutSubjie = Dv.Rows(i)("Subject").ToString
             OutDate = "(" & CDate(Dv.Rows(i)("FileDate")).ToShortDateString & ")"
             Suffix = Dv.Rows(i)("Suffix")
-            TagVal = IIf(Dv.Rows(i)("Tag").ToString = "", "", "[" & Dv.Rows(i)("Tag").ToString & "]")
+            TagVal = IIf(Dv.Rows(i)("Tag").ToString = "", "", "[" & System.Web.HttpUtility.HtmlEncode(Dv.Rows(i)("Tag").ToString) & "]")
 
             tKey = "&nbsp;&nbsp;&nbsp;<img src='" & Me.ImgSrc & "'>&nbsp;"
 
             If OutSubjie.Length > Me.SubjectLen Then
-                OutSubjie = OutSubjie.Substring(0, Me.SubjectLen) & "...&nbsp;"
+                OutSubjie = System.Web.HttpUtility.HtmlEncode(OutSubjie.Substring(0, Me.SubjectLen)) & "...&nbsp;"
+            Else
+                OutSubjie = System.Web.HttpUtility.HtmlEncode(OutSubjie)
             End If
 
             Dim UrlLen As Integer = System.Web.HttpContext.Current.Request.RawUrl.IndexOf("?")
@@ -327,7 +329,7 @@ Partial Class Web_Control_ReadFileList
         If Uri.TryCreate(value, UriKind.Absolute, u) Then
             Return u.Scheme = Uri.UriSchemeHttp OrElse u.Scheme = Uri.UriSchemeHttps
         End If
-        Return True
+        Return False
     End Function
 
 End Class
