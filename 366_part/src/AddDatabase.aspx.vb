@@ -96,6 +96,7 @@ Public Class Def_AddDatabase
                 End If
                 cn.Close()
             Catch
+                Response.Write("<script>alert('操作失败')</script>")
             Finally
                 If cn Is Nothing = False Then
                     cn.Close()
