@@ -79,10 +79,10 @@ Partial Public Class MisFrame_info
         If Convert.IsDBNull(stringToSub) Or stringToSub.ToString = "" Then
             If ".html.htm".IndexOf(suffix) > -1 Then
                 stringToSub = GetFileText(id)
-                newstoSub = "<Div style=""font-size: 13px;color:#707070;line-height:100%; padding-left:28px;word-break:break-all;width:282px;"" onmousemove=""try{this.style.color='#ff0000';Objmarq.stop()}catch(e){}"" onmouseout=""try{this.style.color='#000000';Objmarq.start()}catch(e){}"">" & stringToSub & "<div>"
+                newstoSub = "<Div style=""font-size: 13px;color:#707070;line-height:100%; padding-left:28px;word-break:break-all;width:282px;"" onmousemove=""try{this.style.color='#ff0000';Objmarq.stop()}catch(e){}"" onmouseout=""try{this.style.color='#000000';Objmarq.start()}catch(e){}"">" & stringToSub & "</div>"
             End If
         Else
-            newstoSub = "<Div style=""font-size: 13px;color:#707070;line-height:100%; padding-left:28px;word-break:break-all;width:282px;"" onmousemove=""try{this.style.color='#ff0000';Objmarq.stop()}catch(e){}"" onmouseout=""try{this.style.color='#000000';Objmarq.start()}catch(e){}"">" + stringToSub.ToString() + "<div>"
+            newstoSub = "<Div style=""font-size: 13px;color:#707070;line-height:100%; padding-left:28px;word-break:break-all;width:282px;"" onmousemove=""try{this.style.color='#ff0000';Objmarq.stop()}catch(e){}"" onmouseout=""try{this.style.color='#000000';Objmarq.start()}catch(e){}"">" + stringToSub.ToString() + "</div>"
         End If
         Return newstoSub
     End Function
