@@ -60,9 +60,9 @@ Partial Public Module ClTo_A
                 .Add("@Batch", SqlDbType.SmallInt).Value = m_iBatch
                 .Add("@Subject", SqlDbType.VarChar).Value = m_sSubject
                 .Add("@Suffix", SqlDbType.VarChar).Value = m_sSuffix
-                ' Date.ToString follows the current culture, so the text varies with regional
-                ' settings. An unset FileDate sends the date for year 1.
-                .Add("@FileDate", SqlDbType.VarChar).Value = m_dFileDate.ToString
+                ' The date is sent in the sortable ISO 8601 form, so the text does not vary with
+                ' regional settings. An unset FileDate sends the date for year 1.
+                .Add("@FileDate", SqlDbType.VarChar).Value = m_dFileDate.ToString("s", System.Globalization.CultureInfo.InvariantCulture)
                 ' Size is an Int, so it holds at most 2,147,483,647.
                 .Add("@Size", SqlDbType.Int).Value = m_iSize
             End With
