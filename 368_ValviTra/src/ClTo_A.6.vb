@@ -30,9 +30,9 @@ Partial Public Module ClTo_A
         Private m_sDescription As String
         Private m_iTier As Short
         ''' <summary>
-        ''' The field is Short, while the Tier_Sequence property and its parameter are Integer.
+        ''' The field is Integer, like the Tier_Sequence property and its parameter.
         ''' </summary>
-        Private m_iTier_Sequence As Short
+        Private m_iTier_Sequence As Integer
         Private m_iBGQX As Short
         Private m_iKind As Short
         Private m_sRela As String
@@ -199,8 +199,7 @@ Partial Public Module ClTo_A
             End Set
         End Property
         ''' <summary>
-        ''' The property takes an Integer but stores it in a Short. A value outside -32768 to 32767,
-        ''' such as 40000, throws an OverflowException in the setter and never reaches the database.
+        ''' The property takes an Integer and stores it in an Integer field.
         ''' </summary>
         Public Property Tier_Sequence() As Integer
             Get
@@ -262,7 +261,7 @@ Partial Public Module ClTo_A
                 .Add("@Quantity", SqlDbType.SmallInt).Value = m_iQuantity
                 .Add("@Mode", SqlDbType.SmallInt).Value = m_iMode
                 .Add("@Tier", SqlDbType.SmallInt).Value = m_iTier
-                ' The parameter is Int, but the field can only hold Short values.
+                ' The parameter is Int, like the field.
                 .Add("@Tier_Sequence", SqlDbType.Int).Value = m_iTier_Sequence
                 .Add("@BGQX", SqlDbType.SmallInt).Value = m_iBGQX
                 .Add("@Kind", SqlDbType.SmallInt).Value = m_iKind
