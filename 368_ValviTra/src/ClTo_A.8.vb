@@ -178,10 +178,10 @@ Partial Public Module ClTo_A
                 .Add("@PSint2", SqlDbType.Int).Value = m_iPSint2
                 .Add("@PSChar1", SqlDbType.VarChar).Value = m_sPSChar1
                 .Add("@PSChar2", SqlDbType.VarChar).Value = m_sPSChar2
-                ' PSDate1 and PSDate2 follow the same rule as PSDate. Both must hold a date from
-                ' 1753 on, even when the caller has nothing to record in them.
-                .Add("@PSDate1", SqlDbType.DateTime).Value = m_dPSDate1
-                .Add("@PSDate2", SqlDbType.DateTime).Value = m_dPSDate2
+                ' PSDate1 and PSDate2 go out as NULL when left unset. A value that is set must be
+                ' a date from 1753 on.
+                .Add("@PSDate1", SqlDbType.DateTime).Value = If(m_dPSDate1 = Date.MinValue, CObj(DBNull.Value), m_dPSDate1)
+                .Add("@PSDate2", SqlDbType.DateTime).Value = If(m_dPSDate2 = Date.MinValue, CObj(DBNull.Value), m_dPSDate2)
             End With
             cmmEnd(AddProcessTrace, 1, 0)
         End Function
