@@ -5,17 +5,17 @@ Partial Public Module ClTo_A
     ''' </summary>
     Public Class ClsAllf : Inherits ClToMod.ClsAcNew
         ''' <summary>
-        ''' These search fields are Shared, so a value set through any instance of either subclass
-        ''' stays in place for every later search until it is set again.
+        ''' These search fields belong to each instance, so a value set on one search object
+        ''' does not carry over to any other search.
         ''' </summary>
-        Private Shared m_sKeyX As String
-        Private Shared m_sT1 As String
-        Private Shared m_sT2 As String
-        Private Shared m_iFullText As Short
-        Private Shared m_iOtherField As Short
-        Private Shared m_iCateGory As Short
-        Private Shared m_iCatalog As Short
-        Private Shared m_iXML As Short
+        Private m_sKeyX As String
+        Private m_sT1 As String
+        Private m_sT2 As String
+        Private m_iFullText As Short
+        Private m_iOtherField As Short
+        Private m_iCateGory As Short
+        Private m_iCatalog As Short
+        Private m_iXML As Short
         '-----------------------------------------------------------------------------------------
         Public Property KeyX() As String
             Get
@@ -82,7 +82,7 @@ Partial Public Module ClTo_A
             End Set
         End Property
         ''' <summary>
-        ''' Unlike the search fields above, the sort text belongs to each instance.
+        ''' Like the search fields above, the sort text belongs to each instance.
         ''' </summary>
         Private m_sStrOrder As String
         Public Property StrOrder() As String
