@@ -569,10 +569,10 @@ Public Module ClTo_C
                 ' Now is read separately here and in the next call, so the two entries can
                 ' carry different times. The file name gives one log file per day under ErrLog
                 ' in the startup folder.
-                WritePrivateProfileStringw(CStr(Now), "ConnectDb连接错误", Err.Description, Application.StartupPath & "\ErrLog\Err_" & Now.ToShortDateString & ".ini")
+                WritePrivateProfileStringw(CStr(Now), "ConnectDb连接错误", Err.Description, Application.StartupPath & "\ErrLog\Err_" & Replace(Now.ToShortDateString, "/", "-") & ".ini")
                 ' Only the exact ;pwd="..." segment built for the connection string is swapped
                 ' for ;pwd=***, so this text must stay in step with the format used there.
-                WritePrivateProfileStringw(CStr(Now), "连接字符串", Replace(HQR_connstring, ";pwd=""" & m_sUser_Pwd & """", ";pwd=***"), Application.StartupPath & "\ErrLog\Err_" & Now.ToShortDateString & ".ini")
+                WritePrivateProfileStringw(CStr(Now), "连接字符串", Replace(HQR_connstring, ";pwd=""" & m_sUser_Pwd & """", ";pwd=***"), Application.StartupPath & "\ErrLog\Err_" & Replace(Now.ToShortDateString, "/", "-") & ".ini")
             End Try
         End Function
     End Class
