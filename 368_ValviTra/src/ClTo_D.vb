@@ -80,11 +80,11 @@ Public Module ClTo_D
                 Else
                     ' tt now holds the current row's ID. The CID passed in earlier is no longer
                     ' needed.
-                    tt = myRow("ID").Value
+                    tt = myRow("ID")
                     dim1 = sPath + IIf(myRow("Path") Is System.DBNull.Value, "", myRow("Path")) 'path
                     cGC.CID = tt
                     t1 = cGC.GetCatalog(cnnData)
-                    sSubject = myRow("subject").Value
+                    sSubject = myRow("subject").ToString
                     ' A Subject with a character Windows forbids in file names, or with CR or LF,
                     ' is replaced by "HHH_" and the row ID. Str puts a leading space before
                     ' positive numbers, hence the trims: ID 42 gives "HHH_42".
@@ -99,7 +99,7 @@ Public Module ClTo_D
                     ' Assumes GetCatalog returns at least one row for this ID. An empty result
                     ' throws here.
                     sSuffix = t1.Rows(0).Item("suffix").ToString  'suffix
-                    k = t1.Rows(0).Item("Mode").Value
+                    k = t1.Rows(0).Item("Mode")
                     cGF.CID = tt
                     ' t1 is reused from here on to hold the file content row.
                     t1 = cGF.GetFile(cnnData)
@@ -136,17 +136,17 @@ Public Module ClTo_D
                 If Dir(sDir & "\", vbDirectory) = "" Then
                     MkDir(sDir)
                 End If
-                For iSeq = 1 To t.Rows.Count - 1
+                For iSeq = 1 To t.Rows.Count
                     Dim t1 As DataTable
                     cfe1.CID = iID
                     cfe1.Sequence = iSeq
                     t1 = cfe1.GetFile_Ext_No(cnnData)
 
-                    sSuffix = t1.Rows(0).Item("Suffix").Value
-                    sSubject = t1.Rows(0).Item("Subject").Value
+                    sSuffix = t1.Rows(0).Item("Suffix").ToString
+                    sSubject = t1.Rows(0).Item("Subject").ToString
                     ' iCount is reused for the attachment's Sequence. The For bound was evaluated
                     ' once at loop entry, so this does not change the loop.
-                    iCount = t1.Rows(0).Item("Sequence").Value
+                    iCount = t1.Rows(0).Item("Sequence")
                     If InStr(1, sSubject, "|", CompareMethod.Text) > 0 Or InStr(1, sSubject, "/", CompareMethod.Text) > 0 _
                         Or InStr(1, sSubject, "\", CompareMethod.Text) > 0 Or InStr(1, sSubject, "<", CompareMethod.Text) > 0 _
                         Or InStr(1, sSubject, ">", CompareMethod.Text) > 0 Or InStr(1, sSubject, ":", CompareMethod.Text) > 0 _
