@@ -19,7 +19,7 @@ Public Module ClTo_G
         Public Function Get3HmisSysVer(ByRef cnndata As SqlClient.SqlConnection) As Integer
             cmmStar(cnndata, "Get3HmisSysVer")
             cmmdata.Parameters.Add("@Para", SqlDbType.VarChar).Value = m_sPara
-            cmmdata.Parameters.Add("@Ver", SqlDbType.VarChar).Direction = ParameterDirection.InputOutput
+            cmmdata.Parameters.Add("@Ver", SqlDbType.VarChar, -1).Direction = ParameterDirection.InputOutput
             cmmEnd(Get3HmisSysVer, 1, 0)
             ' The status is treated as success when it is nonzero, and m_Ver is filled only then.
             If Get3HmisSysVer Then
@@ -794,7 +794,7 @@ Public Module ClTo_G
             cmmEnd(GetOrgCategory, 1, 0)
             ' GaTable is Shared, so the structure of the first result is kept for all instances.
             ' Clone copies columns and constraints but no rows.
-            If IsNothing(GaTable) Then
+            If IsNothing(GaTable) AndAlso Not IsNothing(GetOrgCategory) Then
                 GaTable = GetOrgCategory.Clone
             End If
             ' When a call returns no table, the caller gets the shared empty GaTable instead of
@@ -1801,7 +1801,7 @@ Public Module ClTo_G
         End Property
         Property cccccer() As String
             Get
-                gServer = m_sgServer
+                cccccer = m_sgServer
             End Get
             Set(ByVal value As String)
                 m_sgServer = value
