@@ -1941,6 +1941,7 @@ Public Module ClTo_U
         Public Function UpdateRegUserInfo(ByRef cnndata As SqlConnection) As DataTable
             ' A non-empty Ver replaces m_sPassword with Password plus ",###" and Ver. For example,
             ' Password P and Ver 2 give "P,###2".
+            Dim sOldPassword As String = ClsAcNew.m_sPassword
             If m_sVer <> "" Then
                 ClsAcNew.m_sPassword = Password & ",###" & m_sVer
             End If
@@ -1976,6 +1977,7 @@ Public Module ClTo_U
             End With
             ' Passes 2, 17 where most methods in this file pass 1, 0.
             cmmEnd(UpdateRegUserInfo, 2, 17)
+            ClsAcNew.m_sPassword = sOldPassword
         End Function
     End Class
     ''' <summary>
