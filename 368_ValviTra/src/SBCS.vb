@@ -91,6 +91,7 @@ Public Module ClTo_I
 				' result is returned unchanged and the output is ignored.
 				If IsCopyToCurr Then
 					IsCopyToCurr = .Item("@IsCopyToCurr").Value
+					m_iIsCopyToCurr = IsCopyToCurr
 				End If
 			End With
 
@@ -644,9 +645,9 @@ Public Module ClTo_L
                cmmStar(cnndata, "sp_attach_db")
 
                With cmmdata.Parameters
-                   .Add("@DatabaseName", SqlDbType.VarChar).Value = m_sDatabaseName
-                   .Add("@DataFile", SqlDbType.VarChar).Value = m_sDB_DataFile
-                   .Add("@LogFile", SqlDbType.VarChar).Value = m_sDB_LogFile
+                   .Add("@dbname", SqlDbType.VarChar).Value = m_sDatabaseName
+                   .Add("@filename1", SqlDbType.VarChar).Value = m_sDB_DataFile
+                   .Add("@filename2", SqlDbType.VarChar).Value = m_sDB_LogFile
                End With
 
                cmmEnd(LinkDB, 1, 0)
