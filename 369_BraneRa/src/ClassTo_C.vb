@@ -67,8 +67,15 @@ Public Module ClassTo_C
                         sql = "workstation id=" & m_sServerName & ";packet size=4096;integrated security=SSPI;data source=" & m_sServerName & ";persist security info=False;initial catalog=" & m_sDatabaseName
                     Else
                         If m_sServerName <> "" Then
-                            ' The password sits in double quotes so it may contain semicolons.
-                            sql = "packet size=4096;user id=" & m_sUser_Uid & ";pwd=""" & m_sUser_Pwd & """;data source=" & m_sServerName & ";persist security info=False;initial catalog=" & m_sDatabaseName
+                            ' The builder quotes each value so it may contain semicolons or quotes.
+                            Dim csb As New SqlConnectionStringBuilder()
+                            csb.PacketSize = 4096
+                            csb.UserID = If(m_sUser_Uid, "")
+                            csb.Password = If(m_sUser_Pwd, "")
+                            csb.DataSource = m_sServerName
+                            csb.PersistSecurityInfo = False
+                            csb.InitialCatalog = If(m_sDatabaseName, "")
+                            sql = csb.ConnectionString
                         Else
                             ' An empty server name returns Nothing without any log entry.
                             Exit Function
