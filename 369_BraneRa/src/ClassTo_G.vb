@@ -957,7 +957,7 @@ Public Module ClassTo_G
         ' Functions
         Public Function GetUserScript(ByVal SV As String, ByVal DB As String, Optional ByVal cnn As System.Data.SqlClient _
             .SqlConnection = Nothing) As System.Data.DataTable
-            GetUserScript = cmmEnd(SV, DB, Nothing, 0)
+            GetUserScript = cmmEnd(SV, DB, cnn, 0)
         End Function
         Public Function GetUserScript(ByRef cnn As System.Data.SqlClient.SqlConnection) As System.Data.DataTable
             GetUserScript = cmmEnd(Nothing, Nothing, cnn, 0)
