@@ -493,7 +493,7 @@ Public Module ClTo_C
 				' Windows authentication is tried only when the server name equals this machine's
 				' name. Otherwise the session login is used, or the caller's own string when one
 				' is given.
-				If System.Windows.Forms.SystemInformation.ComputerName.ToUpper = m_sServerName.ToUpper And User_uid Is Nothing Then
+				If System.Windows.Forms.SystemInformation.ComputerName.ToUpper = m_sServerName.ToUpper And User_uid = "" Then
 					cnnstr = "workstation id=" & m_sServerName & ";packet size=4096;integrated security=SSPI;data source=" & m_sServerName & ";persist security info=False;initial catalog=" & m_sDatabaseName
 				Else
 					If conStr Is Nothing Then
@@ -535,9 +535,9 @@ Public Module ClTo_C
                 ' One log file per day under ErrLog in the application folder. The second entry
                 ' masks the password before writing.
                 WritePrivateProfileStringw(conStr, "ConnectDb连接错误", Err.Description, _
-                    HttpContext.Current.Request.PhysicalApplicationPath & "\ErrLog\Err_" & Now.ToShortDateString & ".err")
+                    HttpContext.Current.Request.PhysicalApplicationPath & "\ErrLog\Err_" & Now.ToShortDateString.Replace("/", "-") & ".err")
                 WritePrivateProfileStringw(conStr, "连接字符串", MaskPwd(cnnstr), _
-                    HttpContext.Current.Request.PhysicalApplicationPath & "\ErrLog\Err_" & Now.ToShortDateString & ".err")
+                    HttpContext.Current.Request.PhysicalApplicationPath & "\ErrLog\Err_" & Now.ToShortDateString.Replace("/", "-") & ".err")
 			End Try
 		End Function
 	End Class
