@@ -119,7 +119,7 @@ Public Class Cls_DB2Disk
             If Dir(sDir & "\", FileAttribute.Directory) = vbNullString Then
                 Call MkDir(sDir)
             End If
-            For iSeq = 1 To rsFile.Rows.Count - 1
+            For iSeq = 1 To rsFile.Rows.Count
                 MyrsFileExtNo.CID = iID
                 ' Each attachment is fetched again on its own by owner ID and sequence, one query
                 ' per attachment.
@@ -135,7 +135,7 @@ Public Class Cls_DB2Disk
                 ' overwriting each other.
                 If InStr(1, sSubject, "|", CompareMethod.Text) > 0 Or InStr(1, sSubject, "/", CompareMethod.Text) > 0 Or InStr(1, sSubject, "\", CompareMethod.Text) > 0 Or InStr(1, sSubject, "<", CompareMethod.Text) > 0 Or InStr(1, sSubject, ">", CompareMethod.Text) > 0 Or InStr(1, sSubject, ":", CompareMethod.Text) > 0 Or InStr(1, sSubject, "?", CompareMethod.Text) > 0 Or InStr(1, sSubject, "*", CompareMethod.Text) > 0 Or InStr(1, sSubject, Chr(34), CompareMethod.Text) > 0 _
                     Or InStr(1, sSubject, Chr(13), CompareMethod.Text) > 0 Or InStr(1, sSubject, Chr(10), CompareMethod.Text) > 0 Then sSubject = "HHH_" & (Trim(Str(iID))) & "-" & (Trim(Str(iCount)))
-                If Trim(sSubject) = "" Then sSubject = "HHH_" & (Trim(Str(iID)))
+                If Trim(sSubject) = "" Then sSubject = "HHH_" & (Trim(Str(iID))) & "-" & (Trim(Str(iCount)))
                 BinaryToFileQ(sDir & "\" & sSubject & sSuffix, rsFileNo)
             Next
         End If
