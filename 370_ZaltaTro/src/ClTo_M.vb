@@ -615,8 +615,8 @@ Public Module ClTo_M
             cmmStar(cnndata, ProcName)
 
             With cmmData.Parameters
-                .Add("@FromServerName", SqlDbType.VarChar).Value = IIf(IsDBNull(m_sFromServerName), DBNull.Value, m_sFromServerName)
-                .Add("@FromDatabaseName", SqlDbType.VarChar).Value = IIf(IsDBNull(m_sFromDatabaseName), DBNull.Value, m_sFromDatabaseName)
+                .Add("@FromServerName", SqlDbType.VarChar).Value = IIf(m_sFromServerName Is Nothing, DBNull.Value, m_sFromServerName)
+                .Add("@FromDatabaseName", SqlDbType.VarChar).Value = IIf(m_sFromDatabaseName Is Nothing, DBNull.Value, m_sFromDatabaseName)
                 ' FromCID and ToCID are sent as @FromID and @ToID. The property names differ from
                 ' the procedure's parameter names.
                 .Add("@FromID", SqlDbType.Int).Value = m_iFromCID
