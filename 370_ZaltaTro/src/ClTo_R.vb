@@ -244,7 +244,7 @@ End Class
 
 '修改内容
 Public Class Cls_ReFieldValue : Inherits ClsAcNew
-    Private m_iID As Int32
+    Private m_iID As Int64
     Public Property ID() As Int64
         Get
             ID = m_iID
