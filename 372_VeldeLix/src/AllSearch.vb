@@ -278,6 +278,9 @@ Public Class AllSearch
         For Each xstr As String In arry
             tstr = tstr + xstr
         Next
+        If tstr.IndexOf("(") = -1 Then
+            Return Nothing
+        End If
         tstr = tstr.Substring(tstr.IndexOf("("))
         If AnxAtr.Checked Then
             type = "###" + tstr + ",#$# Value like '%" + SearchKeyText.Text.Replace("'", "''") + "%'"
