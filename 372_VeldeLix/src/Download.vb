@@ -92,19 +92,22 @@ Public Class DownloadLink
     Private Downloaded As Boolean = False
 
     Public Sub Start()
-        If Downloaded = False Then
-            OnStart.Invoke(CatId)
-            Downloaded = True
-        End If
-        ' Tail detection compares CatId, which relies on DownloadNow rejecting duplicate ids. At
-        ' the tail it polls every 100 ms for a new node.
-        If NextDownload.CatId <> CatId Then
-            NextDownload.Start()
-            BeforeDownload.Close()
-        Else
-            System.Threading.Thread.Sleep(100)
-            Start()
-        End If
+        Dim Node As DownloadLink = Me
+        Do
+            If Node.Downloaded = False Then
+                Node.OnStart.Invoke(Node.CatId)
+                Node.Downloaded = True
+            End If
+            ' Tail detection compares CatId, which relies on DownloadNow rejecting duplicate ids. At
+            ' the tail it polls every 100 ms for a new node.
+            If Node.NextDownload.CatId <> Node.CatId Then
+                Dim NextNode As DownloadLink = Node.NextDownload
+                Node.BeforeDownload.Close()
+                Node = NextNode
+            Else
+                System.Threading.Thread.Sleep(100)
+            End If
+        Loop
     End Sub
     ''' <summary>
     ''' Clears links and callback so the node holds no references to its neighbours.
@@ -130,35 +133,46 @@ Public Class GetCreat
     End Sub
     Private Sub BindIco16(ByVal Suffix As String)
         Dim Str As String, ID16 As FileInfo
-        ' ".doc" gives DOC16.png. IIf evaluates both branches, so Substring(1) runs even without a
-        ' dot and an empty suffix throws.
-        Str = IIf(Suffix.IndexOf("."c) = 0, Suffix.Substring(1).ToUpper, Suffix.ToUpper)
+        ' ".doc" gives DOC16.png; a suffix without a leading dot is used as is.
+        Str = If(Suffix.IndexOf("."c) = 0, Suffix.Substring(1).ToUpper, Suffix.ToUpper)
         ID16 = New FileInfo(ImagePath & Str & "16.png")
         ' An existing file is reused as is, so the icon is only fetched the first time.
         If Not ID16.Exists Then
             Dim FS As FileStream, c1, C2 As Byte
             FS = ID16.Open(FileMode.Create, FileAccess.ReadWrite)
-            c1 = Convert.ToByte(0)
-            C2 = Convert.ToByte(1)
-            Dim Icon1 As Icon = AToMod.GetIcon(Suffix, C2)
-            Icon1.ToBitmap.Save(FS, Imaging.ImageFormat.Png)
-            FS.Flush()
-            FS.Close()
+            Dim Saved As Boolean = False
+            Try
+                c1 = Convert.ToByte(0)
+                C2 = Convert.ToByte(1)
+                Dim Icon1 As Icon = AToMod.GetIcon(Suffix, C2)
+                Icon1.ToBitmap.Save(FS, Imaging.ImageFormat.Png)
+                FS.Flush()
+                Saved = True
+            Finally
+                FS.Close()
+                If Not Saved Then ID16.Delete()
+            End Try
         End If
     End Sub
     Private Sub BindIco32(ByVal Suffix As String)
         Dim Str As String, ID32 As FileInfo
-        Str = IIf(Suffix.IndexOf("."c) = 0, Suffix.Substring(1).ToUpper, Suffix.ToUpper)
+        Str = If(Suffix.IndexOf("."c) = 0, Suffix.Substring(1).ToUpper, Suffix.ToUpper)
         ID32 = New FileInfo(ImagePath & Str & "32.png")
         If Not ID32.Exists Then
             Dim FS As FileStream, c1, C2 As Byte
             FS = ID32.Open(FileMode.Create, FileAccess.ReadWrite)
-            c1 = Convert.ToByte(0)
-            C2 = Convert.ToByte(1)
-            Dim Icon1 As Icon = AToMod.GetIcon(Suffix, c1)
-            Icon1.ToBitmap.Save(FS, Imaging.ImageFormat.Png)
-            FS.Flush()
-            FS.Close()
+            Dim Saved As Boolean = False
+            Try
+                c1 = Convert.ToByte(0)
+                C2 = Convert.ToByte(1)
+                Dim Icon1 As Icon = AToMod.GetIcon(Suffix, c1)
+                Icon1.ToBitmap.Save(FS, Imaging.ImageFormat.Png)
+                FS.Flush()
+                Saved = True
+            Finally
+                FS.Close()
+                If Not Saved Then ID32.Delete()
+            End Try
         End If
     End Sub
 
@@ -169,7 +183,7 @@ Public Class GetCreat
     ''' </summary>
     Public Function CreatICO(ByVal iSuffix As String, ByVal Size As Byte) As String
         Dim Str1 As String
-        Str1 = IIf(iSuffix.IndexOf("."c) = 0, iSuffix.Substring(1).ToUpper, iSuffix.ToUpper)
+        Str1 = If(iSuffix.IndexOf("."c) = 0, iSuffix.Substring(1).ToUpper, iSuffix.ToUpper)
         If Size = 16 Then
             BindIco16(iSuffix)
         End If
