@@ -63,6 +63,8 @@ Public Class FormDrawPen
         _isOk = False
         ' Each load starts Sdb with no stroke tables.
         _Sdb.Tables.Clear()
+        arrCol.Clear()
+        arrWeg.Clear()
     End Sub
 
     Private Sub FormDrawPen_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
@@ -116,6 +118,7 @@ Public Class FormDrawPen
             ' 它输出的图画和控件是在同一层的                        
             Dim g As Graphics = PicBox.CreateGraphics()
             g.DrawLine(p, x1, y1, x2, y2)
+            g.Dispose()
             ' The end point becomes the next segment's start, so the segments join into one line
             ' and each point is stored once.
             x1 = x2
@@ -133,6 +136,9 @@ Public Class FormDrawPen
         ' Refresh repaints the box, which wipes lines drawn through CreateGraphics because they
         ' were never part of Image.
         PicBox.Refresh()
+        _Sdb.Tables.Clear()
+        arrCol.Clear()
+        arrWeg.Clear()
     End Sub
 
     Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
