@@ -59,8 +59,8 @@ Public Class FormPTool '从 System.Windows.Forms.Form 继承
                         RPSIstr = tempSS(6).Trim
                         HeadCount = CShort(CInt(tempSS(7).Trim()))
                         gRPFirstCRE = tempSS(8).Trim
-                        gPrintObjectType = CShort(tempSS(9).Trim)
-                        gPrintPageLineCount = CShort(CInt(tempSS(10).Trim()))
+                        If tempSS.Length > 9 Then gPrintObjectType = CShort(tempSS(9).Trim)
+                        If tempSS.Length > 10 Then gPrintPageLineCount = CShort(CInt(tempSS(10).Trim()))
                     End If
                 End If
             End If
@@ -154,15 +154,15 @@ Public Class FormPTool '从 System.Windows.Forms.Form 继承
             ' With no header row set yet, the active cell's row becomes the header row. The field
             ' note goes in the row below it, and the caption goes in the header row.
             If HeadCount = 0 Then
-                HeadCount = ExcelWS.Application.ActiveCell.Row
+                HeadCount = ExcelWS.Application.ActiveCell.Row - ExRange.Row + 1
                 ReshPTool()
             End If
-            With ExRange.Cells(HeadCount + 1, ExRange.Application.ActiveCell.Column)
+            With ExRange.Cells(HeadCount + 1, ExRange.Application.ActiveCell.Column - ExRange.Column + 1)
                 If .Comment Is Nothing Then .AddComment()
                 .Comment.Text("RD" & FieldName)
                 .value = FieldValue
             End With
-            With ExRange.Cells(HeadCount, ExRange.Application.ActiveCell.Column)
+            With ExRange.Cells(HeadCount, ExRange.Application.ActiveCell.Column - ExRange.Column + 1)
                 If FieldCName <> "" Then
                     .Value = FieldCName
                 Else
@@ -172,7 +172,7 @@ Public Class FormPTool '从 System.Windows.Forms.Form 继承
         Else
             If RPTypeInt = 1 Then
                 If HeadCount <> 0 Then
-                    If ExcelWS.Application.ActiveCell.Row > HeadCount Then
+                    If ExcelWS.Application.ActiveCell.Row - ExRange.Row + 1 > HeadCount Then
                         MsgBox("超出表格头的行数位置！", MsgBoxStyle.Information)
                         Exit Sub
                     End If
