@@ -32,7 +32,11 @@ Public Class FormRPmst
         Else
             frmPtool.RPTypeInt = 1
             frmPtool.RPRSSubstr = meGetCN(cmdTabN.Text)
-            frmPtool.gPrintPageLineCount = CType(txtRowCount.Text, Int16)
+            If txtRowCount.Text = "" Then
+                frmPtool.gPrintPageLineCount = 0
+            Else
+                frmPtool.gPrintPageLineCount = CType(txtRowCount.Text, Int16)
+            End If
         End If
         frmPtool.RPRSMainstr = meGetCN(cmdDadN.Text)
         ' Saves the list position, not the text, so reordering the list items changes what stored
