@@ -149,7 +149,9 @@ Partial Public Class GetData : Inherits System.Windows.Forms.UserControl
             End If
             If Blag = False Then
                 Dim MyDown As New Download()
-                _ArryThread.Add(MyDown)
+                SyncLock _ArryThread.SyncRoot
+                    _ArryThread.Add(MyDown)
+                End SyncLock
                 MyDown.CatId = dr("Id")
                 MyDown.OnStart = New Download.Down(AddressOf DownaData)
                 MyDown.Move = New Download.Remove(AddressOf RemoveThr)
@@ -436,7 +438,11 @@ Partial Public Class GetData : Inherits System.Windows.Forms.UserControl
             SetText()
             _Lock.ReleaseWriterLock()
             If _ArryThread IsNot Nothing Then
-                For Each thr As Download In _ArryThread
+                Dim Thrs() As Object
+                SyncLock _ArryThread.SyncRoot
+                    Thrs = _ArryThread.ToArray()
+                End SyncLock
+                For Each thr As Download In Thrs
                     If thr.CatId = Id Then
                         thr.Cancel()
                     End If
@@ -445,6 +451,10 @@ Partial Public Class GetData : Inherits System.Windows.Forms.UserControl
 
 
         Catch ex As Exception
+        Finally
+            If _Lock.IsWriterLockHeld Then
+                _Lock.ReleaseWriterLock()
+            End If
         End Try
 
 
@@ -456,6 +466,9 @@ Partial Public Class GetData : Inherits System.Windows.Forms.UserControl
     ''' <remarks></remarks>
     Public Sub DownaDataNow(ByVal Id As Integer)
         DownaData(Id)
+        If _AllDataDs.Tables.Count = 0 Then
+            Exit Sub
+        End If
         Dim Ds() As DataRow = _AllDataDs.Tables(0).Select("Id=" + Id.ToString)
         If Ds.Length = 0 Then
 
@@ -593,7 +606,9 @@ Partial Public Class GetData : Inherits System.Windows.Forms.UserControl
 #Region "清除资源"
     Public Sub RemoveThr(ByVal Thr As Download)
 
-        _ArryThread.Remove(Thr)
+        SyncLock _ArryThread.SyncRoot
+            _ArryThread.Remove(Thr)
+        End SyncLock
     End Sub
     Public Sub Clear()
 
@@ -608,7 +623,9 @@ Partial Public Class GetData : Inherits System.Windows.Forms.UserControl
                     End If
                 Next
             End If
-            _ArryThread.Clear()
+            SyncLock _ArryThread.SyncRoot
+                _ArryThread.Clear()
+            End SyncLock
             MyDownload = Nothing
             _AllDataDs.Tables(0).Rows.Clear()
             _TableTag = Nothing
