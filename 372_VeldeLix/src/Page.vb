@@ -182,7 +182,7 @@ Public Class Page
                     Case "1"
                         Subject = "<font color='#990000'>" & Subject & "</font>"
                     Case "2"
-                        Subject = "<font color='#0000099'>" & Subject & "</font>"
+                        Subject = "<font color='#000099'>" & Subject & "</font>"
                 End Select
             End If
         End If
