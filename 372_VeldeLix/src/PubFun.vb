@@ -158,17 +158,23 @@ Public Module PubFun
             nRegkey = Registry.CurrentUser.OpenSubKey("Software\Valmenix\mireMexWeb", False)
             If Not nRegkey Is Nothing Then
                 PublicVar.AppPath = nRegkey.GetValue("", "").ToString.Trim
+                nRegkey.Close()
             End If
         End If
     End Sub
     Function GetUrlVal(ByVal name As String, ByVal url As String) As String
-        Dim c1 As Short, i As Short
+        Dim c1 As Short, i As Short, p As Integer
         name = name.ToLower
         url = url.ToLower
         ' Start is just after "name=". Example: name "id", url "a=1&id=42&b=2". IndexOf gives 4,
         ' so c1 = 2+4+1 = 7, and reading up to the & at 9 gives "42". Both strings are lowercased,
         ' so the result is lowercase too.
-        c1 = name.Length + url.IndexOf(name & "=") + 1
+        p = url.IndexOf(name & "=")
+        While p > 0 AndAlso url.Chars(p - 1) <> "&"c AndAlso url.Chars(p - 1) <> "?"c
+            p = url.IndexOf(name & "=", p + 1)
+        End While
+        If p < 0 Then Return ""
+        c1 = name.Length + p + 1
         i = c1
         While i < url.Length AndAlso url.Chars(i) <> "&"c
             i += 1
@@ -252,8 +258,9 @@ Public Module PubFun
                 If SqlCm.ExecuteNonQuery <> 0 Then isb = 32767 Else isb = 0
             End If
         Catch ex As Exception
-            ' The error goes to a per-day file under ErrLog; isb keeps whatever value it had.
-            WritePrivateProfileStringw(Now, "sql服务分块上传错误", Err.Description & vbNewLine, Application.StartupPath & "\ErrLog\Err_" & Now.ToShortDateString & ".err")
+            ' The error goes to a per-day file under ErrLog; isb is reset to 0.
+            WritePrivateProfileStringw(Now, "sql服务分块上传错误", Err.Description & vbNewLine, Application.StartupPath & "\ErrLog\Err_" & Now.ToShortDateString.Replace("/", "-") & ".err")
+            isb = 0
         End Try
         Return isb
     End Function
@@ -294,9 +301,10 @@ Public Module PubFun
                     ' number, and the next chunk counts on from it.
                     If isb = 0 Or isb = 32767 Then Exit While
                     If WItem IsNot Nothing AndAlso WItem.Owner IsNot Nothing Then
-                        seconds = Now.Subtract(usedtime).TotalSeconds
+                        Dim elapsed As Double = Now.Subtract(usedtime).TotalSeconds
+                        seconds = elapsed
                         '秒速
-                        WItem._sText = "已上传:" & (fStream.Position / fStream.Length * 100).ToString("0.00") & "% 用时:" & seconds & "秒 (" & (fStream.Position / 1024 / seconds).ToString("0.00") & " KB/秒)"
+                        WItem._sText = "已上传:" & (fStream.Position / fStream.Length * 100).ToString("0.00") & "% 用时:" & seconds & "秒 (" & IIf(elapsed > 0, (fStream.Position / 1024 / elapsed).ToString("0.00"), "--") & " KB/秒)"
                         WItem.Owner.SetToolTip(WItem, 2)
                         seconds = Now.Subtract(nowT).TotalSeconds
                         ' A chunk under 2 seconds doubles the size, up to 262144 bytes. Over 4
