@@ -16,9 +16,11 @@ Public Class SetCol
 
     Private Sub OK_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OK_Button.Click
         Try
-            ' Save errors are caught so the dialog still closes with OK.
+            ' Save errors are reported and the dialog stays open.
             Savecol(Me.ComboBox1.SelectedIndex)
         Catch ex As Exception
+            System.Windows.Forms.MessageBox.Show(ex.Message)
+            Exit Sub
         End Try
         Me.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.Close()
@@ -43,11 +45,11 @@ Public Class SetCol
 
     ''' <summary>
     ''' Index 5 writes only TableCon to Catalog_&lt;CatID&gt;.xml. Other indexes replace table i and
-    ''' rewrite the whole set to Catalog_all.xml. An empty TableCon saves nothing.
+    ''' rewrite the whole set to Catalog_all.xml. An empty TableCon, or none before a choice, saves nothing.
     ''' </summary>
     Public Sub Savecol(ByVal i As Int32)
         Dim j As Int32
-        If TableCon.Rows.Count > 0 Then
+        If TableCon IsNot Nothing AndAlso TableCon.Rows.Count > 0 Then
             Select Case i
                 Case 5
                     TableCon.WriteXml(path & "Catalog_" & Me.CatID.ToString() & ".xml")
@@ -209,6 +211,7 @@ Public Class SetCol
         Try
             Savecol(Me.ComboBox1.SelectedIndex)
         Catch ex As Exception
+            System.Windows.Forms.MessageBox.Show(ex.Message)
         End Try
     End Sub
 
