@@ -264,35 +264,35 @@ Public Module UserClass
                     cOpenCa.CID = tCID
                     GetRS = cOpenCa.OpenCategory(m_sSV, m_sDB, Nothing)
                 Case "MAILTO"
-                    If cGetInfo Is Nothing Then cGetInfo = New ClassTo_G.Cls_GetMailto
+                    If Not TypeOf cGetInfo Is ClassTo_G.Cls_GetMailto Then cGetInfo = New ClassTo_G.Cls_GetMailto
                     cGetInfo.CID = tCID
                     GetRS = CType(cGetInfo, ClassTo_G.Cls_GetMailto).GetMailto(m_sSV, m_sDB, Nothing)
                 Case "BORROW"
-                    If cGetInfo Is Nothing Then cGetInfo = New ClassTo_G.Cls_GetBorrow
+                    If Not TypeOf cGetInfo Is ClassTo_G.Cls_GetBorrow Then cGetInfo = New ClassTo_G.Cls_GetBorrow
                     cGetInfo.CID = tCID
                     GetRS = CType(cGetInfo, ClassTo_G.Cls_GetBorrow).GetBorrow(m_sSV, m_sDB, Nothing)
                 Case "PAPERS"
-                    If cGetInfo Is Nothing Then cGetInfo = New ClassTo_G.Cls_GetPapers
+                    If Not TypeOf cGetInfo Is ClassTo_G.Cls_GetPapers Then cGetInfo = New ClassTo_G.Cls_GetPapers
                     cGetInfo.CID = tCID
                     GetRS = CType(cGetInfo, ClassTo_G.Cls_GetPapers).GetPapers(m_sSV, m_sDB, Nothing)
                 Case "HISTORY"
-                    If cGetInfo Is Nothing Then cGetInfo = New ClassTo_G.Cls_GetHistory
+                    If Not TypeOf cGetInfo Is ClassTo_G.Cls_GetHistory Then cGetInfo = New ClassTo_G.Cls_GetHistory
                     cGetInfo.CID = tCID
                     GetRS = CType(cGetInfo, ClassTo_G.Cls_GetHistory).GetHistory(m_sSV, m_sDB, Nothing)
                 Case "DAYBOOK"
-                    If cGetInfo Is Nothing Then cGetInfo = New ClassTo_G.Cls_GetDaybook
+                    If Not TypeOf cGetInfo Is ClassTo_G.Cls_GetDaybook Then cGetInfo = New ClassTo_G.Cls_GetDaybook
                     cGetInfo.CID = tCID
                     GetRS = CType(cGetInfo, ClassTo_G.Cls_GetDaybook).GetDaybook(m_sSV, m_sDB, Nothing)
                 Case "GOODSIN"
-                    If cGetInfo Is Nothing Then cGetInfo = New ClassTo_G.Cls_GetGoodsIn
+                    If Not TypeOf cGetInfo Is ClassTo_G.Cls_GetGoodsIn Then cGetInfo = New ClassTo_G.Cls_GetGoodsIn
                     cGetInfo.CID = tCID
                     GetRS = CType(cGetInfo, ClassTo_G.Cls_GetGoodsIn).GetGoodsIn(m_sSV, m_sDB, Nothing)
                 Case "GOODSOUT"
-                    If cGetInfo Is Nothing Then cGetInfo = New ClassTo_G.Cls_GetGoodsOut
+                    If Not TypeOf cGetInfo Is ClassTo_G.Cls_GetGoodsOut Then cGetInfo = New ClassTo_G.Cls_GetGoodsOut
                     cGetInfo.CID = tCID
                     GetRS = CType(cGetInfo, ClassTo_G.Cls_GetGoodsOut).GetGoodsOut(m_sSV, m_sDB, Nothing)
                 Case "FILES_EXT"
-                    If cGetInfo Is Nothing Then cGetInfo = New ClassTo_G.Cls_GetFileList
+                    If Not TypeOf cGetInfo Is ClassTo_G.Cls_GetFileList Then cGetInfo = New ClassTo_G.Cls_GetFileList
                     cGetInfo.CID = tCID
                     GetRS = CType(cGetInfo, ClassTo_G.Cls_GetFileList).GetFileList(m_sSV, m_sDB, Nothing)
                 Case Else
@@ -342,8 +342,8 @@ Public Module UserClass
                                         If rsSub.Columns.IndexOf(str) > -1 Then
                                             Dim tsub = IIf(rsSub.Rows(kx).Item(str) Is System.DBNull.Value, "", rsSub.Rows(kx).Item(str))
                                             ' Int64 values are narrowed with CInt. A value outside
-                                            ' the Int32 range throws, and the empty Catch below
-                                            ' ends the fill without a message.
+                                            ' the Int32 range throws, and the Catch below
+                                            ' passes the error on to StarRpt.
                                             If tsub.GetType().Name.ToLower() = "int64" Then
                                                 .Cells(i, j).value = CInt(tsub)
                                             Else
@@ -370,7 +370,7 @@ Public Module UserClass
                 ExcelWS.Cells(1, 1).select()
 
             Catch
-
+                Throw
             End Try
         End Sub
 
@@ -846,7 +846,7 @@ Public Module UserClass
                 strRpnTitle = strRptDescription(5).Trim '报表标题
                 TempSpecified = strRptDescription(6).Trim
                 HeadCount = CShort(Val(strRptDescription(7).Trim))
-                sType = strRptDescription(8).Trim
+                If strRptDescription.Length > 8 Then sType = strRptDescription(8).Trim
 
                 '数据集输出类型判定
 
@@ -866,6 +866,7 @@ Public Module UserClass
                         End If
                 End Select
 
+                sDaSet.Tables.Clear()
                 If iIfPrtAll Then
                     sDaSet.Tables.Add(iStarRs)   '用设计打印替换的iStarRs
                 Else
@@ -952,6 +953,10 @@ Public Module UserClass
             Catch
                 MessageBox.Show(Err.Description & Err.Erl)
                 '错误
+                If ExcelA IsNot Nothing AndAlso Not ExcelA.Visible Then
+                    ExcelA.Quit()
+                    Marshal.ReleaseComObject(ExcelA)
+                End If
             End Try
 
         End Sub
@@ -1161,6 +1166,7 @@ Public Module UserClass
                     iTestNo = 14
                     ' Create truncates any previous copy before the stored content is written.
                     Dim fs As IO.FileStream = FileC.Open(IO.FileMode.Create)
+                    Try
                     Dim cGtF As New ClassTo_G.Cls_GetFileContent
                     cGtF.OperationUid = m_iUID
                     cGtF.Password = m_sPSW
@@ -1183,7 +1189,9 @@ Public Module UserClass
 
                     iTestNo = 16
                     fs.Flush()
+                    Finally
                     fs.Close()
+                    End Try
 
                     ExcelA.DisplayAlerts = False
                     iTestNo = 17
