@@ -279,6 +279,8 @@ Public Class WorkerItem : Inherits UserControl
             ' Also reached when Batch is negative, because neither branch assigns the table.
             If iDstRs Is Nothing Then
                 MessageBox.Show(iSubject & " 的正文丢失或你没有阅读权限，请检查数据库！" & "文件CID号为:" & iCID, "打开文件", MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1, MessageBoxOptions.DefaultDesktopOnly)
+                iDownStream.Close()
+                iDownStream = Nothing
                 iFinfo.Delete()
                 Return False
             End If
@@ -444,7 +446,7 @@ Public Class WorkerItem : Inherits UserControl
                         ElseIf sExtLower = ".xls" Then
                             iaProc = Process.GetProcessesByName("Excel")
                         Else
-                            iaProc = Process.GetProcessesByName(iFinfo.Extension)
+                            iaProc = Process.GetProcessesByName(iFinfo.Extension.TrimStart("."c))
                         End If
 
                         If iaProc.Length() <= 0 Then
@@ -464,7 +466,7 @@ Public Class WorkerItem : Inherits UserControl
 
                     Dim wText As [String] = Nothing
                     ' Matches the extension inside the dot-separated list, so ".gif" is found.
-                    If ".jpg.jpeg.bmp.tif.tiff.gif.".IndexOf(iFinfo.Extension.ToLower()) > -1 Then
+                    If iFinfo.Extension <> "" AndAlso ".jpg.jpeg.bmp.tif.tiff.gif.".IndexOf(iFinfo.Extension.ToLower() & ".") > -1 Then
                         _sText = "你正在修改图型文件,这类文件在3hmisweb系统中同一时间只能修改一个," & vbCrLf & "请不要在同一时间修改多个图形文件!"
                         If Not Owner Is Nothing Then
                             Owner.ErrShow(Me, 1)
@@ -503,7 +505,12 @@ Public Class WorkerItem : Inherits UserControl
                     forUpData()
 
                 Case workDo.Down
-                    forDown()
+                    If Not forDown() Then
+                        _sText = "'" & iSubject & "'的文件下载出错,请检查原因并重新下载。"
+                        If Not Owner Is Nothing Then
+                            Owner.ErrShow(Me, 1)
+                        End If
+                    End If
                     If Not Owner Is Nothing Then
                         Owner.DoingShow(Me, 0)
                     Else
@@ -518,8 +525,8 @@ Public Class WorkerItem : Inherits UserControl
                         _sText = "打印错误!请检查是否已关闭上次打印的Excel表；" & vbCrLf & vbCrLf & "或者可能是" & iSubject & "'的模板不存在或损坏，请重新选择一个打印模板!"
                         If Not Owner Is Nothing Then
                             Owner.ErrShow(Me, iViewErr)
-                            GoTo 1
                         End If
+                        GoTo 1
                     End If
 
                     LabItem.ImageList = ImgL16
