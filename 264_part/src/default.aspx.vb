@@ -266,13 +266,13 @@ Partial Public Class Text_Default
         Dim scan0 As System.IntPtr = bmpData.Scan0
 
         'Declerate image pointer
-        Dim imgptr As Integer
+        Dim imgptr As IntPtr
 
         ' Use negative stride if needed
         If bmpData.Stride > 0 Then
-            imgptr = scan0.ToInt32()
+            imgptr = scan0
         Else
-            imgptr = scan0.ToInt32() + bmpData.Stride * (desiredHeight - 1)
+            imgptr = New IntPtr(scan0.ToInt64() + bmpData.Stride * (desiredHeight - 1))
         End If
 
         Dim nFilb As Integer = System.Math.Abs(bmpData.Stride)
@@ -306,7 +306,7 @@ Partial Public Class Text_Default
         Next y
 
         'Copy the array p inside the locked image
-        win32api.CopyArrayTo(imgptr, p, desiredHeight * nFilb)
+        System.Runtime.InteropServices.Marshal.Copy(p, 0, imgptr, desiredHeight * nFilb)
         newimage.UnlockBits(bmpData)
         bmp32bitOrg.Dispose()
 
@@ -358,13 +358,13 @@ Partial Public Class Text_Default
         Dim pRow0 As IntPtr = bmpData.Scan0
 
         ' Get image pointer for lock.
-        Dim scan0 As Integer
+        Dim scan0 As IntPtr
 
         ' Use negative stride if needed.
         If bmpData.Stride > 0 Then
-            scan0 = pRow0.ToInt32()
+            scan0 = pRow0
         Else
-            scan0 = pRow0.ToInt32() + bmpData.Stride * (desiredHeight - 1)
+            scan0 = New IntPtr(pRow0.ToInt64() + bmpData.Stride * (desiredHeight - 1))
         End If
 
         ' X Screen Pixels = n
@@ -412,7 +412,7 @@ Partial Public Class Text_Default
         Next y
 
         ' Copy the array to the image.
-        win32api.CopyArrayTo(scan0, aB, desiredHeight * nFillPixels)
+        System.Runtime.InteropServices.Marshal.Copy(aB, 0, scan0, desiredHeight * nFillPixels)
 
         ' Unlock the bitmap.
         newimage.UnlockBits(bmpData)
