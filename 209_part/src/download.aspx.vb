@@ -40,8 +40,12 @@ Partial Public Class File_Download
         Gdll.CID = CID
         Gdll.OperationUid = TmpUserConn.UserUID
         Gdll.Password = TmpUserConn.UserPsw
-        Dim FileListTb As DataTable = Gdll.GetFileList(cn)
-        cn.Close()
+        Dim FileListTb As DataTable
+        Try
+            FileListTb = Gdll.GetFileList(cn)
+        Finally
+            cn.Close()
+        End Try
 
         ' If no row has this Sequence, DRs(0) throws.
         Dim DRs() As DataRow = FileListTb.Select("Sequence=" & ID.ToString) '获取要下载的文件的详细信息
@@ -49,6 +53,7 @@ Partial Public Class File_Download
         Dim _FileLength As Long = DRs(0)("size") '获取下载文件的总大小
         Dim _filename As String = DRs(0)("Subject") & DRs(0)("Suffix")
         Dim _startPos As Long = 0
+        Dim _endPos As Long = _FileLength - 1
         Dim fileBuffer As Integer = 1024 * 10  '//一次向客户端发送10K
         Dim blockSize As Integer
 
@@ -62,16 +67,23 @@ Partial Public Class File_Download
         If _Request.Headers("Range") IsNot Nothing Then
             _Response.StatusCode = 206
             ' A header such as "bytes=500-" splits into "bytes", "500" and "", so range(1) is the
-            ' start offset and any end offset is not used.
-            Dim range As String() = _Request.Headers("Range").Split(New Char() {"="c, "-"c})
-            _startPos = Convert.ToInt64(range(1))
+            ' start offset and range(2) the end offset; "bytes=-500" asks for the last 500 bytes.
+            Dim range As String() = _Request.Headers("Range").Split(","c)(0).Split(New Char() {"="c, "-"c})
+            If range(1).Trim() = "" Then
+                _startPos = Math.Max(0, _FileLength - Convert.ToInt64(range(2)))
+            Else
+                _startPos = Convert.ToInt64(range(1))
+                If range.Length > 2 AndAlso range(2).Trim() <> "" Then
+                    _endPos = Math.Min(Convert.ToInt64(range(2)), _FileLength - 1)
+                End If
+            End If
         End If
 
         '添加头信息，为"断点续传"添加
-        _Response.AddHeader("Content-Length", (_FileLength - _startPos).ToString())
-        If _startPos <> 0 Then
+        _Response.AddHeader("Content-Length", (_endPos + 1 - _startPos).ToString())
+        If _Request.Headers("Range") IsNot Nothing Then
             ' With a start of 500 and a 25,000-byte file this reads " bytes 500-24999/25000".
-            _Response.AddHeader("Content-Range", String.Format(" bytes {0}-{1}/{2}", _startPos, _FileLength - 1, _FileLength))
+            _Response.AddHeader("Content-Range", String.Format(" bytes {0}-{1}/{2}", _startPos, _endPos, _FileLength))
         End If
 
         _Response.AddHeader("Connection", "Keep-Alive")
@@ -80,14 +92,14 @@ Partial Public Class File_Download
 
         ' Rounds down and adds one block for the tail, e.g. 25,000 bytes gives Floor(25000 /
         ' 10240) + 1 = 3 blocks.
-        blockSize = CInt(Math.Floor((_FileLength - _startPos) / fileBuffer)) + 1
+        blockSize = CInt(Math.Floor((_endPos + 1 - _startPos) / fileBuffer)) + 1
         For i As Integer = 0 To blockSize - 1   '按照BLOCK分段给它输出
             If _Response.IsClientConnected Then
                 Dim Len As Integer = fileBuffer
                 If i = blockSize - 1 Then
                     ' The last block carries the rest of the range, e.g. (25000 - 500) Mod 10240 =
                     ' 4020, so the blocks are 10240 + 10240 + 4020 bytes.
-                    Len = (_FileLength - _startPos) Mod fileBuffer
+                    Len = (_endPos + 1 - _startPos) Mod fileBuffer
                 End If
                 _Response.BinaryWrite(GetCont(CID, ID, _startPos + fileBuffer * i, Len))
                 Thread.Sleep(sleep)
@@ -116,9 +128,12 @@ Partial Public Class File_Download
         readFilecontent.Password = TmpUserConn.UserPsw
         readFilecontent.StartOK = CShort(IIf(offset = 0, 9, 0))
         readFilecontent.TableName = IIf(Id = 0, "Files", "Files_Ext")
-        FileRows = readFilecontent.ReadFileContent(cn)
-        FileContent = CType(FileRows.Rows(0)(0), Byte())
-        cn.Close()
+        Try
+            FileRows = readFilecontent.ReadFileContent(cn)
+            FileContent = CType(FileRows.Rows(0)(0), Byte())
+        Finally
+            cn.Close()
+        End Try
         Return FileContent
     End Function
 
