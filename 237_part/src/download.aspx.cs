@@ -89,8 +89,15 @@ public class Web_Download : System.Web.UI.Page, System.Web.SessionState.IRequire
         getfile1.CID = cid;
         getfile1.OperationUid = ASClass.DbConn.UserID;
         getfile1.Password = ASClass.DbConn.UserPsw;
-        System.Data.DataTable getfiletb1 = getfile1.GetFileList(ref conn);
-        conn.Close();
+        System.Data.DataTable getfiletb1;
+        try
+        {
+            getfiletb1 = getfile1.GetFileList(ref conn);
+        }
+        finally
+        {
+            conn.Close();
+        }
 
 		DataRow[] aaa = getfiletb1.Select("Sequence=" +  sequc.ToString());
 
@@ -103,6 +110,7 @@ public class Web_Download : System.Web.UI.Page, System.Web.SessionState.IRequire
 
 
 		long startPosition = 0;			//断点续传点
+		long endPosition = fileSize - 1;
 		int speed = 10240;				//每次读取10K字节
 		//----------------------
 		// 从请求头中获得断点续传点
@@ -113,14 +121,21 @@ public class Web_Download : System.Web.UI.Page, System.Web.SessionState.IRequire
 		if (_Request.Headers["Range"] != null)
 		{	//如果有断点续传点则继续断点续传
 			_Response.StatusCode = 206;
-			string[] range = _Request.Headers["Range"].Split(new char[]{'=', '-'});
-			startPosition = Convert.ToInt64(range[1]);
+			string[] range = _Request.Headers["Range"].Split(',')[0].Split(new char[]{'=', '-'});
+			if (range[1].Trim() == "")
+				startPosition = Math.Max(0, fileSize - Convert.ToInt64(range[2]));
+			else
+			{
+				startPosition = Convert.ToInt64(range[1]);
+				if (range.Length > 2 && range[2].Trim() != "")
+					endPosition = Math.Min(Convert.ToInt64(range[2]), fileSize - 1);
+			}
 		}
 	
-		_Response.AddHeader("Content-Length", ( fileSize - startPosition ).ToString());
-		if (startPosition != 0)
+		_Response.AddHeader("Content-Length", ( endPosition + 1 - startPosition ).ToString());
+		if (_Request.Headers["Range"] != null)
 		{
-			_Response.AddHeader("Content-Range", string.Format(" bytes {0}-{1}/{2}", startPosition, fileSize - 1, fileSize));
+			_Response.AddHeader("Content-Range", string.Format(" bytes {0}-{1}/{2}", startPosition, endPosition, fileSize));
 		}
 		_Response.AddHeader("Connection", "Keep-Alive");
 	
@@ -129,7 +144,7 @@ public class Web_Download : System.Web.UI.Page, System.Web.SessionState.IRequire
 		//----------------------
 		// 检查最后的数据段尺寸。如果尺寸足够第N个数据段，则读取N个数据段。
 		//----------------------
-		int totalSendNum =  (int)Math.Round( Math.Floor( (double)(fileSize - startPosition) /(double)speed  ) ) + 1; 
+		int totalSendNum =  (int)Math.Round( Math.Floor( (double)(endPosition + 1 - startPosition) /(double)speed  ) ) + 1; 
 
 		//----------------------
 		// 每次读取speed个字节，直到读完最后一个数据段。
@@ -143,7 +158,7 @@ public class Web_Download : System.Web.UI.Page, System.Web.SessionState.IRequire
 			int sendNumber = speed; 
 			if (j == totalSendNum - 1) 
 			{ 
-				sendNumber = (int)((fileSize - startPosition) % speed); 
+				sendNumber = (int)((endPosition + 1 - startPosition) % speed); 
 			} 
 			_Response.BinaryWrite(GetCont(cid,sequc,(int)startPosition + speed*j,sendNumber));
 			System.Threading.Thread.Sleep(0); 
@@ -164,10 +179,16 @@ public class Web_Download : System.Web.UI.Page, System.Web.SessionState.IRequire
         subRead.Password = ASClass.DbConn.UserPsw;
         subRead.StartOK = Convert.ToInt16(Interaction.IIf(offset == 0, 9, 0));
         subRead.TableName = (string)Interaction.IIf(Id == 0, "Files", "Files_Ext");
-        System.Data.DataTable ddb = subRead.ReadFileContent(ref conn);
-        conn.Close();
-        byte[] setresult = (byte[])ddb.Rows[0][0];
-		return setresult;
+        try
+        {
+            System.Data.DataTable ddb = subRead.ReadFileContent(ref conn);
+            byte[] setresult = (byte[])ddb.Rows[0][0];
+            return setresult;
+        }
+        finally
+        {
+            conn.Close();
+        }
         
 	}
 	#endregion
