@@ -79,14 +79,22 @@ public class Web_Download : System.Web.UI.Page, System.Web.SessionState.IRequire
         oGFileList.CID = Cid;
         oGFileList.OperationUid = ASClass.DbConn.UserID;
         oGFileList.Password = ASClass.DbConn.UserPsw;
-        System.Data.DataTable dt = oGFileList.GetFileList(ref cn);
-        cn.Close();
+        System.Data.DataTable dt;
+        try
+        {
+            dt = oGFileList.GetFileList(ref cn);
+        }
+        finally
+        {
+            cn.Close();
+        }
 
         System.Data.DataRow[] dr = dt.Select("Sequence=" + intID.ToString());
         long Size = Microsoft.VisualBasic.CompilerServices.Conversions.ToLong(dr[0]["size"]);
         string FileName = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.CompilerServices.Operators.ConcatenateObject(dr[0]["Subject"], dr[0]["Suffix"]));
 
         long dataToRead = 0;
+        long endPos = checked(Size - 1);
         int buffersize = 10240;
         int speed = 0;
         _Response.AddHeader("Accept-Ranges", "bytes");
@@ -94,13 +102,24 @@ public class Web_Download : System.Web.UI.Page, System.Web.SessionState.IRequire
         if (_Request.Headers["Range"] != null)
         {
             _Response.StatusCode = 206;
-            string[] range = _Request.Headers["Range"].Split(new char[] { '=', '-' });
-            dataToRead = System.Convert.ToInt64(range[1]);
+            string[] range = _Request.Headers["Range"].Split(',')[0].Split(new char[] { '=', '-' });
+            if (range[1].Trim() == "")
+            {
+                dataToRead = System.Math.Max(0, checked(Size - System.Convert.ToInt64(range[2])));
+            }
+            else
+            {
+                dataToRead = System.Convert.ToInt64(range[1]);
+                if (range.Length > 2 && range[2].Trim() != "")
+                {
+                    endPos = System.Math.Min(System.Convert.ToInt64(range[2]), checked(Size - 1));
+                }
+            }
         }
-        _Response.AddHeader("Content-Length", checked(Size - dataToRead).ToString());
-        if (dataToRead != 0)
+        _Response.AddHeader("Content-Length", checked(endPos + 1 - dataToRead).ToString());
+        if (_Request.Headers["Range"] != null)
         {
-            _Response.AddHeader("Content-Range", string.Format(" bytes {0}-{1}/{2}", dataToRead, checked(Size - 1), Size));
+            _Response.AddHeader("Content-Range", string.Format(" bytes {0}-{1}/{2}", dataToRead, endPos, Size));
         }
         _Response.AddHeader("Connection", "Keep-Alive");
         _Response.ContentType = "application/octet-stream";
@@ -108,7 +127,7 @@ public class Web_Download : System.Web.UI.Page, System.Web.SessionState.IRequire
         _Response.AddHeader("Content-Disposition", "attachment;filename=" + System.Web.HttpUtility.UrlEncode(FileName, System.Text.Encoding.UTF8));
 
         //文件块个数
-        int Offsets = checked((int)System.Math.Round(System.Math.Floor((double)(Size - dataToRead) / buffersize)) + 1);
+        int Offsets = checked((int)System.Math.Round(System.Math.Floor((double)(endPos + 1 - dataToRead) / buffersize)) + 1);
         for (int offset = 0; offset <= Offsets - 1; offset++)
         {
             if (_Response.IsClientConnected)
@@ -116,7 +135,7 @@ public class Web_Download : System.Web.UI.Page, System.Web.SessionState.IRequire
                 long len = buffersize;
                 if (offset == Offsets - 1)
                 {
-                    len = checked((int)((Size - dataToRead) % buffersize));
+                    len = checked((int)((endPos + 1 - dataToRead) % buffersize));
                 }
 
                 _Response.BinaryWrite(this.GetCont(Cid, intID, checked((int)dataToRead + buffersize * offset), (int)len)); //每次输出长度
@@ -142,9 +161,15 @@ public class Web_Download : System.Web.UI.Page, System.Web.SessionState.IRequire
         oRFileContent.Password = ASClass.DbConn.UserPsw;
         oRFileContent.StartOK = Microsoft.VisualBasic.CompilerServices.Conversions.ToShort(Microsoft.VisualBasic.Interaction.IIf(offset == 0, 9, 0));
         oRFileContent.TableName = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Interaction.IIf(Id == 0, "Files", "Files_Ext")); //文件转储表名
-        System.Data.DataTable dt = oRFileContent.ReadFileContent(ref cn);
-        byte[] buffer = (byte[])dt.Rows[0][0];
-        cn.Close();
-        return buffer;
+        try
+        {
+            System.Data.DataTable dt = oRFileContent.ReadFileContent(ref cn);
+            byte[] buffer = (byte[])dt.Rows[0][0];
+            return buffer;
+        }
+        finally
+        {
+            cn.Close();
+        }
     }
 }
