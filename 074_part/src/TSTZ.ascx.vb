@@ -72,6 +72,8 @@ Public Class TWInfoManagement_Recount_TSTZ
         Dim Rec As New ZaltaTro.ClTo_D.Cls_DwtzTj_TWtztjb
         Dim user As New GARRAVEX.UserConn.UserConn
         Dim sqlx As System.Data.SqlClient.SqlConnection = user.GetSqlDBconn
+        Dim Dt As DataTable
+        Try
         Rec.NianDu = Me.Year
         Rec.OperationUid = user.UserUID
         Rec.Password = user.UserPsw
@@ -79,8 +81,10 @@ Public Class TWInfoManagement_Recount_TSTZ
         Rec.Desc2 = ""
         Rec.Desc3 = ""
         Rec.CID = GetCID(_Area, _OrgName)
-        Dim Dt As DataTable = Rec.DwtzTj_TWtztjb(sqlx)
-        sqlx.Close()
+        Dt = Rec.DwtzTj_TWtztjb(sqlx)
+        Finally
+            sqlx.Close()
+        End Try
         Dim dView As New DataView(Dt, "", "", DataViewRowState.CurrentRows)
 
         '将视图与DataGrid绑定
