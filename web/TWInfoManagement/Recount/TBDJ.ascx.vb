@@ -9,14 +9,18 @@ Public Class TWInfoManagement_Recount_TBDJ
         Dim Rec As New ZaltaTro.ClTo_T.Cls_TB_djb
         Dim user As New GARRAVEX.UserConn.UserConn
         Dim sqlx As System.Data.SqlClient.SqlConnection = user.GetSqlDBconn
+        Dim Dt As DataTable
+        Try
         Rec.OperationUid = user.UserUID
         Rec.Password = user.UserPsw
         Rec.Desc1 = ""
         Rec.Desc2 = ""
         Rec.Desc3 = ""
         Rec.CID = GetCID(_Area, _OrgName)
-        Dim Dt As DataTable = Rec.TB_djb(sqlx)
-        sqlx.Close()
+        Dt = Rec.TB_djb(sqlx)
+        Finally
+            sqlx.Close()
+        End Try
         Bind(Dt)
     End Sub
 End Class

@@ -9,6 +9,8 @@ Public Class TWInfoManagement_Recount_TZDJ
         Dim Rec As New ZaltaTro.ClTo_T.Cls_TW_Tsajdjb
         Dim user As New GARRAVEX.UserConn.UserConn
         Dim sqlx As System.Data.SqlClient.SqlConnection = user.GetSqlDBconn
+        Dim Dt As DataTable
+        Try
         Rec.OperationUid = user.UserUID
         Rec.Password = user.UserPsw
         Rec.DateFrom = _StTime
@@ -17,8 +19,10 @@ Public Class TWInfoManagement_Recount_TZDJ
         Rec.Desc2 = ""
         Rec.Desc3 = ""
         Rec.CID = GetCID(_Area, _OrgName)
-        Dim Dt As DataTable = Rec.TW_Tsajdjb(sqlx)
-        sqlx.Close()
+        Dt = Rec.TW_Tsajdjb(sqlx)
+        Finally
+            sqlx.Close()
+        End Try
         Bind(Dt)
     End Sub
 End Class

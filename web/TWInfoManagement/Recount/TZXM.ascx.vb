@@ -9,6 +9,8 @@ Public Class TWInfoManagement_Recount_TZXM
         Dim Rec As New ZaltaTro.ClTo_D.Cls_DwtzTj_TWDqy
         Dim user As New GARRAVEX.UserConn.UserConn
         Dim sqlx As System.Data.SqlClient.SqlConnection = user.GetSqlDBconn
+        Dim Dt As DataTable
+        Try
         Rec.OperationUid = user.UserUID
         Rec.Password = user.UserPsw
         Rec.NianDu = CShort(_Year)
@@ -16,8 +18,10 @@ Public Class TWInfoManagement_Recount_TZXM
         Rec.Desc2 = ""
         Rec.Desc3 = ""
         Rec.CID = GetCID(_Area, _OrgName)
-        Dim Dt As DataTable = Rec.DwtzTj_TWDqy(sqlx)
-        sqlx.Close()
+        Dt = Rec.DwtzTj_TWDqy(sqlx)
+        Finally
+            sqlx.Close()
+        End Try
         Bind(Dt)
     End Sub
 End Class

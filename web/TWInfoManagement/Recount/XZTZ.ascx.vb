@@ -9,6 +9,8 @@ Public Class TWInfoManagement_Recount_XZTZ
         Dim Rec As New ZaltaTro.ClTo_D.Cls_DwtzTj_TWXztz
         Dim user As New GARRAVEX.UserConn.UserConn
         Dim sqlx As System.Data.SqlClient.SqlConnection = user.GetSqlDBconn
+        Dim Dt As DataTable
+        Try
         Rec.OperationUid = user.UserUID
         Rec.Password = user.UserPsw
         Rec.NianDu = CShort(_Year)
@@ -16,8 +18,10 @@ Public Class TWInfoManagement_Recount_XZTZ
         Rec.Desc2 = ""
         Rec.Desc3 = ""
         Rec.CID = GetCID(_Area, _OrgName)
-        Dim Dt As DataTable = Rec.DwtzTj_TWXztz(sqlx)
-        sqlx.Close()
+        Dt = Rec.DwtzTj_TWXztz(sqlx)
+        Finally
+            sqlx.Close()
+        End Try
         Bind(Dt)
     End Sub
 End Class
