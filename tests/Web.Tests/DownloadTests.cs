@@ -52,13 +52,14 @@ namespace Web.Tests
             return Download("/File/Download.aspx?CID=" + id + "&Sequence=0", site, from);
         }
 
-        /// <summary>Asks for path in site's session (none when site is null); from given, with the header Range: bytes=from-.</summary>
-        internal static HttpWebResponse Download(string path, Site site, int? from)
+        /// <summary>Asks for path in site's session (none when site is null); from given, with the header Range: bytes=from- (bytes=from-to with to).</summary>
+        internal static HttpWebResponse Download(string path, Site site, int? from, int? to = null)
         {
             var request = (HttpWebRequest)WebRequest.Create(Site.Root + path);
             request.CookieContainer = new CookieContainer();
             if (site != null) request.CookieContainer.Add(new Uri(Site.Root), new Cookie("ASP.NET_SessionId", site.Cookie("ASP.NET_SessionId"), "/"));
-            if (from != null) request.AddRange(from.Value);
+            if (to != null) request.AddRange(from.Value, to.Value);
+            else if (from != null) request.AddRange(from.Value);
             return (HttpWebResponse)request.GetResponse();
         }
 

@@ -35,5 +35,16 @@ namespace Web.Tests
             Assert.AreEqual("bytes 20000-23455/23456", response.Headers["Content-Range"].Trim());
             CollectionAssert.AreEqual(Content.Skip(20000).ToArray(), DownloadTests.Body(response));
         }
+
+        [Test]
+        public void ARangeWithAnEndGivesThoseBytesAlone()
+        {
+            var site = new Site();
+            site.LoginAsAdmin();
+            var response = DownloadTests.Download("/FileBox/Download.aspx?CID=" + DownloadTests.Stored(Content) + "&Sequence=0", site, 100, 199);
+            Assert.AreEqual(206, (int)response.StatusCode);
+            Assert.AreEqual("bytes 100-199/23456", response.Headers["Content-Range"].Trim());
+            CollectionAssert.AreEqual(Content.Skip(100).Take(100).ToArray(), DownloadTests.Body(response));
+        }
     }
 }
