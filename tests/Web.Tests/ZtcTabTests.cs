@@ -40,6 +40,21 @@ namespace Web.Tests
             StringAssert.DoesNotContain(key, page);
         }
 
+        [Test]
+        public void TheNextPageOfASearchStaysInTheSearch()
+        {
+            var site = new Site();
+            site.LoginAsAdmin();
+            string key = Guid.NewGuid().ToString("N").Substring(0, 8);
+            AddZtcTests.Save(site, "/addZTC.aspx", "x" + Guid.NewGuid().ToString("N").Substring(0, 8), "其他");
+            for (int i = 10; i <= 20; i++) AddZtcTests.Save(site, "/addZTC.aspx", key + i, "经济");
+            string page = Find(site, Site.Text(site.Get("/ZTCTab.aspx")), key);
+            page = Site.Text(site.PostBack("/ZTCTab.aspx", page, "__EVENTTARGET", "nextp"));
+            StringAssert.Contains("第<span id=\"nowno\">2</span>页 共<span id=\"count\">2</span>页", page);
+            Assert.AreEqual(1, Regex.Matches(page, "addZTC\\.aspx\\?&ZTCID=").Count);
+            StringAssert.Contains("ZTCID=" + key, page);
+        }
+
         /// <summary>查询 (an input button run at the server) with the text given.</summary>
         static string Find(Site site, string page, string text)
         {
