@@ -21,5 +21,15 @@ namespace Web.Tests
             Assert.AreEqual("WebSaveAsWord", word["WorkMode"]);
             Assert.AreEqual("Word.Document", word["Type"]);
         }
+
+        [Test]
+        public void APresentationOpensInPowerPointMode()
+        {
+            var site = new Site();
+            site.LoginAsAdmin();
+            var show = WordReadOnlyTests.Settings(site, "/soacsharp/ExcelEdit.aspx?ItemID=7&BatchX=1&SequenceX=4&Suffix=ppt&user=admin");
+            Assert.AreEqual("WebSaveAsPPT", show["WorkMode"]);
+            Assert.AreEqual("PowerPoint.Show", show["Type"]);
+        }
     }
 }
