@@ -291,7 +291,7 @@ Public Class ProcessMail_ProcessMail_BdEdit
                                 mfdi.MailID = GetRealMailID(CType(hcontrol, HtmlTextArea).Value.Substring(1), hcontrol.Attributes("PMMID"))
                                 mfdi.MFcID = dt.Rows(0)("MFcID")
                                 mfdi.MailFcDInfo(cnn)
-                            ElseIf mfci.OfType = 20 And mfci.CanWrite.IndexOf("-") > 0 Then
+                            ElseIf mfci.OfType = 20 AndAlso mfci.CanWrite.IndexOf("-") > 0 Then
                                 mfdi.MailID = GetRealMailID(CType(hcontrol, HtmlInputText).Value.Substring(1), mfci.CanWrite.Split("-")(0))
                                 mfdi.MFcID = dt.Rows(0)("MFcID")
                                 mfdi.MailFcDInfo(cnn)
