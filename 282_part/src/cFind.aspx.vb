@@ -30,7 +30,7 @@ Public Class File_Find_cFind
     Protected Sub Button1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button1.Click
         ' An empty end date becomes today, so the CDate call below never gets an empty string.
         If enddate.Value = "" Then enddate.Value = Now.ToShortDateString()
-        If Not IsDate(enddate.Value) Then Exit Sub
+        If Not IsDate(enddate.Value) OrElse Not IsDate(startdate.Value) Then Exit Sub
         Dim file As New GARRAVEX_File
         Dim UserSP As New ProcessStatesValue
 
