@@ -33,6 +33,26 @@ namespace Web.Tests
         }
 
         [Test]
+        public void AFieldTheUserMayOnlyReadKeepsItsValueWhenHeSaves()
+        {
+            var site = new Site();
+            site.LoginAsAdmin();
+            long cid = Entry("合同号", "1", "HT-1", "项目名称", "1", "甲");
+            // 286's 添加 gives the first field's right 0 (只读): the page shows it disabled, so the browser posts it not.
+            var cn = new SqlConnection("Data Source=127.0.0.1,1433;uid=sa;pwd=sa;Initial Catalog=quatatix");
+            cn.Open();
+            new ClTo_Q.Cls_QtRightInfo { OperationUid = Data.Admin, Password = Data.Hash("admin"), Para = "OtAdd", CID = cid, Sequence = 0, UID = Data.Admin, RID = 0 }.QtRightInfo(ref cn);
+            cn.Dispose();
+            string tab = "/Property/Card_OF.aspx?CID=" + cid + "&RIG=True";
+            string page = Site.Text(site.Get(tab));
+            StringAssert.IsMatch("<input(?=[^>]*value=\"HT-1\")[^>]*lang=\"0\"", page);
+            site.PostBack(tab, page, "tType", "Save", new NameValueCollection { { "OFM_1", "乙" } }).Close();
+            page = Site.Text(site.Get(tab));
+            StringAssert.Contains("value=\"HT-1\"", page);
+            StringAssert.Contains("value=\"乙\"", page);
+        }
+
+        [Test]
         public void ATemplatesFieldsAreCopiedIn()
         {
             var site = new Site();
