@@ -24,6 +24,16 @@ namespace Web.Tests
         }
 
         [Test]
+        public void AppendsAFileWhoseNameHasNoExtension()
+        {
+            var site = new Site();
+            site.LoginAsAdmin();
+            long file = Data.AddFile(0, "报告");
+            Assert.AreEqual("<Script>parent.refreshPgee();</Script>", Upload(site, "TypeX=File&ItemID=" + file, "", "C:\\docs\\README", new byte[] { 7, 8 }));
+            CollectionAssert.AreEqual(new byte[] { 7, 8 }, Download(site, file, 1));
+        }
+
+        [Test]
         public void AppendsAnAttachmentToAMailBatch()
         {
             var site = new Site();
