@@ -145,7 +145,7 @@ Public Class SerZaltatro
 
                     tab = GetCatlog(wsCon, ld)
 
-                    If CInt(tab.Rows(0)("Mode")) < 80 Then
+                    If CInt(tab.Rows(0)("Mode")) <= 80 Then
                         RequestCls = GetFileList_Dir(wsCon, ld, SeqOrFileNum).DataSet
                         Exit Function
                     End If
@@ -282,7 +282,7 @@ Public Class SerZaltatro
                     End If
                 End If
                 If dt.Rows.Count > 0 Then
-                    Dim fio As New FileInfo(m_sFileDir & FilesDirInfo.FileDir)
+                    Dim fio As New FileInfo(GetParameters("FileSysDir_" & mySqlConn.DataSource.ToUpper & "_" & mySqlConn.Database.ToUpper) & FilesDirInfo.FileDir)
                     If fio.Directory.Exists = False Then fio.Directory.Create()
                     Dim fios As FileStream
 
@@ -292,9 +292,12 @@ Public Class SerZaltatro
                         fios = fio.Open(System.IO.FileMode.Append, System.IO.FileAccess.Write)
                     End If
 
-                    fios.Write(buf, 0, buf.Length)
-                    fios.Flush()
-                    fios.Close()
+                    Try
+                        fios.Write(buf, 0, buf.Length)
+                        fios.Flush()
+                    Finally
+                        fios.Close()
+                    End Try
                     upDataFile = IIf(ssfi = 32766, 32767, ssfi)
 
 
@@ -456,12 +459,15 @@ Public Class SerZaltatro
             fi = New FileInfo(fullPath)
             If fi.Exists = True Then
                 fs = fi.OpenRead()
-                If fs.Length > 0 Then
-                    ReDim fileByte(fs.Length - 1)
-                    fs.Position = 0
-                    fs.Read(fileByte, 0, fs.Length)
-                End If
-                fs.Close()
+                Try
+                    If fs.Length > 0 Then
+                        ReDim fileByte(fs.Length - 1)
+                        fs.Position = 0
+                        fs.Read(fileByte, 0, fs.Length)
+                    End If
+                Finally
+                    fs.Close()
+                End Try
             End If
 
         Catch
@@ -570,18 +576,21 @@ Public Class SerZaltatro
         Dim GetSysParaInfo As ClassTo_G.Cls_GetSysPara
         Dim getCatalogCom As ClassTo_G.Cls_GetCatalog
         Dim dt As DataTable
-        If m_sFileSysSW = Nothing Then
+        Dim sSysKey As String = "_" & cnn.DataSource.ToUpper & "_" & cnn.Database.ToUpper
+        Dim sFileSysSW As String = GetParameters("FileSysSW" & sSysKey)
+        If sFileSysSW = String.Empty OrElse GetParameters("FileSysDir" & sSysKey) = String.Empty Then
             GetSysParaInfo = New ClassTo_G.Cls_GetSysPara
 
             GetSysParaInfo.OperationUid = Uid
             GetSysParaInfo.Password = Psw
             GetSysParaInfo.sysPara = "FileSysSW"
-            m_sFileSysSW = GetSysParaInfo.GetSysPara(cnn).ToLower
+            sFileSysSW = GetSysParaInfo.GetSysPara(cnn).ToLower
             GetSysParaInfo.sysPara = "FileSysDir"
-            m_sFileDir = GetSysParaInfo.GetSysPara(cnn)
+            System.Web.HttpContext.Current.Application("FileSysDir" & sSysKey) = GetSysParaInfo.GetSysPara(cnn)
+            System.Web.HttpContext.Current.Application("FileSysSW" & sSysKey) = sFileSysSW
         End If
 
-        If m_sFileSysSW = "on" Then
+        If sFileSysSW.ToLower = "on" Then
 
             getCatalogCom = New ClassTo_G.Cls_GetCatalog
             getCatalogCom.OperationUid = Uid
@@ -657,11 +666,14 @@ Public Class SerZaltatro
         Dim fio As New FileInfo(FullName)
         If fio.Directory.Exists = False Then fio.Directory.Create()
         Dim fios As FileStream = fio.Open(System.IO.FileMode.Create, System.IO.FileAccess.ReadWrite)
+        Try
         fios.Position = 0
 
         fios.Write(Buf, 0, Buf.Length)
         fios.Flush()
-        fios.Close()
+        Finally
+            fios.Close()
+        End Try
 
         Return True
     End Function
