@@ -132,7 +132,7 @@ public class File_ReadFile : System.Web.UI.Page, System.Web.SessionState.IRequir
                 GARRAVEX.System.GetQuatatix_Sys GS = new GARRAVEX.System.GetQuatatix_Sys();
                 string szSW = null;
                 szSW = GS.GetSysPara("FileSysSW");
-                if ((szSW.ToLower() == "on") & (Microsoft.VisualBasic.CompilerServices.Conversions.ToInteger(DT.Rows[0]["Mode"]) < 80))
+                if ((szSW.ToLower() == "on") & (Microsoft.VisualBasic.CompilerServices.Conversions.ToInteger(DT.Rows[0]["Mode"]) <= 80))
                 {
                     //用于读取文件系统中的文件内容
                     GARRAVEX.DbFun.DrFile dr = new GARRAVEX.DbFun.DrFile();
