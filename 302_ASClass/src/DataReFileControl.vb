@@ -35,7 +35,7 @@ Public Class DataReFileControl
         _DbName = GetAttributesString("DbName")
         If _SvName Is Nothing OrElse _SvName = String.Empty OrElse _SvName.ToLower = "def" Then _SvName = DbConn.SvName
         If _DbName Is Nothing OrElse _DbName = String.Empty OrElse _DbName.ToLower = "def" Then _DbName = DbConn.DbName
-        CID = GetAttributesString("CID")
+        Long.TryParse(GetAttributesString("CID"), CID)
         _ControlClass = _Html_Control.Attributes("ControlClass")
         _ContentClass = _Html_Control.Attributes("ContentClass")
         _DownloadClass = _Html_Control.Attributes("DownloadClass")
@@ -83,7 +83,7 @@ Public Class DataReFileControl
                     Dim tC As [Byte]() = CType(Dt1.Rows(0)("Content"), [Byte]())
                     Dim enc As Encoding = System.Text.Encoding.GetEncoding("gb2312")
                     Dim s As String = enc.GetString(tC)
-                    If Dt.Rows(0)("suffix").ToString.ToLower = ".txt" Then s = s.Replace(vbNewLine, "<br>")
+                    If Dt.Rows(0)("suffix").ToString.ToLower = ".txt" Then s = System.Web.HttpUtility.HtmlEncode(s).Replace(vbNewLine, "<br>")
                     Div_Con.InnerHtml += ItemTemplateString(Dt.DefaultView(0), _BodyTemplate).Replace("{Content}", s)
                     Div_FileList.InnerHtml += ItemTemplateString(Dt.DefaultView(I), _FileListItemTemplate)
                 End If
@@ -102,7 +102,7 @@ Public Class DataReFileControl
             Dim vl As String = Rv(cName).ToString
             If mColumn.DataType Is System.Type.GetType("System.DateTime") AndAlso Not IsDBNull(Rv(cName)) Then vl = CDate(Rv(cName)).ToString("yyyy-MM-dd")
             If cName = "Size" AndAlso Not IsDBNull(Rv(cName)) Then vl = SizeToString(Rv(cName))
-            ItemTemplate = ItemTemplate.Replace("{" & cName & "}", vl)
+            ItemTemplate = ItemTemplate.Replace("{" & cName & "}", System.Web.HttpUtility.HtmlEncode(vl))
         Next
         Dim GetIco As New GARRAVEX.ICO.GetCreat
         If ItemTemplate.IndexOf("{ImgPath32}") > -1 Then ItemTemplate = ItemTemplate.Replace("{ImgPath32}", GetIco.GetSufImgPath(Rv("Suffix"), 0, 0, 0, "", "32", False))
