@@ -17,7 +17,7 @@ Public Class DataReFileControl
     Public Sub New(ByRef oPage As System.Web.UI.Page, ByVal Html_Control As System.Web.UI.HtmlControls.HtmlControl)
         Me._oPage = oPage
         Me._Html_Control = Html_Control
-        CID = CType(GetAttributesString("CID"), Int64)
+        Long.TryParse(GetAttributesString("CID"), CID)
         Me._ControlClass = Me._Html_Control.Attributes.Item("ControlClass")
         Me._ContentClass = Me._Html_Control.Attributes.Item("ContentClass")
         Me._DownloadClass = Me._Html_Control.Attributes.Item("DownloadClass")
