@@ -74,6 +74,7 @@ Public Module AToMod
         Dim mKey As RegistryKey = Registry.CurrentUser.OpenSubKey("Software\Valmenix\mireMexWeb", False)
         If Not mKey Is Nothing Then
             GetRegVal = CType(mKey.GetValue(Key, 0), Integer)
+            mKey.Close()
         End If
     End Function
 
@@ -85,6 +86,7 @@ Public Module AToMod
         Dim mKey As RegistryKey = Registry.CurrentUser.OpenSubKey("Software\Valmenix\mireMexWeb", False)
         If Not mKey Is Nothing Then
             GetRegStr = CType(mKey.GetValue(Key, ""), String)
+            mKey.Close()
         End If
     End Function
 
@@ -96,6 +98,7 @@ Public Module AToMod
         Dim mKey As RegistryKey = Registry.CurrentUser.OpenSubKey("Software\Valmenix\mireMexWeb", False)
         If Not mKey Is Nothing Then
             GetRegUrl = CType(mKey.GetValue("linkUrl", ""), String)
+            mKey.Close()
         End If
     End Function
 
@@ -108,6 +111,7 @@ Public Module AToMod
         If Not mKey Is Nothing Then
             If Ext.IndexOf("."c) <> 0 Then Ext = "." & Ext
             GetRegExtPath = CType(mKey.GetValue(Ext, ""), String)
+            mKey.Close()
         End If
     End Function
 
@@ -133,6 +137,7 @@ Public Module AToMod
                 Usr = Split(t, "|$")(0)
                 Psw = Split(t, "|$")(1)
             End If
+            mKey.Close()
         End If
     End Sub
 
@@ -477,7 +482,7 @@ cycle:  Fhendle = FindWindowEx(mhwnd, Fx, Nothing, Nothing)
                 Try
                     If m_sErrPath = "" Then m_sErrPath = Application.StartupPath + "\ErrLog"
                     If Not Directory.Exists(m_sErrPath) Then Directory.CreateDirectory(m_sErrPath)
-                    WritePrivateProfileStringw(Now, "连接断开或者存储过程" & ProName & "错误", Err.Description + vbCrLf, m_sErrPath + "\Err_" & Now.ToShortDateString & ".err")
+                    WritePrivateProfileStringw(Now, "连接断开或者存储过程" & ProName & "错误", Err.Description + vbCrLf, m_sErrPath + "\Err_" & Now.ToShortDateString.Replace("/", "-") & ".err")
                 Catch ex1 As Exception
                 End Try
             End Try
@@ -540,7 +545,7 @@ cycle:  Fhendle = FindWindowEx(mhwnd, Fx, Nothing, Nothing)
                 Dim sINIFile As String
                 sINIFile = Application.StartupPath + "\ErrLog"
                 If Not Directory.Exists(sINIFile) Then Directory.CreateDirectory(sINIFile)
-                sINIFile = sINIFile & "\Err_" & Now.ToShortDateString & ".ini"
+                sINIFile = sINIFile & "\Err_" & Now.ToShortDateString.Replace("/", "-") & ".ini"
                 If Not cmmdata.Connection Is Nothing Then
                     WritePrivateProfileStringw(sSection, "服务器", cmmdata.Connection.DataSource, sINIFile)
                     WritePrivateProfileStringw(sSection, "数据库", cmmdata.Connection.Database, sINIFile)
