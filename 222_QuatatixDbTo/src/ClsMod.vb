@@ -387,10 +387,10 @@ Public Module ClsMod
                 '错误处理程序
             Catch
                 conStr = Now()
-                WritePrivateProfileStringw(conStr, "ConnectDb连接错误", Err.Description, System.Windows.Forms.Application.StartupPath & "\ErrLog\Err_" & Now.ToShortDateString & ".err")
+                WritePrivateProfileStringw(conStr, "ConnectDb连接错误", Err.Description, System.Windows.Forms.Application.StartupPath & "\ErrLog\Err_" & Now.ToShortDateString.Replace("/", "-") & ".err")
                 ' Masks the password before logging, so pwd="ab;c" becomes pwd=***.
                 Dim logStr As String = Regex.Replace(tstr, "(pwd|password)\s*=\s*(""[^""]*""|[^;]*)", "$1=***", RegexOptions.IgnoreCase)
-                WritePrivateProfileStringw(conStr, "连接字符串", logStr, System.Windows.Forms.Application.StartupPath & "\ErrLog\Err_" & Now.ToShortDateString & ".err")
+                WritePrivateProfileStringw(conStr, "连接字符串", logStr, System.Windows.Forms.Application.StartupPath & "\ErrLog\Err_" & Now.ToShortDateString.Replace("/", "-") & ".err")
                 ' Callers must check for Nothing; failures are logged, not thrown.
                 Connect = Nothing
             End Try
