@@ -377,7 +377,7 @@ Public Module ClsMod
                 If SystemInformation.ComputerName.ToUpper = m_sServerName.ToUpper Then
                     tstr = "workstation id=" & m_sServerName & ";packet size=4096;integrated security=SSPI;data source=" & m_sServerName & ";persist security info=False;initial catalog=" & m_sDatabaseName
                 ElseIf conStr Is Nothing Then
-                    tstr = "packet size=4096;user id=" & m_sUser_Uid & ";pwd=""" & m_sUser_Pwd & """;data source=" & m_sServerName & ";persist security info=False;initial catalog=" & m_sDatabaseName
+                    tstr = (New SqlConnectionStringBuilder With {.PacketSize = 4096, .UserID = m_sUser_Uid & "", .Password = m_sUser_Pwd & "", .DataSource = m_sServerName, .PersistSecurityInfo = False, .InitialCatalog = m_sDatabaseName & ""}).ConnectionString
                 Else
                     tstr = conStr
                 End If
