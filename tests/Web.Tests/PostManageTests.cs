@@ -44,5 +44,17 @@ namespace Web.Tests
             string page = Add(site, name);
             Assert.AreEqual(1, Regex.Matches(page, "<td>" + name + "</td>").Count);
         }
+
+        [Test]
+        public void ANameGivenByARenameIsNotAddedAgain()
+        {
+            var site = new Site();
+            site.LoginAsAdmin();
+            string name = "岗" + Guid.NewGuid().ToString("N").Substring(0, 6), renamed = name + "改";
+            string page = Add(site, name);
+            site.Ajax("PostManage,Web", "ModPost", "[\"" + renamed + "\",4," + IdOf(page, name) + ",\"新说明\"]");
+            page = Site.Text(site.PostBack("/PostManage.aspx", page, "__EVENTTARGET", "Button1", new NameValueCollection { { "Post_Name", renamed }, { "Post_Desc", "说明" }, { "Post_RID", "12" }, { "Post_ID", "0" } }));
+            Assert.AreEqual(1, Regex.Matches(page, "<td>" + renamed + "</td>").Count);
+        }
     }
 }
