@@ -74,6 +74,19 @@ namespace Web.Tests
             }
         }
 
+        [Test]
+        public void AnEntryOfModeEightyIsReadThere()
+        {
+            using (Data.SysPara("FileSysSW", "on"))
+            using (Data.SysPara("FileSysDir", Directory.CreateDirectory(Store).FullName + "/"))
+            {
+                var site = Login();
+                long file = UpdatafileTests.Upload(site, FileEditTests.Folder(), "八十.htm", Encoding.UTF8.GetBytes("<p>八十</p>"));
+                Data.SetField(file, "Mode", "80");
+                Assert.AreEqual("<p>八十</p>", Site.Text(site.Get("/File/ReadFile.aspx?CID=" + file)));
+            }
+        }
+
         static Site Login()
         {
             var site = new Site();
