@@ -260,7 +260,7 @@ Public Class UpdateForm
                         If buf.Length > 0 Then
                             ' The id is a 14-digit timestamp followed by Smx padded to six digits,
                             ' so Smx = 42 ends it in "000042".
-                            daRow("file_id") = Now.ToString("yyyyMMddhhmmss") & Smx.ToString("000000")
+                            daRow("file_id") = Now.ToString("yyyyMMddHHmmss") & Smx.ToString("000000")
                             Smx += 1
                             daRow("tble_name") = tablename
                             daRow("field_name") = "recid"
@@ -361,7 +361,7 @@ Public Class UpdateForm
     ''' </summary>
     Private Function Update_folder_description_ws(ByRef MsRow As DataRow) As Boolean
         Try
-            daRow("recid") = "recid" & Now.ToString("yyyyMMddhhmmss") & Smx.ToString("000000")
+            daRow("recid") = "recid" & Now.ToString("yyyyMMddHHmmss") & Smx.ToString("000000")
             daRow("folder_no") = IIf(IsDBNull(MsRow("ArchiveNo")), "", MsRow("ArchiveNo"))
             daRow("maintitle") = IIf(IsDBNull(MsRow("subject")), daRow("folder_no"), MsRow("subject"))
             daRow("object_quantity") = IIf(IsDBNull(MsRow("quantity")), 1, MsRow("quantity"))
