@@ -193,6 +193,9 @@ Public Class Property_Card_Pa_Borrow
                         If cekBO2.Checked Then
                             clsPrompt.Promint2 = 1
                             clsPrompt.PromCHR2 = IIf(IsDBNull(usr.Item("YDDH")) = True, "", usr.Item("YDDH"))
+                        Else
+                            clsPrompt.Promint2 = 0
+                            clsPrompt.PromCHR2 = Nothing
                         End If
 
                         clsPrompt.PromptInfo(cnn)
