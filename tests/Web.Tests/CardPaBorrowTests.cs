@@ -1,3 +1,4 @@
+using System;
 using System.Collections.Specialized;
 using System.Data.SqlClient;
 using System.Text.RegularExpressions;
@@ -39,6 +40,27 @@ namespace Web.Tests
             page = Site.Text(site.PostBack(path, Site.Text(site.Get(path)), "butSubmit", "确定", new NameValueCollection { { "Input_BorrowId", "2" } }));
             StringAssert.Contains("顺序:2(已经借出)", page);
             cn.Dispose();
+        }
+
+        [Test]
+        public void TheBorrowersReminderWithoutSmsSendsNone()
+        {
+            var site = new Site();
+            site.LoginAsAdmin();
+            long file = Data.AddFile(0, "档案");
+            string list = "/Property/Card_OT.aspx?CID=" + file + "&Card=fsqd&RIG=True";
+            site.PostBack(list, Site.Text(site.Get(list)), "ImageButton1.x", "1", new NameValueCollection { { "PSeq", "Add&1" }, { "ImageButton1.y", "1" } }).Close();
+            string path = "/Property/Card_Pa_Borrow.aspx?CID=" + file + "&BorrowID=1";
+            string page = Site.Text(site.PostBack(path, Site.Text(site.Get(path)), "butSubmit", "确定", new NameValueCollection { { "Input_BorrowId", "1" } }));
+            // The clerk's reminder by SMS, the borrower's (admin himself) without.
+            var fields = new NameValueCollection { { "Borrower", "admin" }, { "CheckBoxList1$0", "1" }, { "cekJB1", "on" }, { "cekJB2", "on" }, { "cekBO1", "on" } };
+            StringAssert.Contains("parent.returnValue=" + file, Site.Text(site.PostBack(path, page, "butSubmit", "确定", fields)));
+            var cn = new SqlConnection("Data Source=127.0.0.1,1433;uid=sa;pwd=sa;Initial Catalog=quatatix");
+            cn.Open();
+            var reminders = new ZaltaTro.ClTo_P.Cls_PromptInfo { OperationUid = Data.Admin, Password = Data.Hash("admin"), Action = "GET", CID = file, StartTime = DateTime.Now, EndTime = DateTime.Now }.PromptInfo(ref cn);
+            cn.Dispose();
+            Assert.AreEqual(2, reminders.Rows.Count);
+            Assert.AreEqual(1, reminders.Select("Promint2 = 1").Length);
         }
     }
 }
