@@ -310,6 +310,7 @@ Public Module ClToMod
                 iFile.Close()
             Catch
                 MsgBox(Err.Description)
+                Return 0
             End Try
             iReturnValue = rstemp.Item("Batch")
             Return (iReturnValue)
@@ -353,6 +354,7 @@ Public Module ClToMod
                 iFile.Close()
             Catch
                 MsgBox(Err.Description)
+                Return 0
             End Try
             iReturnValue = Batch
             Return (iReturnValue)
