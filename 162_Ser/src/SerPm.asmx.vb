@@ -515,10 +515,13 @@ Public Class SerPm
         Dim fi As New IO.FileInfo(FullName)
         If Not fi.Directory.Exists Then fi.Directory.Create()
         Dim fs As System.IO.FileStream = fi.Open(IO.FileMode.Create, IO.FileAccess.ReadWrite)
-        fs.Position = 0
-        fs.Write(Buf, 0, Buf.Length)
-        fs.Flush()
-        fs.Close()
+        Try
+            fs.Position = 0
+            fs.Write(Buf, 0, Buf.Length)
+            fs.Flush()
+        Finally
+            fs.Close()
+        End Try
         writeFileSer = True
     End Function
 
