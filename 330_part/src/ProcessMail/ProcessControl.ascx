@@ -5,7 +5,7 @@
         SetValue: function (name, des) {
             var h = document.getElementById("<%= Input_hidden.ClientID %>");
             h.value = name; h.title = des;
-            document.getElementById("<%= Input_Text.ClientID %>").innerHTML = name;
+            document.getElementById("<%= Input_Text.ClientID %>").textContent = name;
             document.getElementById("<%= Input_Box.ClientID %>").style.display = "none";
         },
         fDisplayMenus: function () {
