@@ -449,7 +449,7 @@ using static ZaltaTro.ClTo_P;
                 short ProcessState = Convert.ToInt16(dt.Rows[i]["ProcessState"]);
                 if (ProcessState == (short)MailState.ms_processing || ProcessState == (short)MailState.ms_already_process)
                 {
-                    mb.UpdateProcessState(CID, BatchID, (short)(i + 1), (short)MailState.ms_processed);
+                    mb.UpdateProcessState(CID, BatchID, Convert.ToInt16(dt.Rows[i]["Sequence"]), (short)MailState.ms_processed);
                 }
             }
 
