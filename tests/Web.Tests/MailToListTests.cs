@@ -22,5 +22,20 @@ namespace Web.Tests
             StringAssert.Contains("【审批】", list);
             StringAssert.Contains("【尚未添加批注】", list);
         }
+
+        [Test]
+        public void StoppingTheProcessStopsTheStepAfterAStepOfTwoReceivers()
+        {
+            var site = new Site();
+            site.LoginAsAdmin();
+            long mail = Data.AddFile(0, "终止流程");
+            long mailId = Convert.ToInt64(Data.AddMailTo(mail, Data.Admin, "提交").Rows[0]["MailID"]);
+            Data.SetProcessState(mail, mailId, 2);
+            Data.SetProcessState(mail, Convert.ToInt64(Data.AddMailTo(mail, Data.Admin, "审批").Rows[0]["MailID"]), 2);
+            Data.AddMailTo(mail, Data.Admin, "阅办", 2);
+            string path = "/ProcessMail/MailToList.aspx?CID=" + mail + "&BatChID=1&Sequence=1&MailId=" + mailId;
+            StringAssert.Contains("alert('流程成功终止!')", Site.Text(site.PostBack(path, Site.Text(site.Get(path)), "__EVENTTARGET", "StopProcess")));
+            Assert.AreEqual(4, Convert.ToInt32(Data.Steps(mail, 1).Select("Sequence=2")[0]["ProcessState"]));
+        }
     }
 }

@@ -156,10 +156,10 @@ namespace Web.Tests
             return Convert.ToInt64(With(cn => add.AddFile(ref cn)).Rows[0]["ID"]);
         }
 
-        /// <summary>Sends step 1 of batch 1 of process mail <paramref name="mail"/> to user <paramref name="uid"/>, from the administrator.</summary>
-        public static DataTable AddMailTo(long mail, int uid, string process)
+        /// <summary>Sends step <paramref name="sequence"/> (1 unless given) of batch 1 of process mail <paramref name="mail"/> to user <paramref name="uid"/>, from the administrator.</summary>
+        public static DataTable AddMailTo(long mail, int uid, string process, short sequence = 1)
         {
-            var add = new Cls_AddMailTo { OperationUid = Admin, Password = Hash("admin"), CID = mail, Batch = 1, Sequence = 1, UID = uid, Process = process, Receiver = "收件人", MailToTime = DateTime.Now };
+            var add = new Cls_AddMailTo { OperationUid = Admin, Password = Hash("admin"), CID = mail, Batch = 1, Sequence = sequence, UID = uid, Process = process, Receiver = "收件人", MailToTime = DateTime.Now };
             return With(cn => add.AddMailTo(ref cn));
         }
 
