@@ -39,6 +39,20 @@ namespace Web.Tests
         }
 
         [Test]
+        public void ABodyWithAPictureKeepsItsPlusSigns()
+        {
+            var site = new Site();
+            site.LoginAsAdmin();
+            long cid = Data.AddFile(0, "图文");
+            string path = Site.Follow("/HtmlEdit/UpLoadImg.aspx?Id=EditControl1_content", site.Get("/HtmlEdit/UpLoadImg.aspx?Id=EditControl1_content"));
+            string src = Regex.Match(Upload(site, path, Site.Text(site.Get(path)), "图.png", Png), "format\\(\"InsertImage\", \"(\\.\\./FileTemp/\\d+\\.jpg)\"\\)").Groups[1].Value;
+            HtmlFileTests.Save(site, cid, "<p>1+1=2</p><img src=\"" + src + "\">");
+            string page = Site.Text(site.Get(HtmlFileTests.Path(cid)));
+            StringAssert.Contains("getImgData.aspx", page);
+            StringAssert.Contains("&lt;p&gt;1+1=2&lt;/p&gt;", page);
+        }
+
+        [Test]
         public void WithoutAPictureNothingIsInserted()
         {
             var site = new Site();
