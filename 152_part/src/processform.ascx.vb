@@ -305,13 +305,13 @@ Public Class ProcessMail_ProcessForm
             ReStr = Mc.GetDayBookFileStr(CID, CInt(GetStr(MDr.Item("DayBookID"))))
             If MDr.Item("AUID").ToString <> "" Then
                 Dim Uf As New GARRAVEX.UserConn.UserFunction
-                ReStr = "<font color=""red"" >由 " & Uf.CTo_CName(MDr.Item("AUID")) & " 代理批注：</font><br>" & ReStr
+                ReStr = "<font color=""red"" >由 " & System.Web.HttpUtility.HtmlEncode(Uf.CTo_CName(MDr.Item("AUID"))) & " 代理批注：</font><br>" & ReStr
             End If
             ReStr = "<div style=""position:relative; top:0px; left:0px;"">" & ReStr & "</div>"
         ElseIf _TypeMode = Mode._Edit And NowProcess("MailID") = MailID Then
-            ReStr = "[您的" & MDr.Item("Process") & "意见]"
+            ReStr = "[您的" & System.Web.HttpUtility.HtmlEncode(GetStr(MDr.Item("Process"))) & "意见]"
         ElseIf _TypeMode = Mode._Edit Then
-            ReStr = "[" & MDr.Item("Receiver") & "的" & MDr.Item("Process") & "意见]"
+            ReStr = "[" & System.Web.HttpUtility.HtmlEncode(GetStr(MDr.Item("Receiver"))) & "的" & System.Web.HttpUtility.HtmlEncode(GetStr(MDr.Item("Process"))) & "意见]"
         End If
         Return ReStr
     End Function
