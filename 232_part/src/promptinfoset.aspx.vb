@@ -228,8 +228,11 @@ Partial Class PromptInfo_PromptInfoSet_
 
         '内容添加
         myfile.Decription = Des.Value
-        ' The date and time text are joined with a single space. Nothing is parsed or validated
-        ' here.
+        ' The date and time text are joined with a single space; one that is no date stops the save.
+        If Not IsDate(StDate.Value & " " & StTime.Value) OrElse Not IsDate(Me.EndDate.Value & " " & EndTime.Value) Then
+            Response.Write("<script>alert('日期或时间格式不正确');</script>")
+            Response.End()
+        End If
         myfile.StartTime = StDate.Value & " " & StTime.Value
         myfile.EndTime = Me.EndDate.Value & " " & EndTime.Value
         ' CInt throws if the recurrence select holds a non-numeric value.
