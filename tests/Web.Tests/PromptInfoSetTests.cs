@@ -24,5 +24,17 @@ namespace Web.Tests
             StringAssert.Contains("每天提醒", page);
             Assert.AreEqual(2, System.Text.RegularExpressions.Regex.Matches(page, "\\[修改\\]").Count);
         }
+
+        [Test]
+        public void ADateThatIsNoDateIsAskedAgainAndNoReminderAdded()
+        {
+            var site = new Site();
+            site.LoginAsAdmin();
+            string path = "/PromptInfo/PromptInfoSet.aspx?CID=" + Data.AddFile(0, "提醒文件"), page = Site.Text(site.Get(path));
+            var fields = new NameValueCollection { { "TextArea1", "系统管理员#13900000001#" }, { "TXZQ", "1" }, { "StDate", "2030-1-32" }, { "StTime", "9:00" },
+                                                   { "EndDate", "2030-2-1" }, { "EndTime", "18:00" }, { "Des", "请阅" } };
+            StringAssert.Contains("alert('日期或时间格式不正确')", Site.Text(site.PostBack(path, page, "Button1", "确定", fields)));
+            StringAssert.DoesNotContain("[修改]", Site.Text(site.Get(path)));
+        }
     }
 }
