@@ -190,6 +190,7 @@ Public Class UserManager_MemberManage2
         Else
             AddUser = "对象不能添加,可能没有权限或不允许循环包含!"
         End If
+        cnn.Close()
     End Function
 
     <Ajax.AjaxMethod(Ajax.HttpSessionStateRequirement.ReadWrite)> _
@@ -204,6 +205,7 @@ Public Class UserManager_MemberManage2
         Else
             DelUser = "对象不能删除,可能没有权限!"
         End If
+        cnn.Close()
 
     End Function
 
