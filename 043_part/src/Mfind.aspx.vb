@@ -82,6 +82,7 @@ Partial Public Class Search_Mfind
                 Item.Text = Mb.GetTName(Item.Value, 2)
             End If
         Next
+        DBconn.Close()
     End Sub
 
     <Ajax.AjaxMethod(Ajax.HttpSessionStateRequirement.ReadWrite)> _
