@@ -57,9 +57,9 @@ Partial Class ProcessMail_InterNetMail_MailBox
     End Sub
 
     Private Function GetConnect(ByVal PopSer As String, ByVal UserName As String, ByVal uPsw As String) As POPClient
+        Dim ConnPop As New POPClient
         Try
 
-            Dim ConnPop As New POPClient
             Dim MailCountDs As New DataSet
 
             ConnPop.ReceiveContentSleepInterval = 1
@@ -70,6 +70,10 @@ Partial Class ProcessMail_InterNetMail_MailBox
             ConnPop.Authenticate(UserName, uPsw)
             Return ConnPop
         Catch ex As Exception
+            Try
+                ConnPop.Disconnect()
+            Catch
+            End Try
             Response.Write("<script>alert('" & ex.Message.Replace("\", "\\").Replace("'", "\'").Replace(vbCr, " ").Replace(vbLf, " ").Replace("<", "\x3c") & "');</script>")
             Return Nothing
         End Try
