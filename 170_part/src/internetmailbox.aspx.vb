@@ -203,6 +203,10 @@ Public Class ProcessMail_InterNetMailBox
             MailAddress = dr(0)("Address").ToString.Replace(".", "_")
             Session("MailAddress") = MailAddress
         Catch ex As Exception
+            Try
+                _popClient.Disconnect()
+            Catch
+            End Try
             Response.Redirect("internetmailbox.aspx?Type=Set")
         End Try
     End Sub
