@@ -1675,10 +1675,10 @@ Public Module ClTo_A
                 .Add("@Address", SqlDbType.VarChar).Value = m_sAddress
                 .Add("@Zip", SqlDbType.VarChar).Value = m_sZip
                 .Add("@Tel", SqlDbType.VarChar).Value = m_sTel
-                ' Date.ToString() uses the current culture, so the layout of the text depends on
-                ' the machine's settings. An unset MailToTime sends the text of January 1, year 1,
+                ' The date is sent in the sortable ISO 8601 form, so the text does not vary with
+                ' regional settings. An unset MailToTime sends the text of January 1, year 1,
                 ' not NULL.
-                .Add("@MailToTime", SqlDbType.VarChar).Value = m_dMailToTime.ToString()
+                .Add("@MailToTime", SqlDbType.VarChar).Value = m_dMailToTime.ToString("s", System.Globalization.CultureInfo.InvariantCulture)
                 .Add("@Description", SqlDbType.VarChar).Value = m_sDescription
                 .Add("@UID", SqlDbType.Int).Value = m_iUID
                 .Add("@SMS", SqlDbType.SmallInt).Value = m_iSMS
@@ -1757,9 +1757,9 @@ Public Module ClTo_A
                 .Add("@Batch", SqlDbType.SmallInt).Value = m_iBatch
                 .Add("@Subject", SqlDbType.VarChar).Value = m_sSubject
                 .Add("@Suffix", SqlDbType.VarChar).Value = m_sSuffix
-                ' FileDate is sent as culture-formatted text with the same layout rule as
-                ' MailToTime. An unset value sends year 1 as text.
-                .Add("@FileDate", SqlDbType.VarChar).Value = m_dFileDate.ToString()
+                ' FileDate is sent in the sortable ISO 8601 form, as MailToTime, so the text does
+                ' not vary with regional settings. An unset value sends year 1 as text.
+                .Add("@FileDate", SqlDbType.VarChar).Value = m_dFileDate.ToString("s", System.Globalization.CultureInfo.InvariantCulture)
                 .Add("@Size", SqlDbType.Int).Value = m_iSize
             End With
             cmmEnd(AddMail_Attach, 1, 0, 999)
