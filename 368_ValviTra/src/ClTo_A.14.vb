@@ -184,10 +184,9 @@ Partial Public Module ClTo_A
                 .Add("@Address", SqlDbType.VarChar).Value = m_sAddress
                 .Add("@Zip", SqlDbType.VarChar).Value = m_sZip
                 .Add("@Tel", SqlDbType.VarChar).Value = m_sTel
-                ' Date.ToString follows the current culture, so the text the procedure receives
-                ' changes with the machine's regional settings. An unset MailToTime sends the text
-                ' of 1 January of year 1.
-                .Add("@MailToTime", SqlDbType.VarChar).Value = m_dMailToTime.ToString
+                ' The date is sent in the sortable ISO 8601 form, so the text does not vary with
+                ' regional settings. An unset MailToTime sends the text of 1 January of year 1.
+                .Add("@MailToTime", SqlDbType.VarChar).Value = m_dMailToTime.ToString("s", System.Globalization.CultureInfo.InvariantCulture)
                 .Add("@Description", SqlDbType.VarChar).Value = m_sDescription
                 ' A UID of 0 is sent as 0; there is no NULL mapping here.
                 .Add("@UID", SqlDbType.Int).Value = m_iUID
