@@ -722,7 +722,7 @@ Public Module ClTo_A
         Private m_sDescription As String
 
         Private m_iTier As Short
-        Private m_iTier_Sequence As Short
+        Private m_iTier_Sequence As Integer
         Private m_iBGQX As Short
         Private m_iKind As Short
         Private m_sRela As String
@@ -945,8 +945,6 @@ Public Module ClTo_A
                 Tier_Sequence = m_iTier_Sequence
             End Get
             Set(ByVal Value As Integer)
-                ' The field is a Short behind an Integer property, so values outside -32768 to
-                ' 32767 overflow here. This happens even though @Tier_Sequence is declared Int.
                 m_iTier_Sequence = Value
             End Set
         End Property
@@ -978,8 +976,6 @@ Public Module ClTo_A
                 .Add("@Quantity", SqlDbType.SmallInt).Value = m_iQuantity
                 .Add("@Mode", SqlDbType.SmallInt).Value = m_iMode
                 .Add("@Tier", SqlDbType.SmallInt).Value = m_iTier
-                ' The value sent is the Short field widened to Int, so it always lies within Short
-                ' range.
                 .Add("@Tier_Sequence", SqlDbType.Int).Value = m_iTier_Sequence
                 .Add("@BGQX", SqlDbType.SmallInt).Value = m_iBGQX
                 .Add("@Kind", SqlDbType.SmallInt).Value = m_iKind
