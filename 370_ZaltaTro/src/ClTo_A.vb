@@ -1959,8 +1959,8 @@ Public Module ClTo_A
         '增加办理轨迹
         Public Function AddProcessTrace(ByRef cnndata As SqlConnection) As DataTable
 
-            ' Sends 16 trace fields, none of them mapped to NULL. Numeric fields left unset go as
-            ' 0, and the three dates must be set.
+            ' Sends 16 trace fields. Numeric fields left unset go as 0, PSDate must be set, and
+            ' PSDate1 and PSDate2 left unset go as NULL.
             cmmStar(cnndata, "AddProcessTrace")
 
             With cmmdata.Parameters
@@ -1968,8 +1968,7 @@ Public Module ClTo_A
                 .Add("@Batch", SqlDbType.Int).Value = m_iBatch
                 .Add("@Sequence", SqlDbType.Int).Value = m_iSequence
                 ' SQL Server's datetime cannot hold dates before 1753. A Date never assigned is
-                ' January 1 of year 1, so PSDate, PSDate1 and PSDate2 must all be set, or the
-                ' command fails when it runs.
+                ' January 1 of year 1, so PSDate must be set, or the command fails when it runs.
                 .Add("@PSDate", SqlDbType.DateTime).Value = m_dPSDate
                 ' Mode is a Short but goes as TinyInt. Values outside 0 to 255 fail at execution.
                 .Add("@Mode", SqlDbType.TinyInt).Value = m_iMode
@@ -1984,10 +1983,10 @@ Public Module ClTo_A
                 .Add("@PSint2", SqlDbType.Int).Value = m_iPSint2
                 .Add("@PSChar1", SqlDbType.VarChar).Value = m_sPSChar1
                 .Add("@PSChar2", SqlDbType.VarChar).Value = m_sPSChar2
-                ' PSDate1 and PSDate2 follow the same range rule as PSDate. Leaving either at its
-                ' default Date stops the whole trace from being written.
-                .Add("@PSDate1", SqlDbType.DateTime).Value = m_dPSDate1
-                .Add("@PSDate2", SqlDbType.DateTime).Value = m_dPSDate2
+                ' PSDate1 and PSDate2 go out as NULL when left unset. A value that is set must be
+                ' a date from 1753 on.
+                .Add("@PSDate1", SqlDbType.DateTime).Value = If(m_dPSDate1 = Date.MinValue, CObj(DBNull.Value), m_dPSDate1)
+                .Add("@PSDate2", SqlDbType.DateTime).Value = If(m_dPSDate2 = Date.MinValue, CObj(DBNull.Value), m_dPSDate2)
 
             End With
             cmmEnd(AddProcessTrace, 1, 0, 999)
