@@ -114,7 +114,7 @@ Public Module ClToMod
         Catch ex As Exception
             WritePrivateProfileStringw(Now.ToString, "函数writeFileSer错误", _
                 Err.Description + Chr(13) + Chr(10) + fullName + Chr(13) + Chr(10), _
-                System.Web.HttpContext.Current.Request.PhysicalApplicationPath + "\ErrLog\Err_" + Now.ToShortDateString + ".err")
+                System.Web.HttpContext.Current.Request.PhysicalApplicationPath + "\ErrLog\Err_" + Now.ToShortDateString.Replace("/", "-") + ".err")
             Return (-1)
         End Try
     End Function
@@ -246,7 +246,7 @@ Public Module ClToMod
                 Catch ex As Exception
                     WritePrivateProfileStringw(Now.ToString, "函数isFsDirOff错误", _
                     Err.Description + Chr(13) + Chr(10), _
-                    System.Web.HttpContext.Current.Request.PhysicalApplicationPath + "\ErrLog\Err_" + Now.ToShortDateString + ".err")
+                    System.Web.HttpContext.Current.Request.PhysicalApplicationPath + "\ErrLog\Err_" + Now.ToShortDateString.Replace("/", "-") + ".err")
                 End Try
                 ' Once the switch is ON, this returns False even when the disk write failed or dt1
                 ' was Nothing. Errors from the inner block are only logged.
@@ -260,7 +260,7 @@ Public Module ClToMod
             If System.Web.HttpContext.Current Is Nothing Then Return (True)
             WritePrivateProfileStringw(Now.ToString, "函数isFsDirOff错误", _
             Err.Description + Chr(13) + Chr(10), _
-            System.Web.HttpContext.Current.Request.PhysicalApplicationPath + "\ErrLog\Err_" + Now.ToShortDateString + ".err")
+            System.Web.HttpContext.Current.Request.PhysicalApplicationPath + "\ErrLog\Err_" + Now.ToShortDateString.Replace("/", "-") + ".err")
         End Try
         Return (True)
     End Function
@@ -640,7 +640,7 @@ Public Module ClToMod
         If Not Directory.Exists(FilePath) Then
             Directory.CreateDirectory(FilePath)
         End If
-        Sys_cON = FilePath & "\ErrDebug_" & Now.ToShortDateString & ".err"
+        Sys_cON = FilePath & "\ErrDebug_" & Now.ToShortDateString.Replace("/", "-") & ".err"
         ' The timestamp text becomes the INI section.
         FilePath = Now
         WritePrivateProfileStringw(FilePath, ErrName, ErrValue, Sys_cON)
@@ -744,7 +744,7 @@ Public Module ClToMod
                     Directory.CreateDirectory(temp2)
                 End If
 
-                temp2 = temp2 & "\Err_" & Now.ToShortDateString & ".err"
+                temp2 = temp2 & "\Err_" & Now.ToShortDateString.Replace("/", "-") & ".err"
                 strSNm = "发生错误的页面"
                 temp1 = System.Web.HttpContext.Current.Request.RawUrl
                 ' Every entry uses the timestamp as its INI section. Two errors with the same key
