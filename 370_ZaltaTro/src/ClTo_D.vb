@@ -72,12 +72,12 @@ Public Class Cls_DB2Disk
             Else
                 ' iCID now holds the document's own ID. The list CID from the base class is needed
                 ' only for the fetch before the loop.
-                iCID = i("ID").Value
+                iCID = i("ID")
                 '20050830 子目录化
                 sPath = sRoot + IIf(i("Path") Is DBNull.Value, "", i("Path"))
                 MyrsCatalog.CID = iCID
                 rsFile = MyrsCatalog.GetCatalog(cnnData)
-                sSubject = i("subject").Value
+                sSubject = i("subject").ToString
                 ' A subject holding any character Windows forbids in file names, or a CR or LF, is
                 ' replaced whole rather than cleaned. For example, ID 1234 gives "HHH_1234", since
                 ' Trim removes the leading space Str adds to positive numbers.
@@ -85,7 +85,7 @@ Public Class Cls_DB2Disk
                 If Trim(sSubject) = "" Then sSubject = "HHH_" & (Trim(Str(iCID)))
                 ' The catalog query must return at least one row, or Rows(0) throws.
                 sSuffix = rsFile.Rows(0)("suffix").ToString
-                iMode = rsFile.Rows(0)("Mode").Value
+                iMode = rsFile.Rows(0)("Mode")
                 MyrsFile.CID = iCID
                 ' rsFile is reused: it now holds the document content rather than the catalog row.
                 rsFile = MyrsFile.GetFile(cnnData)
@@ -125,11 +125,11 @@ Public Class Cls_DB2Disk
                 ' per attachment.
                 MyrsFileExtNo.Sequence = iSeq
                 rsFileNo = MyrsFileExtNo.GetFile_Ext_No(cnnData)
-                sSuffix = rsFileNo.Rows(0)("Suffix").Value
-                sSubject = rsFileNo.Rows(0)("Subject").Value
+                sSuffix = rsFileNo.Rows(0)("Suffix").ToString
+                sSubject = rsFileNo.Rows(0)("Subject").ToString
                 ' From here iCount holds the attachment's stored sequence for the fallback name
                 ' below, no longer the row count.
-                iCount = rsFileNo.Rows(0)("Sequence").Value
+                iCount = rsFileNo.Rows(0)("Sequence")
                 ' Attachment fallbacks append the stored sequence, so ID 1234 with sequence 2
                 ' gives "HHH_1234-2". This keeps the renamed attachments of one document from
                 ' overwriting each other.
