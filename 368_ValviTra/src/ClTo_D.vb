@@ -158,8 +158,8 @@ Public Module ClTo_D
                         sSubject = "HHH_" & RTrim(LTrim(Str(iID))) & "-" & RTrim(LTrim(Str(iCount)))
                     End If
                     If Trim(sSubject) = "" Then
-                        ' A blank attachment name gets "HHH_<ID>" with no sequence part.
-                        sSubject = "HHH_" & RTrim(LTrim(Str(iID)))
+                        ' A blank attachment name gets "HHH_<ID>-<Sequence>" too.
+                        sSubject = "HHH_" & RTrim(LTrim(Str(iID))) & "-" & RTrim(LTrim(Str(iCount)))
                     End If
                     ' Checked against the attachment folder itself, not the export root.
                     If IsUnderBase(sDir, sDir & "\" & sSubject & sSuffix) Then
