@@ -139,7 +139,7 @@ Public Module ClTo_I
         End Property
         ''' <summary>
         ''' Same result rule as IsArc. Here the output is declared Int rather than TinyInt, and the
-        ''' result goes only to the return value.
+        ''' result is kept in CopyToCurr too.
         ''' </summary>
         Public Function IsCopyToCurr(ByRef cnndata As SqlConnection) As Integer
             Call cmmStar(cnndata, "IsCopyToCurr")
@@ -156,6 +156,7 @@ Public Module ClTo_I
                 Call cmmEnd(IsCopyToCurr, 1, 0)
                 If IsCopyToCurr Then
                     IsCopyToCurr = .Item("@IsCopyToCurr").Value
+                    m_iIsCopyToCurr = IsCopyToCurr
                 End If
             End With
         End Function
