@@ -852,8 +852,8 @@ Public Module ClTo_M
                cmmStar(cnndata, "MoveCatalog")
 
                With cmmdata.Parameters
-                   .Add("@FromServerName", SqlDbType.VarChar).Value = IIf(IsDBNull(m_sFromServerName), DBNull.Value, m_sFromServerName)
-                   .Add("@FromDatabaseName", SqlDbType.VarChar).Value = IIf(IsDBNull(m_sFromDatabaseName), DBNull.Value, m_sFromDatabaseName)
+                   .Add("@FromServerName", SqlDbType.VarChar).Value = IIf(m_sFromServerName Is Nothing, DBNull.Value, m_sFromServerName)
+                   .Add("@FromDatabaseName", SqlDbType.VarChar).Value = IIf(m_sFromDatabaseName Is Nothing, DBNull.Value, m_sFromDatabaseName)
                    .Add("@FromID", SqlDbType.Int).Value = m_iFromCID
                    .Add("@ToID", SqlDbType.Int).Value = m_iToCID
                    ' TinyInt takes 0 to 255. A negative Short, or one above 255, cannot be
