@@ -114,8 +114,11 @@ Public Class UserManager_Group
         cls_GetGroupMembers.GroupUid = Uid
         cls_GetGroupMembers.OperationUid = UserCon.UserUID
         cls_GetGroupMembers.Password = UserCon.UserPsw
-        t = cls_GetGroupMembers.GetGroupMembers(localConnection)
-        localConnection.Close()
+        Try
+            t = cls_GetGroupMembers.GetGroupMembers(localConnection)
+        Finally
+            localConnection.Close()
+        End Try
         GetMemberList = t
     End Function
 End Class
