@@ -33,6 +33,15 @@ Public Class CMTreeView
         Dtb1 = DBCB.P_GetCatalog(Id)
         stime = Dtb1.Rows(0)("PID")
         Dim SqlConn As SqlClient.SqlConnection = DBCB.U_GetSqlDBconn()
+        Dim Rt As New Cls_GetRight
+        Rt.ID = Id
+        Rt.OperationUid = DBCB.UserUID
+        Rt.Password = DBCB.UserPsw
+        Rt.GetRight(SqlConn)
+        If Not Rt.CanWrite Then
+            SqlConn.Close()
+            Return "-1"
+        End If
         p.CID = Id
         Dtb = p.DeleteCatalog(SqlConn)
         SqlConn.Close()
@@ -51,6 +60,15 @@ Public Class CMTreeView
         Dtb1 = DBCB.P_GetCatalog(Id)
         stime = Dtb1.Rows(0)("PID")
         Dim SqlConn As SqlClient.SqlConnection = DBCB.U_GetSqlDBconn()
+        Dim Rt As New Cls_GetRight
+        Rt.ID = Id
+        Rt.OperationUid = DBCB.UserUID
+        Rt.Password = DBCB.UserPsw
+        Rt.GetRight(SqlConn)
+        If Not Rt.CanWrite Then
+            SqlConn.Close()
+            Return -1
+        End If
         p.CID = Id
         Dtb = p.DeleteCatalog(SqlConn)
         SqlConn.Close()
