@@ -14,8 +14,11 @@ Partial Class MisFrame_InfoPassWord
             cls_UP.OperationUid = Gcls.Gca.OperationUid
             cls_UP.NewPassword = Gcls.Gca.Password
             cls_UP.NewPassword = newPsw
-            cls_UP.UpdatePassword(cnQuatatix)
-            cnQuatatix.Close()
+            Try
+                cls_UP.UpdatePassword(cnQuatatix)
+            Finally
+                cnQuatatix.Close()
+            End Try
             ' Keeps the session copy matching the database; otherwise a later change in this
             ' session would be checked against the old password.
             ClsPub.Password = newPsw
