@@ -244,8 +244,11 @@ Public Class UsbKey_UsbKeyBind
         SqlConn = UserConn.GetSqlDBconn()
         '编号是16个字节的，使用秘钥认证
         UpdatePassword.NewPassword = UserNameMD5
-        UpdatePassword.UpdatePassword(SqlConn)
-        SqlConn.Close()
+        Try
+            UpdatePassword.UpdatePassword(SqlConn)
+        Finally
+            SqlConn.Close()
+        End Try
         ClsPub.Password = UserNameMD5
         JavaScriptText.Text = AddJavaScript("alert(""绑定成功!按确定回到登录界面!"");$(""LoginPage"").click();")
     End Sub
