@@ -616,7 +616,11 @@ Partial Public Class GetData : Inherits System.Windows.Forms.UserControl
 
 
             If _ArryThread IsNot Nothing Then
-                For Each thr As Download In _ArryThread
+                Dim Thrs() As Object
+                SyncLock _ArryThread.SyncRoot
+                    Thrs = _ArryThread.ToArray()
+                End SyncLock
+                For Each thr As Download In Thrs
 
                     If thr IsNot Nothing Then
                         thr.Cancel()
