@@ -533,7 +533,7 @@ namespace GARRAVEXLibrary
                     }
                     else if (Rela.Substring(0, 1) == "2")
                     {
-                        Subject = "<font color='#0000099'>" + Subject + "</font>";
+                        Subject = "<font color='#000099'>" + Subject + "</font>";
                     }
                 }
             }
