@@ -47,10 +47,19 @@ namespace GARRAVEXLibrary
 				byte b2=Convert.ToByte(1);
 				// The flag 1 asks for the small icon and 0 below for the large one. The file is
 				// saved as PNG even though it is named .Gif.
-				System.Drawing.Icon ico = ZaltaTro.ClToMod.GetIcon(ref Suffix, ref b2);
-				ico.ToBitmap().Save(f, System.Drawing.Imaging.ImageFormat.Png);
-				f.Flush();
-				f.Close();
+				bool saved = false;
+				try
+				{
+					System.Drawing.Icon ico = ZaltaTro.ClToMod.GetIcon(ref Suffix, ref b2);
+					ico.ToBitmap().Save(f, System.Drawing.Imaging.ImageFormat.Png);
+					f.Flush();
+					saved = true;
+				}
+				finally
+				{
+					f.Close();
+					if (!saved) file.Delete();
+				}
 			}
 		}
 
@@ -66,10 +75,19 @@ namespace GARRAVEXLibrary
 			{
 				System.IO.FileStream f =file.Open(System.IO.FileMode.Create,System.IO.FileAccess.ReadWrite);
 				byte b=Convert.ToByte(0);
-				System.Drawing.Icon ico = ZaltaTro.ClToMod.GetIcon(ref Suffix, ref b);
-				ico.ToBitmap().Save(f, System.Drawing.Imaging.ImageFormat.Png);
-				f.Flush();
-				f.Close();
+				bool saved = false;
+				try
+				{
+					System.Drawing.Icon ico = ZaltaTro.ClToMod.GetIcon(ref Suffix, ref b);
+					ico.ToBitmap().Save(f, System.Drawing.Imaging.ImageFormat.Png);
+					f.Flush();
+					saved = true;
+				}
+				finally
+				{
+					f.Close();
+					if (!saved) file.Delete();
+				}
 			}
 		}
 

@@ -53,10 +53,19 @@ namespace GARRAVEX.ICO
                 byte Size = Convert.ToByte(0);
                 byte res = Convert.ToByte(1);
                 // res (1) is passed here for the small icon. BindIco32 passes Size (0) instead.
-                System.Drawing.Icon iPic = ZaltaTro.ClToMod.GetIcon(ref Suffix, ref res);
-                iPic.ToBitmap().Save(iStream, ImageFormat.Png);
-                iStream.Flush();
-                iStream.Close();
+                bool saved = false;
+                try
+                {
+                    System.Drawing.Icon iPic = ZaltaTro.ClToMod.GetIcon(ref Suffix, ref res);
+                    iPic.ToBitmap().Save(iStream, ImageFormat.Png);
+                    iStream.Flush();
+                    saved = true;
+                }
+                finally
+                {
+                    iStream.Close();
+                    if (!saved) fileinfoPng.Delete();
+                }
             }
             return suffix + "16.png";
         }
@@ -78,10 +87,19 @@ namespace GARRAVEX.ICO
                 FileStream iStream = fileinfoPng.Open(FileMode.Create, FileAccess.ReadWrite);
                 byte Size = Convert.ToByte(0);
                 byte res = Convert.ToByte(1);
-                System.Drawing.Icon iPic = ZaltaTro.ClToMod.GetIcon(ref Suffix, ref Size);
-                iPic.ToBitmap().Save(iStream, ImageFormat.Png);
-                iStream.Flush();
-                iStream.Close();
+                bool saved = false;
+                try
+                {
+                    System.Drawing.Icon iPic = ZaltaTro.ClToMod.GetIcon(ref Suffix, ref Size);
+                    iPic.ToBitmap().Save(iStream, ImageFormat.Png);
+                    iStream.Flush();
+                    saved = true;
+                }
+                finally
+                {
+                    iStream.Close();
+                    if (!saved) fileinfoPng.Delete();
+                }
             }
             return suffix + "32.png";
         }
