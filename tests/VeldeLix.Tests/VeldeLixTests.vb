@@ -195,6 +195,22 @@ Public Class VeldeLixTests
     End Sub
 
     <Test>
+    Public Sub FormDrawPenKeepsOnlyTheStrokesDrawnAfterClearing()
+        Dim pen As New FormDrawPen
+        pen.Show()
+        Dim box As PictureBox = CType(Field(pen, "PicBox"), PictureBox)
+        Dim mouse As Func(Of String, Integer, Integer, Object) = Function(name, x, y) GetType(Control).GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(box, {New MouseEventArgs(MouseButtons.Left, 1, x, y, 0)})
+        mouse("OnMouseDown", 10, 10)
+        mouse("OnMouseMove", 20, 15)
+        mouse("OnMouseUp", 20, 15)
+        CType(Field(pen, "butClsColor"), Button).PerformClick() ' 清除
+        mouse("OnMouseDown", 30, 30)
+        mouse("OnMouseUp", 30, 30)
+        CType(Field(pen, "Button2"), Button).PerformClick() ' 确定
+        Assert.AreEqual({"1", "30,30", "1"}, {CStr(pen.Sdb.Tables.Count), String.Join(" ", pen.Sdb.Tables(0).Rows.Cast(Of DataRow).Select(Function(r) r("X") & "," & r("Y"))), CStr(pen.ArrayColor.Count)})
+    End Sub
+
+    <Test>
     Public Sub FormDrawPanelsButtonClosesIt()
         Dim panel As New FormDrawPanel
         panel.Show()
