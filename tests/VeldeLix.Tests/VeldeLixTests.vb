@@ -323,4 +323,16 @@ Public Class VeldeLixTests
         again.Close()
         IO.File.Delete(file)
     End Sub
+
+    <Test>
+    Public Sub FormRPmstTakesAnErasedLineCountAsTheDefault()
+        Dim tool As New FormPTool
+        Dim f As New FormRPmst
+        f.GetType().GetField("frmPtool", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(f, tool)
+        f.Show()
+        CType(Field(f, "radio2"), RadioButton).Checked = True
+        CType(Field(f, "txtRowCount"), TextBox).Text = "" ' the count erased by backspace
+        CType(Field(f, "butSubmit"), Button).PerformClick()
+        Assert.AreEqual({"True", "0"}, {CStr(f.IsDisposed), CStr(tool.GetType().GetField("gPrintPageLineCount", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(tool))})
+    End Sub
 End Class
