@@ -924,7 +924,7 @@ Public Module UserClass
                             tmPart = sDaSet.Tables.Item(i)
 
                             ' Header rows repeat on every printed page.
-                            ExcelWS.PageSetup.PrintTitleRows = ExcelWS.Rows("1:" & HeadCount).Address
+                            ExcelWS.PageSetup.PrintTitleRows = ExcelWS.Rows("1:" & AllRows + HeadCount - 1).Address
 
                             WriteRssg(tmMain, tmPart, ExRange, ExcelWS, ExcelA)
                         End If
