@@ -357,6 +357,7 @@ Public Class SerZaltatro
                     Catch ex As Exception
                         m_sDebugerr = Err.Description & "<AAAAAA>"
                         AToSer.WriteErrLog(useWFCmd, HttpContext.Current.Request.PhysicalApplicationPath & "\Errlog", m_sDebugerr)
+                        upDataFile = 0
 
                     End Try
                     useWFCmd.Dispose()
