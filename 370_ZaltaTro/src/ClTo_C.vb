@@ -484,11 +484,13 @@ Public Module ClTo_C
 		''' </summary>
 		Private Function MaskPwd(ByVal cnnstr As String) As String
 			If cnnstr Is Nothing Then Return cnnstr
-			Return System.Text.RegularExpressions.Regex.Replace(cnnstr, "(pwd|password)\s*=\s*(""[^""]*""|[^;]*)", "$1=***", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+			Return System.Text.RegularExpressions.Regex.Replace(cnnstr, "(pwd|password)\s*=\s*(""([^""]|"""")*""|'([^']|'')*'|[^;]*)", "$1=***", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
 		End Function
 		Function Connect(Optional ByVal conStr As String = Nothing) As SqlClient.SqlConnection
 			Dim scn As SqlClient.SqlConnection
 			Dim cnnstr As String
+			Dim csb As New SqlClient.SqlConnectionStringBuilder()
+			csb.PacketSize = 4096 : csb.UserID = If(User_uid, "") : csb.Password = If(User_Pwd, "") : csb.PersistSecurityInfo = False : csb.InitialCatalog = If(m_sDatabaseName, "")
 			Try
 				' Windows authentication is tried only when the server name equals this machine's
 				' name. Otherwise the session login is used, or the caller's own string when one
@@ -497,7 +499,8 @@ Public Module ClTo_C
 					cnnstr = "workstation id=" & m_sServerName & ";packet size=4096;integrated security=SSPI;data source=" & m_sServerName & ";persist security info=False;initial catalog=" & m_sDatabaseName
 				Else
 					If conStr Is Nothing Then
-						cnnstr = "packet size=4096;user id=" & User_uid & ";pwd=""" & User_Pwd & """;data source=" & m_sServerName & ";persist security info=False;initial catalog=" & m_sDatabaseName
+						csb.DataSource = m_sServerName
+						cnnstr = csb.ConnectionString
 					Else
 						' A caller-supplied string is used unchanged, and ServerName and
 						' DatabaseName are then ignored.
@@ -514,7 +517,8 @@ Public Module ClTo_C
 				' SQLEXPRESS instance on the same server. The retry always uses the session login,
 				' even when conStr was given.
 				If Environment.OSVersion.Version.Major > 5 Then
-					cnnstr = "packet size=4096;user id=" & User_uid & ";pwd=""" & User_Pwd & """;data source=" & m_sServerName & "\SQLEXPRESS;persist security info=False;initial catalog=" & m_sDatabaseName
+					csb.DataSource = m_sServerName & "\SQLEXPRESS"
+					cnnstr = csb.ConnectionString
                     scn = New SqlClient.SqlConnection(cnnstr)
 					Try
 						scn.Open()
