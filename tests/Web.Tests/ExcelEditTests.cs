@@ -20,13 +20,6 @@ namespace Web.Tests
             var word = WordReadOnlyTests.Settings(site, "/soacsharp/ExcelEdit.aspx?ItemID=7&BatchX=1&SequenceX=3&Suffix=doc&user=admin");
             Assert.AreEqual("WebSaveAsWord", word["WorkMode"]);
             Assert.AreEqual("Word.Document", word["Type"]);
-        }
-
-        [Test]
-        public void APresentationOpensInPowerPointMode()
-        {
-            var site = new Site();
-            site.LoginAsAdmin();
             var show = WordReadOnlyTests.Settings(site, "/soacsharp/ExcelEdit.aspx?ItemID=7&BatchX=1&SequenceX=4&Suffix=ppt&user=admin");
             Assert.AreEqual("WebSaveAsPPT", show["WorkMode"]);
             Assert.AreEqual("PowerPoint.Show", show["Type"]);
