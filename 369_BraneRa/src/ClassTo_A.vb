@@ -18,7 +18,7 @@ Public Module ClassTo_A
                 Me.m_vObj(2) = value
             End Set
             Get
-                Return CType(Me.m_vObj(2), String)
+                Return Me.m_vObj(2)
             End Get
         End Property
         ''' <summary>
@@ -39,7 +39,7 @@ Public Module ClassTo_A
                 Me.m_vObj(4) = value
             End Set
             Get
-                Return CType(Me.m_vObj(4), String)
+                Return Me.m_vObj(4)
             End Get
         End Property
         Public Property ArchiveNo() As String
@@ -47,7 +47,7 @@ Public Module ClassTo_A
                 Me.m_vObj(5) = value
             End Set
             Get
-                Return CType(Me.m_vObj(5), String)
+                Return Me.m_vObj(5)
             End Get
         End Property
         Public Property MjID() As Int16
@@ -63,7 +63,7 @@ Public Module ClassTo_A
                 Me.m_vObj(7) = value
             End Set
             Get
-                Return CType(Me.m_vObj(7), String)
+                Return Me.m_vObj(7)
             End Get
         End Property
         Public Property Tier() As Int32
@@ -87,7 +87,7 @@ Public Module ClassTo_A
                 Me.m_vObj(10) = value
             End Set
             Get
-                Return CType(Me.m_vObj(10), String)
+                Return Me.m_vObj(10)
             End Get
         End Property
         Public Property Author() As String
@@ -95,7 +95,7 @@ Public Module ClassTo_A
                 Me.m_vObj(11) = value
             End Set
             Get
-                Return CType(Me.m_vObj(11), String)
+                Return Me.m_vObj(11)
             End Get
         End Property
         Public Property BGQX() As Int16
@@ -119,7 +119,7 @@ Public Module ClassTo_A
                 Me.m_vObj(14) = value
             End Set
             Get
-                Return CType(Me.m_vObj(14), String)
+                Return Me.m_vObj(14)
             End Get
         End Property
         Public Property State() As Int16
@@ -135,7 +135,7 @@ Public Module ClassTo_A
                 Me.m_vObj(16) = value
             End Set
             Get
-                Return CType(Me.m_vObj(16), String)
+                Return Me.m_vObj(16)
             End Get
         End Property
         Public Property ToFolderID() As Int32
@@ -151,7 +151,7 @@ Public Module ClassTo_A
                 Me.m_vObj(18) = value
             End Set
             Get
-                Return CType(Me.m_vObj(18), String)
+                Return Me.m_vObj(18)
             End Get
         End Property
         Public Property Suffix() As String
@@ -159,7 +159,7 @@ Public Module ClassTo_A
                 Me.m_vObj(19) = value
             End Set
             Get
-                Return CType(Me.m_vObj(19), String)
+                Return Me.m_vObj(19)
             End Get
         End Property
         Public Property Size() As Int32
@@ -187,7 +187,7 @@ Public Module ClassTo_A
                 Me.m_vObj(22) = value
             End Set
             Get
-                Return CType(Me.m_vObj(22), String)
+                Return Me.m_vObj(22)
             End Get
         End Property
         Public Property Quantity() As Int32
@@ -211,7 +211,7 @@ Public Module ClassTo_A
                 Me.m_vObj(25) = value
             End Set
             Get
-                Return CType(Me.m_vObj(25), String)
+                Return Me.m_vObj(25)
             End Get
         End Property
         Public Property FLH() As String
@@ -219,7 +219,7 @@ Public Module ClassTo_A
                 Me.m_vObj(26) = value
             End Set
             Get
-                Return CType(Me.m_vObj(26), String)
+                Return Me.m_vObj(26)
             End Get
         End Property
 
@@ -253,7 +253,7 @@ Public Module ClassTo_A
                 Me.m_vObj(3) = _Val
             End Set
             Get
-                Return CType(Me.m_vObj(3), String)
+                Return Me.m_vObj(3)
             End Get
         End Property
         Public Property Suffix() As String
@@ -261,7 +261,7 @@ Public Module ClassTo_A
                 Me.m_vObj(4) = _Val
             End Set
             Get
-                Return CType(Me.m_vObj(4), String)
+                Return Me.m_vObj(4)
             End Get
         End Property
         ''' <summary>
@@ -325,7 +325,7 @@ Public Module ClassTo_A
                 Me.m_vObj(4) = value
             End Set
             Get
-                Return CType(Me.m_vObj(4), String)
+                Return Me.m_vObj(4)
             End Get
         End Property
         ''' <summary>
@@ -344,7 +344,7 @@ Public Module ClassTo_A
                 Me.m_vObj(6) = value
             End Set
             Get
-                Return CType(Me.m_vObj(6), String)
+                Return Me.m_vObj(6)
             End Get
         End Property
         Overloads Public Function AddFileTemp(ByRef SV As String, ByRef DB As String, Optional ByVal cnn As SqlConnection = Nothing) As System.Data.DataTable
@@ -369,7 +369,7 @@ Public Module ClassTo_A
                 Me.m_vObj(2) = value
             End Set
             Get
-                Return CType(Me.m_vObj(2), String)
+                Return Me.m_vObj(2)
             End Get
         End Property
         Public Property T1() As String
@@ -377,7 +377,7 @@ Public Module ClassTo_A
                 Me.m_vObj(3) = value
             End Set
             Get
-                Return CType(Me.m_vObj(3), String)
+                Return Me.m_vObj(3)
             End Get
         End Property
         Public Property T2() As String
@@ -385,7 +385,7 @@ Public Module ClassTo_A
                 Me.m_vObj(4) = value
             End Set
             Get
-                Return CType(Me.m_vObj(4), String)
+                Return Me.m_vObj(4)
             End Get
         End Property
         Public Property FullText() As Int16
@@ -433,7 +433,7 @@ Public Module ClassTo_A
                 Me.m_vObj(10) = value
             End Set
             Get
-                Return CType(Me.m_vObj(10), String)
+                Return Me.m_vObj(10)
             End Get
         End Property
         Overloads Public Function AllFind(ByRef SV As String, ByRef DB As String, Optional ByVal cnn As SqlConnection = Nothing) As System.Data.DataTable

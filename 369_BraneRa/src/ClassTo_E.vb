@@ -14,7 +14,7 @@ Public Module ClassTo_E
                 Me.m_vObj(2) = _Val
             End Set
             Get
-                Return CType(Me.m_vObj(2), String)
+                Return Me.m_vObj(2)
             End Get
         End Property
         Public Property Para1() As String
@@ -22,7 +22,7 @@ Public Module ClassTo_E
                 Me.m_vObj(3) = _Val
             End Set
             Get
-                Return CType(Me.m_vObj(3), String)
+                Return Me.m_vObj(3)
             End Get
         End Property
         Public Property Para2() As String
@@ -30,7 +30,7 @@ Public Module ClassTo_E
                 Me.m_vObj(4) = _Val
             End Set
             Get
-                Return CType(Me.m_vObj(4), String)
+                Return Me.m_vObj(4)
             End Get
         End Property
         Public Property Para3() As String
@@ -38,7 +38,7 @@ Public Module ClassTo_E
                 Me.m_vObj(5) = _Val
             End Set
             Get
-                Return CType(Me.m_vObj(5), String)
+                Return Me.m_vObj(5)
             End Get
         End Property
         Public Property Para4() As String
@@ -46,7 +46,7 @@ Public Module ClassTo_E
                 Me.m_vObj(6) = _Val
             End Set
             Get
-                Return CType(Me.m_vObj(6), String)
+                Return Me.m_vObj(6)
             End Get
         End Property
         Overloads Public Function ExecFunc(ByRef SV As String, ByRef DB As String, Optional ByVal cnn As SqlClient.SqlConnection = Nothing) As System.Data.DataTable

@@ -14,7 +14,7 @@ Public Module ClassTo_F
                 Me.m_vObj(3) = value
             End Set
             Get
-                Return CType(Me.m_vObj(3), String)
+                Return Me.m_vObj(3)
             End Get
         End Property
         Public Property DID() As Int32
@@ -38,7 +38,7 @@ Public Module ClassTo_F
                 Me.m_vObj(6) = value
             End Set
             Get
-                Return CType(Me.m_vObj(6), String)
+                Return Me.m_vObj(6)
             End Get
         End Property
         Public Property FileDir() As String
@@ -46,7 +46,7 @@ Public Module ClassTo_F
                 Me.m_vObj(7) = value
             End Set
             Get
-                Return CType(Me.m_vObj(7), String)
+                Return Me.m_vObj(7)
             End Get
         End Property
         ''' <summary>
