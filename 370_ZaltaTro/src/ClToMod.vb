@@ -735,35 +735,35 @@ Public Module ClToMod
                               ByVal objDA As System.Data.SqlClient.SqlDataAdapter,
                                Optional ByVal daTable As DataTable = Nothing)
             Dim tmp As SByte
-            Dim strSNm, temp2 As String, temp1 As String
+            Dim strSNm, sErrLogPath As String, sLogValue As String
             Dim Dtime As String
             Try
                 Dtime = Now()
-                temp2 = ClToMod.GetWorkerRequest.GetAppPathTranslated + "\ErrLog"
-                If Not (Directory.Exists(temp2)) Then
-                    Directory.CreateDirectory(temp2)
+                sErrLogPath = ClToMod.GetWorkerRequest.GetAppPathTranslated + "\ErrLog"
+                If Not (Directory.Exists(sErrLogPath)) Then
+                    Directory.CreateDirectory(sErrLogPath)
                 End If
 
-                temp2 = temp2 & "\Err_" & Now.ToShortDateString.Replace("/", "-") & ".err"
+                sErrLogPath = sErrLogPath & "\Err_" & Now.ToShortDateString.Replace("/", "-") & ".err"
                 strSNm = "发生错误的页面"
-                temp1 = System.Web.HttpContext.Current.Request.RawUrl
+                sLogValue = System.Web.HttpContext.Current.Request.RawUrl
                 ' Every entry uses the timestamp as its INI section. Two errors with the same key
                 ' in the same second overwrite each other.
-                ClToMod.WritePrivateProfileStringw(Dtime, strSNm, temp1, temp2)
+                ClToMod.WritePrivateProfileStringw(Dtime, strSNm, sLogValue, sErrLogPath)
                 If Not cmmdata.Connection Is Nothing Then
                     strSNm = "服务器"
-                    temp1 = cmmdata.Connection.DataSource
-                    ClToMod.WritePrivateProfileStringw(Dtime, strSNm, temp1, temp2)
+                    sLogValue = cmmdata.Connection.DataSource
+                    ClToMod.WritePrivateProfileStringw(Dtime, strSNm, sLogValue, sErrLogPath)
                     strSNm = "数据库"
-                    temp1 = cmmdata.Connection.Database
-                    ClToMod.WritePrivateProfileStringw(Dtime, strSNm, temp1, temp2)
+                    sLogValue = cmmdata.Connection.Database
+                    ClToMod.WritePrivateProfileStringw(Dtime, strSNm, sLogValue, sErrLogPath)
                 End If
                 For tmp = 0 To cmmdata.Parameters.Count - 1
                     If IsDBNull(cmmdata.Parameters(tmp).Value) Then
                         With cmmdata.Parameters(tmp)
                             strSNm = .ParameterName
-                            temp1 = "<Null>"
-                            ClToMod.WritePrivateProfileStringw(Dtime, strSNm, temp1, temp2)
+                            sLogValue = "<Null>"
+                            ClToMod.WritePrivateProfileStringw(Dtime, strSNm, sLogValue, sErrLogPath)
                             .ParameterName = strSNm
                         End With
                     Else
@@ -772,8 +772,8 @@ Public Module ClToMod
                         If Not (cmmdata.Parameters(tmp).ParameterName = "@Pslwd") Then
                             With cmmdata.Parameters(tmp)
                                 strSNm = .ParameterName
-                                temp1 = cmmdata.Parameters(tmp).Value
-                                ClToMod.WritePrivateProfileStringw(Dtime, strSNm, temp1, temp2)
+                                sLogValue = cmmdata.Parameters(tmp).Value
+                                ClToMod.WritePrivateProfileStringw(Dtime, strSNm, sLogValue, sErrLogPath)
                                 .ParameterName = strSNm
                             End With
                         End If
@@ -781,8 +781,8 @@ Public Module ClToMod
                 Next
                 ' For GetSS the procedure name is left out of the log section key.
                 strSNm = "存储过程" & IIf(cmmdata.CommandText = "GetSS", "", cmmdata.CommandText) & "错误"
-                temp1 = Err.Description + Chr(13) + Chr(10)
-                ClToMod.WritePrivateProfileStringw(Dtime, strSNm, temp1, temp2)
+                sLogValue = Err.Description + Chr(13) + Chr(10)
+                ClToMod.WritePrivateProfileStringw(Dtime, strSNm, sLogValue, sErrLogPath)
                 System.Web.HttpContext.Current.Session("m_sErr") = Err.Description
             Catch
             End Try
