@@ -632,7 +632,7 @@ Public Module ClToMod
     End Function
 #End Region
     Public Function DebugErr(Optional ByVal ErrName As String = "错误", Optional ByVal ErrValue As String = "") As Boolean
-        Dim Sys_cON As String, FilePath As String
+        Dim sErrFile As String, FilePath As String
         ' Called from a Catch with no text, this logs the current Err.Description. It always
         ' returns False.
         If ErrValue = "" Then ErrValue = Err.Description
@@ -640,10 +640,10 @@ Public Module ClToMod
         If Not Directory.Exists(FilePath) Then
             Directory.CreateDirectory(FilePath)
         End If
-        Sys_cON = FilePath & "\ErrDebug_" & Now.ToShortDateString.Replace("/", "-") & ".err"
+        sErrFile = FilePath & "\ErrDebug_" & Now.ToShortDateString.Replace("/", "-") & ".err"
         ' The timestamp text becomes the INI section.
         FilePath = Now
-        WritePrivateProfileStringw(FilePath, ErrName, ErrValue, Sys_cON)
+        WritePrivateProfileStringw(FilePath, ErrName, ErrValue, sErrFile)
         Return (False)
     End Function
 
