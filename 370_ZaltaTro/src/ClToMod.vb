@@ -1036,7 +1036,7 @@ Public Module ClToMod
         ''' Kind indexes strWich from 0 to 4. A ParaVal of 2 or more skips the lookup, and the
         ''' Nothing left in sval compares equal to "", so the defaults are used.
         ''' </summary>
-        Public Function reshName(ByVal Kind As Short, ByVal CID As Integer, ByVal cnsloa As SqlConnection, Optional ByVal ParaVal As Int16 = 0) As Boolean
+        Public Function reshName(ByVal Kind As Short, ByVal CID As Integer, ByVal cnndata As SqlConnection, Optional ByVal ParaVal As Int16 = 0) As Boolean
             Dim sval, sAttrS() As String, sValS() As String
 
             Dim clsGetProp As New Cls_GetProp
@@ -1045,7 +1045,7 @@ Public Module ClToMod
             If ParaVal < 2 Then
                 clsGetProp.CID = CID
                 clsGetProp.Para = ParaVal
-                sval = clsGetProp.GetProp(cnsloa)
+                sval = clsGetProp.GetProp(cnndata)
             End If
             If sval <> "" Then
                 sValS = sval.Split(",")
