@@ -175,7 +175,7 @@ Public Module ClToMod
             If (HttpContext.Current.Application(strSN) Is Nothing) Then
                 Dim clsGetSysPara As New Cls_GetSysPara
                 clsGetSysPara.SysPara = "FileSysSW"
-                HttpContext.Current.Application(strSN) = CType(clsGetSysPara.GetSysPara(cnQuatatix), String)
+                HttpContext.Current.Application(strSN) = clsGetSysPara.GetSysPara(cnQuatatix)
             End If
             ' Only the value "ON", in any letter case, sends content to disk. Any other value,
             ' including an empty one, keeps it in the database.
