@@ -273,7 +273,6 @@ Public Module ClToMod
         ' tables, or when isFsDirOff returns True. Otherwise nothing is written here and the
         ' function returns 0.
         If ((fileTable.ToLower.IndexOf("file") <> 0) Or isFsDirOff(cn_Quatatix, iID, Sequence, Suffix, iFile, Nothing)) Then
-            Dim iReturnValue As Integer
             Dim Buf() As Byte, rstemp As DataRow = Nothing
             Dim c As New Cls_WriteFile
             Dim Da As SqlDataAdapter, LaTable As New DataTable
@@ -312,8 +311,7 @@ Public Module ClToMod
                 MsgBox(Err.Description)
                 Return 0
             End Try
-            iReturnValue = rstemp.Item("Batch")
-            Return (iReturnValue)
+            Return (rstemp.Item("Batch"))
         End If
     End Function
 
@@ -321,7 +319,6 @@ Public Module ClToMod
     ByVal Suffix As String, ByVal fileTable As String, ByVal cn_Quatatix As SqlConnection, _
     ByVal Batch As Integer, Optional ByVal Temp As String = "", Optional ByVal Sequence As Short = 0) As Integer
         If ((fileTable.ToLower.IndexOf("file") <> 0) Or isFsDirOff(cn_Quatatix, iID, Sequence, Suffix, iFile, Nothing)) Then
-            Dim iReturnValue As Integer
             Dim Buf() As Byte
             Dim c As New Cls_WriteFile
 
@@ -356,8 +353,7 @@ Public Module ClToMod
                 MsgBox(Err.Description)
                 Return 0
             End Try
-            iReturnValue = Batch
-            Return (iReturnValue)
+            Return (Batch)
         End If
     End Function
 
@@ -366,7 +362,6 @@ Public Module ClToMod
     Optional ByVal Temp As String = "", Optional ByVal Sequence As Short = 0) As Integer
         If ((fileTable.ToLower.IndexOf("file") <> 0) Or isFsDirOff(cn_Quatatix, iID, Sequence, Suffix, Nothing, Buf)) Then
             Dim c As New Cls_WriteFile
-            Dim iReturnValue As Integer
             Dim Da As SqlDataAdapter, LaTable As New DataTable
             Dim rstemp As DataRow
             Randomize()
@@ -390,8 +385,7 @@ Public Module ClToMod
             c.TableName = fileTable
             c.Batch = CInt(rstemp.Item("Batch"))
             c.WriteFile(cn_Quatatix)
-            iReturnValue = rstemp.Item("Batch")
-            Return (iReturnValue)
+            Return (rstemp.Item("Batch"))
         End If
     End Function
 
@@ -400,7 +394,6 @@ Public Module ClToMod
     Optional ByVal Temp As String = "", Optional ByVal Sequence As Short = 0) As Integer
         If ((fileTable.ToLower.IndexOf("file") <> 0) Or isFsDirOff(cn_Quatatix, iID, Sequence, Suffix, Nothing, Buf)) Then
             Dim c As New Cls_WriteFile
-            Dim iReturnValue As Integer
 
             Dim Da As SqlDataAdapter, LaTable As New DataTable
             Dim rstemp As DataRow
@@ -423,8 +416,7 @@ Public Module ClToMod
             c.TableName = fileTable
             c.Batch = batch
             c.WriteFile(cn_Quatatix)
-            iReturnValue = batch
-            Return (iReturnValue)
+            Return (batch)
         End If
     End Function
 #End Region
