@@ -471,9 +471,7 @@ cycle:  Fhendle = FindWindowEx(mhwnd, Fx, Nothing, Nothing)
                 End If
                 If Not ada Is Nothing Then
                     If ada.Tables.Count > 0 Then
-                        Dim tDT As DataTable
-                        tDT = ada.Tables(ada.Tables.Count - 1)
-                        Return tDT
+                        Return ada.Tables(ada.Tables.Count - 1)
                     Else
                         Return New DataTable
                     End If
