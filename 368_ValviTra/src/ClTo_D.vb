@@ -37,7 +37,7 @@ Public Module ClTo_D
             Dim j As Short
             Dim tt As Long
             Dim t, t1 As DataTable
-            Dim dim1 As String
+            Dim sFullPath As String
             Dim k As Integer
             Dim sPath As String
             sPath = Me.m_sPath
@@ -54,34 +54,34 @@ Public Module ClTo_D
             t = cFF2D.GetFile2Disk(cnnData)
             For j = 0 To t.Rows.Count - 1
                 Dim myRow As DataRow
-                Dim dim2, sPath1, sSubject, sSuffix As String
+                Dim sSubPath, sPath1, sSubject, sSuffix As String
                 myRow = t.Rows(j)
-                dim2 = IIf(myRow("Path") Is System.DBNull.Value, "", myRow("Path"))
+                sSubPath = IIf(myRow("Path") Is System.DBNull.Value, "", myRow("Path"))
                 ' A Suffix starting with "#" marks a folder row. Any other row is a stored file to
                 ' write.
                 If myRow("Suffix").ToString.IndexOf("#"c) = 0 Then
-                    If dim2 = "" Then
-                        dim2 = myRow("Subject").ToString
+                    If sSubPath = "" Then
+                        sSubPath = myRow("Subject").ToString
                     Else
-                        dim2 = dim2 & "\" & myRow("Subject")
+                        sSubPath = sSubPath & "\" & myRow("Subject")
                     End If
-                    dim1 = sPath & dim2
+                    sFullPath = sPath & sSubPath
                     ' Folder rows that would resolve outside the export root are skipped without a
                     ' message.
-                    If IsUnderBase(sPath, dim1) Then
+                    If IsUnderBase(sPath, sFullPath) Then
                         ' Dir returns only the last name of an existing folder, or "" if there is
                         ' none. The folder is created only when that name does not match Subject,
                         ' ignoring case.
-                        sPath1 = Dir(dim1, vbDirectory).ToLower
+                        sPath1 = Dir(sFullPath, vbDirectory).ToLower
                         If sPath1 <> myRow("Subject").ToString.ToLower Then
-                            MkDir(sPath & dim2)
+                            MkDir(sPath & sSubPath)
                         End If
                     End If
                 Else
                     ' tt now holds the current row's ID. The CID passed in earlier is no longer
                     ' needed.
                     tt = myRow("ID")
-                    dim1 = sPath + IIf(myRow("Path") Is System.DBNull.Value, "", myRow("Path")) 'path
+                    sFullPath = sPath + IIf(myRow("Path") Is System.DBNull.Value, "", myRow("Path")) 'path
                     cGC.CID = tt
                     t1 = cGC.GetCatalog(cnnData)
                     sSubject = myRow("subject").ToString
@@ -103,15 +103,15 @@ Public Module ClTo_D
                     cGF.CID = tt
                     ' t1 is reused from here on to hold the file content row.
                     t1 = cGF.GetFile(cnnData)
-                    sPath1 = dim1
+                    sPath1 = sFullPath
                     ' The file and its attachment folder are written only if both stay under the
                     ' root. If either escapes, neither is written.
                     If IsUnderBase(sPath, sPath1 & "\" & sSubject & sSuffix) _
-                        And IsUnderBase(sPath, dim1 & "\" & sSubject & sSuffix & "（附件）") Then
+                        And IsUnderBase(sPath, sFullPath & "\" & sSubject & sSuffix & "（附件）") Then
                         BinaryToFileQ(sPath1 & "\" & sSubject & sSuffix, t1)
                         ' Attachments go in a sibling folder named after the full file name plus
                         ' "（附件）".
-                        Me.FuJian(dim1 & "\" & sSubject & sSuffix & "（附件）", tt, cnnData)
+                        Me.FuJian(sFullPath & "\" & sSubject & sSuffix & "（附件）", tt, cnnData)
                     End If
                 End If
                 myRow = Nothing
