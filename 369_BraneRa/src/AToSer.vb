@@ -165,7 +165,7 @@ Public Module AToSer
             Return Nothing
         End Try
     End Function
-    Public Function u1pDataFile3(ByVal cnn As SqlConnection, ByVal Uid%, ByVal Psw$, ByVal ID%, ByVal Sequence As Short, ByVal TableName$, ByVal Batch As Short, ByVal Temp$, ByVal Suffix$, ByVal buf() As Byte) As Short
+    Public Function upDataFile(ByVal cnn As SqlConnection, ByVal Uid%, ByVal Psw$, ByVal ID%, ByVal Sequence As Short, ByVal TableName$, ByVal Batch As Short, ByVal Temp$, ByVal Suffix$, ByVal buf() As Byte) As Short
         Dim sSQL = "select * from filetemp"
         Dim inscmd As New SqlClient.SqlCommand(sSQL, cnn)
         Dim Spadp As New SqlClient.SqlDataAdapter(inscmd)
