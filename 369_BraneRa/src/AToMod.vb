@@ -830,7 +830,7 @@ cycle:  Fhendle = FindWindowEx(mhwnd, Fx, Nothing, Nothing)
      System.Runtime.InteropServices.InterfaceType(ComInterfaceType.InterfaceIsIUnknown)> _
     Public Interface IObjectSafety
 
-        Sub GetInterfacceSafyOptions(ByVal riid As Int32, ByRef pdwSupportedOptions As Int32, ByRef pdwEnabledOptions As Int32)
+        Sub GetInterfaceSafetyOptions(ByVal riid As Int32, ByRef pdwSupportedOptions As Int32, ByRef pdwEnabledOptions As Int32)
         'ActiveX安全性
         Sub SetInterfaceSafetyOptions(ByVal riid As Int32, ByVal dwOptionsSetMask As Int32, ByVal dwEnabledOptions As Int32)
 

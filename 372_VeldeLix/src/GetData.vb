@@ -642,7 +642,7 @@ Partial Public Class GetData : Inherits System.Windows.Forms.UserControl
 
 #Region "IObjectSafety 成员"
 
-    Private Sub GetInterfacceSafyOptions(ByVal riid As Integer, ByRef pdwSupportedOptions As Integer, ByRef pdwEnabledOptions As Integer) Implements BraneRa.AToMod.IObjectSafety.GetInterfacceSafyOptions
+    Private Sub GetInterfaceSafetyOptions(ByVal riid As Integer, ByRef pdwSupportedOptions As Integer, ByRef pdwEnabledOptions As Integer) Implements BraneRa.AToMod.IObjectSafety.GetInterfaceSafetyOptions
         pdwSupportedOptions = 1
         pdwEnabledOptions = 2
 

@@ -25,7 +25,7 @@ Public Class ThridHandler
         UInf.gUserCName = CName
     End Sub
 
-    Private Sub GetInterfacceSafyOptions(ByVal riid As Integer, ByRef pdwSupportedOptions As Integer, ByRef pdwEnabledOptions As Integer) Implements BraneRa.AToMod.IObjectSafety.GetInterfacceSafyOptions
+    Private Sub GetInterfaceSafetyOptions(ByVal riid As Integer, ByRef pdwSupportedOptions As Integer, ByRef pdwEnabledOptions As Integer) Implements BraneRa.AToMod.IObjectSafety.GetInterfaceSafetyOptions
         pdwSupportedOptions = 1
         pdwEnabledOptions = 2
     End Sub
