@@ -97,7 +97,6 @@ Public Module ClTo_O
         End Function
         '获得排序序号里的所有ID
         Public Function OpenCaAllId(ByRef cnndata As SqlClient.SqlConnection) As DataTable
-            Dim Tempor As DataTable
             Call cmmStar(cnndata, "opencategory")
             With cmmdata.Parameters
                 ' -888 in FromSeq sets this call apart from the count call, which uses -999, and
@@ -105,9 +104,8 @@ Public Module ClTo_O
                 .Add("@FromSeq", SqlDbType.SmallInt).Value = -888
                 .Add("@Para", SqlDbType.TinyInt).Value = m_iPara
             End With
-            Call cmmEnd(Tempor, 1, 0, 999)
+            Call cmmEnd(OpenCaAllId, 1, 0, 999)
             ' The table is passed back as it is, including Nothing when cmmEnd gives no table.
-            OpenCaAllId = Tempor
         End Function
 
     End Class
