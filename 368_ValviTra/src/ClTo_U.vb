@@ -1984,7 +1984,7 @@ Public Module ClTo_U
     ''' Calls the same procedure, UpdateUserUseInfo, as Cls_UpdateRegUserInfo. It adds nothing to
     ''' m_sPassword and passes 1, 0 to cmmEnd.
     ''' </summary>
-    Public Class Cls_UpdateUserUseInfoXXXX : Inherits ClsAcNec
+    Public Class Cls_UpdateUserUseInfo : Inherits ClsAcNec
         Private m_sUserName As String
         Private m_sUserCName As String
         Private m_sEmail As String

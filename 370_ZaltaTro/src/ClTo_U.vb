@@ -2064,7 +2064,7 @@ Public Module ClTo_U
             End Set
         End Property
         ''' <summary>
-        ''' Calls the same procedure as Cls_UpdateUserUseInfoXXXX, "UpdateUserUseInfo". This version
+        ''' Calls the same procedure as Cls_UpdateUserUseInfo, "UpdateUserUseInfo". This version
         ''' also carries Ver and UpdateUID, inside m_sPassword rather than as parameters.
         ''' </summary>
         Public Function UpdateRegUserInfo(ByRef cnndata As SqlClient.SqlConnection) As DataTable
@@ -2454,7 +2454,7 @@ Public Module ClTo_U
     ''' Calls "UpdateUserUseInfo" with the same user fields as Cls_UpdateRegUserInfo, but without
     ''' Ver or UpdateUID.
     ''' </summary>
-    Public Class Cls_UpdateUserUseInfoXXXX
+    Public Class Cls_UpdateUserUseInfo
         Inherits ClToMod.ClsAcNec
         Private m_sUserName As String
         Private m_sUserCName As String
