@@ -163,29 +163,29 @@ namespace Chat.ChatNew
             {
                 // The time part is cut off, so the date filters compare whole days. A message at
                 // 23:59 on the end date is still included.
-                string temp = Convert.ToDateTime(row["CreateDate"]).ToString("yyyy-MM-dd");
+                string createDate = Convert.ToDateTime(row["CreateDate"]).ToString("yyyy-MM-dd");
               
-                string temp2 = ChatUtility.GetContent(row["Content"]);
+                string content = ChatUtility.GetContent(row["Content"]);
                
-                string temp3 = Convert.ToString(row["SenderCName"]);
+                string senderCName = Convert.ToString(row["SenderCName"]);
 
                 bool bm1=true,bm2=true,bkeyword=true,bsdate=true,bedate=true;
 
-                if (m1 != string.Empty && temp3 != m1)
+                if (m1 != string.Empty && senderCName != m1)
                     bm1 = false;
 
-                if (m2 != string.Empty && temp3 != m2)
+                if (m2 != string.Empty && senderCName != m2)
                     bm2 = false;
 
-                if (keyword != string.Empty && !temp2.Contains(keyword))
+                if (keyword != string.Empty && !content.Contains(keyword))
                     bkeyword = false;
 
                 // DateTime.Parse throws on a date string it cannot read, and the whole search
                 // fails.
-                if (sdate != string.Empty && System.DateTime.Parse(temp) < System.DateTime.Parse(sdate))
+                if (sdate != string.Empty && System.DateTime.Parse(createDate) < System.DateTime.Parse(sdate))
                     bsdate = false;
 
-                if (edate != string.Empty && System.DateTime.Parse(temp) > System.DateTime.Parse(edate))
+                if (edate != string.Empty && System.DateTime.Parse(createDate) > System.DateTime.Parse(edate))
                     bedate = false;
 
                 // With no member filter, a row is kept when keyword and dates match. Otherwise it
@@ -233,31 +233,31 @@ namespace Chat.ChatNew
 
             foreach (DataRow row in dtRecord.Rows)
             {
-                string temp = Convert.ToDateTime(row["CreateDate"]).ToString("yyyy-MM-dd");
+                string createDate = Convert.ToDateTime(row["CreateDate"]).ToString("yyyy-MM-dd");
 
-                string temp2 = ChatUtility.GetContent(row["Content"]);
+                string content = ChatUtility.GetContent(row["Content"]);
 
-                string temp3 = Convert.ToString(row["SenderCName"]);
+                string senderCName = Convert.ToString(row["SenderCName"]);
 
-                string temp4 = Convert.ToString(row["TargetCName"]);
+                string targetCName = Convert.ToString(row["TargetCName"]);
 
                 bool bm1 = true, bm2 = true, bkeyword = true, bsdate = true, bedate = true;
 
                 // Here a member matches as either the sender or the target. Both m1 and m2 must
                 // match, so one-to-one filtering is an AND, unlike the group version.
-                if (m1 != string.Empty && (temp3 != m1 && temp4!=m1))
+                if (m1 != string.Empty && (senderCName != m1 && targetCName!=m1))
                     bm1 = false;
 
-                if (m2 != string.Empty && (temp4 != m2 && temp3 != m2))
+                if (m2 != string.Empty && (targetCName != m2 && senderCName != m2))
                     bm2 = false;
 
-                if (keyword != string.Empty && !temp2.Contains(keyword))
+                if (keyword != string.Empty && !content.Contains(keyword))
                     bkeyword = false;
 
-                if (sdate != string.Empty && System.DateTime.Parse(temp) < System.DateTime.Parse(sdate))
+                if (sdate != string.Empty && System.DateTime.Parse(createDate) < System.DateTime.Parse(sdate))
                     bsdate = false;
 
-                if (edate != string.Empty && System.DateTime.Parse(temp) > System.DateTime.Parse(edate))
+                if (edate != string.Empty && System.DateTime.Parse(createDate) > System.DateTime.Parse(edate))
                     bedate = false;
 
                 // A row is kept only when every filter passes.
