@@ -145,7 +145,7 @@ namespace GARRAVEX.Catalog
 				}
 			}
 
-			DataTable Tadle;
+			DataTable table;
 			ZaltaTro.ClTo_A.Cls_AllFind af = new Cls_AllFind();
 			af.CID = CID;
 			af.Catalog = entry;
@@ -183,10 +183,10 @@ namespace GARRAVEX.Catalog
 			SqlConnection conn = new SqlConnection();//设置连接对象
 			conn = GetSqlDBconn();
 			//根据用户的密码和用户名(编号)调用AllFind函数
-			Tadle = af.AllFind(ref conn);
+			table = af.AllFind(ref conn);
 			conn.Close();
 			conn = null;
-			return Tadle;
+			return table;
 
 		} // END public DataTable SuperSearch(
 
