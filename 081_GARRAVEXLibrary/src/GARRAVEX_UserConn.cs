@@ -248,11 +248,11 @@ namespace GARRAVEXLibrary
 			sldissysadmin.OperationUid = this.UserUID;
 			sldissysadmin.Password = this.UserPsw;
 			SqlConnection MysqlDBconn = U_GetSqlDBconn();
-			int Abc = sldissysadmin.IsSysAdmin(ref MysqlDBconn);
+			int isSysAdmin = sldissysadmin.IsSysAdmin(ref MysqlDBconn);
 			MysqlDBconn.Close();
 			MysqlDBconn = null;
 			// Only a result of 1 counts as admin.
-			if(Abc == 1)
+			if(isSysAdmin == 1)
 			{
 				return true;
 			}
