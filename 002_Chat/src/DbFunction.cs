@@ -586,14 +586,14 @@ public class DbFunction
                 {
                     if (xm.Name.ToLower() == "appsettings")
                     {
-                        XmlNodeList xnlFruit = xm.ChildNodes;
-                        if (xnlFruit.Count > 0)
+                        XmlNodeList xnlSettings = xm.ChildNodes;
+                        if (xnlSettings.Count > 0)
                         {
-                            foreach (XmlElement xmev in xnlFruit)
+                            foreach (XmlElement xmSetting in xnlSettings)
                             {
-                                if (xmev.Attributes["key"].InnerXml.ToLower() == sKey.ToLower())
+                                if (xmSetting.Attributes["key"].InnerXml.ToLower() == sKey.ToLower())
                                 {
-                                    sValue = xmev.Attributes["value"].Value;
+                                    sValue = xmSetting.Attributes["value"].Value;
                                     break;
                                 }
                             }
