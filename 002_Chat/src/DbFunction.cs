@@ -37,9 +37,9 @@ public class DbFunction
         string str = "SELECT * FROM SL_user WHERE uid=@uid";
         OleDbConnection conn = GetDbConn();
         DataTable mydata = new DataTable();
-        OleDbDataAdapter myConn = new OleDbDataAdapter(str, conn);
-        myConn.SelectCommand.Parameters.AddWithValue("@uid", Name ?? string.Empty);
-        myConn.Fill(mydata);
+        OleDbDataAdapter myAdapter = new OleDbDataAdapter(str, conn);
+        myAdapter.SelectCommand.Parameters.AddWithValue("@uid", Name ?? string.Empty);
+        myAdapter.Fill(mydata);
         conn.Close();
         if (mydata.Rows.Count != 0)
         {
@@ -63,9 +63,9 @@ public class DbFunction
         string str = "SELECT * FROM SL_user WHERE uid=@uid";
         OleDbConnection conn = GetDbConn();
         DataTable mydata = new DataTable();
-        OleDbDataAdapter myConn = new OleDbDataAdapter(str, conn);
-        myConn.SelectCommand.Parameters.AddWithValue("@uid", Name ?? string.Empty);
-        myConn.Fill(mydata);
+        OleDbDataAdapter myAdapter = new OleDbDataAdapter(str, conn);
+        myAdapter.SelectCommand.Parameters.AddWithValue("@uid", Name ?? string.Empty);
+        myAdapter.Fill(mydata);
         conn.Close();
         if (mydata.Rows.Count != 0)
         {
@@ -89,9 +89,9 @@ public class DbFunction
         string str = "SELECT * FROM SL_User WHERE Uid=@Uid";
         OleDbConnection conn = GetDbConn();
         DataTable mydata = new DataTable();
-        OleDbDataAdapter myConn = new OleDbDataAdapter(str, conn);
-        myConn.SelectCommand.Parameters.AddWithValue("@Uid", Name ?? string.Empty);
-        myConn.Fill(mydata);
+        OleDbDataAdapter myAdapter = new OleDbDataAdapter(str, conn);
+        myAdapter.SelectCommand.Parameters.AddWithValue("@Uid", Name ?? string.Empty);
+        myAdapter.Fill(mydata);
         conn.Close();
         if (mydata.Rows.Count != 0)
         {
@@ -106,9 +106,9 @@ public class DbFunction
         string str = "SELECT * FROM SL_User WHERE Uid=@Uid";
         OleDbConnection conn = GetDbConn();
         DataTable mydata = new DataTable();
-        OleDbDataAdapter myConn = new OleDbDataAdapter(str, conn);
-        myConn.SelectCommand.Parameters.AddWithValue("@Uid", Name ?? string.Empty);
-        myConn.Fill(mydata);
+        OleDbDataAdapter myAdapter = new OleDbDataAdapter(str, conn);
+        myAdapter.SelectCommand.Parameters.AddWithValue("@Uid", Name ?? string.Empty);
+        myAdapter.Fill(mydata);
         conn.Close();
         if (mydata.Rows.Count != 0)
         {
@@ -125,16 +125,16 @@ public class DbFunction
         string str = "SELECT * FROM SL_User WHERE Uid=@Uid";
         OleDbConnection conn = GetDbConn();
         DataTable mydata = new DataTable();
-        OleDbDataAdapter myConn = new OleDbDataAdapter(str, conn);
-        myConn.SelectCommand.Parameters.AddWithValue("@Uid", Name ?? string.Empty);
-        myConn.Fill(mydata);
+        OleDbDataAdapter myAdapter = new OleDbDataAdapter(str, conn);
+        myAdapter.SelectCommand.Parameters.AddWithValue("@Uid", Name ?? string.Empty);
+        myAdapter.Fill(mydata);
         if (mydata.Rows.Count != 0)
         {
             string str1 = "update SL_User set mac=@Mac WHERE Uid=@Uid";
-            OleDbCommand my1 = new OleDbCommand(str1, conn);
-            my1.Parameters.AddWithValue("@Mac", Mac ?? string.Empty);
-            my1.Parameters.AddWithValue("@Uid", Name ?? string.Empty);
-            my1.ExecuteNonQuery();
+            OleDbCommand myCommand = new OleDbCommand(str1, conn);
+            myCommand.Parameters.AddWithValue("@Mac", Mac ?? string.Empty);
+            myCommand.Parameters.AddWithValue("@Uid", Name ?? string.Empty);
+            myCommand.ExecuteNonQuery();
         }
         conn.Close();
     }
@@ -149,12 +149,12 @@ public class DbFunction
         }
        OleDbConnection conn=GetDbConn();
        DataTable mydata=new DataTable();
-       OleDbDataAdapter myConn=new OleDbDataAdapter(str,conn);
+       OleDbDataAdapter myAdapter=new OleDbDataAdapter(str,conn);
        if (Uid != string.Empty)
        {
-           myConn.SelectCommand.Parameters.AddWithValue("@Uid", Uid ?? string.Empty);
+           myAdapter.SelectCommand.Parameters.AddWithValue("@Uid", Uid ?? string.Empty);
        }
-       myConn.Fill(mydata);
+       myAdapter.Fill(mydata);
        conn.Close();
        return mydata;
         
@@ -459,9 +459,9 @@ public class DbFunction
         string NowTime = DateTime.Now.ToString();
         string str = "update SL_Data set " + TimeName + "=cdate('" + NowTime + "') WHERE CheckDate=cdate('" + date.ToShortDateString() + "') and Uid=@Uid";
         OleDbConnection conn = GetDbConn();
-        OleDbCommand myconn=new OleDbCommand(str, conn);
-        myconn.Parameters.AddWithValue("@Uid", Uid ?? string.Empty);
-        myconn.ExecuteNonQuery();
+        OleDbCommand myCommand=new OleDbCommand(str, conn);
+        myCommand.Parameters.AddWithValue("@Uid", Uid ?? string.Empty);
+        myCommand.ExecuteNonQuery();
         conn.Close();
         return true;
     }
@@ -472,9 +472,9 @@ public class DbFunction
         string str = "SELECT * FROM SL_Data WHERE CheckDate=cdate('" + date.ToShortDateString() + "') and Uid=@Uid";
         OleDbConnection conn = GetDbConn();
         DataTable mydata = new DataTable();
-        OleDbDataAdapter myConn = new OleDbDataAdapter(str, conn);
-        myConn.SelectCommand.Parameters.AddWithValue("@Uid", Uid ?? string.Empty);
-        myConn.Fill(mydata);
+        OleDbDataAdapter myAdapter = new OleDbDataAdapter(str, conn);
+        myAdapter.SelectCommand.Parameters.AddWithValue("@Uid", Uid ?? string.Empty);
+        myAdapter.Fill(mydata);
         conn.Close();
         if (mydata.Rows.Count != 0)
         {
@@ -500,9 +500,9 @@ public class DbFunction
         string str = "SELECT * FROM SL_WorkTime WHERE WorkTimeName=@WorkTimeName";
         OleDbConnection conn = GetDbConn();
         DataTable mydata = new DataTable();
-        OleDbDataAdapter myConn = new OleDbDataAdapter(str, conn);
-        myConn.SelectCommand.Parameters.AddWithValue("@WorkTimeName", WorkTimeName ?? string.Empty);
-        myConn.Fill(mydata);
+        OleDbDataAdapter myAdapter = new OleDbDataAdapter(str, conn);
+        myAdapter.SelectCommand.Parameters.AddWithValue("@WorkTimeName", WorkTimeName ?? string.Empty);
+        myAdapter.Fill(mydata);
         conn.Close();
         if (mydata.Rows.Count != 0)
         {
@@ -519,9 +519,9 @@ public class DbFunction
         string str = "SELECT * FROM SL_Data WHERE CheckDate=cdate('" + Date.ToShortDateString() + "') and Uid=@Uid";
         OleDbConnection conn = GetDbConn();
         DataTable mydata = new DataTable();
-        OleDbDataAdapter myConn = new OleDbDataAdapter(str, conn);
-        myConn.SelectCommand.Parameters.AddWithValue("@Uid", Uid ?? string.Empty);
-        myConn.Fill(mydata);
+        OleDbDataAdapter myAdapter = new OleDbDataAdapter(str, conn);
+        myAdapter.SelectCommand.Parameters.AddWithValue("@Uid", Uid ?? string.Empty);
+        myAdapter.Fill(mydata);
         if (mydata.Rows.Count == 0)
         {
             string str1 =
@@ -543,9 +543,9 @@ public class DbFunction
         string str = "SELECT * FROM SL_User WHERE Uid=@Uid";
         OleDbConnection conn = GetDbConn();
         DataTable mydata = new DataTable();
-        OleDbDataAdapter myConn = new OleDbDataAdapter(str, conn);
-        myConn.SelectCommand.Parameters.AddWithValue("@Uid", Name ?? string.Empty);
-        myConn.Fill(mydata);
+        OleDbDataAdapter myAdapter = new OleDbDataAdapter(str, conn);
+        myAdapter.SelectCommand.Parameters.AddWithValue("@Uid", Name ?? string.Empty);
+        myAdapter.Fill(mydata);
         if (mydata.Rows.Count == 0)
         {
             string str1 =
