@@ -95,8 +95,7 @@ public class DbFunction
         conn.Close();
         if (mydata.Rows.Count != 0)
         {
-            string Mac = mydata.Rows[0]["Mac"].ToString();
-            return Mac;
+            return mydata.Rows[0]["Mac"].ToString();
         }
         return null;
     }
@@ -112,8 +111,7 @@ public class DbFunction
         conn.Close();
         if (mydata.Rows.Count != 0)
         {
-            string Name1 =(string)mydata.Rows[0]["CName"];
-            return Name1;
+            return (string)mydata.Rows[0]["CName"];
         }
         else
         {
