@@ -594,7 +594,7 @@ namespace _mireMexSMS
 		{
 			try
 			{
-				newLine = " :" + DateTime.Now.ToString("yyyy-MM-dd HH:mm:ss");
+				newLine = " :" + DateTime.Now.ToString(AppConst.DateFormatLong);
 				string[] cellNumbers = SmsInfo.CellNumber.Split(new char[] { ',' });
 				string content = SmsInfo.SmsContent;
 				string[] contentParts = SMSUtil.SubStrByChar2(content);
@@ -674,7 +674,7 @@ namespace _mireMexSMS
 		public void startInstantSend()
 		{
 			_dbcon = sDbcon;
-			newLine = " :" + DateTime.Now.ToString("yyyy-MM-dd HH:mm:ss");
+			newLine = " :" + DateTime.Now.ToString(AppConst.DateFormatLong);
 			Opened = true;
 			if (Opened)
 			{

@@ -19,11 +19,11 @@ namespace _mireMexSMS
             ErrCode = errCode;
             // The timestamp is taken when the object is built, not when ThreadProc runs, so the
             // message shows when the status was raised.
-            newLine = ":" + System.DateTime.Now.ToString("yyyy-MM-dd HH:mm:ss");
+            newLine = ":" + System.DateTime.Now.ToString(AppConst.DateFormatLong);
         }
         public ThreadWithState(string strStatus)
         {
-            newLine = ":" + System.DateTime.Now.ToString("yyyy-MM-dd HH:mm:ss");
+            newLine = ":" + System.DateTime.Now.ToString(AppConst.DateFormatLong);
             StatusInfo = strStatus + newLine;
             // -1 marks a free-text status, so ThreadProc copies StatusInfo instead of looking up a
             // fixed message.
