@@ -15,11 +15,11 @@ namespace _mireMexSMS
         /// <summary>
         /// 消息接受线程
         /// </summary>
-        private static ThreadStart ts1=null;
+        private static ThreadStart recvStart=null;
         /// <summary>
         /// 消息发送线程
         /// </summary>
-        private static ThreadStart ts2 = null;
+        private static ThreadStart sendStart = null;
         /// <summary>
         /// 消息接受线程
         /// </summary>
@@ -129,19 +129,19 @@ namespace _mireMexSMS
         private static void StartScheduler()
         {
             //功能1：启动消息接收和处理线程
-            ts1 = new ThreadStart(RecvThread);
+            recvStart = new ThreadStart(RecvThread);
             if (recvT == null || !recvT.IsAlive)
             {
-                recvT = new Thread(ts1);
+                recvT = new Thread(recvStart);
                 // Background threads do not keep the process alive when it shuts down.
                 recvT.IsBackground = true;
                 recvT.Start();
             }
             //功能2：启动消息发送定时任务
-            ts2 = new ThreadStart(SendThread);
+            sendStart = new ThreadStart(SendThread);
             if (sendT == null || !sendT.IsAlive)
             {
-                sendT = new Thread(ts2);
+                sendT = new Thread(sendStart);
                 sendT.IsBackground = true;
                 sendT.Start();
             }
