@@ -292,24 +292,24 @@ namespace _mireMexSMS
             int length = Encoding.GetEncoding("GB2312").GetByteCount(stringToSub);
             ArrayList arrayList = new ArrayList();
             StringBuilder stringBuilder = new StringBuilder();
-            int num = 0;
+            int segmentBytes = 0;
             if (length <= 140)
             {
-                num = 0;
+                segmentBytes = 0;
             }
             else
             {
                 // When the text needs more than one segment, 4 bytes are held back in each segment
                 // for the "(续上" marker, which is 4 GB2312 bytes.
-                num = 4;
+                segmentBytes = 4;
             }
             for (int i = 0; i < characters.Length; i++)
             {
                 int byteCount = Encoding.GetEncoding("GB2312").GetByteCount(characters[i].ToString());
-                num += byteCount;
+                segmentBytes += byteCount;
                 // The character that overflows the limit is not added to the current segment. It
                 // only triggers a flush of that segment.
-                if (num <= subLength)
+                if (segmentBytes <= subLength)
                 {
                     stringBuilder.Append(characters[i]);
                 }
@@ -330,11 +330,11 @@ namespace _mireMexSMS
                     arrayList.Add(stringBuilder.ToString());
                     if (length <= 140)
                     {
-                        num = 0;
+                        segmentBytes = 0;
                     }
                     else
                     {
-                        num = 4;
+                        segmentBytes = 4;
                     }
                     stringBuilder.Length = 0;
                 }
@@ -356,17 +356,17 @@ namespace _mireMexSMS
         {
             int subLength = 70;
             char[] characters = stringToSub.ToCharArray();
-            int num = stringToSub.Length;
+            int length = stringToSub.Length;
             ArrayList arrayList = new ArrayList();
             StringBuilder stringBuilder = new StringBuilder();
-            int num2 = 0;
-            if (num > subLength)
+            int segmentLength = 0;
+            if (length > subLength)
             {
-                num2 = 3;
+                segmentLength = 3;
             }
             for (int i = 0; i < characters.Length; i++)
             {
-                if (num2 < subLength)
+                if (segmentLength < subLength)
                 {
                     stringBuilder.Append(characters[i]);
                 }
@@ -374,18 +374,18 @@ namespace _mireMexSMS
                 {
                     stringBuilder.Append("(续上");
                     arrayList.Add(stringBuilder.ToString());
-                    if (num > subLength)
+                    if (length > subLength)
                     {
                         // Later segments restart the count at 2, and the increment after the flush
                         // raises it to 3 before the next character is placed.
-                        num2 = 2;
+                        segmentLength = 2;
                     }
                     stringBuilder.Length = 0;
                     // The character that triggered the flush is read again on the next pass so it
                     // starts the new segment.
                     i--;
                 }
-                num2++;
+                segmentLength++;
             }
             if (stringBuilder.Length > 0)
             {
@@ -402,25 +402,25 @@ namespace _mireMexSMS
         public static string[] SubStrByChar2(string stringToSub)
         {
             int subLength = 70;
-            int testStart = 0;
+            int segmentIndex = 0;
             char[] characters = stringToSub.ToCharArray();
-            int num = stringToSub.Length;
+            int length = stringToSub.Length;
             ArrayList arrayList = new ArrayList();
             StringBuilder stringBuilder = new StringBuilder();
-            int num2 = 0;
-            if (num > subLength)
+            int segmentLength = 0;
+            if (length > subLength)
             {
-                num2 = 4;
+                segmentLength = 4;
             }
             for (int i = 0; i < characters.Length; i++)
             {
-                if (num2 < subLength)
+                if (segmentLength < subLength)
                 {
                     stringBuilder.Append(characters[i]);
                 }
                 else
                 {
-                    if (testStart == 0)
+                    if (segmentIndex == 0)
                     {
                         stringBuilder.Append("(续下)");
                     }
@@ -432,18 +432,18 @@ namespace _mireMexSMS
                     arrayList.Add(stringBuilder.ToString());
                     // Reserves room for both 3-character markers, 7 in total minus the increment
                     // that follows. The first segment reserves only 4 for its single marker.
-                    num2 = 7;
+                    segmentLength = 7;
                     stringBuilder.Length = 0;
                     i--;
-                    testStart++;
+                    segmentIndex++;
                 }
-                num2++;
+                segmentLength++;
             }
             if (stringBuilder.Length > 0)
             {
                 // The leading marker is added to the final piece only when the text needed
                 // splitting at all.
-                if (num > subLength)
+                if (length > subLength)
                 {
                     arrayList.Add(stringBuilder.Insert(0, "(续上)").ToString());
                 }
