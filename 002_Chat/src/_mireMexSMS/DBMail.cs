@@ -129,7 +129,6 @@ namespace _mireMexSMS
         /// </summary>
         public DataTable M_Mail_Attach_Append(int A_Uid, string A_Psw, int CID, short Batch, short OldBatch)
         {
-            DataTable dt;
             ZaltaTro.ClTo_M.Cls_Mail_Attach_Append mail_Attach = new ZaltaTro.ClTo_M.Cls_Mail_Attach_Append();
             mail_Attach.OperationUid = A_Uid;
             mail_Attach.Password = A_Psw;
@@ -137,8 +136,7 @@ namespace _mireMexSMS
             mail_Attach.Batch = Batch;
             mail_Attach.OldBatch = OldBatch;
             mail_Attach.Para = 999;
-            dt = mail_Attach.Mail_Attach_Append(tempconn);
-            return dt;
+            return mail_Attach.Mail_Attach_Append(tempconn);
         }
         #endregion
         #region 日志管理
