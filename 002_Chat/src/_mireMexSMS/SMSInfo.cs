@@ -15,7 +15,7 @@ namespace _mireMexSMS
     {
         private int _smsNo;
         private string _cellNumber;
-        private string _smsComtent;
+        private string _smsContent;
         private DateTime _handleTime;
         private Int16 _status;
         private string _toName;
@@ -53,8 +53,8 @@ namespace _mireMexSMS
         /// </summary>
         public string SmsContent
         {
-            set { this._smsComtent = value; }
-            get { return this._smsComtent; }
+            set { this._smsContent = value; }
+            get { return this._smsContent; }
         }
 
         /// <summary>
