@@ -12,10 +12,10 @@ namespace GARRAVEX.Html
             {
                 index = HttpContext.Current.Request.RawUrl.Length;
             }
-            string str = HttpUtility.HtmlAttributeEncode(HttpContext.Current.Request.RawUrl.Substring(0, index));
-            string str2 = string.Empty;
-            string str3 = string.Empty;
-            string str4 = string.Empty;
+            string TempUrlStr = HttpUtility.HtmlAttributeEncode(HttpContext.Current.Request.RawUrl.Substring(0, index));
+            string PrePageCho = string.Empty;
+            string NumPageCho = string.Empty;
+            string NextPageCho = string.Empty;
             UrlStr = UrlStr + "&SV=" + base.SerSVName + "&DB=" + base.SerDBName;
             if (HttpContext.Current.Request.QueryString["CID"] != "")
             {
@@ -25,8 +25,8 @@ namespace GARRAVEX.Html
             {
                 UrlStr = UrlStr + "&CID=0";
             }
-            str2 = str2 + "<a href='" + str + "?PageNo=0" + UrlStr + "'><img src='Images/first.gif' border='0' title='回到首页'></a> ";
-            str2 = str2 + "<a href='" + str + "?PageNo=" + ((CurrentPageIndex - 10)).ToString() + "" + UrlStr + "'><img src='Images/up.gif' border='0' title='前10页'></a> ";
+            PrePageCho = PrePageCho + "<a href='" + TempUrlStr + "?PageNo=0" + UrlStr + "'><img src='Images/first.gif' border='0' title='回到首页'></a> ";
+            PrePageCho = PrePageCho + "<a href='" + TempUrlStr + "?PageNo=" + ((CurrentPageIndex - 10)).ToString() + "" + UrlStr + "'><img src='Images/up.gif' border='0' title='前10页'></a> ";
             if (CurrentPageIndex <= 3)
             {
                 for (short i = 0; i <= 6; i = (short)(i + 1))
@@ -35,11 +35,11 @@ namespace GARRAVEX.Html
                     {
                         if (i == CurrentPageIndex)
                         {
-                            str3 = str3 + "<b>" + ((CurrentPageIndex + 1)).ToString() + "</b> ";
+                            NumPageCho = NumPageCho + "<b>" + ((CurrentPageIndex + 1)).ToString() + "</b> ";
                         }
                         else
                         {
-                            str3 = str3 + "<a href='" + str + "?PageNo=" + i + "" + UrlStr + "'>[" + ((i + 1)).ToString() + "]</a> ";
+                            NumPageCho = NumPageCho + "<a href='" + TempUrlStr + "?PageNo=" + i + "" + UrlStr + "'>[" + ((i + 1)).ToString() + "]</a> ";
                         }
                     }
                 }
@@ -52,11 +52,11 @@ namespace GARRAVEX.Html
                     {
                         if (((PageCount - 7) + j) == CurrentPageIndex)
                         {
-                            str3 = str3 + "<b>" + ((CurrentPageIndex + 1)).ToString() + "</b> ";
+                            NumPageCho = NumPageCho + "<b>" + ((CurrentPageIndex + 1)).ToString() + "</b> ";
                         }
                         else
                         {
-                            str3 = str3 + "<a href='" + str + "?PageNo=" + ((PageCount - 7) + j) + "" + UrlStr + "'>[" + ((PageCount - 6) + j) + "]</a> ";
+                            NumPageCho = NumPageCho + "<a href='" + TempUrlStr + "?PageNo=" + ((PageCount - 7) + j) + "" + UrlStr + "'>[" + ((PageCount - 6) + j) + "]</a> ";
                         }
                     }
                 }
@@ -67,17 +67,17 @@ namespace GARRAVEX.Html
                 {
                     if (k == CurrentPageIndex)
                     {
-                        str3 = str3 + "<b>" + ((CurrentPageIndex + 1)).ToString() + "</b> ";
+                        NumPageCho = NumPageCho + "<b>" + ((CurrentPageIndex + 1)).ToString() + "</b> ";
                     }
                     else
                     {
-                        str3 = str3 + "<a href='" + str + "?PageNo=" + k + "" + UrlStr + "'>[" + ((k + 1)).ToString() + "]</a> ";
+                        NumPageCho = NumPageCho + "<a href='" + TempUrlStr + "?PageNo=" + k + "" + UrlStr + "'>[" + ((k + 1)).ToString() + "]</a> ";
                     }
                 }
             }
-            str4 = str4 + "<a href='" + str + "?PageNo=" + ((CurrentPageIndex + 10)).ToString() + "" + UrlStr + "'><img src='Images/down.gif' border='0' title='后10页'></a> ";
-            str4 = str4 + "<a href='" + str + "?PageNo=" + ((PageCount - 1)).ToString() + "" + UrlStr + "'><img src='Images/last.gif' border='0' title='转到尾页'></a> ";
-            return (str2 + str3 + str4);
+            NextPageCho = NextPageCho + "<a href='" + TempUrlStr + "?PageNo=" + ((CurrentPageIndex + 10)).ToString() + "" + UrlStr + "'><img src='Images/down.gif' border='0' title='后10页'></a> ";
+            NextPageCho = NextPageCho + "<a href='" + TempUrlStr + "?PageNo=" + ((PageCount - 1)).ToString() + "" + UrlStr + "'><img src='Images/last.gif' border='0' title='转到尾页'></a> ";
+            return (PrePageCho + NumPageCho + NextPageCho);
         }
     }
 }
