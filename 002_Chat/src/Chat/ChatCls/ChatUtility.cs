@@ -166,8 +166,7 @@ namespace Chat.ChatCls
         {
             string strTmp=strNotNullValue(obc);
 
-            byte[] byTmp=System.Text.Encoding.GetEncoding("GB2312").GetBytes(strTmp);
-            return byTmp;
+            return System.Text.Encoding.GetEncoding("GB2312").GetBytes(strTmp);
         }
 
         /// <summary>

@@ -126,8 +126,7 @@ namespace Chat.ChatNew
             // Null or DBNull becomes an empty array. Characters that GB2312 cannot map are
             // replaced by "?".
             string tmp = strNotNullValue(obc);
-            byte[] temp = System.Text.Encoding.GetEncoding("GB2312").GetBytes(tmp);
-            return temp;
+            return System.Text.Encoding.GetEncoding("GB2312").GetBytes(tmp);
         }
 
         public static byte[] bytNotNullValue(object obvalue)
