@@ -269,10 +269,10 @@ namespace Chat.ChatCls
 
             // The content is stored as GB2312, so characters outside that code page are lost. A
             // nonzero return counts as success.
-            int intChart = ZaltaTro.ClToMod.rsToBin(ref byData, id, uid, ".html", table, objConn,"",(short)0);
+            int rv = ZaltaTro.ClToMod.rsToBin(ref byData, id, uid, ".html", table, objConn,"",(short)0);
             // The connection is closed only when rsToBin returns; an exception leaves it open.
             if (objConn != null) objConn.Close();
-            return intChart != 0;
+            return rv != 0;
 
         }
 
