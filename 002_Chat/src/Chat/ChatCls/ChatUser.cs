@@ -144,7 +144,7 @@ namespace Chat.ChatCls
         /// <summary>
         /// 活动时间
         /// </summary>
-        public DateTime ActinveTime
+        public DateTime ActiveTime
         {
             set { _ActiveTime = value; }
             get { return _ActiveTime; }
