@@ -203,7 +203,7 @@ namespace Chat.ChatCls
         {
             lock (syncRoot)
             {
-                string msg1 = string.Empty;
+                string lastMessage = string.Empty;
                 mb = MemBox.GetInstance();
                 //初始化
                 ChatMessage cmt = (ChatMessage)mb.NewMessage[RoomID];
@@ -212,10 +212,10 @@ namespace Chat.ChatCls
                     long ServerMsgID = cmt.ID + cmt.SenderUID;
                     if (ServerMsgID != ClientMsgID)
                     {
-                        msg1 = cmt.Content;
+                        lastMessage = cmt.Content;
                     }
                 }
-                return msg1;
+                return lastMessage;
             }
         }
 
