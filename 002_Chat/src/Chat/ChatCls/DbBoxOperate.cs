@@ -176,7 +176,7 @@ namespace Chat.ChatCls
                     int intUID = 0;
                     long Sid = 0;
                     string content = string.Empty;
-                    string after = string.Empty;
+                    string speaker = string.Empty;
                     string senderName = string.Empty;
                     string targetName = string.Empty;
                     string strTime = string.Empty;
@@ -188,17 +188,17 @@ namespace Chat.ChatCls
                         targetName = HttpUtility.HtmlEncode(dr["TargetCName"].ToString());
                         intUID = Convert.ToInt32(dr["TargetUID"]);
                         content = ChatUtility.GetContent(dr["Content"]);
-                        DateTime datetest = Convert.ToDateTime(dr["CreateDate"]);
-                        strTime = datetest.ToString("yyyy-MM-dd HH:mm:ss");
+                        DateTime createDate = Convert.ToDateTime(dr["CreateDate"]);
+                        strTime = createDate.ToString("yyyy-MM-dd HH:mm:ss");
                         if (intUID == 0)
                         {
-                            after = string.Format("<img src=\"images/chater.gif\"><font color=\"0066ff\">{0}</font>:", senderName);
+                            speaker = string.Format("<img src=\"images/chater.gif\"><font color=\"0066ff\">{0}</font>:", senderName);
                         }
                         else
                         {
-                            after = string.Format("<img src=\"images/chater.gif\"><font color=\"0066ff\">{0}</font> 对 <img src=\"images/chater.gif\"><font color=\"0066ff\">{1}</font>说:", senderName, targetName);
+                            speaker = string.Format("<img src=\"images/chater.gif\"><font color=\"0066ff\">{0}</font> 对 <img src=\"images/chater.gif\"><font color=\"0066ff\">{1}</font>说:", senderName, targetName);
                         }
-                        content = after + content;
+                        content = speaker + content;
                         body.Append(string.Format("<li class=\"{0}\" uid=\"{4}\" sid=\"{1}\">{2}&nbsp;&nbsp;<I>{3}</I></li>", "usermsg", Sid, content, strTime, dr["SenderUID"]));
                     }
                 }
@@ -462,21 +462,21 @@ namespace Chat.ChatCls
                     string content = aMessage.Content;
                     b = ChatUtility.WriteContent("MRecord", Sid, intUID, content);
                     int roomid = aMessage.MID;
-                    DateTime datetest = Convert.ToDateTime(drowMessage["CreateDate"]);
-                    string strTime = datetest.ToString("yyyy-MM-dd HH:mm:ss");
+                    DateTime createDate = Convert.ToDateTime(drowMessage["CreateDate"]);
+                    string strTime = createDate.ToString("yyyy-MM-dd HH:mm:ss");
                     string senderName = HttpUtility.HtmlEncode(drowMessage["SenderCName"].ToString());
                     string toName = HttpUtility.HtmlEncode(drowMessage["TargetCName"].ToString());
                     int msgToUID = aMessage.TargetUID;
-                    string after = string.Empty;
+                    string speaker = string.Empty;
                     if (msgToUID == 0)
                     {
-                        after = string.Format("<img src=\"images/chater.gif\"><font color=\"0066ff\">{0}</font>:", senderName);
+                        speaker = string.Format("<img src=\"images/chater.gif\"><font color=\"0066ff\">{0}</font>:", senderName);
                     }
                     else
                     {
-                        after = string.Format("<img src=\"images/chater.gif\"><font color=\"0066ff\">{0}</font> 对 <img src=\"images/chater.gif\"><font color=\"0066ff\">{1}</font>说:", senderName, toName);
+                        speaker = string.Format("<img src=\"images/chater.gif\"><font color=\"0066ff\">{0}</font> 对 <img src=\"images/chater.gif\"><font color=\"0066ff\">{1}</font>说:", senderName, toName);
                     }
-                    content = after + content;
+                    content = speaker + content;
                     content = string.Format("<li class=\"{0}\" uid=\"{4}\" sid=\"{1}\">{2}&nbsp;&nbsp;<I>{3}</I></li>", "usermsg", Sid, content, strTime, intUID);
 
                     aMessage.Content = content;
@@ -875,7 +875,7 @@ namespace Chat.ChatCls
             {
                 string content = string.Empty;
                 string strTime = string.Empty;
-                string after = string.Empty;
+                string speaker = string.Empty;
                 string senderName = string.Empty;
                 string toName = string.Empty;
                 int lastID = 0;
@@ -897,16 +897,16 @@ namespace Chat.ChatCls
                     {
                         if (toID == 0)
                         {
-                            after = string.Format("<img src=\"images/chater.gif\"><font color=\"0066ff\">{0}</font>:", senderName);
+                            speaker = string.Format("<img src=\"images/chater.gif\"><font color=\"0066ff\">{0}</font>:", senderName);
                         }
                         else
                         {
-                            after = string.Format("<img src=\"images/chater.gif\"><font color=\"0066ff\">{0}</font> 对 <img src=\"images/chater.gif\"><font color=\"0066ff\">{1}</font>说:", senderName, toName);
+                            speaker = string.Format("<img src=\"images/chater.gif\"><font color=\"0066ff\">{0}</font> 对 <img src=\"images/chater.gif\"><font color=\"0066ff\">{1}</font>说:", senderName, toName);
                         }
                         content = ChatUtility.GetContent(dr["content"]);
-                        DateTime datetest = Convert.ToDateTime(dr["CreateDate"]);
-                        strTime = datetest.ToString("yyyy-MM-dd HH:mm:ss");
-                        content = after + content;
+                        DateTime createDate = Convert.ToDateTime(dr["CreateDate"]);
+                        strTime = createDate.ToString("yyyy-MM-dd HH:mm:ss");
+                        content = speaker + content;
                         body.Append(string.Format("<li class=\"{0}\" uid=\"{4}\" sid=\"{1}\">{2}&nbsp;&nbsp;<I>{3}</I></li>", "usermsg", lastID, content, strTime, senderID));
                     }
                 }
