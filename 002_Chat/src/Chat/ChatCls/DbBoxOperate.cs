@@ -566,11 +566,11 @@ namespace Chat.ChatCls
             bool b = false;
             DataRowView dr = null;
             int MID = aChatRoomStyle.MID;
-            DataTable dt2 = DB_RoomStyleOperation("ADDAROOMSTYLE", aChatRoomStyle);
+            DataTable dt = DB_RoomStyleOperation("ADDAROOMSTYLE", aChatRoomStyle);
             int UIStyleID = 0;
-            if (dt2 != null && dt2.Rows.Count > 0)
+            if (dt != null && dt.Rows.Count > 0)
             {
-                dr = dt2.DefaultView[0];
+                dr = dt.DefaultView[0];
                 UIStyleID = Convert.ToInt32(dr["UIStyleID"]);
                 aChatRoomStyle.UIStyleID = UIStyleID;
                 b = true;
@@ -883,7 +883,7 @@ namespace Chat.ChatCls
                 int toID = 0;
                 StringBuilder body = new StringBuilder();
                 mb = MemBox.GetInstance();
-                int lastP = Convert.ToInt32(mb.MsgLastPoint[Rid]);
+                int lastPoint = Convert.ToInt32(mb.MsgLastPoint[Rid]);
                 DataTable dt = DB_MessageInfoOperation("GETLASTMESSAGE", Rid);
                 if (dt != null && dt.Rows.Count > 0)
                 {
@@ -893,7 +893,7 @@ namespace Chat.ChatCls
                     senderName = HttpUtility.HtmlEncode(dr["SenderCName"].ToString());
                     toID = Convert.ToInt32(dr["TargetUID"]);
                     toName = HttpUtility.HtmlEncode(dr["TargetCName"].ToString());
-                    if (senderID != ChaterUID && lastID != lastP)
+                    if (senderID != ChaterUID && lastID != lastPoint)
                     {
                         if (toID == 0)
                         {
