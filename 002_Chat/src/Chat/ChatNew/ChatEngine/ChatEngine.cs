@@ -227,7 +227,6 @@ namespace Chat.ChatNew.ChatEngine
             {
                 StringCollection temp = new StringCollection();
                 temp = roomChat;
-                int num=recordNum;
                 StringBuilder bld = new StringBuilder();
                 for (int i = recordNum; i < temp.Count; i++)
                 {
@@ -345,7 +344,6 @@ namespace Chat.ChatNew.ChatEngine
             {
                 StringCollection temp = new StringCollection();
                 temp = roomChat;
-                int num = recordNum;
                 StringBuilder bld = new StringBuilder();
                 int i = recordNum;
                 for (i = recordNum; i < temp.Count; i++)
