@@ -282,15 +282,15 @@ namespace Chat.ChatNew.ChatEngine
         {
             StringBuilder bld = new StringBuilder();
             ArrayList al = new ArrayList(users.Keys);
-            int uesercount = 0;
+            int userCount = 0;
             foreach (string guid in al)
             {
                 if (guid.StartsWith(Convert.ToString(room) + ",") && pings.Contains(guid))
                 {
-                    uesercount = uesercount + 1;
+                    userCount = userCount + 1;
                 }
             }
-            return uesercount;
+            return userCount;
         }
         public void ExitRoom(int mid,string guid)  //退出会议
         {
@@ -397,25 +397,25 @@ namespace Chat.ChatNew.ChatEngine
             StringBuilder bld1 = new StringBuilder();//对话框中信息的保存
             StringBuilder bld2 = new StringBuilder();//对话框状态的记录
             StringBuilder bld3 = new StringBuilder();//对话状态的记录
-            bld1.Append(Convert.ToString(mid));
+            bld1.Append(mid);
             bld1.Append(",");
-            bld1.Append(Convert.ToString(target));
+            bld1.Append(target);
             bld1.Append(",");
-            bld1.Append(Convert.ToString(sender));
+            bld1.Append(sender);
 
-            bld2.Append(Convert.ToString(mid));
+            bld2.Append(mid);
             bld2.Append(",");
-            bld2.Append(Convert.ToString(sender));
+            bld2.Append(sender);
             bld2.Append(",");
-            bld2.Append(Convert.ToString(target));
+            bld2.Append(target);
             
-            bld3.Append(Convert.ToString(mid));
+            bld3.Append(mid);
             bld3.Append(",");
-            bld3.Append(Convert.ToString(sender));
+            bld3.Append(sender);
             bld3.Append(",");
-            bld3.Append(Convert.ToString(sender));
+            bld3.Append(sender);
             bld3.Append(",");
-            bld3.Append(Convert.ToString(target));
+            bld3.Append(target);
             StringCollection tempstr = new StringCollection();
             foreach (string str in personChat)
             {
