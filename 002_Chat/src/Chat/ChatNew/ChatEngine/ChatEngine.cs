@@ -563,8 +563,8 @@ namespace Chat.ChatNew.ChatEngine
                         guid.Append(items[2]);
                         if (!GuidExists(guid.ToString()))
                         {
-                            GARRAVEX.UserConn.UserFunction cU = new GARRAVEX.UserConn.UserFunction();
-                            string name = cU.CTo_CName(Convert.ToInt32(items[2]));
+                            GARRAVEX.UserConn.UserFunction userFunction = new GARRAVEX.UserConn.UserFunction();
+                            string name = userFunction.CTo_CName(Convert.ToInt32(items[2]));
                             users.Add(guid.ToString(), name);
                             pings.Add(guid.ToString());   //自动添加至在线成员中
                         }
