@@ -179,7 +179,6 @@ namespace GARRAVEX.ProcessMail
                 {
                     if (isstring)
                     {
-                        System.Type myType = tempdt.Rows[0]["ConTent"].GetType();
                         byte[] mybyte = (Byte[])tempdt.Rows[0]["ConTent"];
                         // Decoding code page must match the one used when writing in
                         // NewDayBookFile and DayBookFile.
