@@ -44,8 +44,8 @@ namespace GARRAVEXLibrary
             objOpenCatalog.OperationUid = UserUID;
             objOpenCatalog.Password = UserPsw;
             objOpenCatalog.XML = -888;
-            DataTable garravex = P_GetCatalog(CID);
-            if (Convert.ToInt32(garravex.Rows[0]["Mode"].ToString()) >= 50)
+            DataTable dtCatalog = P_GetCatalog(CID);
+            if (Convert.ToInt32(dtCatalog.Rows[0]["Mode"].ToString()) >= 50)
             {
                 objOpenCatalog.StrOrder = "Tier_Sequence ASC";
             }
@@ -1104,19 +1104,19 @@ namespace GARRAVEXLibrary
                 Value = Value.Replace("'", "''");
             }
             if (ds.Tables.Count == 0) return XmlDt;
-            DataRow[] tes;
+            DataRow[] found;
             if (Columns.ToUpper() != "ALL")
             {
-                tes = ds.Tables[0].Select(Columns + " like '*" + Value + "*'");
+                found = ds.Tables[0].Select(Columns + " like '*" + Value + "*'");
             }
             else
             {
-                tes = ds.Tables[0].Select("(Subject like '*" + Value + "*') or (Tag like '*" + Value + "*') or (Author like '*" + Value + "*') or (ZTC like '*" + Value + "*') or (FLH like '*" + Value + "*') or (Description like '*" + Value + "*')");
+                found = ds.Tables[0].Select("(Subject like '*" + Value + "*') or (Tag like '*" + Value + "*') or (Author like '*" + Value + "*') or (ZTC like '*" + Value + "*') or (FLH like '*" + Value + "*') or (Description like '*" + Value + "*')");
             }
-            for (int i = 0; i < tes.Length; i++)
+            for (int i = 0; i < found.Length; i++)
             {
-                object[] aa = new object[] { tes[i]["ID"], i, "null" };
-                XmlDt.Rows.Add(aa);
+                object[] rowValues = new object[] { found[i]["ID"], i, "null" };
+                XmlDt.Rows.Add(rowValues);
             }
             XmlDt.AcceptChanges();
             DataSet dsa = new DataSet();
