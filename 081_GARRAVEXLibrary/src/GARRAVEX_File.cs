@@ -585,7 +585,7 @@ namespace GARRAVEXLibrary
         public  void F_SaveToXML(DataTable Dt, string TableName)
         {
             string UserPath = System.Environment.GetFolderPath(System.Environment.SpecialFolder.Templates);
-            string Ippath = HttpContext.Current.Request.UserHostAddress.ToString();
+            string Ippath = HttpContext.Current.Request.UserHostAddress;
             Ippath = Ippath.Replace(".", "_").Replace(":", "_");
             if (UserPath == string.Empty)
             {
@@ -607,7 +607,7 @@ namespace GARRAVEXLibrary
         {
             DataSet DS = new DataSet();
             string UserPath = System.Environment.GetFolderPath(System.Environment.SpecialFolder.Templates);
-            string Ippath = HttpContext.Current.Request.UserHostAddress.ToString();
+            string Ippath = HttpContext.Current.Request.UserHostAddress;
             Ippath = Ippath.Replace(".", "_").Replace(":", "_");
             if (UserPath == string.Empty)
             {
