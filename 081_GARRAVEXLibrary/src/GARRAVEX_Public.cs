@@ -135,26 +135,26 @@ namespace GARRAVEXLibrary
 		{
 			string strobj = "file://localhost/";
 			Postil = Postil.Replace(strobj, "$");
-			string[] _imgN = Postil.Split("$".ToCharArray());
-			string strapply = HttpContext.Current.Request.ApplicationPath.TrimEnd('/') + "/file/";
-			string returnstr = _imgN[0];
+			string[] sPostil = Postil.Split("$".ToCharArray());
+			string path = HttpContext.Current.Request.ApplicationPath.TrimEnd('/') + "/file/";
+			string html = sPostil[0];
 			// New image numbers continue after the ones already stored: with 2 stored, the first
 			// new image gets number 3.
 			long id = this.P_Geti(DayBookID);
-			for (int i = 1; i < _imgN.Length; i++)
+			for (int i = 1; i < sPostil.Length; i++)
 			{
-				string imgpath = _imgN[i].Substring(0, _imgN[i].IndexOf("\""));
+				string imgpath = sPostil[i].Substring(0, sPostil[i].IndexOf("\""));
 				// The suffix is the file name's extension, or empty when the file name has none.
 				string suffix = System.IO.Path.GetExtension(imgpath);
 				//保存图片
-				string _ImgID,_ImgPath,_s;
-				int _p = this.P_NewImg(FilesList, imgpath, DayBookID, suffix, (i + id).ToString());
-				_ImgID = _p.ToString();
-				_ImgPath = _imgN[i].Substring(_imgN[i].IndexOf("\""));
-				_s = strapply + "getImgData.aspx?dayBookID=" + DayBookID.ToString() + "&BID=" + _ImgID + "&Xtype=ReadDBImg&ImgID=DBRmtimgNo." + (i + id).ToString() + _ImgPath;
-				returnstr += _s;
+				string DBImgId,sPath,strImg;
+				int ImgNo = this.P_NewImg(FilesList, imgpath, DayBookID, suffix, (i + id).ToString());
+				DBImgId = ImgNo.ToString();
+				sPath = sPostil[i].Substring(sPostil[i].IndexOf("\""));
+				strImg = path + "getImgData.aspx?dayBookID=" + DayBookID.ToString() + "&BID=" + DBImgId + "&Xtype=ReadDBImg&ImgID=DBRmtimgNo." + (i + id).ToString() + sPath;
+				html += strImg;
 			}
-			return returnstr;
+			return html;
 		}
 		/// <summary>
 		/// 得到此日志下的图片编号。
@@ -187,7 +187,7 @@ namespace GARRAVEXLibrary
 		/// <returns></returns>
 		private int P_NewImg(HttpFileCollection FilesList, string ImgPath, long DayBookID, string Suffix, string i)
 		{
-			int x;
+			int ImgNo;
 			if (this.P_FileNO(FilesList, ImgPath) < 0)
 			{
 				return 0;
@@ -196,10 +196,10 @@ namespace GARRAVEXLibrary
 			MysqlDBconnT = base.U_GetSqlDBconn();
 			// Rewound so the upload can be read again if it was read before.
 			FilesList[this.P_FileNO(FilesList, ImgPath)].InputStream.Position = 0;
-			x = ZaltaTro.ClToMod.rsToBin(FilesList[this.P_FileNO(FilesList, ImgPath)].InputStream, DayBookID, base.UserUID, Suffix, "DAYBOOKIMG", MysqlDBconnT, "DBRmtimgNo." + i, 0);
+			ImgNo = ZaltaTro.ClToMod.rsToBin(FilesList[this.P_FileNO(FilesList, ImgPath)].InputStream, DayBookID, base.UserUID, Suffix, "DAYBOOKIMG", MysqlDBconnT, "DBRmtimgNo." + i, 0);
 			MysqlDBconnT.Close();
 			MysqlDBconnT = null;
-			return x;
+			return ImgNo;
 		}
 
 		/// <summary>
