@@ -112,16 +112,16 @@ namespace Chat.ChatCls
                 {
                     if (SenderUID == TargetUID)
                     {
-                        mes = string.Format("<li class=\"{0}\" uid=\"{3}\" sid=\"0\"><img src=\"images/chater.gif\">欢迎进入&nbsp;<font color=\"#008b8b\">{1}</font>&nbsp;&nbsp;<I>{2}</I></li>"
-                            ,"servermsg"
+                        mes = string.Format(ConstConfig.self_loginmsg
+                            ,ConstConfig.serverstyle
                             , MName
                             , System.DateTime.Now.ToString("yyyy-MM-dd HH:mm:ss")
                             , SenderUID);
                     }
                     else
                     {
-                        mes = string.Format("<li class=\"{0}\" uid=\"{4}\" sid=\"0\"><img src=\"images/chater.gif\"><font color=\"#cc3333\">{1}</font>进入了&nbsp;<font color=\"#008b8b\">{2}</font>&nbsp;&nbsp;<I>{3}</I></li>"
-                        ,"servermsg"
+                        mes = string.Format(ConstConfig.other_loginmsg
+                        ,ConstConfig.serverstyle
                         ,SenderCName
                         , MName
                         , System.DateTime.Now.ToString("yyyy-MM-dd HH:mm:ss")
@@ -130,15 +130,15 @@ namespace Chat.ChatCls
                     
                 }
                 else if (MessageType == "Logout")
-                    mes = string.Format("<li class=\"{0}\" uid=\"{4}\" sid=\"-1\"><img src=\"images/chater.gif\"><font color=\"#cc3333\">{1}</font>离开了&nbsp;<font color=\"#008b8b\">{2}</font>&nbsp;&nbsp;<I>{3}</I></li>"
-                        ,"servermsg"
+                    mes = string.Format(ConstConfig.other_logoutmsg
+                        ,ConstConfig.serverstyle
                         ,SenderCName
                         , MName
                         , System.DateTime.Now.ToString("yyyy-MM-dd HH:mm:ss")
                         , SenderUID);
                 else if (MessageType == "Timeout")
                     mes = string.Format("<li class=\"{0}\" uid=\"{3}\" sid=\"-2\"><img src=\"images/chater.gif\"><font color=\"#cc3333\">{1}</font>超时退出。</li>&nbsp;&nbsp;<I>{2}</I>"
-                        ,"servermsg"
+                        ,ConstConfig.serverstyle
                         , SenderCName
                         , System.DateTime.Now.ToString("yyyy-MM-dd HH:mm:ss")
                         , SenderUID);

@@ -192,14 +192,14 @@ namespace Chat.ChatCls
                         strTime = createDate.ToString("yyyy-MM-dd HH:mm:ss");
                         if (intUID == 0)
                         {
-                            speaker = string.Format("<img src=\"images/chater.gif\"><font color=\"0066ff\">{0}</font>:", senderName);
+                            speaker = string.Format(ConstConfig.toallprefix, senderName);
                         }
                         else
                         {
-                            speaker = string.Format("<img src=\"images/chater.gif\"><font color=\"0066ff\">{0}</font> 对 <img src=\"images/chater.gif\"><font color=\"0066ff\">{1}</font>说:", senderName, targetName);
+                            speaker = string.Format(ConstConfig.towhoprefix, senderName, targetName);
                         }
                         content = speaker + content;
-                        body.Append(string.Format("<li class=\"{0}\" uid=\"{4}\" sid=\"{1}\">{2}&nbsp;&nbsp;<I>{3}</I></li>", "usermsg", Sid, content, strTime, dr["SenderUID"]));
+                        body.Append(string.Format(ConstConfig.msg, ConstConfig.userstyle, Sid, content, strTime, dr["SenderUID"]));
                     }
                 }
                 return body.ToString();
@@ -470,14 +470,14 @@ namespace Chat.ChatCls
                     string speaker = string.Empty;
                     if (msgToUID == 0)
                     {
-                        speaker = string.Format("<img src=\"images/chater.gif\"><font color=\"0066ff\">{0}</font>:", senderName);
+                        speaker = string.Format(ConstConfig.toallprefix, senderName);
                     }
                     else
                     {
-                        speaker = string.Format("<img src=\"images/chater.gif\"><font color=\"0066ff\">{0}</font> 对 <img src=\"images/chater.gif\"><font color=\"0066ff\">{1}</font>说:", senderName, toName);
+                        speaker = string.Format(ConstConfig.towhoprefix, senderName, toName);
                     }
                     content = speaker + content;
-                    content = string.Format("<li class=\"{0}\" uid=\"{4}\" sid=\"{1}\">{2}&nbsp;&nbsp;<I>{3}</I></li>", "usermsg", Sid, content, strTime, intUID);
+                    content = string.Format(ConstConfig.msg, ConstConfig.userstyle, Sid, content, strTime, intUID);
 
                     aMessage.Content = content;
                     aMessage.ID = Sid;
@@ -802,7 +802,7 @@ namespace Chat.ChatCls
                     onlineNum = ChatUtility.intNotNullValue(dr["OnlineUserCount"]);
                     name = HttpUtility.HtmlEncode(ChatUtility.strNotNullValue(dr["MName"]));
                     mb.RoomsOnlie[rid] = onlineNum;
-                    sb.Append(string.Format("<li class=\"roomitem\" rid=\"{0}\"  onmouseover=\"mover(this)\" onmouseout=\"mout(this)\" onclick=\"mclick(this)\"><img src=\"images/home.gif\" align=\"absmiddle\">{1}(<span id=\"roomspan{0}\">{2}</span>)</li>", rid, name, onlineNum));
+                    sb.Append(string.Format(ConstConfig.roomlistfmt, rid, name, onlineNum));
                 }
                 return (sb.ToString());
             }
@@ -833,14 +833,14 @@ namespace Chat.ChatCls
                     cname = HttpUtility.HtmlEncode(dr["MCname"].ToString());
                     if (Cuid == Convert.ToInt32(dr["Muid"]))
                     {
-                        cname = string.Format("<font color=\"#cc0000\">{0}</font>", cname);
+                        cname = string.Format(ConstConfig.selffmt, cname);
                     }
                     else
                     {
-                        cname = string.Format("<font color=\"#0000ff\">{0}</font>", cname);
+                        cname = string.Format(ConstConfig.otherfmt, cname);
                     }
                     srowId = dr["Id"].ToString();
-                    sb.Append(string.Format("<li class=\"memberitem\" mid=\"{0}\"  uid=\"{1}\" onmouseover=\"mover(this)\" onmouseout=\"mout(this)\" onclick=\"mclick(this)\">&nbsp;<img src=\"images/avatar.gif\" align=\"absmiddle\">{2}</li>", srowId, uid, cname));
+                    sb.Append(string.Format(ConstConfig.memlistfmt, srowId, uid, cname));
                 }
                 retStr = sb.ToString();
                 return (retStr);
@@ -897,17 +897,17 @@ namespace Chat.ChatCls
                     {
                         if (toID == 0)
                         {
-                            speaker = string.Format("<img src=\"images/chater.gif\"><font color=\"0066ff\">{0}</font>:", senderName);
+                            speaker = string.Format(ConstConfig.toallprefix, senderName);
                         }
                         else
                         {
-                            speaker = string.Format("<img src=\"images/chater.gif\"><font color=\"0066ff\">{0}</font> 对 <img src=\"images/chater.gif\"><font color=\"0066ff\">{1}</font>说:", senderName, toName);
+                            speaker = string.Format(ConstConfig.towhoprefix, senderName, toName);
                         }
                         content = ChatUtility.GetContent(dr["content"]);
                         DateTime createDate = Convert.ToDateTime(dr["CreateDate"]);
                         strTime = createDate.ToString("yyyy-MM-dd HH:mm:ss");
                         content = speaker + content;
-                        body.Append(string.Format("<li class=\"{0}\" uid=\"{4}\" sid=\"{1}\">{2}&nbsp;&nbsp;<I>{3}</I></li>", "usermsg", lastID, content, strTime, senderID));
+                        body.Append(string.Format(ConstConfig.msg, ConstConfig.userstyle, lastID, content, strTime, senderID));
                     }
                 }
                 return body.ToString();

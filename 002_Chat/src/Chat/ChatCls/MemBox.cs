@@ -75,11 +75,11 @@ namespace Chat.ChatCls
                         mcname = HttpUtility.HtmlEncode(drv["MCName"].ToString());
                         if (Cuid == Convert.ToInt32(drv["MUID"]))
                         {
-                            mcname = string.Format("<font color=\"#cc0000\">{0}</font>", mcname);
+                            mcname = string.Format(ConstConfig.selffmt, mcname);
                         }
                         else
                         {
-                            mcname = string.Format("<font color=\"#0000ff\">{0}</font>", mcname);
+                            mcname = string.Format(ConstConfig.otherfmt, mcname);
                         }
                         sb.Append(string.Format(
                             @"<li class=""memberitem"" mid=""{0}""  uid=""{1}"" onmouseover=""mover(this)"" onmouseout=""mout(this)"" onclick=""mclick(this)"">&nbsp;<img src=""images/avatar.gif"" align=""absmiddle"">{2}</li>",
@@ -164,7 +164,7 @@ namespace Chat.ChatCls
                 {
                     ChatUser cu = (ChatUser)mb.NewMember[Rid];
                     mid = Convert.ToInt32(cu.ID);
-                    username = string.Format("<font color=\"#0000ff\">{0}</font>", HttpUtility.HtmlEncode(Convert.ToString(cu.UserName)));
+                    username = string.Format(ConstConfig.otherfmt, HttpUtility.HtmlEncode(Convert.ToString(cu.UserName)));
                     if (Cuid != cu.UserUID)
                     {
                         if (mb.NewMemberAction[Rid] != null)
