@@ -111,7 +111,7 @@ namespace Chat.ChatNew
                             }
                             // Name and description are HTML-encoded. mid is an integer and is
                             // written unquoted as the div id.
-                            sb.Append(string.Format("<div id={0} class=\"roomentran\" onclick=\"roomdivclick(this)\" title=\"描述：{3}\"><div class=\"mlo_div\"></div><div class=\"mn_div\">{1}</div><div class=\"olc_div\"><span>在线：{2}</span></div></div>", mid, HttpUtility.HtmlEncode(mname), roomonline, HttpUtility.HtmlEncode(mdesc)));
+                            sb.Append(string.Format(ConstConfig.roomentranfmt, mid, HttpUtility.HtmlEncode(mname), roomonline, HttpUtility.HtmlEncode(mdesc)));
                         }
                     }
                 }

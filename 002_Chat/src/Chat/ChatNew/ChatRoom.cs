@@ -130,15 +130,15 @@ namespace Chat.ChatNew
                     if (Convert.ToString(dr["MDesc"]) == "3Hmis系统会议")
                     {
 
-                        str.Append(string.Format("<li id={0} class=\"Mname3\" onmouseover=\"mouseover_li(this)\" onmouseout=\"mouseout_li(this)\" onclick=\"roomclick(this)\" title=\"{2}\"><img src=\"images/room.gif\"  class=\"img_logo\" >{1}</li>", mid, mname, mdesc));
+                        str.Append(string.Format(ConstConfig.roomlistfmt3, mid, mname, mdesc));
                     }
                     else if (DateTime.Parse(systime) > DateTime.Parse(Emdtime))
                     {
-                        str.Append(string.Format("<li id={0} class=\"Mname2\" onmouseover=\"mouseover_li(this)\" onmouseout=\"mouseout_li(this)\" onclick=\"roomclick(this)\" title=\"{2}\"><img src=\"images/room.gif\"  class=\"img_logo\" >{1}</li>", mid, mname, mdesc));
+                        str.Append(string.Format(ConstConfig.roomlistfmt2, mid, mname, mdesc));
                     }
                     else
                     {
-                        str.Append(string.Format("<li id={0} class=\"Mname1\"  onmouseover=\"mouseover_li(this)\" onmouseout=\"mouseout_li(this)\" onclick=\"roomclick(this)\" title=\"{2}\"><img src=\"images/room.gif\"  class=\"img_logo\" >{1}</li>", mid, mname, mdesc));
+                        str.Append(string.Format(ConstConfig.roomlistfmt1, mid, mname, mdesc));
                     }
                 }
             }

@@ -271,7 +271,7 @@ namespace Chat.ChatNew
                 MCName = HttpUtility.HtmlEncode(Convert.ToString(row["MCName"]));
                 // Each online member becomes an li whose id is the MUID. The client-side userclick
                 // handler receives that element.
-                tempsb.Append(string.Format("<li id={0}  onclick=\"userclick(this)\" title=\"请求与【{1}】交谈\"><span>{1}</span></li>", memberid,MCName));
+                tempsb.Append(string.Format(ConstConfig.userlistfmt, memberid,MCName));
             }
             return tempsb.ToString();
         }
@@ -408,7 +408,7 @@ namespace Chat.ChatNew
                 mdrzw = HttpUtility.HtmlEncode(Convert.ToString(dr["MDRZW"]));
                 if (timeout)
                 {
-                    allsb.Append(string.Format("<div onmouseover=\"mouseover_li(this)\" onmouseout=\"mouseout_li(this)\"><span><img src=\"../Control/UserTree/images/Author_OK16.gif\" style=\"padding-left:2px;padding-right:5px;\">{0}</span><span style=\"color:#8F8F8F;\">{1}</span><span></span><span></span></div>", mcname, mdrzw));
+                    allsb.Append(string.Format(ConstConfig.membersHTML_timeout, mcname, mdrzw));
                 }
                 else
                 {
@@ -416,11 +416,11 @@ namespace Chat.ChatNew
                     // numeric.
                     if (uid == Convert.ToInt32(muid))
                     {
-                        allsb.Append(string.Format("<div onmouseover=\"mouseover_li(this)\" onmouseout=\"mouseout_li(this)\"><span><img src=\"../Control/UserTree/images/Author_OK16.gif\" style=\"padding-left:2px;padding-right:5px;\">{1}</span><span style=\"color:#8F8F8F;\">{2}</span><span ><input type=\"checkbox\" name=\"cb_mail\" value=\"{0}\"/></span><span><input type=\"checkbox\" name=\"cb_prompt\" value=\"{0}\"/></span></div>", muid, mcname, mdrzw));
+                        allsb.Append(string.Format(ConstConfig.membersHTML_sf, muid, mcname, mdrzw));
                     }
                     else
                     {
-                        allsb.Append(string.Format("<div onmouseover=\"mouseover_li(this)\" onmouseout=\"mouseout_li(this)\"><span onclick=\"membersonclick(this)\" style=\"cursor:hand;\"><input type=\"checkbox\" name=\"cb_mb\" value=\"{0}\" style=\"display:none;\"/><img src=\"../Control/UserTree/images/Author_OK16.gif\" style=\"padding-left:2px;padding-right:5px;\">{1}</span><span style=\"color:#8F8F8F;\">{2}</span><span ><input type=\"checkbox\" name=\"cb_mail\" value=\"{0}\"/></span><span><input type=\"checkbox\" name=\"cb_prompt\" value=\"{0}\"/></span></div>", muid, mcname, mdrzw));
+                        allsb.Append(string.Format(ConstConfig.membersHTML_ot, muid, mcname, mdrzw));
                     }
                 }    
             }
@@ -441,11 +441,11 @@ namespace Chat.ChatNew
                 // MDRZW drops the bracketed part.
                 if (mdrzw == string.Empty)
                 {
-                    allsb.Append(string.Format("<div>{0}.&nbsp;&nbsp;{1}</div>", num, mcname));
+                    allsb.Append(string.Format(ConstConfig.membersHTML2_2, num, mcname));
                 }
                 else
                 {
-                    allsb.Append(string.Format("<div>{0}.&nbsp;&nbsp;{1}&nbsp;&nbsp;[{2}]</div>", num, mcname, mdrzw));
+                    allsb.Append(string.Format(ConstConfig.membersHTML2_1, num, mcname, mdrzw));
                 }
             }
             return allsb.ToString();

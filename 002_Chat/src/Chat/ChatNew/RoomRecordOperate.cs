@@ -177,7 +177,7 @@ namespace Chat.ChatNew
                     {
                         strCForOutDate = strCreateDate;
                         string strTCreateDate = System.Convert.ToDateTime(get.Rows[i]["CreateDate"]).ToString("dd");
-                        sb.Append(string.Format("<div id={1} class=\"div_datetip\"><img alt=\"隐藏该日期记录\" class=\"img_logo2\" src=\"images/curtail.gif\" onclick=\"hide_record(this)\"><span title=\"隐藏该日期记录\" style=\"cursor:hand;\" onclick=\"hide_record(this)\">日期：{0}</span></div>", strCForOutDate, strTCreateDate));
+                        sb.Append(string.Format(ConstConfig.datetip, strCForOutDate, strTCreateDate));
                         for (int j = indexEd - 1; j >= indexSt; j--)
                         {
                             if (get.Rows[j] != null)
@@ -202,22 +202,22 @@ namespace Chat.ChatNew
                                     {
                                         if (strMName == string.Empty && strTargetCName != string.Empty)
                                         {
-                                            sb.Append(string.Format("<div id={3} class=\"clickoutdiv_a\" name={4} onclick=\"click_div_a(this)\"><input type=checkbox />【{0}】对【{1}】发起对话请求&nbsp;&nbsp;{2}</div>", strCName, strTargetCName, strCreateDate1, strCRID, strTCreateDate1));
+                                            sb.Append(string.Format(ConstConfig.declarePernsonChatSet, strCName, strTargetCName, strCreateDate1, strCRID, strTCreateDate1));
                                         }
                                         else
                                         {
-                                            sb.Append(string.Format("<div id={3} class=\"clickoutdiv_a\" name={4} onclick=\"click_div_a(this)\"><input type=checkbox />【{0}】{1}<br><div style=\"padding-left:30px;\">{2}</div></div>", strCName, strCreateDate1, strContent, strCRID, strTCreateDate1));
+                                            sb.Append(string.Format(ConstConfig.txtfmt, strCName, strCreateDate1, strContent, strCRID, strTCreateDate1));
                                         }
                                     }
                                     else if (view == "general")
                                     {
                                         if (strMName == string.Empty && strTargetCName != string.Empty)
                                         {
-                                            sb.Append(string.Format("<div id={3} class=\"clickoutdiv_g\" name={4} onclick=\"click_div_g(this)\">【{0}】对【{1}】发起对话请求&nbsp;&nbsp;{2}</div>", strCName, strTargetCName, strCreateDate1, strCRID, strTCreateDate1));
+                                            sb.Append(string.Format(ConstConfig.declarePernsonChatSet2, strCName, strTargetCName, strCreateDate1, strCRID, strTCreateDate1));
                                         }
                                         else
                                         {
-                                            sb.Append(string.Format("<div id={3} class=\"clickoutdiv_g\" name={4} onclick=\"click_div_g(this)\">【{0}】{1}<br><div style=\"padding-left:30px;\">{2}</div></div>", strCName, strCreateDate1, strContent, strCRID, strTCreateDate1));
+                                            sb.Append(string.Format(ConstConfig.txtfmt2, strCName, strCreateDate1, strContent, strCRID, strTCreateDate1));
                                         }
                                     }
                                 }
@@ -251,24 +251,24 @@ namespace Chat.ChatNew
                     if (i == indexEd - 1)
                     {
                         string strCreateDate0 = System.Convert.ToDateTime(drmsg["CreateDate"]).ToString("yyyy-MM-dd");
-                        sb.Append(string.Format("<div id={1} class=\"div_datetip\"><img alt=\"隐藏该日期记录\" class=\"img_logo2\" src=\"images/curtail.gif\" onclick=\"hide_record(this)\"><span title=\"隐藏该日期记录\" style=\"cursor:hand;\" onclick=\"hide_record(this)\">日期：{0}</span></div>", strCreateDate0, strTCreateDate1));//日期，设定为日期间距，设定为一次性加载
+                        sb.Append(string.Format(ConstConfig.datetip, strCreateDate0, strTCreateDate1));//日期，设定为日期间距，设定为一次性加载
                     }
                     //构造 添加类名，点击div
                     if (view == "admin")
                     {
                         if (strMName == string.Empty && strTargetCName != string.Empty)
                         {
-                            sb.Append(string.Format("<div id={3} class=\"clickoutdiv_a\" name={4} onclick=\"click_div_a(this)\"><input type=checkbox />【{0}】对【{1}】发起对话请求&nbsp;&nbsp;{2}</div>", strCName, strTargetCName, strCreateDate1, strCRID, strTCreateDate1));
+                            sb.Append(string.Format(ConstConfig.declarePernsonChatSet, strCName, strTargetCName, strCreateDate1, strCRID, strTCreateDate1));
                         }
                         else
                         {
                             if (i == indexSt)
                             {
-                                sb.Append(string.Format("<div id={3} class=\"clickondiv_a\" name={4} onclick=\"click_div_a(this)\"><input type=checkbox />【{0}】{1}<br><div style=\"padding-left:30px;\">{2}</div></div>", strCName, strCreateDate1, strContent, strCRID, strTCreateDate1));
+                                sb.Append(string.Format(ConstConfig.txtfmt3, strCName, strCreateDate1, strContent, strCRID, strTCreateDate1));
                             }
                             else
                             {
-                                sb.Append(string.Format("<div id={3} class=\"clickoutdiv_a\" name={4} onclick=\"click_div_a(this)\"><input type=checkbox />【{0}】{1}<br><div style=\"padding-left:30px;\">{2}</div></div>", strCName, strCreateDate1, strContent, strCRID, strTCreateDate1));
+                                sb.Append(string.Format(ConstConfig.txtfmt, strCName, strCreateDate1, strContent, strCRID, strTCreateDate1));
                             }
                         }
                     }
@@ -276,17 +276,17 @@ namespace Chat.ChatNew
                     {
                         if (strMName == string.Empty && strTargetCName != string.Empty)
                         {
-                            sb.Append(string.Format("<div id={3} class=\"clickoutdiv_g\" name={4} onclick=\"click_div_g(this)\">【{0}】对【{1}】发起对话请求&nbsp;&nbsp;{2}</div>", strCName, strTargetCName, strCreateDate1, strCRID, strTCreateDate1));
+                            sb.Append(string.Format(ConstConfig.declarePernsonChatSet2, strCName, strTargetCName, strCreateDate1, strCRID, strTCreateDate1));
                         }
                         else
                         {
                             if (i == indexSt)
                             {
-                                sb.Append(string.Format("<div id={3} class=\"clickondiv_g\" name={4} onclick=\"click_div_g(this)\">【{0}】{1}<br><div style=\"padding-left:30px;\">{2}</div></div>", strCName, strCreateDate1, strContent, strCRID, strTCreateDate1));
+                                sb.Append(string.Format(ConstConfig.txtfmt4, strCName, strCreateDate1, strContent, strCRID, strTCreateDate1));
                             }
                             else
                             {
-                                sb.Append(string.Format("<div id={3} class=\"clickoutdiv_g\" name={4} onclick=\"click_div_g(this)\">【{0}】{1}<br><div style=\"padding-left:30px;\">{2}</div></div>", strCName, strCreateDate1, strContent, strCRID, strTCreateDate1));
+                                sb.Append(string.Format(ConstConfig.txtfmt2, strCName, strCreateDate1, strContent, strCRID, strTCreateDate1));
                             }
                         }
                     }
@@ -298,7 +298,7 @@ namespace Chat.ChatNew
                         string strTCreateDate2 = System.Convert.ToDateTime(drdate["CreateDate"]).ToString("dd");
                         if (strCreateDate != strCreateDate2)
                         {
-                            sb.Append(string.Format("<div id={1} class=\"div_datetip\"><img alt=\"隐藏该日期记录\" class=\"img_logo2\" src=\"images/curtail.gif\" onclick=\"hide_record(this)\"><span title=\"隐藏该日期记录\" style=\"cursor:hand;\" onclick=\"hide_record(this)\">日期：{0}</span></div>", strCreateDate2, strTCreateDate2));
+                            sb.Append(string.Format(ConstConfig.datetip, strCreateDate2, strTCreateDate2));
                         }
                     }
                 }
@@ -321,7 +321,7 @@ namespace Chat.ChatNew
                         if (strCForOutDate == string.Empty || (strCForOutDate != string.Empty && strCForOutDate != strCreateDate))
                         {
                             strCForOutDate = strCreateDate;
-                            sb.Append(string.Format("<div><b>日期：{0}</b></div>", strCForOutDate));
+                            sb.Append(string.Format(ConstConfig.dateHTML, strCForOutDate));
                             for (int j = indexEd - 1; j >= indexSt; j--)
                             {
                                 if (get.Rows[j] != null)
@@ -341,11 +341,11 @@ namespace Chat.ChatNew
                                         string strContent = ChatUtility.GetContent(drmsg["Content"]);
                                         if (strMName == string.Empty && strTargetCName != string.Empty)
                                         {
-                                            sb.Append(string.Format("<div>【{0}】对【{1}】发起对话请求&nbsp;&nbsp;{2}</div>", strCName, strTargetCName, strCreateDate1));
+                                            sb.Append(string.Format(ConstConfig.declarePernsonChatSet3, strCName, strTargetCName, strCreateDate1));
                                         }
                                         else
                                         {
-                                            sb.Append(string.Format("<div>【{0}】{1}<br><div style=\"padding-left:30px;\">{2}</div></div>", strCName, strCreateDate1, strContent));
+                                            sb.Append(string.Format(ConstConfig.txtfmtHTML, strCName, strCreateDate1, strContent));
                                         }
                                     }
                                 }
@@ -377,15 +377,15 @@ namespace Chat.ChatNew
                     string strCreateDate2 = System.Convert.ToDateTime(drmsg["CreateDate"]).ToString("yyyy-MM-dd");
                     if (i == 0 || sb.Length == 0)//倒叙需要用sb.Length，升序用i
                     {
-                        sb.Append(string.Format("<div><b>日期：{0}</b></div>", strCreateDate2));
+                        sb.Append(string.Format(ConstConfig.dateHTML, strCreateDate2));
                     }
                     if (strMName == string.Empty && strTargetCName != string.Empty)
                     {
-                        sb.Append(string.Format("<div>【{0}】对【{1}】发起对话请求&nbsp;&nbsp;{2}</div>", strCName, strTargetCName, strCreateDate1));
+                        sb.Append(string.Format(ConstConfig.declarePernsonChatSet3, strCName, strTargetCName, strCreateDate1));
                     }
                     else
                     {
-                        sb.Append(string.Format("<div>【{0}】{1}<br><div style=\"padding-left:30px;\">{2}</div></div>", strCName, strCreateDate1, strContent));
+                        sb.Append(string.Format(ConstConfig.txtfmtHTML, strCName, strCreateDate1, strContent));
                     }
                     //倒叙从indexEd-1到indexSt，反之一样
                     if (i != indexEd - 1)
@@ -394,7 +394,7 @@ namespace Chat.ChatNew
                         string strCreateDate3 = System.Convert.ToDateTime(drdate["CreateDate"]).ToString("yyyy-MM-dd");
                         if (strCreateDate2 != strCreateDate3 && DateTime.Parse(strCreateDate3) <= DateTime.Parse(recordEndDate))//正序时修改判断的条件
                         {
-                            sb.Append(string.Format("<div><b>日期：{0}</b></div>", strCreateDate3));
+                            sb.Append(string.Format(ConstConfig.dateHTML, strCreateDate3));
                         }
                     }
                 }
@@ -417,16 +417,16 @@ namespace Chat.ChatNew
                 string strCreateDate1 = System.Convert.ToDateTime(drmsg["CreateDate"]).ToString("yyyy-MM-dd");
                 if (i == 0)
                 {
-                    sb.Append(string.Format("<div><b>日期：{0}</b></div>", strCreateDate1));
+                    sb.Append(string.Format(ConstConfig.dateHTML, strCreateDate1));
                 }
-                sb.Append(string.Format("<div>【{0}】{1}<br><div style=\"padding-left:30px;\">{2}</div></div>", strCName, strCreateDate, strContent));
+                sb.Append(string.Format(ConstConfig.txtfmtHTML, strCName, strCreateDate, strContent));
                 if (i != indexEd - 1)
                 {
                     DataRow drdate = get.Rows[i + 1];
                     string strCreateDate2 = System.Convert.ToDateTime(drdate["CreateDate"]).ToString("yyyy-MM-dd");
                     if (strCreateDate1 != strCreateDate2)
                     {
-                        sb.Append(string.Format("<div><b>日期：{0}</b></div>", strCreateDate2));
+                        sb.Append(string.Format(ConstConfig.dateHTML, strCreateDate2));
                     }
                 }
             }

@@ -272,7 +272,7 @@ namespace Chat.ChatNew.ChatEngine
                     {
                         string[] mid =guid.Split(',');
                         string muid = mid[1];//得到guid格式为id,tag
-                        output.Append(String.Format("<li id={0}  onclick=\"userclick(this)\" title=\"请求与【{1}】交谈\"><span>{1}</span></li>", muid, HtmlText(Convert.ToString(users[guid]))));
+                        output.Append(String.Format(ConstConfig.userlistfmt, muid, HtmlText(Convert.ToString(users[guid]))));
                     }
                 }
                 return output.ToString();
