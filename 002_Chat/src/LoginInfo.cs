@@ -152,13 +152,13 @@ public class LoginInfo
     /// <returns></returns>
     public bool OnlineStatus(LoginUser aLogUser)
     {
-        bool Blog = false;
+        bool isOnline = false;
         DataTable dt = LogAction("Get",aLogUser);
         if (dt.Rows.Count>0)
         {
-            Blog = true;
+            isOnline = true;
         }
-        return Blog;
+        return isOnline;
     }
 
     /// <summary>
