@@ -731,7 +731,7 @@ Public Class SerZaltatro
     Public Function FilesDirInfo_GetCIDSeq(ByVal UserCon As WebSerCon, ByVal CId As Int64, ByVal Seq As Integer) As DataTable
 
         Dim nFilesDirInfo As New Cls_FilesDirInfo
-        Dim DtSour As DataTable, DtTarg As DataTable
+        Dim DtSour As DataTable
 
         Dim conCls As New ServerCon
         Dim mySqlConn As SqlConnection = conCls.GetSqlConn(UserCon.SvName, UserCon.DbName)
@@ -748,14 +748,13 @@ Public Class SerZaltatro
         DtSour = nFilesDirInfo.FilesDirInfo(mySqlConn)
 
         mySqlConn.Close()
-        DtTarg = DtSour
-        Return DtTarg
+        Return DtSour
 
     End Function
     Public Function FilesDirInfo_Add(ByVal UserCon As WebSerCon, ByVal CId As Int64, ByVal Seq As Integer, ByVal Suffix As String) As DataTable
 
         Dim nFilesDirInfo As New Cls_FilesDirInfo
-        Dim DtSour As DataTable, DtTarg As DataTable
+        Dim DtSour As DataTable
 
         Dim conCls As New ServerCon
         Dim mySqlConn As SqlConnection = conCls.GetSqlConn(UserCon.SvName, UserCon.DbName)
@@ -774,8 +773,7 @@ Public Class SerZaltatro
         DtSour = nFilesDirInfo.FilesDirInfo(mySqlConn)
 
         mySqlConn.Close()
-        DtTarg = DtSour
-        Return DtTarg
+        Return DtSour
 
     End Function
 #End Region
@@ -785,7 +783,7 @@ Public Class SerZaltatro
     Public Function GetCatlog(ByVal UserCon As WebSerCon, ByVal Cid As Int64) As DataTable
 
         Dim nGetCatlog As Cls_GetCatalog
-        Dim DtSour As DataTable, DtTarg As DataTable
+        Dim DtSour As DataTable
 
         Dim conCls As New ServerCon
 
@@ -806,9 +804,7 @@ Public Class SerZaltatro
 
         mySqlConn.Close()
 
-        DtTarg = DtSour
-
-        Return DtTarg
+        Return DtSour
 
     End Function
 
