@@ -29,8 +29,7 @@ Public Class AjaxProperty
     <Ajax.AjaxMethod(60)> _
     Public Function GetICO32(ByVal Suffix As String) As String
         Dim ge As New GARRAVEX.ICO.GetCreat
-        Dim ImgUrl As String = ge.GetSufImgPath(Suffix, Nothing, Nothing, Nothing, "", 21, False)
-        Return ImgUrl
+        Return ge.GetSufImgPath(Suffix, Nothing, Nothing, Nothing, "", 21, False)
     End Function
     <Ajax.AjaxMethod()> _
     Public Function GetRight(ByVal CatId As Long) As Boolean

@@ -21,16 +21,13 @@ Public Class AjaxPreview
     <AjaxMethod(60)> _
     Public Function GetNew(ByVal TopNum As Integer) As DataTable
         Dim CID As Long = IXRERENSession.gAID()
-        Dim dt As DataTable = GetTopCatalogList(CID, TopNum)
-
-        Return dt
+        Return GetTopCatalogList(CID, TopNum)
     End Function
 
     <AjaxMethod(60)> _
     Public Function GetNewFile_allOrg(ByVal TopNum As Integer) As DataTable
         Dim CID As Long = IXRERENSession.OrgCatId()
-        Dim dt As DataTable = GetTopCatalogList(CID, TopNum)
-        Return dt
+        Return GetTopCatalogList(CID, TopNum)
     End Function
 
     <AjaxMethod(60)> _
@@ -103,9 +100,7 @@ Public Class AjaxPreview
         Dim dtCat As DataTable = clsGOC.GetOrgCategory(conn)
         conn.Close()
         Dim drs() As DataRow = dtCat.Select("GDBH='mireMexUser'")
-        Dim OrgID As Long = drs(0)("Id")
-        OrgID = OrgID
-        Return OrgID
+        Return drs(0)("Id")
     End Function
     Function checkStr(ByVal html As String) As String
         Dim regex1 As New System.Text.RegularExpressions.Regex("<script[\s\S]+</script *>", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
@@ -150,8 +145,7 @@ Public Class AjaxPreview
     <AjaxMethod(60)> _
     Public Function GetICOImg(ByVal Suffix As String, ByVal Size As String) As String
         Dim ge As New GARRAVEX.ICO.GetCreat
-        Dim ImgUrl As String = ge.GetSufImgPath(Suffix, Nothing, Nothing, Nothing, "", Size)
-        Return ImgUrl
+        Return ge.GetSufImgPath(Suffix, Nothing, Nothing, Nothing, "", Size)
     End Function
 
     <AjaxMethod(60)> _
@@ -170,8 +164,7 @@ Public Class AjaxPreview
         SearchClass.OtherField = False
         SearchClass.T1 = Now().AddYears(-100).ToShortDateString
         SearchClass.T2 = Now.ToShortDateString
-        Dim dtResult As DataTable = oSearch.SuperSearch(SearchClass.CID, SearchClass.SearKey, SearchClass.OnlyArchive, SearchClass.OnlyNOArchive, SearchClass.OnlyArchive, SearchClass.CateGory, SearchClass.Entry, SearchClass.FullText, SearchClass.T1, SearchClass.T2, SPath)
-        Return dtResult
+        Return oSearch.SuperSearch(SearchClass.CID, SearchClass.SearKey, SearchClass.OnlyArchive, SearchClass.OnlyNOArchive, SearchClass.OnlyArchive, SearchClass.CateGory, SearchClass.Entry, SearchClass.FullText, SearchClass.T1, SearchClass.T2, SPath)
     End Function
 
 End Class
