@@ -153,13 +153,11 @@ Public Class RegisterConn
     Public Shared Function GetConn() As System.Data.SqlClient.SqlConnection
 
         Dim Conn As New ZaltaTro.ClTo_C.Cls_ConnectDb
-        Dim dbConn As New SqlConnection
         Conn.ServerName = SvName()
         Conn.DatabaseName = DbName()
         Conn.User_uid = RoleName()
         Conn.User_Pwd = RolePsw()
-        dbConn = Conn.Connect()
-        Return dbConn
+        Return Conn.Connect()
 
     End Function
 

@@ -302,8 +302,7 @@ Namespace ASClass
 
             Dim conn As SqlConnection = DbConn.GetConn(_svName, _dbName)
             Try
-                Dim dtable As DataTable = Clstaf.GetCatalogList(conn)
-                Return dtable
+                Return Clstaf.GetCatalogList(conn)
             Finally
                 conn.Close()
             End Try
@@ -315,8 +314,7 @@ Namespace ASClass
             ClsAcNe.CID = CID
             Dim conn As SqlConnection = DbConn.GetConn(_svName, _dbName)
             Try
-                Dim HelpReturn As DataTable = ClsAcNe.GetCatalog(conn)
-                Return HelpReturn
+                Return ClsAcNe.GetCatalog(conn)
             Finally
                 conn.Close()
             End Try
@@ -334,8 +332,7 @@ Namespace ASClass
             ClsOPenCat.StrOrder = StrOrder
             conn = DbConn.GetConn(_svName, _dbName)
             Try
-                Dim HelpReturn As DataTable = ClsOPenCat.OpenCategory(conn)
-                Return HelpReturn
+                Return ClsOPenCat.OpenCategory(conn)
             Finally
                 conn.Close()
             End Try

@@ -138,26 +138,22 @@ Public Class DbConn
 
     Public Shared Function GetConn() As SqlConnection
         Dim SqlDb As New ClTo_C.Cls_ConnectDb
-        Dim sqlc As New SqlConnection
 
         SqlDb.ServerName = SvName
         SqlDb.DatabaseName = DbName
         SqlDb.User_uid = RoleName
         SqlDb.User_Pwd = RolePsw
-        sqlc = SqlDb.Connect(Nothing)
-        Return sqlc
+        Return SqlDb.Connect(Nothing)
     End Function
 
     Public Shared Function GetConn(ByVal Sv As String, ByVal Db As String) As SqlConnection
         Dim SqlDb As New ClTo_C.Cls_ConnectDb
-        Dim sqlc As New SqlConnection
 
         SqlDb.ServerName = Sv
         SqlDb.DatabaseName = Db
         SqlDb.User_uid = RoleName
         SqlDb.User_Pwd = RolePsw
-        sqlc = SqlDb.Connect(Nothing)
-        Return sqlc
+        Return SqlDb.Connect(Nothing)
     End Function
 
 #Region "read ini file by windows API"
