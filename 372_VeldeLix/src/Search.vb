@@ -37,7 +37,7 @@ Public Class Search
     ''' and other-field codes are unaffected.
     ''' </summary>
     Public Function SuperSearch(ByVal SearKey As String, ByVal OnlyArchive As Boolean, ByVal OnlyNOArchive As Boolean, ByVal OtherField As Boolean, ByVal CateGory As Boolean, ByVal Entry As Boolean, ByVal FullText As Boolean, ByVal T1 As String, ByVal T2 As String, ByVal Order As String, ByVal XML As Int16) As DataTable
-        Dim ClsSearch As ClassTo_A.Cls_AllFind, objDs As DataTable
+        Dim ClsSearch As ClassTo_A.Cls_AllFind
         Dim TrueField, TrueCategory, TrueEntry, TrueFullText As Short
         TrueField = 0 : TrueCategory = 0 : TrueEntry = 0 : TrueFullText = 0
         If OtherField Then TrueField = 1
@@ -86,7 +86,6 @@ Public Class Search
 
         ClsSearch.StrOrder = Order
 
-        objDs = ClsSearch.AllFind(Value.Conn_SvName, Value.Conn_DbName, Nothing)
-        Return objDs
+        Return ClsSearch.AllFind(Value.Conn_SvName, Value.Conn_DbName, Nothing)
     End Function
 End Class

@@ -12,28 +12,24 @@ Public Class ZaltaTro
         Dim ClsPath As ClassTo_G.Cls_GetPath
         ClsPath = New ClassTo_G.Cls_GetPath
         ClsPath.CID = Id
-        Dim strLocation As String
-        strLocation = ClsPath.GetPath(Value.Conn_SvName, Value.Conn_DbName, Nothing)
-        Return strLocation
+        Return ClsPath.GetPath(Value.Conn_SvName, Value.Conn_DbName, Nothing)
     End Function
     Public Shared Function OpenCategory(ByVal Id As Integer, ByVal XML As Integer) As DataTable
-        Dim Cls1 As ClassTo_O.Cls_OpenCategory, objDs As DataTable
+        Dim Cls1 As ClassTo_O.Cls_OpenCategory
         Cls1 = New ClassTo_O.Cls_OpenCategory
         Cls1.CID = Id
         Cls1.XML = XML
-        objDs = Cls1.OpenCategory(Value.Conn_SvName, Value.Conn_DbName, Nothing)
-        Return objDs
+        Return Cls1.OpenCategory(Value.Conn_SvName, Value.Conn_DbName, Nothing)
     End Function
     ''' <summary>
     ''' Returns Object; callers in this library cast it to DataTable.
     ''' </summary>
     Public Shared Function GetCatalog(ByVal Id As Integer) As Object
-        Dim Clsc1 As ClassTo_G.Cls_GetCatalog, obj1 As Object
+        Dim Clsc1 As ClassTo_G.Cls_GetCatalog
 
         Clsc1 = New ClassTo_G.Cls_GetCatalog
         Clsc1.CID = Id
-        obj1 = Clsc1.GetCatalog(Value.Conn_SvName, Value.Conn_DbName, Nothing)
-        Return obj1
+        Return Clsc1.GetCatalog(Value.Conn_SvName, Value.Conn_DbName, Nothing)
     End Function
     ''' <summary>
     ''' Reads the first row only, so no row or an unknown column name throws.
@@ -49,8 +45,7 @@ Public Class ZaltaTro
 
         Clsc1 = New ClassTo_G.Cls_GetFile_Ext
         Clsc1.CID = Id
-        Dim objDs2 = Clsc1.GetFile_Ext(Value.Conn_SvName, Value.Conn_DbName, Nothing)
-        Return objDs2
+        Return Clsc1.GetFile_Ext(Value.Conn_SvName, Value.Conn_DbName, Nothing)
     End Function
 
 End Class
