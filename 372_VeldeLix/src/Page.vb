@@ -231,7 +231,7 @@ Public Class Page
                 strAllLink += GetImg(FSuffix, 0, 0, 0, "")
                 ' A Short sixth argument binds to the Sequence overload rather than the shared
                 ' Rela one, so ReadFile links carry the attachment's sequence number.
-                strAllLink += GetLinkSubject(FSuffix, FSubject, CInt(FCID), "", 0, FSEQUENCE)
+                strAllLink += GetLinkSubject(FSuffix, FSubject, FCID, "", 0, FSEQUENCE)
                 strAllLink += "#$%"
             Next
         End If
