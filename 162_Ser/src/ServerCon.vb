@@ -80,29 +80,25 @@ Public Class ServerCon
     End Function
     Public Function GetSqlConn() As SqlConnection
         Dim objConn As New ZaltaTro.ClTo_C.Cls_ConnectDb
-        Dim cnttmp As New SqlConnection
         With objConn
             .ServerName = ServerName
             .DatabaseName = DataBaseName
             .User_uid = RoleName
             .User_Pwd = RolePassword
-            cnttmp = .Connect
+            Return .Connect
         End With
-        Return cnttmp
     End Function
     ''' <summary>
     ''' The given server and database are used with the cached login credentials.
     ''' </summary>
     Public Function GetSqlConn(ByVal SvName As String, ByVal DbName As String) As SqlConnection
         Dim objConn As New ZaltaTro.ClTo_C.Cls_ConnectDb
-        Dim cnttmp As New SqlConnection
         With objConn
             .ServerName = SvName
             .DatabaseName = DbName
             .User_uid = RoleName
             .User_Pwd = RolePassword
-            cnttmp = .Connect
+            Return .Connect
         End With
-        Return cnttmp
     End Function
 End Class
