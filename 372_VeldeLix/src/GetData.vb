@@ -137,17 +137,17 @@ Partial Public Class GetData : Inherits System.Windows.Forms.UserControl
     Public Sub GetAllCatData()
         ThreadPool.SetMinThreads(0, 0)
         ThreadPool.SetMaxThreads(2, 2)
-        Dim Blag As Boolean
+        Dim bLoaded As Boolean
         For Each dr As DataRow In _TableTag.Rows
-            Blag = False
+            bLoaded = False
             If _AllDataDs.Tables.Count > 0 Then
                 Dim res() As DataRow = _AllDataDs.Tables(0).Select("Id=" + dr("Id").ToString)
                 If res.Length > 0 Then
 
-                    Blag = True
+                    bLoaded = True
                 End If
             End If
-            If Blag = False Then
+            If bLoaded = False Then
                 Dim MyDown As New Download()
                 SyncLock _ArryThread.SyncRoot
                     _ArryThread.Add(MyDown)
@@ -219,11 +219,11 @@ Partial Public Class GetData : Inherits System.Windows.Forms.UserControl
     End Function
 
     Public Sub DataToHtmlTable(ByVal Dr() As DataRow)
-        Dim bad As New DataTable
-        bad = _AllDataDs.Tables(0).Clone
-        bad.Rows.Add(Dr(0).ItemArray)
-        bad = AddCol(bad)
-        _TableHtml.Merge(bad)
+        Dim dtRow As New DataTable
+        dtRow = _AllDataDs.Tables(0).Clone
+        dtRow.Rows.Add(Dr(0).ItemArray)
+        dtRow = AddCol(dtRow)
+        _TableHtml.Merge(dtRow)
     End Sub
     Public Sub DataToHtmlTable(ByVal Id As Integer)
         Dim DsR() As DataRow = _AllDataDs.Tables(0).Select("Id=" + Id.ToString)
@@ -284,10 +284,10 @@ Partial Public Class GetData : Inherits System.Windows.Forms.UserControl
         End If
     End Function
     Public Function GetIco32(ByVal Id As Integer)
-        Dim bad() As DataRow = _TableHtml.Tables(0).Select("Id=" + Id.ToString)
-        If bad.Length > 0 Then
+        Dim Dr() As DataRow = _TableHtml.Tables(0).Select("Id=" + Id.ToString)
+        If Dr.Length > 0 Then
             Dim GetC As New GetCreat
-            Return GetC.SufImgPath32(bad(0)("Suffix").ToString, CShort(bad(0)("Mode")), CShort(bad(0)("Children")), CShort(bad(0)("Kind")), bad(0)("GDBH").ToString)
+            Return GetC.SufImgPath32(Dr(0)("Suffix").ToString, CShort(Dr(0)("Mode")), CShort(Dr(0)("Children")), CShort(Dr(0)("Kind")), Dr(0)("GDBH").ToString)
         End If
         Return ""
     End Function
@@ -323,16 +323,16 @@ Partial Public Class GetData : Inherits System.Windows.Forms.UserControl
     End Function
     Public Sub ShowList(ByVal ListIds As String)
         Clear()
-        Dim bad As New DataTable
-        bad.Columns.Add(New DataColumn("id", Type.GetType("System.Int32")))
-        bad.Columns.Add(New DataColumn("Noid", Type.GetType("System.Int32")))
+        Dim dtTag As New DataTable
+        dtTag.Columns.Add(New DataColumn("id", Type.GetType("System.Int32")))
+        dtTag.Columns.Add(New DataColumn("Noid", Type.GetType("System.Int32")))
         Dim PageIds() As String = ListIds.Split(",")
         For I As Integer = 0 To PageIds.Length - 2
-            bad.Rows.Add(PageIds(I), I)
+            dtTag.Rows.Add(PageIds(I), I)
 
         Next
-        PBar.Maximum = bad.Rows.Count
-        _TableTag = bad
+        PBar.Maximum = dtTag.Rows.Count
+        _TableTag = dtTag
         GetAllCatData()
     End Sub
     Public Sub ReturnList()
@@ -389,24 +389,24 @@ Partial Public Class GetData : Inherits System.Windows.Forms.UserControl
 
     Public Function GetPId(ByVal Id As Integer)
 
-        Dim bad As DataTable = ZaltaTro.GetCatalog(Id)
-        Return bad.Rows(0).Item("PID")
+        Dim dtCat As DataTable = ZaltaTro.GetCatalog(Id)
+        Return dtCat.Rows(0).Item("PID")
 
     End Function
     Public Function ADDNoid(ByVal Dv As DataView) As DataTable
-        Dim bad As New DataTable
-        bad.Columns.Add(New DataColumn("id", Type.GetType("System.Int32")))
-        bad.Columns.Add(New DataColumn("Noid", Type.GetType("System.Int32")))
+        Dim dtTag As New DataTable
+        dtTag.Columns.Add(New DataColumn("id", Type.GetType("System.Int32")))
+        dtTag.Columns.Add(New DataColumn("Noid", Type.GetType("System.Int32")))
         Dim res() As DataRow
         For I As Integer = 0 To Dv.Count - 1
-            res = bad.Select("Id=" & Dv(I).Item("Id"))
+            res = dtTag.Select("Id=" & Dv(I).Item("Id"))
             If res.Length = 0 Then
-                bad.Rows.Add(Dv(I).Item("Id"), I)
+                dtTag.Rows.Add(Dv(I).Item("Id"), I)
             End If
 
         Next
-        PBar.Maximum = bad.Rows.Count
-        Return bad
+        PBar.Maximum = dtTag.Rows.Count
+        Return dtTag
     End Function
     ''' <summary>
     ''' 下载数据存取
@@ -422,7 +422,7 @@ Partial Public Class GetData : Inherits System.Windows.Forms.UserControl
                 End If
             End If
 
-            Dim bad As DataTable = ZaltaTro.GetCatalog(Id)
+            Dim dtCat As DataTable = ZaltaTro.GetCatalog(Id)
 
             _Lock.AcquireWriterLock(-1)
             If _AllDataDs.Tables.Count <> 0 Then
@@ -433,7 +433,7 @@ Partial Public Class GetData : Inherits System.Windows.Forms.UserControl
                     Exit Sub
                 End If
             End If
-            _AllDataDs.Merge(bad)
+            _AllDataDs.Merge(dtCat)
 
             SetText()
             _Lock.ReleaseWriterLock()
