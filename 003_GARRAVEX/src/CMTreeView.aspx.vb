@@ -315,17 +315,13 @@ Public Class HttpUploadModule
   End Sub
 
   Public Shared Function GetProgress(ByVal uploadId As String, ByVal application As Web.HttpApplicationState) As Progress
-    Dim processor As Progress
-    processor = TryCast(application.Item("CyvavikUpload_" & uploadId), Progress)
-    Return processor
+    Return TryCast(application.Item("CyvavikUpload_" & uploadId), Progress)
   End Function
 
   Private Function GetWorkerRequest() As System.Web.HttpWorkerRequest
     Dim provider As System.IServiceProvider
-    Dim service As System.Web.HttpWorkerRequest
     provider = HttpContext.Current()
-    service = provider.GetService(GetType(Web.HttpWorkerRequest))
-    Return service
+    Return provider.GetService(GetType(Web.HttpWorkerRequest))
   End Function
 
   Private Sub InjectTextParts(ByVal request As System.Web.HttpWorkerRequest, ByVal textParts() As Byte)

@@ -92,10 +92,6 @@ Public Class LoginAnyone
     ''' </summary>
     Public Function getSignInInfo(ByVal SignInPara As String) As String
         Dim IniPath As String = HttpContext.Current.Request.PhysicalApplicationPath & "SysInitVal.ini"
-        Dim strValue As String
-
-
-        strValue = ZaltaTro.ClToMod.sGetINI(IniPath, "login", SignInPara, "")
-        Return strValue
+        Return ZaltaTro.ClToMod.sGetINI(IniPath, "login", SignInPara, "")
     End Function
 End Class

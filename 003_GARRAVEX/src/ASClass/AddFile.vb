@@ -60,15 +60,13 @@ Public Class AddFile
         AddFile_Cat.Operation = "新建"
         AddFile_Cat.OperationUid = DbConn.UserID
         AddFile_Cat.Password = DbConn.UserPsw
-        Dim AddID As Long
         Dim dtFile As DataTable
         Dim Conn As System.Data.SqlClient.SqlConnection = DbConn.GetConn()
         dtFile = AddFile_Cat.AddFile(Conn)
         Conn.Close()
         Conn = Nothing
         Call AF_UpdateOtherFieldRefers(AddFile_Cat.ToFolderID, Convert.ToInt64(dtFile.Rows(0).Item("ID")))
-        AddID = Convert.ToInt64(dtFile.Rows(0).Item("ID"))
-        Return AddID
+        Return Convert.ToInt64(dtFile.Rows(0).Item("ID"))
     End Function
     Private Sub AF_UpdateOtherFieldRefers(ByVal PID As Long, ByVal CID As Long)
         Dim OtherfiedRefers As New Cls_UpdateOtherFieldRefers

@@ -220,10 +220,7 @@ Public Class TravelInfo : Inherits GARRAVEX.UserConn.UserConn
 
         DbTravelInfo.Operation = "Add"
 
-        Dim MyReturt_Table As DataTable = WiteDb_One()
-
-
-        Return MyReturt_Table
+        Return WiteDb_One()
     End Function
     Public Sub TravelInfoUpDate(ByVal Id As Integer)
         DbTravelInfo.ID = Id
