@@ -20,14 +20,12 @@ Public Class GetPageData
     Public Function Get_PageData(ByVal SearchV As Struct.SearchValue, ByVal PageSize As Integer, ByVal PageIndex As Integer) As Struct.PageDate
         Dim Search As New Search(_svName, _dbName)
         Dim Dt_XML As DataTable
-        Dim DateStru As Struct.PageDate
         If SearchV.SearchType = "SuperSearch" Then
             Dt_XML = Search.SuperSearch(SearchV.SearKey, SearchV.OnlyArchive, SearchV.OnlyNOArchive, SearchV.OtherField, SearchV.CateGory, SearchV.Entry, SearchV.FullText, SearchV.T1, SearchV.T2, "")
         Else
             Dt_XML = Search.SuperSearch(SearchV.CID, SearchV.SearKey, SearchV.OnlyArchive, SearchV.OnlyNOArchive, SearchV.OtherField, SearchV.CateGory, SearchV.Entry, SearchV.FullText, SearchV.T1, SearchV.T2, "")
         End If
-        DateStru = Get_PageData(Dt_XML, PageSize, PageIndex)
-        Return DateStru
+        Return Get_PageData(Dt_XML, PageSize, PageIndex)
     End Function
     ''' <summary>
     ''' 输出分页数据
@@ -39,10 +37,8 @@ Public Class GetPageData
     Public Function Get_PageData(ByVal CID As Long, ByVal PageSize As Integer, ByVal PageIndex As Integer) As Struct.PageDate
         Dim Cat As New GetCatalog(_svName, _dbName)
         Dim Dt_XML As DataTable
-        Dim DateStru As Struct.PageDate
         Dt_XML = Cat.OpenCategory(CID, "")
-        DateStru = Get_PageData(Dt_XML, PageSize, PageIndex)
-        Return DateStru
+        Return Get_PageData(Dt_XML, PageSize, PageIndex)
     End Function
     ''' <summary>
     ''' 输出分页数据
@@ -129,8 +125,7 @@ Public Class GetPageData
     ''' <param name="PageSize">分页大小</param>
     ''' <remarks></remarks>
     Private Function Get_From(ByVal PageIndex As Integer, ByVal PageSize As Integer) As Int16
-        Dim I As Int16 = Convert.ToInt16(PageIndex * PageSize)
-        Return I
+        Return Convert.ToInt16(PageIndex * PageSize)
     End Function
     ''' <summary>
     ''' 获取分页的终点
