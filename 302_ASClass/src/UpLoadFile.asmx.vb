@@ -11,11 +11,11 @@ Namespace ASClass
 Partial Public Class UpLoadFile
     Inherits System.Web.Services.WebService
 
-    Dim Shared ttt As String
+    Dim Shared sTestText As String
     <WebMethod(Description:="测试链接")> _
     Public Function Text(ByVal a As String) As String
-        ttt = ttt + a
-        Return ttt
+        sTestText = sTestText + a
+        Return sTestText
     End Function
 
     <WebMethod(EnableSession:=True, Description:="测试链接")> _
