@@ -56,7 +56,7 @@ Public Class FormStar
 
     '分离数据库
     Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button4.Click
-        Me.FormFenLiSun()
+        Me.FormFenLiSub()
     End Sub
 
     '附加数据库
@@ -168,7 +168,7 @@ Public Class FormStar
     End Sub
 
     '分离数据库
-    Sub FormFenLiSun()
+    Sub FormFenLiSub()
         Try
             If MessageBox.Show("是否将数据库'" & Me.ListDbase.Text & "'分离出当前Sqlserver服务", "提示", MessageBoxButtons.YesNo) = DialogResult.No Then
                 Exit Sub
@@ -231,12 +231,12 @@ Public Class FormStar
 
     '分离数据库
     Private Sub ToolStripButton4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripButton4.Click
-        Me.FormFenLiSun()
+        Me.FormFenLiSub()
     End Sub
 
     '分离数据库
     Private Sub ToolStripMenuItem8_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem8.Click
-        Me.FormFenLiSun()
+        Me.FormFenLiSub()
     End Sub
     '安装数据库
     Private Sub ToolStripButton5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripButton5.Click

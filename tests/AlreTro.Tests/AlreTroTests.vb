@@ -154,7 +154,7 @@ Public Class AlreTroTests
     <Test>
     Public Sub DetachThenAttach_TheDatabaseComesBackWithItsRows()
         List.SelectedValue = DbC
-        Dim shown As List(Of String) = Drive(AddressOf Star.FormFenLiSun)
+        Dim shown As List(Of String) = Drive(AddressOf Star.FormFenLiSub)
         StringAssert.Contains("分离完成", shown.Last(), String.Join(" | ", shown))
         Assert.That(Listed(), Has.None.EqualTo(DbC))
         Dim mdf As String = Path.GetFullPath(Path.Combine(GetType(AlreTroTests).Assembly.Location, "../../../../../../data/test/sqlserver/" & DbC & "_data.mdf"))
