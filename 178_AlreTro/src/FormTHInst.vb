@@ -30,7 +30,7 @@ Public Class FormTHInst
             End If
             Dim PathStar As String = Application.StartupPath
             Dim cls As ClsMod.Cls_AttachDatabase
-            Dim csl As ClsMod.Cls_LinkDB
+            Dim dbLink As ClsMod.Cls_LinkDB
             Dim DbDataFileSource As String
             Dim DbLogFileSource As String
             Dim tempdbPath As String
@@ -82,12 +82,12 @@ Public Class FormTHInst
                 fil.CopyTo(tempXpPath, False)
             Catch ex As Exception
             End Try
-            csl = New ClsMod.Cls_LinkDB()
-            csl.DatabaseName = txtDbName.Text
-            csl.DB_DataFile = tempdbPath
-            csl.DB_LogFile = tempLogPath
+            dbLink = New ClsMod.Cls_LinkDB()
+            dbLink.DatabaseName = txtDbName.Text
+            dbLink.DB_DataFile = tempdbPath
+            dbLink.DB_LogFile = tempLogPath
             ' Zero means the attach failed; no second connection is made then.
-            If csl.LinkDB(cunn) = 0 Then
+            If dbLink.LinkDB(cunn) = 0 Then
                 MessageBox.Show("master中存储过程sp_attach_db执行错误...请检查：" + vbCrLf + _
                        "1、确认数据库名是否存在或连接是否正常;" + vbCrLf + _
                        "2、确认是否05版数据库安装到2000等旧版数据库系统中。")
