@@ -110,13 +110,13 @@ Public Class UpdateForm
     End Function
 
     Private Sub UpdateForm_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim fction As New LoginForm
+        Dim fLogin As New LoginForm
 
         ' The form goes no further unless the login dialog reports success.
-        fction.ShowDialog()
-        fction.Dispose()
+        fLogin.ShowDialog()
+        fLogin.Dispose()
 
-        If fction.isOk = False Then
+        If fLogin.isOk = False Then
             WindowState = FormWindowState.Minimized
             Application.Exit()
             Exit Sub
