@@ -38,7 +38,7 @@ Public Class UpdateForm
     ''' <summary>
     ''' Number of bodies and attachments handled in the current run.
     ''' </summary>
-    Dim m As Integer
+    Dim nMoved As Integer
 
     Private MySysSetForm As SysSetForm
 
@@ -534,7 +534,7 @@ Public Class UpdateForm
     Function DfsMisTnode2(ByRef pRow As DataRow, ByVal chen As Byte, ByVal w As Byte) As Integer
         ' Depth-first walk. Nothing as pRow means the whole database minus templates and the
         ' recycle bin. Otherwise the row's own files are moved first, then its child categories.
-        ' Returns the number of entries visited; moved items are added to m.
+        ' Returns the number of entries visited; moved items are added to nMoved.
         Dim dat As DataTable
         Dim str As String
         Dim mI As Integer
@@ -559,8 +559,8 @@ Public Class UpdateForm
         Else
             Try
                 mI = mI + 1         '累加计数器
-                ' m is the form-wide total; SendData resets it before each run.
-                m += FileDirToDo(w, pRow("ID"))
+                ' nMoved is the form-wide total; SendData resets it before each run.
+                nMoved += FileDirToDo(w, pRow("ID"))
                 If pRow("Suffix").ToString.IndexOf("#") = 0 Then
                     GetPath.CID = pRow("ID")
                     cOpenCate.CID = pRow("ID")
@@ -695,12 +695,12 @@ Public Class UpdateForm
         Dim pNode As Cls_TaNode = Pub3HmisToZenteNia.TreeM.SelectedNode
         ' A CID of 0 walks every top-level category.
         If pNode.CID = 0 Then
-            m = 0
+            nMoved = 0
             i = DfsMisTnode2(Nothing, 0, w)
         Else
             Dim sCate As New Cls_GetCatalog
             sCate.CID = pNode.CID
-            m = 0
+            nMoved = 0
             ' This assumes GetCatalog returns at least one row for the selected category.
             i = DfsMisTnode2(sCate.GetCatalog(Pub3HmisToZenteNia.cnQuatatix).Rows(0), 0, w)
         End If
@@ -712,7 +712,7 @@ Public Class UpdateForm
         butGetPath.Enabled = RadioButton1.Checked
         Pub3HmisToZenteNia.TreeM.EndUpdate()
         ' The leading "!" makes lstAdd also show this summary in a message box.
-        lstAdd("!共扫描目录和条目约 " & i & "条，其中转换的正文和附件有 " & m & "条，小心重复操作！")
+        lstAdd("!共扫描目录和条目约 " & i & "条，其中转换的正文和附件有 " & nMoved & "条，小心重复操作！")
     End Sub
 
     ''' <summary>
