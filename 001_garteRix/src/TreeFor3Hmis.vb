@@ -356,31 +356,31 @@ Public Class TreeFor3Hmis
                     ' nested only if its parent is still a direct child when reached; a parent
                     ' later in the table that has its own PID is moved first.
                     For Ix As Short = PaNode.Nodes.Count - 1 To 0 Step -1
-                        Dim Str As Cls_TaNode
-                        Str = CType(PaNode.Nodes.Item(Ix), Cls_TaNode)
-                        If Str.PID > 0 Then
-                            For Each ip As Cls_TaNode In PaNode.Nodes
-                                If Str.PID = ip.CID Then
-                                    Str.Remove()
-                                    If ip.FirstNode.Text = "superwuyongxian" Then
-                                        ip.Nodes.Clear()
+                        Dim ntnChild As Cls_TaNode
+                        ntnChild = CType(PaNode.Nodes.Item(Ix), Cls_TaNode)
+                        If ntnChild.PID > 0 Then
+                            For Each ntnParent As Cls_TaNode In PaNode.Nodes
+                                If ntnChild.PID = ntnParent.CID Then
+                                    ntnChild.Remove()
+                                    If ntnParent.FirstNode.Text = "superwuyongxian" Then
+                                        ntnParent.Nodes.Clear()
                                     End If
-                                    ip.Nodes.Add(Str)
+                                    ntnParent.Nodes.Add(ntnChild)
                                     ' With Mode 1, as set by TreeStar, each parent that receives a
                                     ' child is expanded and the inbox remembered; Mode is then
                                     ' reset to 0 so later refreshes leave folders collapsed.
                                     If PaNode.Mode = 1 Then
-                                        If ip.ImageIndex = 4 Then '如果是收件箱
-                                            lZdxzjd = ip '记住，为选择状态。
+                                        If ntnParent.ImageIndex = 4 Then '如果是收件箱
+                                            lZdxzjd = ntnParent '记住，为选择状态。
                                         End If
-                                        ip.Expand()
+                                        ntnParent.Expand()
                                     End If
                                     Exit For
                                 End If
                             Next
                             ' The moved node's row is dropped, so the table passed back through
                             ' DaTable keeps only the rows left at the top level.
-                            Dim drwMoved() As DataRow = DaTable.Select("ID = " & Str.CID.ToString)
+                            Dim drwMoved() As DataRow = DaTable.Select("ID = " & ntnChild.CID.ToString)
                             If drwMoved.Length > 0 Then DaTable.Rows.Remove(drwMoved(0))
                         End If
                     Next Ix
