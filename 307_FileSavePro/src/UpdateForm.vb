@@ -531,7 +531,7 @@ Public Class UpdateForm
         End If
     End Function
     '辖下遍历
-    Function DfsMisTnode2(ByRef pRow As DataRow, ByVal chen As Byte, ByVal w As Byte) As Integer
+    Function DfsMisTNode(ByRef pRow As DataRow, ByVal chen As Byte, ByVal w As Byte) As Integer
         ' Depth-first walk. Nothing as pRow means the whole database minus templates and the
         ' recycle bin. Otherwise the row's own files are moved first, then its child categories.
         ' Returns the number of entries visited; moved items are added to nMoved.
@@ -604,7 +604,7 @@ Public Class UpdateForm
         For i = 0 To dat.Rows.Count - 1
             Try
                 Dim da As DataRow = dat.Rows(i)
-                mI = mI + DfsMisTnode2(dat.Rows(i), chen + 1, w)
+                mI = mI + DfsMisTNode(dat.Rows(i), chen + 1, w)
                 da = Nothing
 
                 pPros(chen).Value = i + 1
@@ -696,13 +696,13 @@ Public Class UpdateForm
         ' A CID of 0 walks every top-level category.
         If pNode.CID = 0 Then
             nMoved = 0
-            i = DfsMisTnode2(Nothing, 0, w)
+            i = DfsMisTNode(Nothing, 0, w)
         Else
             Dim sCate As New Cls_GetCatalog
             sCate.CID = pNode.CID
             nMoved = 0
             ' This assumes GetCatalog returns at least one row for the selected category.
-            i = DfsMisTnode2(sCate.GetCatalog(Pub3HmisToZenteNia.cnQuatatix).Rows(0), 0, w)
+            i = DfsMisTNode(sCate.GetCatalog(Pub3HmisToZenteNia.cnQuatatix).Rows(0), 0, w)
         End If
 
         pNode = Nothing
