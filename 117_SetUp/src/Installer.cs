@@ -93,11 +93,11 @@ namespace SetUp
             p = Process.Start(Path.Combine(LogicDir, "MisRight.bat"));
 
             //创建桌面快捷方式-默认网络版  
-            StreamWriter s2 = new FileInfo(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Desktop), "3Hmisweb.url")).CreateText();
-            s2.WriteLine("[InternetShortcut]");
-            s2.WriteLine("URL=http://localhost/" + VitualDir);
-            s2.Flush();
-            s2.Close();
+            StreamWriter shortcut = new FileInfo(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Desktop), "3Hmisweb.url")).CreateText();
+            shortcut.WriteLine("[InternetShortcut]");
+            shortcut.WriteLine("URL=http://localhost/" + VitualDir);
+            shortcut.Flush();
+            shortcut.Close();
 
             base.OnAfterInstall(savedState);
         }
