@@ -7,7 +7,7 @@ Friend Class Form1
         Dim Index As Short = Command1.GetIndex(eventSender)
         Dim i As Short
         Dim sPath As String ' 待安装的程序
-        Dim SunID As Integer
+        Dim hWndSetup As Integer
         Dim isok As Integer
 
         ' Buttons stay disabled while an installer runs, so the DoEvents loops below cannot start
@@ -38,14 +38,14 @@ Friend Class Form1
                             Sleep(100)
                             ' Polls until a window with exactly this title exists, so the title
                             ' must match the installer's caption.
-                            SunID = FindWindow(vbNullString, "Microsoft .NET Framework 2.0 安装程序")
+                            hWndSetup = FindWindow(vbNullString, "Microsoft .NET Framework 2.0 安装程序")
                             System.Windows.Forms.Application.DoEvents()
-                        Loop While SunID = 0
+                        Loop While hWndSetup = 0
                         ' 等待 .net 安装完成
                         Do
                             Sleep(100)
                             System.Windows.Forms.Application.DoEvents()
-                        Loop While IsWindow(SunID) <> 0
+                        Loop While IsWindow(hWndSetup) <> 0
                     Case 1
                         sPath = My.Application.Info.DirectoryPath & "\SQL2005Express\SQLEXPR_ADV_CHS.EXE"
                         '等候安装程序加压完成
