@@ -66,9 +66,9 @@ Public Class FormBack
     Private Sub butBak_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles butBak.Click
         If System.Windows.Forms.MessageBox.Show("是否开始备份数据库'" & LabDbName.Text & "'到文件" & vbCrLf & txtPath.Text & "?", "提示:请保证你的操作是否正确,有没选择错误?否则后果自负!", MessageBoxButtons.YesNo, MessageBoxIcon.Warning) = Windows.Forms.DialogResult.No Then Exit Sub
 
-        Dim FileSize As FileInfo
-        FileSize = New FileInfo(txtPath.Text)
-        If FileSize.Exists Then
+        Dim bakFile As FileInfo
+        bakFile = New FileInfo(txtPath.Text)
+        If bakFile.Exists Then
             If System.Windows.Forms.MessageBox.Show("已存在文件：" & txtPath.Text & vbCrLf & "是否确定覆盖它？", "提示", MessageBoxButtons.OKCancel, MessageBoxIcon.Information) = Windows.Forms.DialogResult.Cancel Then Exit Sub
         End If
         butBak.Enabled = False

@@ -87,8 +87,8 @@ Public Class FormRstore
         If (sh = Windows.Forms.DialogResult.No) Then
             Exit Sub
         End If
-        Dim fileToCreate As New IO.FileInfo(txtPath.Text)
-        If Not (fileToCreate.Exists) Then
+        Dim bakFile As New IO.FileInfo(txtPath.Text)
+        If Not (bakFile.Exists) Then
             MessageBox.Show("不存在文件：" + txtPath.Text + Chr(13) + Chr(10) + "请重新选择备份文件路径！", "提示", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Exit Sub
         End If
