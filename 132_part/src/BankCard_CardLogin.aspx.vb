@@ -5,7 +5,7 @@ Partial Class BankCard_CardLogin
     Inherits System.Web.UI.Page
 
     Private Sub Button1_ServerClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button1.ServerClick
-        Dim aa As New GARRAVEX.UserConn.UserConn
+        Dim UserConn As New GARRAVEX.UserConn.UserConn
         Dim path = System.Web.HttpContext.Current.Request.PhysicalApplicationPath
         Dim InItPath As String, SerDBName As String, SerRoleName As String, SerRolePsw As String
         Dim SerSV As String
@@ -14,16 +14,16 @@ Partial Class BankCard_CardLogin
         SerDBName = ZaltaTro.ClToMod.sGetINI(InItPath, "login", "DataBaseName", "")
         SerRoleName = ZaltaTro.ClToMod.sGetINI(InItPath, "login", "RoleName", "")
         SerRolePsw = ZaltaTro.ClToMod.sGetINI(InItPath, "login", "RolePassword", "")
-        aa.SerDBName = SerDBName
-        aa.SerRoleName = SerRoleName
-        aa.SerRolePsw = SerRolePsw
-        aa.SerSVName = SerSV
-        aa.curSV = SerSV
-        aa.curDB = SerDBName
-        If aa.Check_UID(Text1.Value, System.Web.Security.FormsAuthentication.HashPasswordForStoringInConfigFile(Text2.Value, "MD5")) > 0 Then
-            aa.UserName = Text1.Value
-            aa.UserPsw = System.Web.Security.FormsAuthentication.HashPasswordForStoringInConfigFile(Text2.Value, "MD5")
-            aa.ReSet(SerSV, SerDBName)
+        UserConn.SerDBName = SerDBName
+        UserConn.SerRoleName = SerRoleName
+        UserConn.SerRolePsw = SerRolePsw
+        UserConn.SerSVName = SerSV
+        UserConn.curSV = SerSV
+        UserConn.curDB = SerDBName
+        If UserConn.Check_UID(Text1.Value, System.Web.Security.FormsAuthentication.HashPasswordForStoringInConfigFile(Text2.Value, "MD5")) > 0 Then
+            UserConn.UserName = Text1.Value
+            UserConn.UserPsw = System.Web.Security.FormsAuthentication.HashPasswordForStoringInConfigFile(Text2.Value, "MD5")
+            UserConn.ReSet(SerSV, SerDBName)
             Dim vCC As New System.Web.HttpCookie("CardLogin")
             vCC.Expires = Now.AddHours(24)
             vCC.HttpOnly = True
