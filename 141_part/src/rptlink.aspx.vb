@@ -33,12 +33,12 @@ Partial Public Class File_RptLink
 
     Public Sub BingDG()
         Dim ff As New GARRAVEXLibrary.GARRAVEX_File
-        Dim dtcggx As SqlClient.SqlConnection
-        dtcggx = ff.U_GetSqlDBconn()
+        Dim conn As SqlClient.SqlConnection
+        conn = ff.U_GetSqlDBconn()
         If CID.Value = "" Then
             Dim tt As New ZaltaTro.ClTo_E.Cls_ExecFunc
             tt.XType = "#RptTpls"
-            Dim tb5 As DataTable = tt.ExecFunc(dtcggx)
+            Dim tb5 As DataTable = tt.ExecFunc(conn)
             CID.Value = tb5.Rows(0)("ID")
         End If
         If CID.Value = "" Then
@@ -53,7 +53,7 @@ Partial Public Class File_RptLink
                 Response.Write("<script>alert('没有可显示的文件');</script>")
             End If
         End If
-        dtcggx.Close()
+        conn.Close()
 
     End Sub
     Public Sub BingDG2()
