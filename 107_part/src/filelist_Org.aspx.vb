@@ -212,7 +212,7 @@ Public Class Filelist_Org
         Dim cnnComm As SqlConnection = oapub.cnQuatatix
         Dim Mcontact As String = ""
         Dim DWDz As String = ""
-        Dim Mproject As String = ""
+        Dim XingBie As String = ""
         Dim gzdw As String = ""
         Dim szbm As String = ""
         Dim ZhiW As String = ""
@@ -229,7 +229,7 @@ Public Class Filelist_Org
                 uname = dt.Rows(0)("UserCName").ToString
                 Mcontact = IIf(IsDBNull(dt.Rows(0)("YDDH")) = True, "", dt.Rows(0)("YDDH").ToString)
                 DWDz = IIf(IsDBNull(dt.Rows(0)("DWDZ")) = True, "", dt.Rows(0)("DWDZ").ToString)
-                Mproject = IIf(IsDBNull(dt.Rows(0)("xingbie")) = True, "", dt.Rows(0)("xingbie").ToString)
+                XingBie = IIf(IsDBNull(dt.Rows(0)("xingbie")) = True, "", dt.Rows(0)("xingbie").ToString)
                 gzdw = IIf(IsDBNull(dt.Rows(0)("GZDW")) = True, "", dt.Rows(0)("GZDW").ToString)
                 szbm = IIf(IsDBNull(dt.Rows(0)("SZBM")) = True, "", dt.Rows(0)("SZBM").ToString)
                 ZhiW = IIf(IsDBNull(dt.Rows(0)("DRZW")) = True, "", dt.Rows(0)("DRZW").ToString)
@@ -255,7 +255,7 @@ Public Class Filelist_Org
         str = str & "  </tr>"
         str = str & " <tr>"
         str = str & "  <td width='25%' bgcolor='#ffffff' align='left' height='17'>&nbsp;性别</td>"
-        str = str & "  <td width='53%' bgcolor='#ffffff' height='17'>" & Server.HtmlEncode(Mproject) & "</td>"
+        str = str & "  <td width='53%' bgcolor='#ffffff' height='17'>" & Server.HtmlEncode(XingBie) & "</td>"
         str = str & " </tr>"
         str = str & " <tr>"
         str = str & "  <td width='25%' bgcolor='#ffffff' align='left' height='17'>&nbsp;担任职务</td>"
