@@ -292,14 +292,14 @@ Public Class Filelist_Org
     End Function
 
     Function GetPic(ByVal ClassID As Integer) As String
-        Dim dtnNews As New GARRAVEX_UserConn
-        Dim cnnComm As SqlConnection = dtnNews.U_GetSqlDBconn()
+        Dim dbUser As New GARRAVEX_UserConn
+        Dim cnnComm As SqlConnection = dbUser.U_GetSqlDBconn()
 
         Dim oMD As New Cls_GetFileContent
         oMD.CID = ClassID
         oMD.ID = 1
-        oMD.OperationUid = dtnNews.UserUID
-        oMD.Password = dtnNews.UserPsw
+        oMD.OperationUid = dbUser.UserUID
+        oMD.Password = dbUser.UserPsw
         oMD.TableName = "Files_Ext"
         Dim picstr As String = ""
         Dim dt As DataTable = oMD.GetFileContent(cnnComm)
