@@ -63,8 +63,8 @@ Partial Public Class _HtmlFile
     Function Cstring(ByRef by() As Byte) As String
         Dim tmpChar() As Char
         If by.Length > 0 Then
-            Dim num8 As System.Text.Encoding = System.Text.Encoding.GetEncoding("gb2312")
-            tmpChar = num8.GetChars(by, 0, by.Length)
+            Dim gbEncoding As System.Text.Encoding = System.Text.Encoding.GetEncoding("gb2312")
+            tmpChar = gbEncoding.GetChars(by, 0, by.Length)
             Dim strTmp As New String(tmpChar)
             Return strTmp
         Else
@@ -169,8 +169,8 @@ Partial Public Class _HtmlFile
         cnQuatatix = cls.cnQuatatix
         Dim path = New GARRAVEXLibrary.GARRAVEX_Public
         Dim innerHtml As String = Me.EditControl1.GetInnerHTML_hasImg(CLng(cid)) '包含截屏图片及外网图片
-        Dim num8 As System.Text.Encoding = System.Text.Encoding.GetEncoding("gb2312")
-        by = num8.GetBytes(innerHtml)
+        Dim gbEncoding As System.Text.Encoding = System.Text.Encoding.GetEncoding("gb2312")
+        by = gbEncoding.GetBytes(innerHtml)
         rsToBin(by, cid, OperationUid, ".htm", "files", cnQuatatix, "", 0)
         If Not cnQuatatix Is Nothing Then
             cnQuatatix.Close()
