@@ -249,12 +249,12 @@ Partial Public Class organization
                 End If
             Next
         End If
-        Dim clsgggR As New ZaltaTro.ClTo_G.Cls_GetRight
-        clsgggR.OperationUid = uid
-        clsgggR.Password = psw
-        clsgggR.ID = cid
-        clsgggR.GetRight(tempDBcon)
-        Dim RI As Integer = clsgggR.RightCode
+        Dim clsGetRight As New ZaltaTro.ClTo_G.Cls_GetRight
+        clsGetRight.OperationUid = uid
+        clsGetRight.Password = psw
+        clsGetRight.ID = cid
+        clsGetRight.GetRight(tempDBcon)
+        Dim RI As Integer = clsGetRight.RightCode
         If RI <> 0 Then
             linK = "<a href=""#"" onclick=""callDialog1('HtmlFile.aspx?Title=组织简介编辑&cid=" & cid & "&'+Math.random(),540,435)"" style='cursor:hand'>编辑</a>"
         End If
