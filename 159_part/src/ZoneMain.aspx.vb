@@ -136,19 +136,19 @@ Partial Public Class blog_ZoneMain
         End If
     End Function
     Private Sub Button1_ServerClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button1.ServerClick
-        Dim adppbk As New AddDayBook
+        Dim newDayBook As New AddDayBook
 
-        adppbk.CID = Request.QueryString("CID")
-        adppbk.Address = Request.UserHostAddress
+        newDayBook.CID = Request.QueryString("CID")
+        newDayBook.Address = Request.UserHostAddress
         If Checkbox1.Checked = True Then
-            adppbk.Author = "用户身份已隐藏"
+            newDayBook.Author = "用户身份已隐藏"
         Else
-            adppbk.Author = ClsPub.curCName
+            newDayBook.Author = ClsPub.curCName
         End If
-        Dim ReId As Long = adppbk.addb
+        Dim ReId As Long = newDayBook.addb
 
         '以下写内容文件
-        adppbk.WriteFile(ReId, EditControl1.GetInnerHTML_hasImg(ReId))
+        newDayBook.WriteFile(ReId, EditControl1.GetInnerHTML_hasImg(ReId))
         BindDataList_Att()
     End Sub
     Function GetAtt(ByVal CID As Long) As String
