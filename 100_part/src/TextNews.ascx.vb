@@ -38,8 +38,8 @@ Public Class Web_Control_TextNews
             ' A supplied table is always shown in full, whatever count was set.
             NewCount = DataTable.Rows.Count
         Else
-            Dim landv As New ASClass.GetCatalog()
-            DataTable = landv.GetCatalogList(CatalogID, NewCount)
+            Dim catalog As New ASClass.GetCatalog()
+            DataTable = catalog.GetCatalogList(CatalogID, NewCount)
         End If
 
         ' No data renders nothing at all, not even an empty table.
