@@ -78,23 +78,23 @@ Partial Public Class ProcessMail_ProcessModel_save
 
     Public Sub saveMode()
         Dim UserFn As New GARRAVEX.UserConn.UserFunction    '默认构造函数
-        Dim strX As ZaltaTro.ClTo_S.Cls_SaveToProcessModel
-        strX = New ZaltaTro.ClTo_S.Cls_SaveToProcessModel() '需要引用 'ZaltaTro.ClTo_S  'Cls_SaveToProcessModel
+        Dim clsSave As ZaltaTro.ClTo_S.Cls_SaveToProcessModel
+        clsSave = New ZaltaTro.ClTo_S.Cls_SaveToProcessModel() '需要引用 'ZaltaTro.ClTo_S  'Cls_SaveToProcessModel
 
-        strX.Desc = Me.Des.Value
-        strX.MailID = Convert.ToInt64(Me.Request.QueryString("Mid"))
+        clsSave.Desc = Me.Des.Value
+        clsSave.MailID = Convert.ToInt64(Me.Request.QueryString("Mid"))
 
-        strX.OperationUid = UserFn.UserUID
-        strX.Password = UserFn.UserPsw
+        clsSave.OperationUid = UserFn.UserUID
+        clsSave.Password = UserFn.UserPsw
 
         Dim PMUID As Integer = 0
         Try
             PMUID = UserFn.CTo_UID(IIf(Me.Author.Value = "本人", UserFn.UserCName, Me.Author.Value))
         Catch ex As Exception
         End Try
-        strX.PMUID = PMUID
-        strX.Subject = Me.Name.Value
-        strX.Tag = Me.Tag.Value
+        clsSave.PMUID = PMUID
+        clsSave.Subject = Me.Name.Value
+        clsSave.Tag = Me.Tag.Value
 
         Dim UID As Integer = 0
         Try
@@ -108,11 +108,11 @@ Partial Public Class ProcessMail_ProcessModel_save
             End Select
         Catch ex As Exception
         End Try
-        strX.UID = UID
+        clsSave.UID = UID
         Dim MyCon As System.Data.SqlClient.SqlConnection
         MyCon = UserFn.GetSqlDBconn
         Try
-            strX.SaveToProcessModel(MyCon)
+            clsSave.SaveToProcessModel(MyCon)
         Finally
             MyCon.Close()
         End Try
@@ -120,23 +120,23 @@ Partial Public Class ProcessMail_ProcessModel_save
 
     Public Function UpDateMode(ByVal PMId As Int64) As Int64()
         Dim UserFn As New GARRAVEX.UserConn.UserFunction    '默认构造函数
-        Dim strX As ZaltaTro.ClTo_U.Cls_UpdateProcessModel
-        strX = New ZaltaTro.ClTo_U.Cls_UpdateProcessModel
+        Dim clsUpdate As ZaltaTro.ClTo_U.Cls_UpdateProcessModel
+        clsUpdate = New ZaltaTro.ClTo_U.Cls_UpdateProcessModel
 
-        strX.Desc = Me.Des.Value
-        strX.OperationUid = UserFn.UserUID
-        strX.Password = UserFn.UserPsw
+        clsUpdate.Desc = Me.Des.Value
+        clsUpdate.OperationUid = UserFn.UserUID
+        clsUpdate.Password = UserFn.UserPsw
 
-        strX.PMID = PMId
+        clsUpdate.PMID = PMId
 
         Dim PMUID As Integer = 0
         Try
             PMUID = UserFn.CTo_UID(IIf(Me.Author.Value = "本人", UserFn.UserCName, Me.Author.Value))
         Catch ex As Exception
         End Try
-        strX.PMUID = PMUID
-        strX.Subject = Me.Name.Value
-        strX.Tag = Me.Tag.Value
+        clsUpdate.PMUID = PMUID
+        clsUpdate.Subject = Me.Name.Value
+        clsUpdate.Tag = Me.Tag.Value
 
         Dim UID As Integer = 0
         Try
@@ -150,12 +150,12 @@ Partial Public Class ProcessMail_ProcessModel_save
             End Select
         Catch ex As Exception
         End Try
-        strX.UID = UID
+        clsUpdate.UID = UID
         Dim MyCon As System.Data.SqlClient.SqlConnection
         MyCon = UserFn.GetSqlDBconn
         Dim UpDatedTable As DataTable = Nothing
         Try
-            UpDatedTable = strX.UpdateProcessModel(MyCon)
+            UpDatedTable = clsUpdate.UpdateProcessModel(MyCon)
         Finally
             MyCon.Close()
         End Try
