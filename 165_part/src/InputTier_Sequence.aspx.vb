@@ -76,21 +76,21 @@ Partial Class File_InputTier_Sequence
         Dim DvTemp2Class As DataView = New DataView(TempTable, "", By2Class2, DataViewRowState.CurrentRows)
         Dim cnTemp As SqlClient.SqlConnection = CatalogObj.GetSqlDBconn
         Dim adTemp As SqlDataAdapter = New SqlDataAdapter("Select * From FileTemp", cnTemp)
-        Dim dsNbui As DataSet = New DataSet()
-        Dim dyNbui As DataRow
+        Dim dsFileTemp As DataSet = New DataSet()
+        Dim drFileTemp As DataRow
         Dim myCB As SqlCommandBuilder
         Dim k As Integer
         myCB = New SqlClient.SqlCommandBuilder(adTemp)
-        adTemp.Fill(dsNbui)
+        adTemp.Fill(dsFileTemp)
         For K = 0 To DvTemp2Class.Count - 1
-            dyNbui = dsNbui.Tables(0).NewRow()
-            dyNbui.Item("ID") = DvTemp2Class(K).Item("ID")
-            dyNbui.Item("UID") = CType(CatalogObj.UserUID, System.Object)
-            dyNbui.Item("Size") = K + 1
-            dyNbui.Item("Batch") = -888
-            dsNbui.Tables(0).Rows.Add(dyNbui)
+            drFileTemp = dsFileTemp.Tables(0).NewRow()
+            drFileTemp.Item("ID") = DvTemp2Class(K).Item("ID")
+            drFileTemp.Item("UID") = CType(CatalogObj.UserUID, System.Object)
+            drFileTemp.Item("Size") = K + 1
+            drFileTemp.Item("Batch") = -888
+            dsFileTemp.Tables(0).Rows.Add(drFileTemp)
         Next
-        adTemp.Update(dsNbui)
+        adTemp.Update(dsFileTemp)
         cnTemp.Close()
         cnTemp = Nothing
         Dim FileTemp As New GARRAVEXLibrary.GARRAVEX_File
