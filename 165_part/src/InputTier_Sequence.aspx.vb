@@ -85,7 +85,7 @@ Partial Class File_InputTier_Sequence
         For K = 0 To DvTemp2Class.Count - 1
             drFileTemp = dsFileTemp.Tables(0).NewRow()
             drFileTemp.Item("ID") = DvTemp2Class(K).Item("ID")
-            drFileTemp.Item("UID") = CType(CatalogObj.UserUID, System.Object)
+            drFileTemp.Item("UID") = CatalogObj.UserUID
             drFileTemp.Item("Size") = K + 1
             drFileTemp.Item("Batch") = -888
             dsFileTemp.Tables(0).Rows.Add(drFileTemp)
