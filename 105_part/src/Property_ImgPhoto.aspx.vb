@@ -16,7 +16,7 @@ Public Class Property_ImgPhoto
     Private Sub SetPageNoCache()
         Response.Buffer = True
         Response.ExpiresAbsolute = DateTime.Now.AddSeconds(-1)
-        Response.Expires = CType(0, Double)
+        Response.Expires = 0
         Response.CacheControl = "No-Cache"
         Response.AddHeader("Pragma", "No-Cache")
     End Sub
