@@ -210,7 +210,7 @@ Public Class File_ExchangeZW
                 Dim Speed As String = SizeToString(up.BytesRead / UseTime.TotalSeconds) & "/s"
                 Dim pre As String = (up.BytesRead / up.ContentLength).ToString("0%")    '百分比计算 
 
-                Return New String() {"ReceivingData", FileSize.ToString(), Received.ToString(), Speed, UseTime.TotalSeconds.ToString("0.0") & "s", pre}
+                Return New String() {"ReceivingData", FileSize, Received, Speed, UseTime.TotalSeconds.ToString("0.0") & "s", pre}
 
             ElseIf up.State = UploadState.Complete Then
                 Return New String() {"completed"}
