@@ -95,14 +95,14 @@ Public Class QKSystem_UserInfo
         If tmpDatatable.Rows.Count > 0 Then
             Name.Text = tmpDatatable.Rows(0)("CName").ToString
             SZBM.Text = tmpDatatable.Rows(0)("SZBM").ToString & "&nbsp;&nbsp;" & tmpDatatable.Rows(0)("DRZW").ToString
-            If GetRomInt(tmpDatatable.Rows(0)("WorkType")) = 0 Then
+            If GetRowInt(tmpDatatable.Rows(0)("WorkType")) = 0 Then
                 workType.SelectedIndex = 1
             End If
             WorkId.Text = GetRowStr(tmpDatatable.Rows(0)("WorkerId"))
             Mac.Text = GetRowStr(tmpDatatable.Rows(0)("Mac"))
 
 
-            Select Case GetRomInt(tmpDatatable.Rows(0)("CKadmin"))
+            Select Case GetRowInt(tmpDatatable.Rows(0)("CKadmin"))
                 Case 0
                     Radio1.Checked = True
                     GName.Value = "[不具有任何组管理权限]"
@@ -153,7 +153,7 @@ Public Class QKSystem_UserInfo
         End If
     End Function
 
-    Function GetRomInt(ByVal Row) As Integer
+    Function GetRowInt(ByVal Row) As Integer
         If Row Is Nothing Then
             Return 0
         ElseIf IsDBNull(Row) = True Then
