@@ -70,12 +70,12 @@ Public Class UsbKey_UsbKeyBind
     End Function
     Function CheckUser() As Boolean
         Dim uName As String
-        Dim CookieQq As String
+        Dim CheckCodeText As String
         Dim ps As String
         Dim UName2 As String
         Dim userid As Integer
-        CookieQq = UCase(Text2.Value)
-        If Request.Cookies("CheckCode") Is Nothing OrElse StrComp(CookieQq, Request.Cookies("CheckCode").Value) <> 0 Then
+        CheckCodeText = UCase(Text2.Value)
+        If Request.Cookies("CheckCode") Is Nothing OrElse StrComp(CheckCodeText, Request.Cookies("CheckCode").Value) <> 0 Then
             JavaScriptText.Text = AddJavaScript("alert(""验证码错误"");")
             CheckUser = False
             Exit Function
