@@ -192,23 +192,23 @@ Public Class MisFrame_login
             Dim clUC As New GARRAVEXLibrary.UserConfig
             ClsPub.DolikeTag = clUC.DolikeTag
 
-            Dim Abserve As String
-            Dim hpath As String
-            Abserve = Request.RawUrl.ToUpper
-            hpath = Request.ApplicationPath.ToUpper
+            Dim rawUrl As String
+            Dim appPath As String
+            rawUrl = Request.RawUrl.ToUpper
+            appPath = Request.ApplicationPath.ToUpper
             mname = System.Web.HttpUtility.UrlEncode(mname, System.Text.Encoding.GetEncoding("GB2312"))
 
-            Dim objCoose As New HttpCookie("login")
-            objCoose.Expires = DateTime.Now.AddDays(999)
-            objCoose.Path = Request.RawUrl.Substring(Abserve.IndexOf(hpath), hpath.Length)
-            objCoose.Values.Add("x1", ClsPub.EncryptDES(mname, "YOUR_KEY"))
-            objCoose.Values.Add("x2", ClsPub.EncryptDES(mpass, "YOUR_KEY"))
-            objCoose.Values.Add("x5", ClsPub.EncryptDES(CStr(NameUID), "YOUR_KEY")) '用户ID
-            objCoose.Values.Add("x3", ClsPub.EncryptDES(ClsPub.RoleUsr, "YOUR_KEY"))
-            objCoose.Values.Add("x4", ClsPub.EncryptDES(ClsPub.RolePwd, "YOUR_KEY"))
-            If ActiveX Is Nothing = False Then objCoose.Values.Add("ActiveX", ActiveX)
-            If rpc Is Nothing = False Then objCoose.Values.Add("RemPwdC", rpc)
-            Response.AppendCookie(objCoose)
+            Dim objCookie As New HttpCookie("login")
+            objCookie.Expires = DateTime.Now.AddDays(999)
+            objCookie.Path = Request.RawUrl.Substring(rawUrl.IndexOf(appPath), appPath.Length)
+            objCookie.Values.Add("x1", ClsPub.EncryptDES(mname, "YOUR_KEY"))
+            objCookie.Values.Add("x2", ClsPub.EncryptDES(mpass, "YOUR_KEY"))
+            objCookie.Values.Add("x5", ClsPub.EncryptDES(CStr(NameUID), "YOUR_KEY")) '用户ID
+            objCookie.Values.Add("x3", ClsPub.EncryptDES(ClsPub.RoleUsr, "YOUR_KEY"))
+            objCookie.Values.Add("x4", ClsPub.EncryptDES(ClsPub.RolePwd, "YOUR_KEY"))
+            If ActiveX Is Nothing = False Then objCookie.Values.Add("ActiveX", ActiveX)
+            If rpc Is Nothing = False Then objCookie.Values.Add("RemPwdC", rpc)
+            Response.AppendCookie(objCookie)
 
             Dim pgPage As String = "manage.aspx"
 
@@ -374,18 +374,18 @@ Public Class MisFrame_login
 
         csql.Close()
 
-        Dim objCoose As New HttpCookie("login")
-        objCoose.Expires = DateTime.Now.AddDays(999)
-        Dim Abserve As String = Request.RawUrl.ToUpper
-        Dim hpath As String = Request.ApplicationPath.ToUpper
-        objCoose.Path = Request.RawUrl.Substring(Abserve.IndexOf(hpath), hpath.Length)
-        objCoose.Values.Add("x1", ClsPub.EncryptDES(UserName, "YOUR_KEY"))
-        objCoose.Values.Add("x2", ClsPub.EncryptDES(NamePass, "YOUR_KEY"))
-        objCoose.Values.Add("x5", ClsPub.EncryptDES(CStr(NameUID), "YOUR_KEY")) '用户ID
-        objCoose.Values.Add("x3", ClsPub.EncryptDES(ClsPub.RoleUsr, "YOUR_KEY"))
-        objCoose.Values.Add("x4", ClsPub.EncryptDES(ClsPub.RolePwd, "YOUR_KEY"))
-        objCoose.Values.Add("ActiveX", CStr(True))
-        Response.AppendCookie(objCoose)
+        Dim objCookie As New HttpCookie("login")
+        objCookie.Expires = DateTime.Now.AddDays(999)
+        Dim rawUrl As String = Request.RawUrl.ToUpper
+        Dim appPath As String = Request.ApplicationPath.ToUpper
+        objCookie.Path = Request.RawUrl.Substring(rawUrl.IndexOf(appPath), appPath.Length)
+        objCookie.Values.Add("x1", ClsPub.EncryptDES(UserName, "YOUR_KEY"))
+        objCookie.Values.Add("x2", ClsPub.EncryptDES(NamePass, "YOUR_KEY"))
+        objCookie.Values.Add("x5", ClsPub.EncryptDES(CStr(NameUID), "YOUR_KEY")) '用户ID
+        objCookie.Values.Add("x3", ClsPub.EncryptDES(ClsPub.RoleUsr, "YOUR_KEY"))
+        objCookie.Values.Add("x4", ClsPub.EncryptDES(ClsPub.RolePwd, "YOUR_KEY"))
+        objCookie.Values.Add("ActiveX", CStr(True))
+        Response.AppendCookie(objCookie)
 
         Dim pgPage As String = "manage.aspx"
 
