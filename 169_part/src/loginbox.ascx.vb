@@ -197,11 +197,11 @@ Partial Public Class MisFrame_loginbox
                 '=========================================
                 UserName = HttpUtility.UrlEncode(UserName, System.Text.Encoding.GetEncoding("GB2312"))
                 '密钥内容可变
-                Dim rwu As String = Request.RawUrl.ToUpper
-                Dim raw As String = Request.ApplicationPath.ToUpper
+                Dim rawUrl As String = Request.RawUrl.ToUpper
+                Dim appPath As String = Request.ApplicationPath.ToUpper
                 Dim ck As New HttpCookie("login")
                 ck.Expires = DateTime.Now.AddDays(999)
-                ck.Path = Request.RawUrl.Substring(rwu.IndexOf(raw), raw.Length)
+                ck.Path = Request.RawUrl.Substring(rawUrl.IndexOf(appPath), appPath.Length)
                 ck.Values.Add("x1", ClsPub.EncryptDES(UserName, "YOUR_KEY"))
                 ck.Values.Add("x2", ClsPub.EncryptDES(strpsw, "YOUR_KEY"))
 
