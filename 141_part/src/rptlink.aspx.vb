@@ -59,18 +59,18 @@ Partial Public Class File_RptLink
     Public Sub BingDG2()
         Dim GetRpt As New ZaltaTro.ClTo_G.Cls_GetRpt
         Dim cc As New GARRAVEXLibrary.GARRAVEX_UserConn
-        Dim dtx As SqlClient.SqlConnection
-        dtx = cc.U_GetSqlDBconn()
+        Dim conn As SqlClient.SqlConnection
+        conn = cc.U_GetSqlDBconn()
         GetRpt.OperationUid = cc.UserUID
         GetRpt.Password = cc.UserPsw
         GetRpt.CID = Request.QueryString("CID")
         GetRpt.rptCID = 0
         GetRpt.Tag = ""
-        Rptdt = GetRpt.GetRpt(dtx)
+        Rptdt = GetRpt.GetRpt(conn)
         Me.DataGrid3.DataSource = Rptdt
         Me.DataGrid3.DataBind()
 
-        dtx.Close()
+        conn.Close()
 
 
     End Sub
@@ -191,13 +191,13 @@ Partial Public Class File_RptLink
     Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button4.Click
         Dim upRtp As New ZaltaTro.ClTo_U.Cls_UpdateRpt
         Dim cc As New GARRAVEXLibrary.GARRAVEX_UserConn
-        Dim dtx As SqlClient.SqlConnection
-        dtx = cc.U_GetSqlDBconn()
+        Dim conn As SqlClient.SqlConnection
+        conn = cc.U_GetSqlDBconn()
         Dim GetCat As New ZaltaTro.ClTo_G.Cls_GetCatalog
         GetCat.CID = RtpID.Value
         GetCat.OperationUid = cc.UserUID
         GetCat.Password = cc.UserPsw
-        Dim dt As DataTable = GetCat.GetCatalog(dtx)
+        Dim dt As DataTable = GetCat.GetCatalog(conn)
         Dim dv As New DataView(dt, "ID='" & RtpID.Value & "'", "", DataViewRowState.CurrentRows)
         Dim GetRpt As New ZaltaTro.ClTo_G.Cls_GetRpt
         GetRpt.CID = Request.QueryString("CID")
@@ -205,7 +205,7 @@ Partial Public Class File_RptLink
         GetRpt.Password = cc.UserPsw
         GetRpt.rptCID = 0
         GetRpt.Tag = ""
-        Dim db As DataTable = GetRpt.GetRpt(dtx)
+        Dim db As DataTable = GetRpt.GetRpt(conn)
         upRtp.OperationUid = cc.UserUID
         upRtp.Password = cc.UserPsw
         upRtp.CID = Request.QueryString("CID")
@@ -213,9 +213,9 @@ Partial Public Class File_RptLink
         upRtp.RptName = dv(0)("subject")
         upRtp.Sx = db.Rows.Count + 1
         upRtp.Tag = ""
-        upRtp.UpdateRpt(dtx)
+        upRtp.UpdateRpt(conn)
         BingDG2()
-        dtx.Close()
+        conn.Close()
         Response.Write("<script>alert('连接成功!');</script>")
     End Sub
 
@@ -288,31 +288,31 @@ Partial Public Class File_RptLink
 
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
         Dim cc As New GARRAVEXLibrary.GARRAVEX_UserConn
-        Dim dtx As SqlClient.SqlConnection
-        dtx = cc.U_GetSqlDBconn()
+        Dim conn As SqlClient.SqlConnection
+        conn = cc.U_GetSqlDBconn()
         Dim GetRpt As New ZaltaTro.ClTo_D.Cls_DelRpt
         GetRpt.OperationUid = cc.UserUID
         GetRpt.Password = cc.UserPsw
         GetRpt.RptCID = RtpID.Value  '设置表格的cid
         GetRpt.CID = 0
-        GetRpt.DelRpt(dtx)
+        GetRpt.DelRpt(conn)
 
         If Me.DataGrid3.PageCount - Me.DataGrid3.CurrentPageIndex = 1 And Me.DataGrid3.Items.Count = 1 And Me.DataGrid3.CurrentPageIndex > 0 Then
             DataGrid3.CurrentPageIndex -= 1
         End If
 
         BingDG2()
-        dtx.Close()
+        conn.Close()
         Response.Write("<script>alert('删除成功!');</script>")
     End Sub
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         If RtpID2.Value <> "" Then
-            Dim dtx As SqlClient.SqlConnection = Nothing
+            Dim conn As SqlClient.SqlConnection = Nothing
             Try
                 Dim cc As New GARRAVEXLibrary.GARRAVEX_UserConn
                 Dim GetRpt As New ZaltaTro.ClTo_U.Cls_UpdateRpt
-                dtx = cc.U_GetSqlDBconn()
+                conn = cc.U_GetSqlDBconn()
                 GetRpt.CID = 0
                 GetRpt.RptCID = RtpID2.Value
                 GetRpt.Description = Text3.Value
@@ -321,15 +321,15 @@ Partial Public Class File_RptLink
                 GetRpt.Tag = Text2.Value
                 GetRpt.OperationUid = cc.UserUID
                 GetRpt.Password = cc.UserPsw
-                GetRpt.UpdateRpt(dtx)
+                GetRpt.UpdateRpt(conn)
                 BingDG2()
-                dtx.Close()
+                conn.Close()
                 Response.Write("<script>alert('修改成功!');</script>")
             Catch ex As Exception
                 Response.Write("<script>alert('修改失败!');</script>")
             Finally
-                If dtx IsNot Nothing Then
-                    dtx.Close()
+                If conn IsNot Nothing Then
+                    conn.Close()
                 End If
             End Try
         Else
@@ -339,21 +339,21 @@ Partial Public Class File_RptLink
     End Sub
     Private Sub DataGrid3_DeleteCommand(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridCommandEventArgs) Handles DataGrid3.DeleteCommand
         Dim cc As New GARRAVEXLibrary.GARRAVEX_UserConn
-        Dim dtx As SqlClient.SqlConnection
-        dtx = cc.U_GetSqlDBconn()
+        Dim conn As SqlClient.SqlConnection
+        conn = cc.U_GetSqlDBconn()
         Dim GetRpt As New ZaltaTro.ClTo_D.Cls_DelRpt
         GetRpt.OperationUid = cc.UserUID
         GetRpt.Password = cc.UserPsw
         GetRpt.RptCID = e.Item.Cells(1).Text  '设置表格的cid
         GetRpt.CID = 0
-        GetRpt.DelRpt(dtx)
+        GetRpt.DelRpt(conn)
 
         If Me.DataGrid3.PageCount - Me.DataGrid3.CurrentPageIndex = 1 And Me.DataGrid3.Items.Count = 1 And Me.DataGrid3.CurrentPageIndex > 0 Then
             DataGrid3.CurrentPageIndex -= 1
         End If
 
         BingDG2()
-        dtx.Close()
+        conn.Close()
         Response.Write("<script>alert('删除成功!');</script>")
     End Sub
 
@@ -361,10 +361,10 @@ Partial Public Class File_RptLink
         Dim tt As New ZaltaTro.ClTo_E.Cls_ExecFunc
         tt.XType = "#RptTpls"
         Dim cc As New GARRAVEXLibrary.GARRAVEX_UserConn
-        Dim dtx As SqlClient.SqlConnection
-        dtx = cc.U_GetSqlDBconn()
-        Dim tb As DataTable = tt.ExecFunc(dtx)
-        dtx.Close()
+        Dim conn As SqlClient.SqlConnection
+        conn = cc.U_GetSqlDBconn()
+        Dim tb As DataTable = tt.ExecFunc(conn)
+        conn.Close()
         CID.Value = tb.Rows(0)("ID")
         DataGrid2.CurrentPageIndex = 0
         BingDG()
