@@ -95,7 +95,6 @@ Public Class Web_Control_TextNews
                 tmpHTML += "</tr>"
             Next
             tmpHTML += "</table>"
-            tmpHTML = tmpHTML
 
         End If
         Return tmpHTML
