@@ -318,11 +318,8 @@ Public Class Filelist_Org
     '**********************************************************************************************
     Function GetPath(ByVal ID As Integer) As String
         Dim mydbpublic As New GARRAVEX_Public
-        Dim html As String
 
-        html = mydbpublic.P_GetPath(ID)
-
-        Return html
+        Return mydbpublic.P_GetPath(ID)
 
     End Function
 
