@@ -131,9 +131,7 @@ Partial Public Class organization
         End If
     End Function
     Public Function DateShort(ByVal Time As Date) As String
-        Dim ss As String
-        ss = Time.ToShortDateString
-        DateShort = ss
+        DateShort = Time.ToShortDateString
     End Function
     Public Sub Bindl1()
         Dim dttemp As DataTable
