@@ -151,8 +151,7 @@ public partial class ChatNew_room_gd : System.Web.UI.Page, IRequiresSessionState
         addFile.Catalog.Emergency = "普通";
         addFile.Catalog.Tag = "";
         addFile.Catalog.Description = "【" + dbroom.MName + "】会议文件";
-        long nCID = addFile.Add_Catalog();
-        return nCID;
+        return addFile.Add_Catalog();
     }
 
     //新建otherfield
@@ -228,8 +227,7 @@ public partial class ChatNew_room_gd : System.Web.UI.Page, IRequiresSessionState
         conn.Close();
 
         NewFile_Html(CID, buf);
-        int NewID = Convert.ToInt32(dt.Rows[0]["ID"]);
-        return NewID;
+        return Convert.ToInt32(dt.Rows[0]["ID"]);
     }
 
     //把HTML文件上传到数据库
@@ -250,8 +248,7 @@ public partial class ChatNew_room_gd : System.Web.UI.Page, IRequiresSessionState
         MRecordInfo dbrr = new MRecordInfo();
         RoomRecordOperate rro = new RoomRecordOperate();
         dbrr.MID = MID;
-        string r = rro.AllRecordHTML(dbrr, recordStartDate, recordEndDate);
-        return r;
+        return rro.AllRecordHTML(dbrr, recordStartDate, recordEndDate);
     }
 
     //清空归档cid下的所有信息
