@@ -420,25 +420,25 @@ Partial Class PublicFile_Default
 
     <AjaxMethod(HttpSessionStateRequirement.ReadWrite)> _
     Public Function AllFind(ByVal Key As String) As Boolean
-        Dim state As New GARRAVEX.Catalog.SearchValue
+        Dim SearchValue As New GARRAVEX.Catalog.SearchValue
         Dim StrCid As Long = Session("IniCid") '获取IniCid
         Dim OnlyArchive As Boolean
         Dim OnlyNoArchive As Boolean
         OnlyNoArchive = Session("OnlyNoArchive")
         OnlyArchive = Session("OnlyArchive")
-        state.CateGory = True
-        state.OrderBy = String.Empty
-        state.CID = StrCid
-        state.Entry = True
-        state.FullText = True
-        state.OnlyArchive = OnlyArchive
-        state.OnlyNOArchive = OnlyNoArchive
-        state.OtherField = True
-        state.SearKey = Key
+        SearchValue.CateGory = True
+        SearchValue.OrderBy = String.Empty
+        SearchValue.CID = StrCid
+        SearchValue.Entry = True
+        SearchValue.FullText = True
+        SearchValue.OnlyArchive = OnlyArchive
+        SearchValue.OnlyNOArchive = OnlyNoArchive
+        SearchValue.OtherField = True
+        SearchValue.SearKey = Key
 
         Dim Adate As New Date(1990, 1, 1) '获取Adte
-        state.T1 = Adate
-        state.T2 = Now
+        SearchValue.T1 = Adate
+        SearchValue.T2 = Now
 
         Dim tb As Boolean = True
 
