@@ -380,8 +380,8 @@ Partial Class PublicFile_Default
     End Function
 
     Function GetStateStyle(ByVal Row As DataRow) As String
-        Dim Psate As Integer = IIf(Row.Item("State").ToString = "", 0, Row.Item("State").ToString)
-        If Psate = 91 Then Return "color:#ff0000;"
+        Dim State As Integer = IIf(Row.Item("State").ToString = "", 0, Row.Item("State").ToString)
+        If State = 91 Then Return "color:#ff0000;"
         Return ""
     End Function
 
@@ -756,8 +756,8 @@ Partial Class PublicFile_Default
     End Function
 
     Function GetStateStyle_meg(ByVal Row As DataRow) As String
-        Dim Psate As Integer = IIf(Row.Item("State").ToString = "", 0, Row.Item("State").ToString)
-        If Psate >= 1 And Psate <= 98 Then Return "font-weight:bold;"
+        Dim State As Integer = IIf(Row.Item("State").ToString = "", 0, Row.Item("State").ToString)
+        If State >= 1 And State <= 98 Then Return "font-weight:bold;"
         Return ""
     End Function
     Private Function JsStr(ByVal Value As String) As String
