@@ -440,9 +440,7 @@ Partial Class PublicFile_Default
         SearchValue.T1 = Adate
         SearchValue.T2 = Now
 
-        Dim tb As Boolean = True
-
-        Return tb
+        Return True
     End Function
     <AjaxMethod(HttpSessionStateRequirement.ReadWrite)> _
     Public Function Goback(ByVal CId As Long, ByVal type As String) As String
