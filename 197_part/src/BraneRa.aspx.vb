@@ -6,7 +6,7 @@ Public Class Property_Card_TDW
     Inherits System.Web.UI.Page
     Private clPub As New ClsPub
     Protected CID As Long
-    Dim tType As String, iXXX As String
+    Dim tType As String, sRela As String
     Dim cnn As SqlClient.SqlConnection
 #Region " Web 窗体设计器生成的代码 "
 
@@ -68,13 +68,13 @@ Public Class Property_Card_TDW
 
         tMjID = IIf(IsDBNull(tRow("Rela")), "", tRow("Rela"))
         If tMjID = "" Then
-            iXXX = " | # *"
+            sRela = " | # *"
         Else
-            iXXX = tMjID
-            If iXXX.IndexOf("#"c) = -1 Then
-                iXXX = " | # *"
+            sRela = tMjID
+            If sRela.IndexOf("#"c) = -1 Then
+                sRela = " | # *"
             Else
-                tMjID = Val((iXXX.Split("#"c))(1).Split("*"c)(0))
+                tMjID = Val((sRela.Split("#"c))(1).Split("*"c)(0))
             End If
         End If
 
@@ -91,7 +91,7 @@ Public Class Property_Card_TDW
 
         Me.cmdRela.Items.Add("")
         j = Me.cmdRela.Items.Count - 1
-        Me.cmdRela.Items(j).Value = iXXX
+        Me.cmdRela.Items(j).Value = sRela
 
         If tMjID <> Me.cmdRela.SelectedItem.Value Then
             Me.cmdRela.SelectedIndex = j
