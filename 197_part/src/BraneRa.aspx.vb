@@ -163,12 +163,11 @@ Public Class Property_Card_TDW
         Me.txtFileDate.Attributes.Add("onblur", "TestIsDate(this)")
     End Sub
     Private Sub Page_Save()
-        Dim preUpDat As New ZaltaTro.ClTo_U.Cls_UpdateCatalog
+        Dim clUpdat As New ZaltaTro.ClTo_U.Cls_UpdateCatalog
         If Me.txtSubject.Text.Length = 0 Then
             Response.Write("<Script>alert('主题不能为空')</Script>")
             Exit Sub
         End If
-        Dim clUpdat As ZaltaTro.ClTo_U.Cls_UpdateCatalog = preUpDat
         clUpdat.CID = CID
         clUpdat.Subject = txtSubject.Text
         clUpdat.Tag = txtTag.Text
