@@ -55,7 +55,6 @@ public class ViewManager<T> where T : UserControl
         // page.
         HttpContext.Current.Server.Execute(page, sw, false);
 
-        string output = sw.ToString();
-        return output;
+        return sw.ToString();
     }
 }
