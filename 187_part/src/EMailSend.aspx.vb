@@ -428,8 +428,7 @@ Public Class ViewManager(Of T As {UserControl})
 
     Public Function LoadViewControl(ByVal path As String) As T
         m_pageHolder = New Page()
-        Dim control As T = m_pageHolder.LoadControl(path)
-        Return control
+        Return m_pageHolder.LoadControl(path)
     End Function
 
     Public Function RenderView(ByVal control As T) As String
