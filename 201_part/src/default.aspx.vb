@@ -198,8 +198,7 @@ Public Class GeogMap_Default
         b.OtherField = False
         b.T1 = CStr(Now.AddYears(-100))
         b.T2 = CStr(Now)
-        Dim ReStr As String = "OK"
-        Return ReStr
+        Return "OK"
 
     End Function
 
