@@ -134,8 +134,7 @@ Public Class FileBox_Filelist
         End Try
 
         '-------------转化成html所需数据表（添加几行对应关系）
-        Dim HtmlDt As DataTable = Me.HtmlDt(dt, XmlCol)
-        Return HtmlDt
+        Return Me.HtmlDt(dt, XmlCol)
 
     End Function
 
@@ -469,8 +468,7 @@ Public Class FileBox_Filelist
         If Not dt Is Nothing AndAlso dt.Rows.Count > 0 Then
             If IsDBNull(dt.Rows.Item(0)("Description")) = False Then DbDes = dt.Rows.Item(0)("Description")
         End If
-        Dim RetDes As String = IIf(DbDes = String.Empty, user.SerDBName, DbDes)
-        Return RetDes
+        Return IIf(DbDes = String.Empty, user.SerDBName, DbDes)
 
     End Function
 
@@ -525,8 +523,7 @@ Public Class FileBox_Filelist
         If IsDBNull(Catlog.Rows.Item(0)("pid")) = False Then newFile.Catalog.ToFolderID = Catlog.Rows.Item(0)("pid")
         If IsDBNull(Catlog.Rows.Item(0)("ZTC")) = False Then newFile.Catalog.ZTC = Catlog.Rows.Item(0)("ZTC")
 
-        Dim FileID As Long = newFile.Add_Catalog()
-        Return FileID
+        Return newFile.Add_Catalog()
     End Function
 
 End Class
