@@ -104,8 +104,7 @@ Partial Public Class QKSystem_TimeInfo
             Return 0
         End If
         Try
-            Dim i As Integer = CType(obj, Integer)
-            Return i
+            Return CType(obj, Integer)
         Catch ex As Exception
             Return 0
         End Try
