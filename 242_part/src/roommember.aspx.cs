@@ -62,8 +62,7 @@ public partial class Chat_roommember : System.Web.UI.Page
         Chat.ChatNew.RoomMemberOperate member = new Chat.ChatNew.RoomMemberOperate();
         info.MID = Mid;
         int curUID = ClsPub.curUID;
-        string content =member.MembersHTML(info, curUID, timeout);
-        return content; 
+        return member.MembersHTML(info, curUID, timeout);
     }
     //姥幣塘
     [AjaxMethod(HttpSessionStateRequirement.ReadWrite)]
