@@ -84,8 +84,7 @@ Partial Public Class ProcessMail_Test_SaveFrom
     End Function
 
     Private Function CControl(ByVal ControlText As String) As Control
-        Dim tControl As Control = Me.Page.ParseControl(ControlText)
-        Return tControl
+        Return Me.Page.ParseControl(ControlText)
     End Function
 
 
