@@ -60,8 +60,7 @@ Public Class Control_UserTree_UserGTree
         clto_gm.Password = UCls.UserPsw
         Dim dt As DataTable = clto_gm.GetUsers(cn)
         cn.Close()
-        Dim dv As DataView = New DataView(dt, RowFilter, "", DataViewRowState.CurrentRows)
-        Return dv
+        Return New DataView(dt, RowFilter, "", DataViewRowState.CurrentRows)
     End Function
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
