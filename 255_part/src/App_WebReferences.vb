@@ -231,8 +231,7 @@ Public Class SMSViewManager(Of T As UserControl)
         ' page.
         HttpContext.Current.Server.Execute(control.Page, sb, False)
 
-        Dim result As String = sb.ToString()
-        Return result
+        Return sb.ToString()
     End Function
 End Class
 
@@ -292,8 +291,7 @@ Public Class TW_SMS_GetPageData
 
     '--------获取起始记录
     Private Function Get_From(ByVal PageIndex As Integer, ByVal PageSize As Integer) As Short
-        Dim From As Short = Convert.ToInt16(PageIndex * PageSize)
-        Return From
+        Return Convert.ToInt16(PageIndex * PageSize)
     End Function
 
     Private Function Get_To(ByVal PageIndex As Integer, ByVal PageSize As Integer, ByVal DataCount As Integer) As Short
