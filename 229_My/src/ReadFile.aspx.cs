@@ -284,8 +284,7 @@ public class File_ReadFile : System.Web.UI.Page, System.Web.SessionState.IRequir
             catch (Exception ex)
             {
                 Microsoft.VisualBasic.CompilerServices.ProjectData.SetProjectError(ex);
-                Exception EX = ex;
-                Response.Write(EX.Message);
+                Response.Write(ex.Message);
                 Microsoft.VisualBasic.CompilerServices.ProjectData.ClearProjectError();
             }
         }
