@@ -15,7 +15,6 @@ Partial Public Class ProcessMail_Test_SaveFrom
 
     Protected Sub SaveButton_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles SaveButton.Click
         Dim TestMailID As Int64 = 1
-        Dim F As Control = PageForm
         Dim s As String = TextArea1.Value
         Dim dt As DataTable = NullControlTable()
         For Each ch As Control In PageForm.Controls
