@@ -67,7 +67,7 @@ public class File_ReadFile : System.Web.UI.Page, System.Web.SessionState.IRequir
         Int64 CID;
         byte[] Content;
         string Subject;
-        string szContent;
+        string szSuffix;
         Int64 Sequence = 0;
         ClsPub Pub = new ClsPub();
         SqlConnection cnQuatatix = Pub.cnQuatatix;
@@ -91,7 +91,7 @@ public class File_ReadFile : System.Web.UI.Page, System.Web.SessionState.IRequir
         
         DT = null;
         Subject = "";
-        szContent = "";
+        szSuffix = "";
         Content = null;
         if (!string.IsNullOrEmpty(Request.QueryString["MapId"]))
         {
@@ -104,7 +104,7 @@ public class File_ReadFile : System.Web.UI.Page, System.Web.SessionState.IRequir
                 MapName = DT.Rows[0]["MapName"];
                 Suffix = DT.Rows[0]["Suffix"];
                 Subject = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Interaction.IIf(Microsoft.VisualBasic.Information.IsDBNull(MapName), "", MapName));
-                szContent = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Interaction.IIf(Microsoft.VisualBasic.Information.IsDBNull(Suffix), "", Suffix));
+                szSuffix = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Interaction.IIf(Microsoft.VisualBasic.Information.IsDBNull(Suffix), "", Suffix));
             }
         }
         else if (!string.IsNullOrEmpty(Request.QueryString["BatchID"]))
@@ -121,7 +121,7 @@ public class File_ReadFile : System.Web.UI.Page, System.Web.SessionState.IRequir
                 Subject_temp = DT.Rows[0]["Subject"];
                 Suffix = DT.Rows[0]["Suffix"];
                 Subject = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Interaction.IIf(Microsoft.VisualBasic.Information.IsDBNull(Subject_temp), "", Subject_temp));
-                szContent = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Interaction.IIf(Microsoft.VisualBasic.Information.IsDBNull(Suffix), "", Suffix));
+                szSuffix = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Interaction.IIf(Microsoft.VisualBasic.Information.IsDBNull(Suffix), "", Suffix));
             }
         }
         else if ((CID > 0))
@@ -168,7 +168,7 @@ public class File_ReadFile : System.Web.UI.Page, System.Web.SessionState.IRequir
                     GARRAVEX.Catalog.CatalogBase catalogBase = new GARRAVEX.Catalog.CatalogBase();
                     DataTable FileList = catalogBase.GetFile_List(CID);
                     Subject = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(FileList.Rows[(int)Sequence]["Subject"]);
-                    szContent = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(FileList.Rows[(int)Sequence]["Suffix"]);
+                    szSuffix = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(FileList.Rows[(int)Sequence]["Suffix"]);
                 }
                 else
                 {
@@ -189,7 +189,7 @@ public class File_ReadFile : System.Web.UI.Page, System.Web.SessionState.IRequir
                             Subject_temp = CatalogDT.Rows[0]["Subject"];
                             Suffix = CatalogDT.Rows[0]["Suffix"];
                             Subject = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Interaction.IIf(Microsoft.VisualBasic.Information.IsDBNull(Subject_temp), "", Subject_temp));
-                            szContent = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Interaction.IIf(Microsoft.VisualBasic.Information.IsDBNull(Suffix), "", Suffix));
+                            szSuffix = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Interaction.IIf(Microsoft.VisualBasic.Information.IsDBNull(Suffix), "", Suffix));
                         }
                     }
                     else
@@ -201,7 +201,7 @@ public class File_ReadFile : System.Web.UI.Page, System.Web.SessionState.IRequir
                             Subject_temp = DT.Rows[0]["Subject"];
                             Suffix = DT.Rows[0]["Suffix"];
                             Subject = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Interaction.IIf(Microsoft.VisualBasic.Information.IsDBNull(Subject_temp), "", Subject_temp));
-                            szContent = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Interaction.IIf(Microsoft.VisualBasic.Information.IsDBNull(Suffix), "", Suffix));
+                            szSuffix = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Interaction.IIf(Microsoft.VisualBasic.Information.IsDBNull(Suffix), "", Suffix));
                         }
                     }
                 }
@@ -227,7 +227,7 @@ public class File_ReadFile : System.Web.UI.Page, System.Web.SessionState.IRequir
                     Subject = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(DT.Rows[0]["Subject"]);
                 }
                 object Content_temp;
-                szContent = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(DT.Rows[0]["Suffix"]);
+                szSuffix = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(DT.Rows[0]["Suffix"]);
                 Content_temp = DT.Rows[0]["Content"];
                 if (!Microsoft.VisualBasic.Information.IsDBNull(Content_temp))
                 {
@@ -247,7 +247,7 @@ public class File_ReadFile : System.Web.UI.Page, System.Web.SessionState.IRequir
         {
             ContentDispo = "inline;filename=";
         }
-        else if (sto_attachment.IndexOf(szContent.ToLower()) > -1)
+        else if (sto_attachment.IndexOf(szSuffix.ToLower()) > -1)
         {
             ContentDispo = "attachment;filename=";
         }
@@ -262,7 +262,7 @@ public class File_ReadFile : System.Web.UI.Page, System.Web.SessionState.IRequir
                 }
             }
         }
-        Subject = ContentDispo + Subject + szContent;
+        Subject = ContentDispo + Subject + szSuffix;
 
         Response.Clear();
         Response.Charset = "GB2312";
