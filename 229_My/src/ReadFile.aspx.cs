@@ -294,7 +294,6 @@ public class File_ReadFile : System.Web.UI.Page, System.Web.SessionState.IRequir
     {
         ZaltaTro.ClTo_G.Cls_GetRight GR;
         ZaltaTro.ClTo_G.Cls_GetSysPara GS;
-        byte gRight;
         SqlConnection cnQuatatix;
         byte bRight = 0, bReadAndWrite = 0;
         GARRAVEX.UserConn.UserConn drUserConn = new GARRAVEX.UserConn.UserConn();
@@ -322,8 +321,7 @@ public class File_ReadFile : System.Web.UI.Page, System.Web.SessionState.IRequir
             }
         }
         cnQuatatix.Close();
-        gRight = bRight;
-        return gRight;
+        return bRight;
     }
     private void Page_Unload(object sender, System.EventArgs e)
     {
