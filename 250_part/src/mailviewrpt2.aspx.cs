@@ -43,17 +43,17 @@ public class MailViewRpt2 : System.Web.UI.Page, IRequiresSessionState
 	{
 		int mBID=0;
 		int mCID=0;
-		short M_6=6;
-		short M_8=8;
+		short firstRows=6;
+		short pageRows=8;
 		if(!string.IsNullOrEmpty(Request.QueryString["CID"])) mCID=Int32.Parse(Request.QueryString["CID"]);
 		mBID=Conversions.ToInteger(Request.QueryString["BID"]);
-		if(!string.IsNullOrEmpty(Request.Form["Pkfcon"])) M_6=Int16.Parse(Request.Form["Pkfcon"]);
+		if(!string.IsNullOrEmpty(Request.Form["Pkfcon"])) firstRows=Int16.Parse(Request.Form["Pkfcon"]);
 		if(!string.IsNullOrEmpty(Request.Form["Pkrowt"]))
 		{
-			M_8=Int16.Parse(Request.Form["Pkrowt"]);
-			if(M_8==0) M_8=1;
+			pageRows=Int16.Parse(Request.Form["Pkrowt"]);
+			if(pageRows==0) pageRows=1;
 		}
-		PkRowt.Value=M_8.ToString();
+		PkRowt.Value=pageRows.ToString();
 
 		ClsPub cls=new ClsPub();
 		SqlConnection cn=cls.cnQuatatix;
@@ -88,7 +88,7 @@ public class MailViewRpt2 : System.Web.UI.Page, IRequiresSessionState
 		short i;
 		for(i=0;i<=fileTab.Rows.Count -1;i++)
 		{
-			if((short)((i-M_6)% M_8)==0)
+			if((short)((i-firstRows)% pageRows)==0)
 			{
 				tab=new HtmlTable();
 				mBody.Controls.Add(tab);	
@@ -179,7 +179,7 @@ public class MailViewRpt2 : System.Web.UI.Page, IRequiresSessionState
 		}
 		for(short j=0;j<=1;j++)
 		{
-			if((short)((j+i-M_6)% M_8)==0)
+			if((short)((j+i-firstRows)% pageRows)==0)
 			{
 				tab=new HtmlTable();
 				mBody.Controls.Add(tab);	
@@ -203,7 +203,7 @@ public class MailViewRpt2 : System.Web.UI.Page, IRequiresSessionState
 		tab.Style.Remove("PAGE-BREAK-AFTER");
 		mBody.Controls.Add(endTab);
 
-		PkFcon.Value=Convert.ToString(Interaction.IIf(M_6<fileTab.Rows.Count, M_6, fileTab.Rows.Count));
+		PkFcon.Value=Convert.ToString(Interaction.IIf(firstRows<fileTab.Rows.Count, firstRows, fileTab.Rows.Count));
 		if(fileTab!=null) fileTab.Dispose();
 		if(dt!=null) dt.Dispose();
 		cn.Close();
