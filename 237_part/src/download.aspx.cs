@@ -99,10 +99,10 @@ public class Web_Download : System.Web.UI.Page, System.Web.SessionState.IRequire
             conn.Close();
         }
 
-		DataRow[] aaa = getfiletb1.Select("Sequence=" +  sequc.ToString());
+		DataRow[] fileRows = getfiletb1.Select("Sequence=" +  sequc.ToString());
 
-		long fileSize = Convert.ToInt64( aaa[0]["size"]);
-		string p_SourceFileName=Convert.ToString( aaa[0]["Subject"] ) + Convert.ToString( aaa[0]["Suffix"] );
+		long fileSize = Convert.ToInt64( fileRows[0]["size"]);
+		string p_SourceFileName=Convert.ToString( fileRows[0]["Subject"] ) + Convert.ToString( fileRows[0]["Suffix"] );
 		//
 		// 第二步： 读取文件内容 
 
