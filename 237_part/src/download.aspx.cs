@@ -182,8 +182,7 @@ public class Web_Download : System.Web.UI.Page, System.Web.SessionState.IRequire
         try
         {
             System.Data.DataTable ddb = subRead.ReadFileContent(ref conn);
-            byte[] setresult = (byte[])ddb.Rows[0][0];
-            return setresult;
+            return (byte[])ddb.Rows[0][0];
         }
         finally
         {
