@@ -52,7 +52,7 @@ Public Class Forum_SubMain
 		Dim myconn As New GARRAVEXLibrary.GARRAVEX_UserConn
 		Dim sqlconn As SqlConnection = myconn.U_GetSqlDBconn()
 		Try
-		Dim dataView1 As DataTable
+		Dim dtEntries As DataTable
 		Dim myCategoryDataView As DataView
 		'已知类别求出该类别下所有文件的主摘要ID及类别
 		Dim CID As Long
@@ -71,25 +71,25 @@ Public Class Forum_SubMain
 			Dim cls As New GARRAVEX.Catalog.Search_Super
 			' The session key is wrapped in % for a substring match, so Session("Key") must
 			' already be set in search mode.
-			dataView1 = cls.SuperSearch(g_ID, "%" & Session("Key").ToString() & "%", False, False, True, False, True, True, 100, "", 0)
+			dtEntries = cls.SuperSearch(g_ID, "%" & Session("Key").ToString() & "%", False, False, True, False, True, True, 100, "", 0)
 		Else
 			Dim GetCatalog As New ZaltaTro.ClTo_G.Cls_GetCatalog
 			GetCatalog.CID = CID          '类别
-			Dim dataView4 As DataTable '字段的数据，表结构
-			dataView4 = GetCatalog.GetCatalog(sqlconn)
+			Dim dtCatalog As DataTable '字段的数据，表结构
+			dtCatalog = GetCatalog.GetCatalog(sqlconn)
 			' The category's own row is marked by suffix '#Category'. Item(0) requires that row to
 			' exist for this CID.
-			myCategoryDataView = New DataView(dataView4, "suffix='#Category'", "", DataViewRowState.CurrentRows)  '以行为基础的无更改的视图
+			myCategoryDataView = New DataView(dtCatalog, "suffix='#Category'", "", DataViewRowState.CurrentRows)  '以行为基础的无更改的视图
 			subject = CType(myCategoryDataView.Item(0).Item("subject"), String)
 			Description = myCategoryDataView.Item(0).Item("Description").ToString()
 
 			Dim Open As New ZaltaTro.ClTo_O.Cls_OpenCategory
 			Open.CID = CID
-			dataView1 = Open.OpenCategory(sqlconn)
+			dtEntries = Open.OpenCategory(sqlconn)
 		End If
 
 		' Only rows with suffix '.htm' are topics. They are shown newest first by FileDate.
-		Dim dataView2 As DataView = New DataView(dataView1, "suffix='.htm'", "FileDate DESC", DataViewRowState.CurrentRows)  '以行为基础的无更改的视图
+		Dim dataView2 As DataView = New DataView(dtEntries, "suffix='.htm'", "FileDate DESC", DataViewRowState.CurrentRows)  '以行为基础的无更改的视图
 		Dim pagedDataSource As New System.Web.UI.WebControls.PagedDataSource
 		pagedDataSource.DataSource = dataView2 '数据源
 		pagedDataSource.AllowPaging = True '是否允许分页
