@@ -44,9 +44,7 @@ Public Class Control_UserTree_UserGTree
             dtf.Rows.Add(row)
         End If
 
-        Dim dvf2 As DataView = New DataView(dtf, RowFilter, "seq", DataViewRowState.CurrentRows)
-
-        Return dvf2
+        Return New DataView(dtf, RowFilter, "seq", DataViewRowState.CurrentRows)
     End Function
 
     <Ajax.AjaxMethod(Ajax.HttpSessionStateRequirement.ReadWrite)> _
