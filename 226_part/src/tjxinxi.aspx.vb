@@ -18,21 +18,21 @@ Partial Class Property_tjxinxi
     End Sub
     Protected Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
         SetPageNoCache()
-        Dim LngTemp As Long
+        Dim LngCID As Long
         Dim Cnn As System.Data.SqlClient.SqlConnection
         Dim Cls_G_Category As ClTo_G.Cls_GetCategoryInfo
 
-        LngTemp = CLng(Request.QueryString("CID"))
+        LngCID = CLng(Request.QueryString("CID"))
         With clpub
             Cnn = .cnQuatatix
             Try
-            .Gca.CID = LngTemp
+            .Gca.CID = LngCID
             Dim dt As DataTable = .Gca.GetCatalog(Cnn)
             If dt IsNot Nothing Then
                 Subject.Text = dt.Rows(0).Item("Subject")
 
                 Cls_G_Category = New ClTo_G.Cls_GetCategoryInfo
-                Cls_G_Category.CID = CInt(LngTemp)            '设置待获取信息的目录编号
+                Cls_G_Category.CID = CInt(LngCID)            '设置待获取信息的目录编号
                 dt = Cls_G_Category.GetCategoryInfo(Cnn)      '获取目录信息
                 If dt.Rows.Count > 0 Then
                     With dt.Rows(0)
@@ -87,8 +87,8 @@ Partial Class Property_tjxinxi
     Protected Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
 
         ' 统计条件
-        Dim LngTemp As Long
-        LngTemp = CLng(Request.QueryString("CID"))
+        Dim LngCID As Long
+        LngCID = CLng(Request.QueryString("CID"))
 
         Dim Cnn As System.Data.SqlClient.SqlConnection
         Dim dt As DataTable
@@ -96,7 +96,7 @@ Partial Class Property_tjxinxi
 
         Dim total As New ClTo_A.Cls_AutoTotalF
 
-        total.CID = LngTemp
+        total.CID = LngCID
         total.OperationUid = RC.UserUID
         total.Password = RC.UserPsw
         total.CreatorF = ""
