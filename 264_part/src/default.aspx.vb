@@ -132,7 +132,6 @@ Partial Public Class Text_Default
             Next x
         Next y
 
-        Dim mycopy1 As win32api = New win32api
         ' Copies exactly Height * Stride bytes, the size of the locked block; the array's one
         ' extra byte is never copied.
         System.Runtime.InteropServices.Marshal.Copy(p, 0, imgptr, desiredHeight * nFilb)
