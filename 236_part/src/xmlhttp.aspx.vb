@@ -209,19 +209,19 @@ Partial Class File_XMLHTTP
         Response.Charset = "gb2312"
         Dim FName, FPath As String
         Dim cClsFile As New ClTo_G.Cls_GetFile2Disk
-        Dim fid As New ClTo_G.Cls_GetCatalog
+        Dim cClsCatalog As New ClTo_G.Cls_GetCatalog
         Dim dt As DataTable, dta As DataTable
         Dim suffix, RFname, f_path, img_path, img_name As String
         Dim tID As Object
         Dim fp, bz, seq As Object
         Dim aseq As Integer
-        Dim har As New DataTable
+        Dim dtCatalog As New DataTable
         Dim clsf As New Cls_GetFile_Ext
         Dim rimg As New GARRAVEX.Html.ReplaceImg
         cClsFile.OperationUid = uid
         cClsFile.Password = psw
-        fid.OperationUid = uid
-        fid.Password = psw
+        cClsCatalog.OperationUid = uid
+        cClsCatalog.Password = psw
         Dim xmlTextW As New XmlTextWriter(Response.OutputStream, System.Text.Encoding.GetEncoding("gb2312"))
         xmlTextW.Formatting = System.Xml.Formatting.Indented
         xmlTextW.Indentation = 4
@@ -275,7 +275,7 @@ Partial Class File_XMLHTTP
                             RFname = RFname & suffix
                             f_path = IIf(IsDBNull(dr.Item("Path")), "", dr.Item("Path")) & "\"
                             fp = tID
-                            bz = getFileSize(fid, har, dbcon, tID)
+                            bz = getFileSize(cClsCatalog, dtCatalog, dbcon, tID)
                             WBase66(xmlTextW, RFname, f_path, fp, 0, bz)
                             clsf.OperationUid = uid
                             clsf.Password = psw
