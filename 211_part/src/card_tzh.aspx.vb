@@ -388,15 +388,15 @@ Loop0:
             Case "Rela"
 
                 TStr = IIf(IsDBNull(Val), "", Val)
-                Dim tS As String
+                Dim sRela As String
                 If TStr = "" Then
-                    tS = " | # *"
+                    sRela = " | # *"
                 Else
-                    tS = TStr
-                    If tS.IndexOf("#"c) = -1 Then
-                        tS = " | # *"
+                    sRela = TStr
+                    If sRela.IndexOf("#"c) = -1 Then
+                        sRela = " | # *"
                     Else
-                        TStr = tS.Split("#")(1).Split("*")(0).Trim
+                        TStr = sRela.Split("#")(1).Split("*")(0).Trim
                         If TStr = "" Then TStr = 0
                     End If
                 End If
