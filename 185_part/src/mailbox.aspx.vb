@@ -236,9 +236,7 @@ Partial Class ProcessMail_InterNetMail_MailBox
     End Sub
 
     Public Function ChickBox(ByVal id As String) As String
-        Dim scId As String
-        scId = " <input type='checkbox' name='checkbox' value='" & id & "'>"
-        Return scId
+        Return " <input type='checkbox' name='checkbox' value='" & id & "'>"
     End Function
 
     Public Function SubStr(ByVal str As Object, ByVal MID As String) As String
@@ -254,9 +252,7 @@ Partial Class ProcessMail_InterNetMail_MailBox
 
 
     Public Function FormatDate(ByVal YDate As Date) As String
-        Dim scYDate As String
-        scYDate = YDate.ToLongDateString + YDate.ToShortTimeString()
-        Return scYDate
+        Return YDate.ToLongDateString + YDate.ToShortTimeString()
     End Function
 
     Public Function NewIcon(ByVal isnew As Boolean) As String
@@ -270,15 +266,11 @@ Partial Class ProcessMail_InterNetMail_MailBox
     End Function
 
     Public Function re(ByVal address As String) As String
-        Dim scre As String
-        scre = "<a href='MailFrame.aspx?type=NewMail&MailTo=" & Server.HtmlEncode(Server.UrlEncode(address)) & "' target='_blank'>回复</a>"
-        Return scre
+        Return "<a href='MailFrame.aspx?type=NewMail&MailTo=" & Server.HtmlEncode(Server.UrlEncode(address)) & "' target='_blank'>回复</a>"
     End Function
 
     Public Function FromMail(ByVal address As String) As String
-        Dim Email As String
-        Email = "<a href='MailFrame.aspx?type=NewMail&MailTo=" & Server.HtmlEncode(Server.UrlEncode(address)) & "' target='_blank'><font color='#716844'>" & Server.HtmlEncode(address) & "</font></a>"
-        Return Email
+        Return "<a href='MailFrame.aspx?type=NewMail&MailTo=" & Server.HtmlEncode(Server.UrlEncode(address)) & "' target='_blank'><font color='#716844'>" & Server.HtmlEncode(address) & "</font></a>"
     End Function
 
     Protected Sub LinkButtonSubtim_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles LinkButtonSubtim.Click
