@@ -393,9 +393,7 @@ Public Class FileBox_Filelist
     <Ajax.AjaxMethod(Ajax.HttpSessionStateRequirement.ReadWrite)> _
     Public Function getPath(ByVal Id As Long) As String
         Dim catalog As New GARRAVEX.Catalog.CatalogBase
-        Dim RetPath As String
-        RetPath = catalog.GetPath(Id)
-        Return RetPath
+        Return catalog.GetPath(Id)
     End Function
 
     <Ajax.AjaxMethod(Ajax.HttpSessionStateRequirement.ReadWrite)> _
