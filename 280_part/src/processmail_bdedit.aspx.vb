@@ -213,8 +213,8 @@ Public Class ProcessMail_ProcessMail_BdEdit
 
                 pfci.Operation = "Update"
                 dt.Dispose()
-                Dim ben As New Cls_ProcessMcDInfo
-                ben.Operation = "Update"
+                Dim pmdi As New Cls_ProcessMcDInfo
+                pmdi.Operation = "Update"
                 Dim c As Control = Page.ParseControl("<%@ Control LinePragmas=""false"" %>" & EditControl1.content_innerHTML)
                 Dim hcontrol As HtmlControl, s As Short
                 Dim ctr As Control
@@ -231,13 +231,13 @@ Public Class ProcessMail_ProcessMail_BdEdit
                             pfci.CanWrite = hcontrol.Attributes("CanWrite")
                             dt = pfci.ProcessModelFormControlInfo(cnn)
                             If pfci.OfType = 9 Then
-                                ben.PMMID = hcontrol.Attributes("PMMID")
-                                ben.PMFcID = dt.Rows(0)("PMFcID")
-                                ben.ProcessMcDInfo(cnn)
+                                pmdi.PMMID = hcontrol.Attributes("PMMID")
+                                pmdi.PMFcID = dt.Rows(0)("PMFcID")
+                                pmdi.ProcessMcDInfo(cnn)
                             ElseIf pfci.OfType = 20 AndAlso pfci.CanWrite.IndexOf("-") > 0 Then
-                                ben.PMMID = pfci.CanWrite.Split("-")(0)
-                                ben.PMFcID = dt.Rows(0)("PMFcID")
-                                ben.ProcessMcDInfo(cnn)
+                                pmdi.PMMID = pfci.CanWrite.Split("-")(0)
+                                pmdi.PMFcID = dt.Rows(0)("PMFcID")
+                                pmdi.ProcessMcDInfo(cnn)
                             End If
                         End If
                     End If
