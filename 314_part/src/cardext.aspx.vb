@@ -116,16 +116,16 @@ Public Class BankCard_CardExt
         ' Field labels depend on the parent's Kind. This line assumes the parent catalog returns
         ' at least one row.
         Dim Pid As Int64 = dt.Rows(0).Item("Pid")
-        Dim ccc As New GARRAVEX.Catalog.CatalogBase
-        Dim dtkind As DataTable = ccc.GetCatalog(Pid)
+        Dim CatBase As New GARRAVEX.Catalog.CatalogBase
+        Dim dtkind As DataTable = CatBase.GetCatalog(Pid)
         Dim dtkId As Short = dtkind.Rows(0).Item("Kind")
         Dim usc As New GARRAVEX.UserConn.UserConn
         sqlconn = usc.GetSqlDBconn
         Try
         ' For example, Pid 0 with Kind 0 gives 2; any other combination gives 1.
-        Dim kkk As Short = IIf(Pid = 0 And dtkId = 0, 2, 1)
+        Dim ParaVal As Short = IIf(Pid = 0 And dtkId = 0, 2, 1)
         Dim pn As New ZaltaTro.ClToMod.Cls_ProName
-        pn.reshName(dtkId, Pid, sqlconn, kkk)
+        pn.reshName(dtkId, Pid, sqlconn, ParaVal)
         Me.TagName.Text = pn.GetTName("Tag", 2)
         Me.FLHName.Text = pn.GetTName("FLH", 2)
         Me.AuthorName.Text = pn.GetTName("Author", 2)
