@@ -123,9 +123,9 @@ Public Class File_Find_mFind
             Dim SJkind As Int16 = CbDt.Rows(0).Item("Kind")
             Dim DBCon As New GARRAVEX.UserConn.UserConn
             Using conn As SqlClient.SqlConnection = DBCon.GetSqlDBconn
-            Dim VWTG As Int16 = IIf(Cid = 0 And SJkind = 0, 2, 1)
+            Dim ParaVal As Int16 = IIf(Cid = 0 And SJkind = 0, 2, 1)
             Dim RName As New ZaltaTro.ClToMod.Cls_ProName
-            Call RName.reshName(SJkind, Cid, conn, VWTG) ''SJkind 数据库种类 Cid 目录号 VWTG 1从对照表  0对照表
+            Call RName.reshName(SJkind, Cid, conn, ParaVal) ''SJkind 数据库种类 Cid 目录号 ParaVal 1从对照表  0对照表
             For Each li As System.Web.UI.WebControls.ListItem In Select1.Items
                 If li.Value <> "MjID" Then
                     li.Text = RName.GetTName(li.Value, 2)
