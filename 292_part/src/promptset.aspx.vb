@@ -75,13 +75,13 @@ Partial Class PromptInfo_PromptSet
             Me.TXZQ.Value = txzqValue
 
             Valuedate = Mydataset.Rows(0)("StartTime")
-            Dim Yxj1 As DateTime
-            Yxj1 = Mydataset.Rows(0)("EndTime")
+            Dim EndValuedate As DateTime
+            EndValuedate = Mydataset.Rows(0)("EndTime")
 
             Me.StDate.Value = Valuedate.ToShortDateString
-            Me.EndDate.Value = Yxj1.ToShortDateString()
+            Me.EndDate.Value = EndValuedate.ToShortDateString()
             Me.StTime.Value = Valuedate.ToShortTimeString
-            Me.EndTime.Value = Yxj1.ToShortTimeString()
+            Me.EndTime.Value = EndValuedate.ToShortTimeString()
 
             tmpvalue = Mydataset.Rows(0)("Promint2")
             Select Case tmpvalue
