@@ -60,7 +60,7 @@ Partial Class ProcessMail_MailTplList
         Dim ClsPub As New ClsPub
         Dim cn As SqlConnection = ClsPub.cnQuatatix
         Dim mdFdmColl As New DataTable
-        Dim mdfdmstring As New DataTable
+        Dim mdFdmOfType As New DataTable
         Dim pmclass As Cls_GetProcessModel
 
         Dim drr As DataRow() = Nothing
@@ -101,10 +101,10 @@ Partial Class ProcessMail_MailTplList
             End Select
 
             ' Clone copies the schema but no rows, so the matching rows are imported one by one.
-            mdfdmstring = mdFdmColl.Clone
+            mdFdmOfType = mdFdmColl.Clone
 
             For Each dr As DataRow In drr
-                mdfdmstring.ImportRow(dr)
+                mdFdmOfType.ImportRow(dr)
             Next
         Catch
 
@@ -112,7 +112,7 @@ Partial Class ProcessMail_MailTplList
             ' The connection is closed even when the query throws.
             If Not cn Is Nothing Then cn.Close()
         End Try
-        Return mdfdmstring
+        Return mdFdmOfType
     End Function
 
     <Ajax.AjaxMethod(Ajax.HttpSessionStateRequirement.ReadWrite)> _
