@@ -73,7 +73,7 @@ Public Class MisFrame_LPEtotal_All
         ' Floating-point division then gives Infinity or NaN rather than an exception, and the
         ' guard just picks 0. CInt rounds to even: 1 of 3 gives 33, 2 of 3 gives 67, 1 of 8 (12.5)
         ' gives 12.
-        Dim den As Integer = CInt(IIf(Count = 0 Or CInt(Dr("Quantity")) = 0, 0, CInt(Dr("Quantity")) / Count * 100))
+        Dim Percent As Integer = CInt(IIf(Count = 0 Or CInt(Dr("Quantity")) = 0, 0, CInt(Dr("Quantity")) / Count * 100))
         Dim sb As New System.Text.StringBuilder
         sb.AppendLine("<tr>")
         sb.AppendLine("<td align=""center"" >")
@@ -90,12 +90,12 @@ Public Class MisFrame_LPEtotal_All
         End If
         sb.AppendLine("</td>")
         sb.AppendLine("<td>")
-        sb.AppendLine(Barstring(den))
+        sb.AppendLine(Barstring(Percent))
         sb.AppendLine("</td>")
         sb.AppendLine("<td >")
         ' Shown as count then rounded percent, e.g. "5(25%)". Each row is rounded separately, so
         ' three equal rows show 33% each and add to 99%.
-        sb.AppendLine(CStr(Dr("Quantity") & "(" & den & "%)"))
+        sb.AppendLine(CStr(Dr("Quantity") & "(" & Percent & "%)"))
         sb.AppendLine("</td>")
         sb.AppendLine("</tr>")
         Return sb.ToString
