@@ -96,7 +96,7 @@ Public Class validate
             graphics_image.DrawString(temp, font, fontBrush, New PointF(i * 13, 0)) '按从左往右的顺序写字
             fontBrush.Dispose()
 
-            Math.Min(System.Threading.Interlocked.Increment(i), i - 1)
+            i += 1
         End While
 
         Dim ms As New System.IO.MemoryStream

@@ -179,9 +179,7 @@ Public Class TW_Property_GetPageData
         Dim i As Integer = 0
         While i < Dt.Rows.Count
             Dt.Rows(i)("Noid") = i
-            ' Increment raises i by one and the Math.Min result is discarded, so each pass simply
-            ' moves to the next row.
-            Math.Min(System.Threading.Interlocked.Increment(i), i - 1)
+            i += 1
         End While
 
         Format = Dt
