@@ -38,7 +38,7 @@ Public Class Property_Card_ZW
         SetPageNoCache()
         EditControl1.ControlHeight = 380
         Dim tabName As String
-        Dim SqlConnection As New GARRAVEX.UserConn.UserConn
+        Dim UserConn As New GARRAVEX.UserConn.UserConn
         CID = CLng(Request.QueryString("CID"))
         tabName = Request.QueryString("TAB")
         If CID = 0 Then Exit Sub
@@ -55,7 +55,7 @@ Public Class Property_Card_ZW
                     .Author = ClsPub.curCName
                     .Process = "批注"
                     .Time = Now.ToString
-                    Dim DayConn As System.Data.SqlClient.SqlConnection = SqlConnection.GetSqlDBconn
+                    Dim DayConn As System.Data.SqlClient.SqlConnection = UserConn.GetSqlDBconn
                     dt = .AddDayBook(DayConn)
                     DayConn.Close()
                 End With
@@ -76,9 +76,9 @@ Public Class Property_Card_ZW
                 tabName = "FILES"
             End If
             Dim PicConn As System.Data.SqlClient.SqlConnection
-            PicConn = SqlConnection.GetSqlDBconn
+            PicConn = UserConn.GetSqlDBconn
             Try
-                ClToMod.rsToBin(rtf, CID, SqlConnection.UserUID, ".htm", tabName, PicConn, "", 0)
+                ClToMod.rsToBin(rtf, CID, UserConn.UserUID, ".htm", tabName, PicConn, "", 0)
             Finally
                 PicConn.Close()
             End Try
@@ -106,13 +106,13 @@ Public Class Property_Card_ZW
     Public Function GetFileContent(ByVal CID As Long, ByVal Tab As String) As DataTable
         If Tab = "" Then Tab = "Files"
         Dim clsget As New ZaltaTro.ClTo_G.Cls_GetRtfFile
-        Dim SqlConnection As New GARRAVEX.UserConn.UserConn
+        Dim UserConn As New GARRAVEX.UserConn.UserConn
         With clsget
             CType(clsget, ClToMod.ClsAcNec).CID = CID
             .TableName = Tab
-            CType(clsget, ClToMod.ClsAcNew).OperationUid = SqlConnection.UserUID
-            CType(clsget, ClToMod.ClsAcNew).Password = SqlConnection.UserPsw
-            Dim FileConn As System.Data.SqlClient.SqlConnection = SqlConnection.GetSqlDBconn
+            CType(clsget, ClToMod.ClsAcNew).OperationUid = UserConn.UserUID
+            CType(clsget, ClToMod.ClsAcNew).Password = UserConn.UserPsw
+            Dim FileConn As System.Data.SqlClient.SqlConnection = UserConn.GetSqlDBconn
             Dim dt As DataTable = .GetRtfFile(FileConn)
             FileConn.Close()
             Return dt
