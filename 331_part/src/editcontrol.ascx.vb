@@ -322,12 +322,12 @@ Partial Public Class HtmlEdit_EditControl
     End Function
 
     '获取已有图片的个数
-    Private Function Geti(ByVal BadBookId As Int64) As Integer
+    Private Function Geti(ByVal DayBookId As Int64) As Integer
         Dim i As New ZaltaTro.ClTo_G.Cls_GetFileContent
         Dim Conn As New GARRAVEX.UserConn.UserConn
         Dim DBConn As SqlClient.SqlConnection = Conn.GetSqlDBconn
 
-        i.CID = BadBookId
+        i.CID = DayBookId
         i.ID = 0
         i.TableName = "DayBookImg"
         i.OperationUid = Conn.UserUID
