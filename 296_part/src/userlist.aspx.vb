@@ -43,9 +43,9 @@ Public Class ProcessMail_InterNetMail_UserList
             Dim Cname As String = HtmlText(GetStr(dv(i)("Subject")))
             Dim BM As String = HtmlText(GetStr(dv(i)("Author")))
             Dim ZW As String = HtmlText(GetStr(dv(i)("ZTC")))
-            Dim Phone As String = ""
+            Dim EMail As String = ""
             If dt.Columns.Contains("EMail地址") Then
-                Phone = HtmlText(GetStr(dv(i)("EMail地址")))
+                EMail = HtmlText(GetStr(dv(i)("EMail地址")))
             End If
             Dim colstr As String = IIf(IsMember = 0, "", "color:#0066CC;")
             Dim imgstr As String = IIf(IsMember = 0, "<img src='images/Author_OK.gif'/>&nbsp;", "<img src='images/Author_OK2.gif'/>&nbsp;")
@@ -58,14 +58,14 @@ Public Class ProcessMail_InterNetMail_UserList
             Small_Html = Small_Html & "CName='" & Cname & "' "
             Small_Html = Small_Html & "BM='" & BM & "' "
             Small_Html = Small_Html & "ZW='" & ZW & "' "
-            Small_Html = Small_Html & "Phone='" & Phone & "' >"
+            Small_Html = Small_Html & "Phone='" & EMail & "' >"
             Small_Html += "<td >"
             Small_Html += "<div style='margin-bottom:2px; margin-top:2px;'>"
             Small_Html = Small_Html & imgstr
             Small_Html = Small_Html & "<span style='" & colstr & "'>"
             Small_Html = Small_Html & Cname
             Small_Html = Small_Html & "</span>"
-            Small_Html += "<br>" & Phone.ToString & ""
+            Small_Html += "<br>" & EMail.ToString & ""
 
             Small_Html = Small_Html & "</div>"
             Small_Html = Small_Html & "</td>"
