@@ -544,62 +544,62 @@ Partial Public Class QKSystem_Month
             Dim tc As TableCellCollection = e.Row.Cells
 
             '创建表头的第一行
-            Dim thOrderCode As New TableCell()
-            thOrderCode.ColumnSpan = 1
-            thOrderCode.RowSpan = 2
-            thOrderCode.Text = "部门"
-            thOrderCode.BackColor = System.Drawing.Color.LightCyan
-            gvr.Cells.Add(thOrderCode)
+            Dim thSZBM As New TableCell()
+            thSZBM.ColumnSpan = 1
+            thSZBM.RowSpan = 2
+            thSZBM.Text = "部门"
+            thSZBM.BackColor = System.Drawing.Color.LightCyan
+            gvr.Cells.Add(thSZBM)
 
-            Dim thOrderNum As New TableCell()
-            thOrderNum.ColumnSpan = 1
-            thOrderNum.RowSpan = 2
-            thOrderNum.Text = "姓名"
-            thOrderNum.BackColor = System.Drawing.Color.LightCyan
-            gvr.Cells.Add(thOrderNum)
+            Dim thCName As New TableCell()
+            thCName.ColumnSpan = 1
+            thCName.RowSpan = 2
+            thCName.Text = "姓名"
+            thCName.BackColor = System.Drawing.Color.LightCyan
+            gvr.Cells.Add(thCName)
 
-            Dim thTransactionDate As New TableCell()
-            thTransactionDate.ColumnSpan = 1
-            thTransactionDate.RowSpan = 2
-            thTransactionDate.Text = "入职时间"
-            thTransactionDate.BackColor = System.Drawing.Color.LightCyan
-            gvr.Cells.Add(thTransactionDate)
+            Dim thRuZhiShiJian As New TableCell()
+            thRuZhiShiJian.ColumnSpan = 1
+            thRuZhiShiJian.RowSpan = 2
+            thRuZhiShiJian.Text = "入职时间"
+            thRuZhiShiJian.BackColor = System.Drawing.Color.LightCyan
+            gvr.Cells.Add(thRuZhiShiJian)
 
-            Dim thNumOfComponents As New TableCell()
-            thNumOfComponents.ColumnSpan = 1
-            thNumOfComponents.RowSpan = 2
-            thNumOfComponents.Text = "工龄"
-            thNumOfComponents.BackColor = System.Drawing.Color.LightCyan
-            gvr.Cells.Add(thNumOfComponents)
+            Dim thGongLing As New TableCell()
+            thGongLing.ColumnSpan = 1
+            thGongLing.RowSpan = 2
+            thGongLing.Text = "工龄"
+            thGongLing.BackColor = System.Drawing.Color.LightCyan
+            gvr.Cells.Add(thGongLing)
 
-            Dim thPartNum As New TableCell()
-            thPartNum.Text = "上期"
-            thPartNum.BackColor = System.Drawing.Color.LightGreen
-            thPartNum.ColumnSpan = 2
-            thPartNum.HorizontalAlign = HorizontalAlign.Center
-            gvr.Cells.Add(thPartNum)
+            Dim thLastTerm As New TableCell()
+            thLastTerm.Text = "上期"
+            thLastTerm.BackColor = System.Drawing.Color.LightGreen
+            thLastTerm.ColumnSpan = 2
+            thLastTerm.HorizontalAlign = HorizontalAlign.Center
+            gvr.Cells.Add(thLastTerm)
 
-            Dim thDescription As New TableCell()
-            thDescription.Text = "本期"
-            thDescription.BackColor = System.Drawing.Color.LightYellow
-            thDescription.ColumnSpan = 1
-            thDescription.HorizontalAlign = HorizontalAlign.Center
-            gvr.Cells.Add(thDescription)
+            Dim thThisTerm As New TableCell()
+            thThisTerm.Text = "本期"
+            thThisTerm.BackColor = System.Drawing.Color.LightYellow
+            thThisTerm.ColumnSpan = 1
+            thThisTerm.HorizontalAlign = HorizontalAlign.Center
+            gvr.Cells.Add(thThisTerm)
 
-            Dim thQuantity As New TableCell()
-            thQuantity.Text = "本期末"
-            thQuantity.BackColor = System.Drawing.Color.LightBlue
-            thQuantity.ColumnSpan = 2
-            thQuantity.HorizontalAlign = HorizontalAlign.Center
-            gvr.Cells.Add(thQuantity)
+            Dim thTermEnd As New TableCell()
+            thTermEnd.Text = "本期末"
+            thTermEnd.BackColor = System.Drawing.Color.LightBlue
+            thTermEnd.ColumnSpan = 2
+            thTermEnd.HorizontalAlign = HorizontalAlign.Center
+            gvr.Cells.Add(thTermEnd)
             If Me.Sj.Checked = True Then
-                Dim thOrderCode155 As New TableCell()
-                thOrderCode155.ColumnSpan = 1
-                thOrderCode155.RowSpan = 2
-                thOrderCode155.Text = "考勤事件"
+                Dim thKaoQinShiJian As New TableCell()
+                thKaoQinShiJian.ColumnSpan = 1
+                thKaoQinShiJian.RowSpan = 2
+                thKaoQinShiJian.Text = "考勤事件"
 
-                thOrderCode155.BackColor = System.Drawing.Color.LightCyan
-                gvr.Cells.Add(thOrderCode155)
+                thKaoQinShiJian.BackColor = System.Drawing.Color.LightCyan
+                gvr.Cells.Add(thKaoQinShiJian)
             End If
             Dim thComments As New TableCell()
             thComments.Text = "备注"
@@ -618,40 +618,40 @@ Partial Public Class QKSystem_Month
             gvr.HorizontalAlign = HorizontalAlign.Center
             gvr.Font.Bold = True
 
-            Dim thKgf As New TableCell()
-            thKgf.ColumnSpan = 1
-            thKgf.RowSpan = 1
-            thKgf.Text = "余补休"
-            thKgf.BackColor = System.Drawing.Color.LightGreen
-            gvr.Cells.Add(thKgf)
+            Dim thBx1h As New TableCell()
+            thBx1h.ColumnSpan = 1
+            thBx1h.RowSpan = 1
+            thBx1h.Text = "余补休"
+            thBx1h.BackColor = System.Drawing.Color.LightGreen
+            gvr.Cells.Add(thBx1h)
 
-            Dim thmm As New TableCell()
-            thmm.ColumnSpan = 1
-            thmm.RowSpan = 1
-            thmm.Text = "余年假"
-            thmm.BackColor = System.Drawing.Color.LightGreen
-            gvr.Cells.Add(thmm)
+            Dim thNj1t As New TableCell()
+            thNj1t.ColumnSpan = 1
+            thNj1t.RowSpan = 1
+            thNj1t.Text = "余年假"
+            thNj1t.BackColor = System.Drawing.Color.LightGreen
+            gvr.Cells.Add(thNj1t)
 
-            Dim thunitkgf As New TableCell()
-            thunitkgf.ColumnSpan = 1
-            thunitkgf.RowSpan = 1
-            thunitkgf.Text = "工时"
-            thunitkgf.BackColor = System.Drawing.Color.LightYellow
-            gvr.Cells.Add(thunitkgf)
+            Dim thWorkerDay As New TableCell()
+            thWorkerDay.ColumnSpan = 1
+            thWorkerDay.RowSpan = 1
+            thWorkerDay.Text = "工时"
+            thWorkerDay.BackColor = System.Drawing.Color.LightYellow
+            gvr.Cells.Add(thWorkerDay)
 
-            Dim thunitmm As New TableCell()
-            thunitmm.ColumnSpan = 1
-            thunitmm.RowSpan = 1
-            thunitmm.Text = "余补休"
-            thunitmm.BackColor = System.Drawing.Color.LightBlue
-            gvr.Cells.Add(thunitmm)
+            Dim thBx2h As New TableCell()
+            thBx2h.ColumnSpan = 1
+            thBx2h.RowSpan = 1
+            thBx2h.Text = "余补休"
+            thBx2h.BackColor = System.Drawing.Color.LightBlue
+            gvr.Cells.Add(thBx2h)
 
-            Dim thunitkgf2 As New TableCell()
-            thunitkgf2.ColumnSpan = 1
-            thunitkgf2.RowSpan = 1
-            thunitkgf2.Text = "余年假"
-            thunitkgf2.BackColor = System.Drawing.Color.LightBlue
-            gvr.Cells.Add(thunitkgf2)
+            Dim thNj2t As New TableCell()
+            thNj2t.ColumnSpan = 1
+            thNj2t.RowSpan = 1
+            thNj2t.Text = "余年假"
+            thNj2t.BackColor = System.Drawing.Color.LightBlue
+            gvr.Cells.Add(thNj2t)
 
 
             GridView1.Controls(0).Controls.AddAt(1, gvr)
