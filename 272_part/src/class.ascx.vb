@@ -63,7 +63,7 @@ Public Class TWInfoManagement_CatalogList_Dw
 
     Public Function GetSuffixImg(ByVal Suffix As String, ByVal Mode As Short, ByVal Kind As Short) As String
         Dim gc As New GARRAVEX.ICO.GetCreat()
-        Return gc.GetSufImgPath(Suffix, Mode, 0, Kind, "", CStr(16), False)
+        Return gc.GetSufImgPath(Suffix, Mode, 0, Kind, "", "16", False)
     End Function
     Public Function GetString(ByVal Suffix As String, ByVal Str As String) As String
         ' ToUpper makes the match case-insensitive. Or evaluates both sides, and a Nothing Suffix

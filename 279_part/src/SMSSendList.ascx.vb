@@ -49,7 +49,7 @@ Public Class TWInfoManagement_SMSSendList
     End Sub
     Public Function GetSuffixImg(ByVal Suffix As String, ByVal Mode As Short, ByVal Kind As Short) As String
         Dim F As New GARRAVEX.ICO.GetCreat
-        Return F.GetSufImgPath(Suffix, Mode, 0, Kind, "", CStr(16), False)
+        Return F.GetSufImgPath(Suffix, Mode, 0, Kind, "", "16", False)
     End Function
     ''' <summary>
     ''' DBNull gives an empty cell. Otherwise it shows the short date and short time, joined by a
