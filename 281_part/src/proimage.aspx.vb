@@ -122,7 +122,7 @@ Partial Class Property_ProImage
                 LabSuffix.Text = "附加属性"
             Case Else
                 Select Case iKind
-                    Case CByte("1")
+                    Case 1
                         LabSuffix.Text = "人员照片"
                         Image1.Height = New Unit("100%")
                         Image1.Width = New Unit(90, UnitType.Pixel)
@@ -132,11 +132,11 @@ Partial Class Property_ProImage
                             rsToBin(iStream, CID, _Belnezo.Gca.OperationUid, If(tfile.Value.LastIndexOf(".") >= 0, tfile.Value.Substring(tfile.Value.LastIndexOf(".")), ""), "personphoto", cnn, "", 0)
                         End If
                         TD_Img.Attributes.Add("onchange", "InPhoto(this)")
-                    Case CByte("2")
+                    Case 2
                         LabSuffix.Text = "单位"
-                    Case CByte("3")
+                    Case 3
                         LabSuffix.Text = "资产"
-                    Case CByte("4")
+                    Case 4
                         LabSuffix.Text = "物品"
                         LabSize.ForeColor = System.Drawing.Color.Red
                         Dim iQty As Short = CShort(Val(IIf(IsDBNull(_Grd.Rows(0).Item("Quantity")), 0, _Grd.Rows(0).Item("Quantity"))) - Val(IIf(IsDBNull(_Grd.Rows(0).Item("Pages")), 0, _Grd.Rows(0).Item("Pages"))))
