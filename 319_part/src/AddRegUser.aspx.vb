@@ -87,7 +87,7 @@ Function GetSubject(ByVal Id As Integer) As String
 
     End Sub
     Public Sub GetZRZ()
-        Dim GarravexTable As New GARRAVEXLibrary.GARRAVEX_Table, ZRZDT As DataTable = GarravexTable.T_ZRZ_Get(CType(0, Short))
+        Dim GarravexTable As New GARRAVEXLibrary.GARRAVEX_Table, ZRZDT As DataTable = GarravexTable.T_ZRZ_Get(0)
         Me.ZRZ.DataSource = ZRZDT
         Me.ZRZ.DataTextField = "Author"
         Me.ZRZ.DataValueField = "Address"

@@ -26,7 +26,7 @@ Partial Class ProcessMail_MailStart
         FileDate.Text = strDate.ToLongDateString
         Dim suffixImg As New GARRAVEX.ICO.GetCreat
         '***********读档案附加档图示**************
-        SuffixPhoto.ImageUrl = suffixImg.GetSufImgPath(CType(dt.Rows(0)("suffix"), String), CType(0, Short), 0, 0, "", "32", False)
+        SuffixPhoto.ImageUrl = suffixImg.GetSufImgPath(CType(dt.Rows(0)("suffix"), String), 0, 0, 0, "", "32", False)
         '***********读档案附加档图示**************
     End Sub
     'Get File Attch
@@ -35,7 +35,7 @@ Partial Class ProcessMail_MailStart
 
             '可能转发往来，需取得往来附件档
             Dim Att As New GARRAVEX.ProcessMail.MailBase
-            Dim dt As DataTable = Att.GetMail_Attach(Request.QueryString("CID"), CType(Request.QueryString("OldBatch"), Short), CType(0, Short))
+            Dim dt As DataTable = Att.GetMail_Attach(Request.QueryString("CID"), CType(Request.QueryString("OldBatch"), Short), 0)
             File_Ext.DataSource = dt
 
         Else
@@ -72,7 +72,7 @@ Partial Class ProcessMail_MailStart
             If Request.QueryString("type") = "zf" Then
                 Dim Subject As String = String.Empty
                 Subject = "转发_" & dtCat.Rows(0)("Subject").ToString
-                sr = M.ReturnMail(Request.QueryString("CID"), CType(12, Short), CType(24, Short), CType(Request.QueryString("OldMail"), Long), MJId, Subject)
+                sr = M.ReturnMail(Request.QueryString("CID"), 12, 24, CType(Request.QueryString("OldMail"), Long), MJId, Subject)
             ElseIf Request.QueryString("type") = "Borrow" Then
                 sr = M.BorrowMail(Request.QueryString("CID"), MJId)
             Else
@@ -93,7 +93,7 @@ Partial Class ProcessMail_MailStart
     End Sub
     Function GetICO(ByVal Suffix As String) As String
         Dim ico As New GARRAVEX.ICO.GetCreat
-        Dim icoPath As String = ico.GetSufImgPath(Suffix, CType(0, Short), 0, 0, "", "16", False)
+        Dim icoPath As String = ico.GetSufImgPath(Suffix, 0, 0, 0, "", "16", False)
         Return icoPath
     End Function
     Protected Sub File_Ext_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles File_Ext.PageIndexChanged
