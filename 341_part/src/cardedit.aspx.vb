@@ -329,7 +329,7 @@ Partial Public Class CardEdit
         C.State = -999
         C.Subject = Subject
         C.FileDate = Filedate.ToShortDateString
-        C.Pages = CType(Seq, Integer)
+        C.Pages = Seq
         C.OperationUid = UserConn.UserUID
         C.Password = UserConn.UserPsw
         C.Author = ""
