@@ -163,7 +163,7 @@ Public Class CountViewManager(Of T As UserControl)
     End Function
     Public Function RenderView(ByVal control As T) As String
         Dim stringWriter As New System.IO.StringWriter()
-        control.Page.Controls.Add(DirectCast(control, Control))
+        control.Page.Controls.Add(control)
         ' Runs the holder page as a child request and captures its markup in the writer; False
         ' means the current request's form and query string are not passed to it.
         HttpContext.Current.Server.Execute(control.Page, stringWriter, False)
