@@ -59,10 +59,10 @@ Public Class QKSystem_LeaveInfo
     Public Sub BIngPage_Mon(ByVal Mon As String)
         DateInput.Value = Mon
         DateInput.Attributes.CssStyle.Add("display", "none")
-        Dim Year As Date = Mon
-        MonLabel.Text = Year.Month.ToString() + "月"
+        Dim MonDate As Date = Mon
+        MonLabel.Text = MonDate.Month.ToString() + "月"
         Dim Dt As DataTable
-        Dim StartDate As Date = Year.Year.ToString() + "-" + Year.Month.ToString() + "-1"
+        Dim StartDate As Date = MonDate.Year.ToString() + "-" + MonDate.Month.ToString() + "-1"
         Dim EndDate As Date = StartDate.AddMonths(1).AddSeconds(-1)
 
         If Request.QueryString("Type") = "Leave" Then
