@@ -130,7 +130,7 @@ Public Class Web_Control_CatalogMenu
         Dim restable As DataTable = MpageData.Date_Table.table
         Dim Link, Subject, UrlStr, TagLink As String
 
-        Dim Date_Str As String
+        Dim Row_Str As String
         Dim DateText As String
         Dim intUrl As Integer = HttpContext.Current.Request.RawUrl.IndexOf("?")
         If intUrl = -1 Then
@@ -140,11 +140,11 @@ Public Class Web_Control_CatalogMenu
         startNo = 0
 
         For i = 0 To restable.Rows.Count - 1
-            Date_Str = String.Empty
+            Row_Str = String.Empty
             Subject = restable.Rows(i)("Subject").ToString()
             DateText = "(" & CDate(restable.Rows(i)("FileDate")).ToShortDateString() & ")"
             TagLink = "(" & EncodeHtml(restable.Rows(i)("Tag").ToString()) & ")"
-            Date_Str = "<img src='" & ImgSrc & "'>&nbsp;"
+            Row_Str = "<img src='" & ImgSrc & "'>&nbsp;"
 
             ' Truncates before encoding so entities are never cut. With SubjectLen 100, a
             ' 120-character subject keeps 100 characters plus "...".
@@ -157,16 +157,16 @@ Public Class Web_Control_CatalogMenu
             Link = UrlStr & "?CID=" & restable.Rows(i)("Id").ToString()
             Subject = "<A HREF='" & EncodeHtml(Link) & "' TARGET=_self title='" & EncodeHtml(restable.Rows(i)("Subject").ToString()) & "'>" & Subject & "</a>"
 
-            Date_Str &= Subject
+            Row_Str &= Subject
             If DateOpen Then
-                Date_Str &= "&nbsp;" & DateText
+                Row_Str &= "&nbsp;" & DateText
             End If
 
             If TagOpen Then
-                Date_Str &= "&nbsp;" & TagLink
+                Row_Str &= "&nbsp;" & TagLink
             End If
 
-            returnText += "<div  style='" & RowStyle & "'>&nbsp;" & Date_Str & "</div>"
+            returnText += "<div  style='" & RowStyle & "'>&nbsp;" & Row_Str & "</div>"
 
         Next
 
