@@ -43,10 +43,8 @@ Partial Class Property_Card_MuDy
 
                 Me.tdPath.InnerText = obj.GetAllPath(cn)
 
-                Dim YY As String
                 Dim Rb As System.Web.UI.WebControls.RadioButton
-                YY = SX
-                Select Case YY
+                Select Case SX
                     Case "#Archive"
                         Rb = Rb_Archive
                     Case "#Folder"
