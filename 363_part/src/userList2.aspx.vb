@@ -24,14 +24,14 @@ Partial Public Class usrList2
     End Sub
 
     Public Function GetUserList() As DataTable
-        Dim ussx As New GARRAVEX.UserConn.UserConn
+        Dim uc As New GARRAVEX.UserConn.UserConn
 
         Dim cgu As New ZaltaTro.ClTo_G.Cls_GetUsers
-        cgu.OperationUid = ussx.UserUID
-        cgu.Password = ussx.UserPsw
+        cgu.OperationUid = uc.UserUID
+        cgu.Password = uc.UserPsw
         cgu.Mode = 1
 
-        Dim cnZaltaTro As SqlConnection = ussx.GetSqlDBconn()
+        Dim cnZaltaTro As SqlConnection = uc.GetSqlDBconn()
         Dim dtZaltaTro As DataTable = cgu.GetUsers(cnZaltaTro)
         cnZaltaTro.Close()
 
