@@ -43,15 +43,15 @@ Partial Public Class MisFrame_info
         Dim dt As DataTable
         cnn = clPub.cnQuatatix
         '获取游客的用户ID标识
-        Dim GuestUID As String = "D41D8CD98F00B204E9800998ECF8427E"
-        Dim tID As Integer = clPub.getDBUID(cnn, "Anyone", GuestUID)
+        Dim GuestPsw As String = "D41D8CD98F00B204E9800998ECF8427E"
+        Dim tID As Integer = clPub.getDBUID(cnn, "Anyone", GuestPsw)
         ClsPub.OperationUid = tID
-        ClsPub.Password = GuestUID
+        ClsPub.Password = GuestPsw
 
         Dim gAID As String = ClsPub.getSysP(cnn, "gAID")
         If gAID = "" Then Return Nothing
 
-        dt = clPub.getCategory(cnn, tID, GuestUID, Integer.Parse(gAID), 0)
+        dt = clPub.getCategory(cnn, tID, GuestPsw, Integer.Parse(gAID), 0)
         If Not dt Is Nothing Then
             Return New DataView(dt, "", "filedate desc", DataViewRowState.CurrentRows)
         Else
