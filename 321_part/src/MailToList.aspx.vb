@@ -263,18 +263,18 @@ Partial Class ProcessMail_MailToList
                 sb.AppendLine("</td>")
                 sb.AppendLine("<td style="" "" align=""right"">")
                 Dim DelPro As String = IIf((HasProcessEditRight(MailId, Pro) And HasTakenRight(Take)) And Dr(c).Item("ProcessState") = 0 And Dr(c).Item("MailType") <> 0, "onclick='DelmailTo(" & Dr(c).Item("Sequence") & "," & Dr(c).Item("MailID") & ");'", "disabled")
-                Dim tonp As String = String.Empty
+                Dim DelProText As String = String.Empty
                 If (HasProcessEditRight(MailId, Pro) And HasTakenRight(Take)) And Dr(c).Item("ProcessState") = 0 And Dr(c).Item("MailType") <> 0 Then
-                    tonp = "<img src=""Images/close-1.gif"" title=""删除""  align=""absmiddle""/>"
+                    DelProText = "<img src=""Images/close-1.gif"" title=""删除""  align=""absmiddle""/>"
                 ElseIf Dr(c).Item("ProcessState") = 3 Then
-                    tonp = "被取消"
+                    DelProText = "被取消"
                 ElseIf Dr(c).Item("ProcessState") = 4 Then
-                    tonp = "被终止"
+                    DelProText = "被终止"
                 Else
-                    tonp = "-" '可以修改图片
+                    DelProText = "-" '可以修改图片
                 End If
 
-                sb.AppendLine(String.Format("<span  style=""cursor:hand;"" {0}>{1}</span>", DelPro, tonp))
+                sb.AppendLine(String.Format("<span  style=""cursor:hand;"" {0}>{1}</span>", DelPro, DelProText))
                 sb.AppendLine("</td>")
                 sb.AppendLine("</tr>")
                 sb.AppendLine("</table>")
@@ -335,10 +335,10 @@ Partial Class ProcessMail_MailToList
     ''' <remarks></remarks>
     Public Function GetFZright(ByVal Tel As String) As String
         Dim ARR As New GARRAVEX.DbFun.ArrayValue(Tel)
-        Dim FriRi As String = ARR.MyItem("ZFright")
-        If FriRi = "1" Then
+        Dim ZFright As String = ARR.MyItem("ZFright")
+        If ZFright = "1" Then
             Return "部门转发"
-        ElseIf FriRi = "2" Then
+        ElseIf ZFright = "2" Then
             Return "禁止转发"
         Else
             Return "任意转发"
