@@ -49,10 +49,10 @@ Public Class updatafile
                 Case UploadState.ReceivingData
                     Dim strlength As String = SizeToString(Progress.ContentLength)
                     Dim strRea As String = SizeToString(Progress.BytesRead)
-                    Dim StrTime As TimeSpan = DateTime.Now - Progress.Start
-                    Dim StrSpeed As String = SizeToString(Progress.BytesRead / StrTime.TotalSeconds) + "/s"
+                    Dim UsedTime As TimeSpan = DateTime.Now - Progress.Start
+                    Dim StrSpeed As String = SizeToString(Progress.BytesRead / UsedTime.TotalSeconds) + "/s"
                     Dim StrPer As String = (Progress.BytesRead / Progress.ContentLength).ToString("0%")
-                    strinfo = New String() {"ReceivingData", strlength.ToString, strRea.ToString, StrSpeed, StrTime.TotalSeconds.ToString("0.0") + "s", StrPer}
+                    strinfo = New String() {"ReceivingData", strlength.ToString, strRea.ToString, StrSpeed, UsedTime.TotalSeconds.ToString("0.0") + "s", StrPer}
                 Case UploadState.Complete
                     strinfo = New String() {"completed"}
                 Case Else
