@@ -68,69 +68,69 @@ Public Class TWInfoManagement_Recount_recount
         ' Table names match regardless of case; an unknown name returns an empty string.
         Select Case TableName.ToUpper
             Case "TZXM"
-                Dim mAtt As New CountViewManager(Of TWInfoManagement_Recount_TZXM)
-                Dim c As TWInfoManagement_Recount_TZXM = mAtt.LoadViewControl("~/TWInfoManagement/Recount/TZXM.ascx")
+                Dim view As New CountViewManager(Of TWInfoManagement_Recount_TZXM)
+                Dim c As TWInfoManagement_Recount_TZXM = view.LoadViewControl("~/TWInfoManagement/Recount/TZXM.ascx")
                 c.StTime = StTime
                 c.EnTime = EnTime
                 c.Year = Year
                 c.Area = Area
-                strhtml = mAtt.RenderView(c)
+                strhtml = view.RenderView(c)
             Case "ZZQY"
-                Dim mAtt As New CountViewManager(Of TWInfoManagement_Recount_ZZQY)
-                Dim c As TWInfoManagement_Recount_ZZQY = mAtt.LoadViewControl("~/TWInfoManagement/Recount/ZZQY.ascx")
+                Dim view As New CountViewManager(Of TWInfoManagement_Recount_ZZQY)
+                Dim c As TWInfoManagement_Recount_ZZQY = view.LoadViewControl("~/TWInfoManagement/Recount/ZZQY.ascx")
                 c.StTime = StTime
                 c.EnTime = EnTime
                 c.Year = Year
                 c.Area = Area
-                strhtml = mAtt.RenderView(c)
+                strhtml = view.RenderView(c)
             Case "XZTZ"
-                Dim mAtt As New CountViewManager(Of TWInfoManagement_Recount_XZTZ)
-                Dim c As TWInfoManagement_Recount_XZTZ = mAtt.LoadViewControl("~/TWInfoManagement/Recount/XZTZ.ascx")
+                Dim view As New CountViewManager(Of TWInfoManagement_Recount_XZTZ)
+                Dim c As TWInfoManagement_Recount_XZTZ = view.LoadViewControl("~/TWInfoManagement/Recount/XZTZ.ascx")
                 c.StTime = StTime
                 c.EnTime = EnTime
                 c.Year = Year
                 c.Area = Area
-                strhtml = mAtt.RenderView(c)
+                strhtml = view.RenderView(c)
             Case "TZQY"
-                Dim mAtt As New CountViewManager(Of TWInfoManagement_Recount_TZQY)
-                Dim c As TWInfoManagement_Recount_TZQY = mAtt.LoadViewControl("~/TWInfoManagement/Recount/TZQY.ascx")
+                Dim view As New CountViewManager(Of TWInfoManagement_Recount_TZQY)
+                Dim c As TWInfoManagement_Recount_TZQY = view.LoadViewControl("~/TWInfoManagement/Recount/TZQY.ascx")
                 c.StTime = StTime
                 c.EnTime = EnTime
                 c.Year = Year
                 c.Area = Area
-                strhtml = mAtt.RenderView(c)
+                strhtml = view.RenderView(c)
             Case "TSTZ"
-                Dim mAtt As New CountViewManager(Of TWInfoManagement_Recount_TSTZ)
-                Dim c As TWInfoManagement_Recount_TSTZ = mAtt.LoadViewControl("~/TWInfoManagement/Recount/TSTZ.ascx")
+                Dim view As New CountViewManager(Of TWInfoManagement_Recount_TSTZ)
+                Dim c As TWInfoManagement_Recount_TSTZ = view.LoadViewControl("~/TWInfoManagement/Recount/TSTZ.ascx")
                 c.StTime = StTime
                 c.EnTime = EnTime
                 c.Year = Year
                 c.Area = Area
-                strhtml = mAtt.RenderView(c)
+                strhtml = view.RenderView(c)
             Case "TBDJ"
-                Dim mAtt As New CountViewManager(Of TWInfoManagement_Recount_TBDJ)
-                Dim c As TWInfoManagement_Recount_TBDJ = mAtt.LoadViewControl("~/TWInfoManagement/Recount/TBDJ.ascx")
+                Dim view As New CountViewManager(Of TWInfoManagement_Recount_TBDJ)
+                Dim c As TWInfoManagement_Recount_TBDJ = view.LoadViewControl("~/TWInfoManagement/Recount/TBDJ.ascx")
                 c.StTime = StTime
                 c.EnTime = EnTime
                 c.Year = Year
                 c.Area = Area
-                strhtml = mAtt.RenderView(c)
+                strhtml = view.RenderView(c)
             Case "TZDJ"
-                Dim mAtt As New CountViewManager(Of TWInfoManagement_Recount_TZDJ)
-                Dim c As TWInfoManagement_Recount_TZDJ = mAtt.LoadViewControl("~/TWInfoManagement/Recount/TZDJ.ascx")
+                Dim view As New CountViewManager(Of TWInfoManagement_Recount_TZDJ)
+                Dim c As TWInfoManagement_Recount_TZDJ = view.LoadViewControl("~/TWInfoManagement/Recount/TZDJ.ascx")
                 c.StTime = StTime
                 c.EnTime = EnTime
                 c.Year = Year
                 c.Area = Area
-                strhtml = mAtt.RenderView(c)
+                strhtml = view.RenderView(c)
             Case "TSAJ"
-                Dim mAtt As New CountViewManager(Of TWInfoManagement_Recount_TSAJ)
-                Dim c As TWInfoManagement_Recount_TSAJ = mAtt.LoadViewControl("~/TWInfoManagement/Recount/TSAJ.ascx")
+                Dim view As New CountViewManager(Of TWInfoManagement_Recount_TSAJ)
+                Dim c As TWInfoManagement_Recount_TSAJ = view.LoadViewControl("~/TWInfoManagement/Recount/TSAJ.ascx")
                 c.StTime = StTime
                 c.EnTime = EnTime
                 c.Year = Year
                 c.Area = Area
-                strhtml = mAtt.RenderView(c)
+                strhtml = view.RenderView(c)
         End Select
         Return strhtml
     End Function
