@@ -11,7 +11,7 @@ Partial Public Class Property_Card_TJB
     Protected CID As Long
     Private tType As String
     Protected Kind, Mode As Byte
-    Private strRela As String '关联
+    Private sRela As String '关联
     Private cnn As SqlConnection
 #End Region
     Private Sub GetCmd(ByRef tRow As DataRow)
@@ -79,13 +79,13 @@ Partial Public Class Property_Card_TJB
         '关联
         strTemp = IIf(IsDBNull(tRow("Rela")), "", tRow("Rela"))
         If strTemp = "" Then
-            strRela = " | # *"
+            sRela = " | # *"
         Else
-            strRela = strTemp
-            If strRela.IndexOf("#"c) = -1 Then
-                strRela = " | # *"
+            sRela = strTemp
+            If sRela.IndexOf("#"c) = -1 Then
+                sRela = " | # *"
             Else
-                strTemp = Val(strRela.Split("#")(1).Split("*")(0))
+                strTemp = Val(sRela.Split("#")(1).Split("*")(0))
             End If
         End If
         '取已选的关联名称，目的为了去掉它
@@ -102,7 +102,7 @@ Partial Public Class Property_Card_TJB
         Next
         cmdRela.Items.Add("")
         iLoop2 = cmdRela.Items.Count - 1
-        cmdRela.Items(iLoop2).Value = strRela
+        cmdRela.Items(iLoop2).Value = sRela
         If strTemp <> cmdRela.SelectedItem.Value Then
             cmdRela.SelectedIndex = iLoop2
         End If

@@ -7,7 +7,7 @@ Partial Public Class Property_Card_TMB
 
     Private clPub As New ClsPub
     Protected CID As Long
-    Private tType, iXXX As String
+    Private tType, sRela As String
     Private cnn As SqlConnection
     Private Sub GetCmd(ByRef tRow As DataRow)
         Dim tName As String = IIf(IsDBNull(tRow.Item("MjID")), 5, tRow.Item("MjID"))
@@ -34,14 +34,14 @@ Partial Public Class Property_Card_TMB
 
         tName = IIf(IsDBNull(tRow.Item("Rela")), "", tRow.Item("Rela"))
         If tName = "" Then
-            iXXX = " | # *"
+            sRela = " | # *"
         Else
-            iXXX = tName
+            sRela = tName
             '取工作类型,只选其中之一.
-            If iXXX.IndexOf("#"c) = -1 Then
-                iXXX = " | # *"
+            If sRela.IndexOf("#"c) = -1 Then
+                sRela = " | # *"
             Else
-                tName = iXXX.Split("#"c)(1)
+                tName = sRela.Split("#"c)(1)
                 tName = Val(tName.Split("*"c)(0))
             End If
         End If
@@ -56,7 +56,7 @@ Partial Public Class Property_Card_TMB
             End If
         Next
         cmdRela.Items.Add("")
-        cmdRela.Items(cmdRela.Items.Count - 1).Value = iXXX
+        cmdRela.Items(cmdRela.Items.Count - 1).Value = sRela
         If tName <> cmdRela.SelectedItem.Value Then
             cmdRela.SelectedIndex = cmdRela.Items.Count - 1
         End If
@@ -135,10 +135,10 @@ Partial Public Class Property_Card_TMB
             .FLH = Me.txtFLH.Text
             .Description = Me.txtDescription.Text
             Dim tItem As Int16 = cmdRela.Items.Count - 1
-            Dim iXXX As String = cmdRela.Items(tItem).Value
+            Dim sRela As String = cmdRela.Items(tItem).Value
 
             cmdRela.Items(tItem).Value = ""
-            .Rela = iXXX.Split("#"c)(0) & "#" & cmdRela.SelectedValue & "*" & iXXX.Split("*"c)(1)
+            .Rela = sRela.Split("#"c)(0) & "#" & cmdRela.SelectedValue & "*" & sRela.Split("*"c)(1)
             .UpdateCatalog(cnn)
         End With
         Dim GuGms As New ZaltaTro.ClTo_U.Cls_UpdateGoodsMaxMin
