@@ -55,10 +55,10 @@ Public Class Migrated_GDBH
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         Dim Suff_GD As String = String.Empty
-        Dim strMode = String.Empty
+        Dim BHMode = String.Empty
         Dim JLMode As String = String.Empty
-        Dim BHMode As String
-        BHMode = String.Empty
+        Dim LJMode As String
+        LJMode = String.Empty
         Dim intMode As Int16
         Dim garravexUserConn As GARRAVEX_UserConn
         Dim sqlDBConn As SqlConnection
@@ -67,16 +67,16 @@ Public Class Migrated_GDBH
         JLMode = Text2.Value
         ' Later radios override earlier ones; with none checked, LJFS_JH stays empty.
         If Radio1.Checked = True Then
-            BHMode = "1"
+            LJMode = "1"
         End If
         If Radio2.Checked = True Then
-            BHMode = "2"
+            LJMode = "2"
         End If
         If Radio3.Checked = True Then
-            BHMode = "3"
+            LJMode = "3"
         End If
         If Radio4.Checked = True Then
-            BHMode = "4"
+            LJMode = "4"
         End If
         If check0.Checked = True Then
             intMode = 60
@@ -85,10 +85,10 @@ Public Class Migrated_GDBH
         End If
         ' When both boxes are checked, check2 wins; with neither, BHFS_JH stays empty.
         If check1.Checked = True Then
-            strMode = "1"
+            BHMode = "1"
         End If
         If check2.Checked = True Then
-            strMode = "2"
+            BHMode = "2"
         End If
 
         '创建登录对象
@@ -97,8 +97,8 @@ Public Class Migrated_GDBH
         Dim cs As New Cls_UpdateMode
         cs.Suff_GD = Suff_GD
         cs.Ws_JH = JLMode
-        cs.LJFS_JH = BHMode
-        cs.BHFS_JH = strMode
+        cs.LJFS_JH = LJMode
+        cs.BHFS_JH = BHMode
         cs.Password = garravexUserConn.UserPsw
         cs.CID = Request.QueryString("CID")
         cs.Mode = intMode
