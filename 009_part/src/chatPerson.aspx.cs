@@ -13,13 +13,13 @@ public partial class ChatNew_chatPerson : System.Web.UI.Page
     {
         Ajax.Utility.RegisterTypeForAjax(typeof(ChatNew_chatPerson));
 
-        Chat.ChatNew.MRoomInfo rtec = new Chat.ChatNew.MRoomInfo();
-        rtec.MID = System.Convert.ToInt32(Request.QueryString["r"]);
+        Chat.ChatNew.MRoomInfo roomInfo = new Chat.ChatNew.MRoomInfo();
+        roomInfo.MID = System.Convert.ToInt32(Request.QueryString["r"]);
 
-        Chat.ChatNew.RoomOperate ast = new Chat.ChatNew.RoomOperate();
-        ast.GetRoomInfo(rtec);
+        Chat.ChatNew.RoomOperate roomOperate = new Chat.ChatNew.RoomOperate();
+        roomOperate.GetRoomInfo(roomInfo);
 
-        RoomName.InnerHtml = rtec.MName;
+        RoomName.InnerHtml = roomInfo.MName;
 
         EditControl1.ControlHeight = 141;
         EditControl1.Button_Indent = false;
@@ -49,20 +49,20 @@ public partial class ChatNew_chatPerson : System.Web.UI.Page
         TargetName.InnerText = GetUCName(tgUID);
 
         //对聊天内容区样式进行处理
-        Chat.ChatNew.MRoomStyleInfo asn = new Chat.ChatNew.MRoomStyleInfo();
-        asn.MID = System.Convert.ToInt64(Request.QueryString["r"].ToString());
+        Chat.ChatNew.MRoomStyleInfo styleInfo = new Chat.ChatNew.MRoomStyleInfo();
+        styleInfo.MID = System.Convert.ToInt64(Request.QueryString["r"].ToString());
 
-        Chat.ChatNew.RoomStyleOperate nmrrt = new Chat.ChatNew.RoomStyleOperate();
-        bool axx = nmrrt.GetRoomStyle(asn);
+        Chat.ChatNew.RoomStyleOperate styleOperate = new Chat.ChatNew.RoomStyleOperate();
+        bool hasStyle = styleOperate.GetRoomStyle(styleInfo);
 
-        if (axx)
+        if (hasStyle)
         {
-            string fontname = asn.FontName;
-            string fontsize = System.Convert.ToString(asn.FontSize) + "px";
-            string fontcolor = asn.FontColor;
-            string italic = asn.Italic == 0 ? "" : "italic";
-            string uline = asn.UderLine == 0 ? "" : "underline";
-            string backcolor = asn.BackGroundColor;
+            string fontname = styleInfo.FontName;
+            string fontsize = System.Convert.ToString(styleInfo.FontSize) + "px";
+            string fontcolor = styleInfo.FontColor;
+            string italic = styleInfo.Italic == 0 ? "" : "italic";
+            string uline = styleInfo.UderLine == 0 ? "" : "underline";
+            string backcolor = styleInfo.BackGroundColor;
 
             chatbuffer_ps.Style.Add("font-family", fontname);
             chatbuffer_ps.Style.Add("font-size", fontsize);
