@@ -307,11 +307,11 @@ public partial class CheckCard_CheckCard : System.Web.UI.Page
     {
         if(!System.Convert.IsDBNull(dt))
         {
-            System.DateTime aa=System.Convert.ToDateTime(dt);
+            System.DateTime day=System.Convert.ToDateTime(dt);
             string[] WeekDayStr=new string[7]{"日","一","二","三","四","五","六"};
             // DayOfWeek counts from Sunday as 0, matching the array order, e.g. Wednesday is 3 and
             // gives "星期三".
-            return "星期"+WeekDayStr[System.Convert.ToInt32(aa.DayOfWeek)];
+            return "星期"+WeekDayStr[System.Convert.ToInt32(day.DayOfWeek)];
         }
         else
         {
