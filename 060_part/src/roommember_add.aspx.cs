@@ -83,11 +83,11 @@ public partial class ChatNew_Default2 : System.Web.UI.Page
         SqlConnection myConnection = new SqlConnection();
         GARRAVEX.UserConn.UserConn myUserConn = new GARRAVEX.UserConn.UserConn();
         myConnection = myUserConn.GetSqlDBconn();
-        Cls_GetGroupMembers aa = new Cls_GetGroupMembers();
-        aa.GroupUid = GroupId;
-        aa.OperationUid = ClsPub.curUID;
-        aa.Password = ClsPub.Password;
-        System.Data.DataTable value = aa.GetGroupMembers(ref myConnection);
+        Cls_GetGroupMembers getMembers = new Cls_GetGroupMembers();
+        getMembers.GroupUid = GroupId;
+        getMembers.OperationUid = ClsPub.curUID;
+        getMembers.Password = ClsPub.Password;
+        System.Data.DataTable value = getMembers.GetGroupMembers(ref myConnection);
         StringBuilder s = new StringBuilder();
         foreach (System.Data.DataRow row in value.Rows)
         {
