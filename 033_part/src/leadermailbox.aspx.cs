@@ -629,23 +629,23 @@ public class ProcessMail_leaderMailBox : System.Web.UI.Page, System.Web.SessionS
                 list.Add(value[i] + "," + one);
             }
             string[] temp2 = Area.Split(',');
-            string sceond = "";
+            string second = "";
             if (temp2.Length > 0)
             {
                 if (temp2[0] == GARRAVEX.UserName)
                 {
                     for (int m = 1; m < temp2.Length; m++)
                     {
-                        sceond = temp2[m] + "," + getRegVal(temp2[m]);
-                        list.Remove(sceond);
+                        second = temp2[m] + "," + getRegVal(temp2[m]);
+                        list.Remove(second);
                     }
                 }
                 else
                 {
                     for (int m = 1; m < temp2.Length; m++)
                     {
-                        sceond = temp2[m] + "," + getRegVal(temp2[m]);
-                        list.Remove(sceond);
+                        second = temp2[m] + "," + getRegVal(temp2[m]);
+                        list.Remove(second);
                     }
                 }
 
