@@ -201,10 +201,10 @@ public partial class MisFrame_MisServer : System.Web.UI.Page
 
             strTbl = strTbl + "&nbsp;&nbsp;&nbsp;<img src=\"images/SERVER16.Gif\" width=\"16\" height=\"16\" align=\"absmiddle\">";
             System.Text.Encoding urlEnc = Response.ContentEncoding;
-            string href = "misDataBase.aspx?SV=" + HttpUtility.UrlEncode((string)SSV, urlEnc)
+            string href = "misDataBase.aspx?SV=" + HttpUtility.UrlEncode(SSV, urlEnc)
                     + "&SVDesc=" + HttpUtility.UrlEncode(sv_desc, urlEnc)
-                    + "&DB=" + HttpUtility.UrlEncode((string)SDB, urlEnc)
-                    + "&DBDesc=" + HttpUtility.UrlEncode((string)SDBDesc, urlEnc);
+                    + "&DB=" + HttpUtility.UrlEncode(SDB, urlEnc)
+                    + "&DBDesc=" + HttpUtility.UrlEncode(SDBDesc, urlEnc);
             strTbl = strTbl + "&nbsp;"
                     + "<a href=\"" + HttpUtility.HtmlAttributeEncode(href) + "\""
                     + " sv=\"" + HttpUtility.HtmlAttributeEncode(SSV) + "\""
