@@ -811,7 +811,7 @@ namespace Chat.ChatNew.Server
             R_info.MID = Convert.ToInt32(Request.QueryString["r"]);
 
             byte[] bytes = System.Text.Encoding.GetEncoding("gb2312").GetBytes(op.AllRecordHTML(R_info));
-            int intFileLength = (int)bytes.Length;
+            int intFileLength = bytes.Length;
             string fileLength = "0Byte";
             if (intFileLength < 1024)
             {
@@ -898,7 +898,7 @@ namespace Chat.ChatNew.Server
             ocls.Password = oUser.UserPsw;
             DataTable oTable1 = ocls.GetFileContent(oConn);
             oConn.Close();
-            return (int)oTable1.Rows.Count;
+            return oTable1.Rows.Count;
         }
         #endregion
    }
