@@ -617,7 +617,7 @@ public partial class File_ArchiveEnter : System.Web.UI.Page
 
         Session["_dtT"] = _dtT;
 
-        DataGrid1.CurrentPageIndex = _dtT.Rows.Count % DataGrid1.PageSize > 0 ? (int)_dtT.Rows.Count / DataGrid1.PageSize : _dtT.Rows.Count / DataGrid1.PageSize - 1; //Count - 每页显示的记录条数 
+        DataGrid1.CurrentPageIndex = _dtT.Rows.Count % DataGrid1.PageSize > 0 ? _dtT.Rows.Count / DataGrid1.PageSize : _dtT.Rows.Count / DataGrid1.PageSize - 1; //Count - 每页显示的记录条数 
         Current_Page = DataGrid1.CurrentPageIndex;					//最后一页
         DGBind();
     }
@@ -868,7 +868,7 @@ public partial class File_ArchiveEnter : System.Web.UI.Page
         ZaltaTro.ClTo_G.Cls_GetOtherFieldRefer getOFR = new ZaltaTro.ClTo_G.Cls_GetOtherFieldRefer();
         ZaltaTro.ClTo_U.Cls_UpdateOtherFieldRefers updateOFR = new ZaltaTro.ClTo_U.Cls_UpdateOtherFieldRefers();
         DataTable _dtCate = new DataTable();
-        getOFR.CID = (long)pid;
+        getOFR.CID = pid;
         getOFR.GetOtherFieldRefer(ref tempDBcon);
 
         /**********清空进入过的回收站记录*/
