@@ -376,9 +376,7 @@ public partial class File_ArchiveEnter : System.Web.UI.Page
         }
 
         //先构造DataView
-        DataView DataView1 = new DataView(_dt, "", "Tier_Sequence asc", DataViewRowState.CurrentRows);
-
-        return DataView1;
+        return new DataView(_dt, "", "Tier_Sequence asc", DataViewRowState.CurrentRows);
     }
 
     protected void clearSeverCache()

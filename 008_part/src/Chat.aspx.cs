@@ -114,8 +114,7 @@ public partial class ChatNew_Chat: System.Web.UI.Page {
          
 		RoomOprea.GetRoomInfo(RoomInfo);
 
-		string ret = ChatUtility.GetContent(RoomInfo.MNews); 
-		return ret;
+		return ChatUtility.GetContent(RoomInfo.MNews);
 	}
 
 	/// <summary>

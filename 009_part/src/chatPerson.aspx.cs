@@ -77,11 +77,8 @@ public partial class ChatNew_chatPerson : System.Web.UI.Page
 
     private string GetUCName(int uid)
     {
-        string ucname = "";
         GARRAVEX.UserConn.UserFunction op = new GARRAVEX.UserConn.UserFunction();
-        ucname = op.CTo_CName(uid);
-
-        return ucname;
+        return op.CTo_CName(uid);
     }
 
     [Ajax.AjaxMethod(Ajax.HttpSessionStateRequirement.ReadWrite)]

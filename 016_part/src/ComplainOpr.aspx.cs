@@ -100,8 +100,7 @@ public partial class TWInfoManagement_ComplainOpr : System.Web.UI.Page
         Search_Super ssr = new Search_Super();
         System.Data.DataTable dt = ssr.SuperSearch(sv.CID, sv.SearKey, sv.OnlyArchive, sv.OnlyNOArchive, sv.OtherField, sv.CateGory, sv.Entry, sv.FullText, sv.T1, sv.T2, "", -888);
 
-        DataView dv = new DataView(this.CatInfo(dt), "", "", DataViewRowState.CurrentRows);
-        return dv;
+        return new DataView(this.CatInfo(dt), "", "", DataViewRowState.CurrentRows);
     }
 
     private System.Data.DataTable CatInfo(System.Data.DataTable dt)

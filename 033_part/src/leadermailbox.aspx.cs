@@ -316,8 +316,7 @@ public class ProcessMail_leaderMailBox : System.Web.UI.Page, System.Web.SessionS
             dr[1] = leaderList[i].Split(',')[1];
             dt.Rows.Add(dr);
         }
-        DataView dv = new DataView(dt);
-        return dv;
+        return new DataView(dt);
     }
 
     private static string SubString(string stringToSub, int length)

@@ -104,8 +104,7 @@ public class ChatNew_room_gd_new : System.Web.UI.Page
         Chat.ChatNew.MRecordInfo recordInfo = new Chat.ChatNew.MRecordInfo();
         Chat.ChatNew.RoomRecordOperate recordOperate = new Chat.ChatNew.RoomRecordOperate();
         recordInfo.MID = MID;
-        string datastr = recordOperate.AllRecordHTML(recordInfo, recordStartDate, recordEndDate);
-        return datastr;
+        return recordOperate.AllRecordHTML(recordInfo, recordStartDate, recordEndDate);
     }
     public string MNewsHTML(int MID)
     {
@@ -126,8 +125,7 @@ public class ChatNew_room_gd_new : System.Web.UI.Page
         Chat.ChatNew.MMembersInfo memberinfo = new Chat.ChatNew.MMembersInfo();
         memberinfo.MID = MID;
         Chat.ChatNew.RoomMemberOperate memberOperate = new Chat.ChatNew.RoomMemberOperate();
-        string datastr = memberOperate.MembersHTML2(memberinfo);
-        return datastr;
+        return memberOperate.MembersHTML2(memberinfo);
     }
 
     public string GetFilepath(long CID)

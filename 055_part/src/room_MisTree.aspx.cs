@@ -61,8 +61,7 @@ public partial class ChatNew_room_MisTree : System.Web.UI.Page
         addExt(NewCID, MID);
         dbroom.CID = Convert.ToInt32(NewCID);
         Roomtest.RoomUpdate(dbroom);
-        string returnstr = Convert.ToString(NewCID) + "," + getAllPath(NewCID);
-        return returnstr;
+        return Convert.ToString(NewCID) + "," + getAllPath(NewCID);
     }
 
     /// <summary>
@@ -87,8 +86,7 @@ public partial class ChatNew_room_MisTree : System.Web.UI.Page
         DrEdit de = new DrEdit();
         de.MoveDrCatalog(sv, db, NewCID, CID);
 
-        string returnstr = Convert.ToString(NewCID) + "," + getAllPath(NewCID);
-        return returnstr;
+        return Convert.ToString(NewCID) + "," + getAllPath(NewCID);
 
     }
     //生成新文件
@@ -102,8 +100,7 @@ public partial class ChatNew_room_MisTree : System.Web.UI.Page
         dbroom.Description = "";
         long NewCID = NewFile(CID, dbroom);      
 
-        string returnstr = Convert.ToString(NewCID) + "," + getAllPath(NewCID);
-        return returnstr;
+        return Convert.ToString(NewCID) + "," + getAllPath(NewCID);
      }
     public void LoadGDTree(int MID)
     {
@@ -175,8 +172,7 @@ public partial class ChatNew_room_MisTree : System.Web.UI.Page
         NewCaseFile.Catalog.Tag = "";
         NewCaseFile.Catalog.Description = "【" + MName + "】会议文件";
 
-        long nID = NewCaseFile.Add_Catalog();
-        return nID;
+        return NewCaseFile.Add_Catalog();
     }
     public long NewFile(long CID, MRoomInfo dbroom)
     {
@@ -191,8 +187,7 @@ public partial class ChatNew_room_MisTree : System.Web.UI.Page
         NewCaseFile.Catalog.Tag = "";
         NewCaseFile.Catalog.Description = "【" + dbroom.MName + "】会议文件";
 
-        long nID = NewCaseFile.Add_Catalog();
-        return nID;
+        return NewCaseFile.Add_Catalog();
 
     }
     /// <summary>
@@ -307,8 +302,7 @@ public partial class ChatNew_room_MisTree : System.Web.UI.Page
         MRecordInfo DBrecord = new MRecordInfo();
         RoomRecordOperate Roomtest = new RoomRecordOperate();
         DBrecord.MID = MID;
-        string HTMLbbjl = Roomtest.AllRecordHTML(DBrecord);
-        return HTMLbbjl;
+        return Roomtest.AllRecordHTML(DBrecord);
 
     }
 
@@ -344,8 +338,7 @@ public partial class ChatNew_room_MisTree : System.Web.UI.Page
     {
         CatalogBase cb = new CatalogBase();
         DataTable dt = cb.GetCatalog(cid);
-        string fileName = Convert.ToString(dt.Rows[0]["Subject"]) + Convert.ToString(dt.Rows[0]["Suffix"]);
-        return fileName;
+        return Convert.ToString(dt.Rows[0]["Subject"]) + Convert.ToString(dt.Rows[0]["Suffix"]);
     }
 
     [AjaxMethod(HttpSessionStateRequirement.ReadWrite)]
@@ -377,7 +370,6 @@ public partial class ChatNew_room_MisTree : System.Web.UI.Page
     public string GetUcn()
     {
         GARRAVEX.UserConn.UserConn uc = new GARRAVEX.UserConn.UserConn();
-        string returnstr = uc.UserCName;
-        return returnstr;
+        return uc.UserCName;
     }
 }

@@ -82,8 +82,7 @@ public partial class ChatNew_roominfo_head : System.Web.UI.Page
         Chat.ChatNew.MRoomInfo RoomInfoModel = new Chat.ChatNew.MRoomInfo();
         RoomInfoModel.MID = MID;
         RoomInfoOperate.GetRoomInfo(RoomInfoModel);
-        int rCID = RoomInfoModel.CID;
-        return rCID;
+        return RoomInfoModel.CID;
     }
 
     [Ajax.AjaxMethod(Ajax.HttpSessionStateRequirement.ReadWrite)]
@@ -91,8 +90,7 @@ public partial class ChatNew_roominfo_head : System.Web.UI.Page
     {
         GARRAVEX.Catalog.CatalogBase CatalogBaseModel = new GARRAVEX.Catalog.CatalogBase();
         DataTable DtCatalogBase = CatalogBaseModel.GetCatalog(CID);
-        int cMode = Convert.ToInt32(DtCatalogBase.Rows[0]["Mode"]);
-        return cMode;
+        return Convert.ToInt32(DtCatalogBase.Rows[0]["Mode"]);
     }
 
     [Ajax.AjaxMethod(Ajax.HttpSessionStateRequirement.ReadWrite)]
@@ -109,8 +107,7 @@ public partial class ChatNew_roominfo_head : System.Web.UI.Page
         GetPath.CID = CID;
         string CPath = GetPath.GetAllPath(DBconn);
         DBconn.Close();
-        string InfoStr = gDate + "," + CPath;
-        return InfoStr;
+        return gDate + "," + CPath;
     }
 
 

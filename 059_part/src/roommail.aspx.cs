@@ -128,8 +128,7 @@ public class ChatNew_roommail : System.Web.UI.Page
         CatalogBase catalog = new CatalogBase();
         DataTable dt = catalog.GetCatalog(cid);
 
-        long pid = Convert.ToInt64(dt.Rows[0]["PID"]);
-        return pid;
+        return Convert.ToInt64(dt.Rows[0]["PID"]);
     }
 
 
@@ -180,8 +179,6 @@ public class ChatNew_roommail : System.Web.UI.Page
     public string[] submitNotice(long CID)
     {
         NewMail newm = new NewMail();
-        string[] newmail = newm.AddNewMail(CID, 0, (short)24, 0, "平件"); 
-
-        return newmail;
+        return newm.AddNewMail(CID, 0, (short)24, 0, "平件");
     }
 }

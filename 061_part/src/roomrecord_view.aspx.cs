@@ -110,8 +110,7 @@ public class ChatNew_roomrecord_view : System.Web.UI.Page
         }
 
         RoomRecordOperate DAO = new RoomRecordOperate();
-        DataTable DT = DAO.DTRecord(info, type);
-        return DT;
+        return DAO.DTRecord(info, type);
     }
 
 
@@ -129,7 +128,6 @@ public class ChatNew_roomrecord_view : System.Web.UI.Page
         string edate = Convert.ToString(Request.QueryString["edate"]);
 
         RoomRecordOperate DAO = new RoomRecordOperate();
-        DataTable DT = DAO.DTRecord2(info, type, m1, m2, keyword, sdate, edate);
-        return DT;
+        return DAO.DTRecord2(info, type, m1, m2, keyword, sdate, edate);
     }
 }

@@ -102,8 +102,7 @@ using static ZaltaTro.ClTo_G;
          LoginUser v_LoginUser = new LoginUser();
          LoginInfo v_LoginInfo = new LoginInfo();
          v_LoginUser.Uid = uid;
-         bool v_CheckView = v_LoginInfo.OnlineStatus(v_LoginUser);
-         return v_CheckView;
+         return v_LoginInfo.OnlineStatus(v_LoginUser);
      }
 
      protected void Button3_Click(object sender, EventArgs e)
