@@ -268,9 +268,7 @@ Partial Public Class File_Filelist
 
     Public Function GetExtLink(ByVal CID As Long) As String
         Dim FC As New GARRAVEX_File
-        Dim Tx As String
-        Tx = FC.F_Get_File_Ext_LinkString(CID)
-        Return Tx
+        Return FC.F_Get_File_Ext_LinkString(CID)
 
     End Function
 
@@ -361,9 +359,7 @@ Partial Public Class File_Filelist
         End If
         s3 = s3 & "<a  href='" & strUrl & "?PageNo=" & CurrentPageIndex + 10 & "&CID=" & cid & u & "'><img src='Images/down.gif'  border='0' title='后10页'></a> "
         s3 = s3 & "<a   href='" & strUrl & "?PageNo=" & PageCount - 1 & "&CID=" & cid & u & "'><img src='Images/last.gif'  border='0' title='转到尾页'></a> "
-        Dim ReturnString As String = s1 & s2 & s3
-
-        Return ReturnString
+        Return s1 & s2 & s3
     End Function
 
 

@@ -62,8 +62,6 @@ Partial Class blog_MyArticle_NoText
         Dim strReturnMid As String
         Dim strReturnRight As String
 
-        Dim strReturn As String
-
         ' RawUrl must contain '?'; without it IndexOf returns -1 and Substring throws. The query
         ' is rebuilt from PageNo, CID and Param.
         Dim FileUrl As String = AttrEncode(Request.RawUrl.Substring(0, Request.RawUrl.IndexOf("?")))
@@ -119,8 +117,7 @@ Partial Class blog_MyArticle_NoText
         End If
         strReturnRight += "<a href='" & FileUrl & "?PageNo=" & PageCount - 1 & "&CID=" & CatId & Param & "'><img src='Images/last.gif'  border='0' title='转到尾页'></a> "
 
-        strReturn = strReturnLeft & strReturnMid & strReturnRight
-        Return strReturn
+        Return strReturnLeft & strReturnMid & strReturnRight
     End Function
 
     Private Function AttrEncode(ByVal value As String) As String
@@ -168,8 +165,7 @@ Partial Class blog_MyArticle_NoText
     End Sub
     Function GetExtLink(ByVal CID As Long) As String
         Dim FileGARRAVEX As New GARRAVEX_File
-        Dim ReStr As String = FileGARRAVEX.F_Get_File_Ext_LinkString(CID)
-        Return ReStr
+        Return FileGARRAVEX.F_Get_File_Ext_LinkString(CID)
     End Function
 
 End Class
