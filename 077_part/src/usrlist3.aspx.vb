@@ -145,12 +145,12 @@ Public Class UserManager_usrList3
     <Ajax.AjaxMethod(Ajax.HttpSessionStateRequirement.Read)> _
     Public Function getUsrPhoneNum(ByVal UsrCName As String) As String
         Dim tel As String = ""
-        Dim i As New ClsPub
+        Dim cPub As New ClsPub
         Dim ds As DataTable
-        Dim cn As SqlConnection = i.cnQuatatix
+        Dim cn As SqlConnection = cPub.cnQuatatix
         gUsr.Name = UsrCName
         ds = gUsr.GetUsers(cn)
-        Dim kjt As String = ""
+        Dim gUph As String = ""
         If Not ds Is Nothing Then
             Dim dvw As New DataView(ds)
 
@@ -158,21 +158,21 @@ Public Class UserManager_usrList3
                 ' Only the first row is used; when IsMember is 1 its UID is used as a group and
                 ' its members' numbers are joined.
                 If dvw.Item(0)("IsMember") = 1 Then
-                    gGrpM.OperationUid = i.Gca.OperationUid
-                    gGrpM.Password = i.Gca.Password
+                    gGrpM.OperationUid = cPub.Gca.OperationUid
+                    gGrpM.Password = cPub.Gca.Password
                     gGrpM.GroupUid = CInt(dvw.Item(0)("UID"))
                     ds = gGrpM.GetGroupMembers(cn)
                     If Not ds Is Nothing Then
                         If ds.Rows.Count > 0 Then
                             For Each dr As DataRow In ds.Rows
-                                kjt += dr("tel") + ","
+                                gUph += dr("tel") + ","
                             Next
                         End If
                     End If
 
                     ' Drops the trailing comma, e.g. "a,b," becomes "a,b"; with no members the
                     ' result is "".
-                    tel = kjt.TrimEnd(",")
+                    tel = gUph.TrimEnd(",")
                 Else
                     tel = dvw.Item(0)("tel")
                 End If
