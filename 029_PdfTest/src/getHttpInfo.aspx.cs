@@ -37,13 +37,13 @@ namespace PdfTest
             {
                 Login(System.Configuration.ConfigurationManager.AppSettings["SiteUrl"] + "MisFrame/login.aspx", "Action=&USERID=&Password=");  //毋须改动
             }
-            string NET = getPage(System.Configuration.ConfigurationManager.AppSettings["SiteUrl"] + "MisFrame/login.aspx", "Action=&data=");//登录以后要获取的页面
+            string pageHtml = getPage(System.Configuration.ConfigurationManager.AppSettings["SiteUrl"] + "MisFrame/login.aspx", "Action=&data=");//登录以后要获取的页面
             FileStream fs = new FileStream(Path.Combine(Path.GetTempPath(), "save.htm"), FileMode.Create); //保存成文件       
             StreamWriter sw = new StreamWriter(fs);
-            sw.Write(NET);
+            sw.Write(pageHtml);
             sw.Close();
             fs.Close();
-            Response.Write(NET);        //显示到当前页
+            Response.Write(pageHtml);        //显示到当前页
         }
 		
         /// <summary>
