@@ -25,13 +25,13 @@ public partial class TWInfoManagement_investment : System.Web.UI.Page
     public DataTable DTTzInfo(long CID)
     {
         cnn = uc.GetSqlDBconn();
-        Cls_DwtzInfo dt = new Cls_DwtzInfo();
-        dt.CID = CID;
-        dt.TzDate = DateTime.Now;
-        dt.OperationUid = uc.UserUID;
-        dt.Password = uc.UserPsw;
-        dt.Operation = "GetCID";
-        DataTable DT1= dt.DwtzInfo(ref cnn);
+        Cls_DwtzInfo dwtzinfo = new Cls_DwtzInfo();
+        dwtzinfo.CID = CID;
+        dwtzinfo.TzDate = DateTime.Now;
+        dwtzinfo.OperationUid = uc.UserUID;
+        dwtzinfo.Password = uc.UserPsw;
+        dwtzinfo.Operation = "GetCID";
+        DataTable DT1= dwtzinfo.DwtzInfo(ref cnn);
         cnn.Close();
         return DT1;
     }
