@@ -202,12 +202,12 @@ public class MisFrame_PETotal : System.Web.UI.Page
         Response.Write(" <script  language=javascript >window.returnValue=" + selectedItem + ";self.close(); </script>");
     }
     #region cookie操作
-    public bool setCookie(string strName, string strValue, int strDay)
+    public bool setCookie(string strName, string strValue, int iDay)
     {
         try
         {
             HttpCookie cookie = new HttpCookie(strName);
-            cookie.Expires = DateTime.Now.AddDays(strDay);
+            cookie.Expires = DateTime.Now.AddDays(iDay);
             cookie.Value = strValue;
             HttpContext.Current.Response.Cookies.Add(cookie);
             return true;
