@@ -69,18 +69,18 @@ public class ChatNew_room_gd_new : System.Web.UI.Page
         }
         byte[] databytes = System.Text.Encoding.GetEncoding("gb2312").GetBytes(datastr);
 
-        UserConn strUserConn = new UserConn();
+        UserConn userConn = new UserConn();
        
         Cls_AddFile_Ext myext = new Cls_AddFile_Ext();
-        myext.OperationUid = strUserConn.UserUID;
-        myext.Password = strUserConn.UserPsw;
+        myext.OperationUid = userConn.UserUID;
+        myext.Password = userConn.UserPsw;
         myext.CID = CID;
         myext.Subject = subject;
         myext.FileDate = DateTime.Now.ToString("yyyy-MM-dd HH:mm:ss");//当前时间为创建时间
         myext.Size = databytes.Length;//获取文件大小
         myext.Suffix = ".htm";
         SqlConnection mySqlConn = new SqlConnection();
-        mySqlConn = strUserConn.GetSqlDBconn();
+        mySqlConn = userConn.GetSqlDBconn();
         DataTable oRetVal = myext.AddFile_Ext(ref mySqlConn);
         mySqlConn.Close();
         short seq = Convert.ToInt16(oRetVal.Rows[0]["Sequence"]);
@@ -90,10 +90,10 @@ public class ChatNew_room_gd_new : System.Web.UI.Page
 
     public long NewFile_Html(long nID, byte[] Buf, short sequence)
     {
-        UserConn strUserConn = new UserConn();
+        UserConn userConn = new UserConn();
         SqlConnection mySqlConn = new SqlConnection();
-        mySqlConn = strUserConn.GetSqlDBconn();
-        ClToMod.rsToBin(ref Buf, nID, strUserConn.UserUID, ".htm", "Files_Ext", mySqlConn, Convert.ToInt32(sequence), "", sequence); // 保存文件数据
+        mySqlConn = userConn.GetSqlDBconn();
+        ClToMod.rsToBin(ref Buf, nID, userConn.UserUID, ".htm", "Files_Ext", mySqlConn, Convert.ToInt32(sequence), "", sequence); // 保存文件数据
         mySqlConn.Close();
         mySqlConn = null;
         return nID;//返回该nID
@@ -130,10 +130,10 @@ public class ChatNew_room_gd_new : System.Web.UI.Page
 
     public string GetFilepath(long CID)
     {
-        UserConn strUserConn = new UserConn();
+        UserConn userConn = new UserConn();
         SqlConnection mySqlConn = new SqlConnection();
         //调用GetSqlDBconn方法获取数据库连接对象并且打开，该方法返回定义的SqlConnection对象
-        mySqlConn = strUserConn.GetSqlDBconn();
+        mySqlConn = userConn.GetSqlDBconn();
         //实例化基本操作类
         Cls_GetAllPath PathN = new Cls_GetAllPath();
         //给基本属性赋值
