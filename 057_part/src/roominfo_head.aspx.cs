@@ -18,8 +18,8 @@ public partial class ChatNew_roominfo_head : System.Web.UI.Page
             Chat.ChatNew.MRoomInfo RoomInfoModel = new Chat.ChatNew.MRoomInfo();
             RoomInfoModel.MID = R;
 
-            Chat.ChatNew.RoomOperate RoomInfo = new Chat.ChatNew.RoomOperate();
-            RoomInfo.GetRoomInfo(RoomInfoModel);
+            Chat.ChatNew.RoomOperate RoomInfoOperate = new Chat.ChatNew.RoomOperate();
+            RoomInfoOperate.GetRoomInfo(RoomInfoModel);
 
             span_rn.InnerText = RoomInfoModel.MName;
 
