@@ -136,8 +136,8 @@ Public Class UserManager_MemberManage2
                 Dim nCname As String = HtmlText(CStr(Udb(i)("CName")))
                 Dim Szbm As String = HtmlText(clpub.TrimNullEmpty(Udb(i)("SZBM"), ""))
                 Dim nYddh As String = HtmlText(clpub.TrimNullEmpty(Udb(i)("YDDH"), ""))
-                Dim strightnessAdd As String = IIf(IsMem = 0, "", "color:#0066CC;")
-                Dim jpg As String = IIf(IsMem = 0, "<img src='images/Author_OK.gif'/>&nbsp;", "<img src='images/Author_OK2.gif'/>&nbsp;")
+                Dim groupStyle As String = IIf(IsMem = 0, "", "color:#0066CC;")
+                Dim imgTx As String = IIf(IsMem = 0, "<img src='images/Author_OK.gif'/>&nbsp;", "<img src='images/Author_OK2.gif'/>&nbsp;")
 
                 Sb.Append("<tr onmouseover='MVItem(this);'")
                 Sb.Append("onmouseout='MOItem(this);'")
@@ -152,8 +152,8 @@ Public Class UserManager_MemberManage2
 
                 Sb.Append("<td width=50%>")
                 Sb.Append("<div style='margin-bottom:2px; margin-top:2px;margin-left:2px'>")
-                Sb.Append(jpg)
-                Sb.Append("<span style='" & strightnessAdd & "'>")
+                Sb.Append(imgTx)
+                Sb.Append("<span style='" & groupStyle & "'>")
                 Sb.Append(nCname)
                 Sb.Append("<br>" & nYddh.ToString & "")
                 Sb.Append("</span>")
