@@ -47,10 +47,10 @@ Partial Public Class Search_Mfind
             Return " <SELECT id='valuetext' style='width:135px;'>" & GetPO(Dt, "BGQX", "ID") & "</SELECT>"
         End If
     End Function
-    Public Function GetPO(ByVal Dt As DataTable, ByVal Test As String, ByVal Value As String) As String
+    Public Function GetPO(ByVal Dt As DataTable, ByVal Text As String, ByVal Value As String) As String
         Dim Str As String = String.Empty
         For Each Ro As DataRow In Dt.Rows
-            Str += "<OPTION value='" & Ro(Value) & "'>" & Ro(Test) & "</OPTION>"
+            Str += "<OPTION value='" & Ro(Value) & "'>" & Ro(Text) & "</OPTION>"
         Next
         Return Str
     End Function
