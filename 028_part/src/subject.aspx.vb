@@ -190,8 +190,8 @@ Partial Public Class Forum_Subject
             subject = dt.Rows(i)("subject")
             Sequence = dt.Rows(i)("Sequence")
             suffix = dt.Rows(i)("suffix")
-            Dim dei As New GARRAVEX_GetCreat
-            Dim ImgPath As String = dei.GetSufImgPath(suffix, 0, 0, 0, "", "16", False)
+            Dim objGetCreat As New GARRAVEX_GetCreat
+            Dim ImgPath As String = objGetCreat.GetSufImgPath(suffix, 0, 0, 0, "", "16", False)
 
 
             t += "							<tr>"
