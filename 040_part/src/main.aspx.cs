@@ -65,8 +65,8 @@ public partial class CheckCard_Main : System.Web.UI.Page
             DateTime paramTime = DateTime.Parse(Date.ToString());
             DateTime beginTime = DateTime.Parse(df.Get_WorkTime("日班",TimeName));
            
-            TimeSpan bb = paramTime.TimeOfDay;
-            TimeSpan bt = beginTime.TimeOfDay;
+            TimeSpan paramTimeOfDay = paramTime.TimeOfDay;
+            TimeSpan beginTimeOfDay = beginTime.TimeOfDay;
             TimeSpan ts = new TimeSpan(0,0,0);
             // Only BeginT and BeginT2 are checked as start times; any other TimeName is checked as
             // an end time.
@@ -74,14 +74,14 @@ public partial class CheckCard_Main : System.Web.UI.Page
             {
                 // The comparison is strict and ts is zero, so a punch at exactly the start time
                 // counts as late; for example, 09:00:00 against a 09:00 start is late.
-                if (bb.CompareTo(bt.Add(ts)) < 0)
+                if (paramTimeOfDay.CompareTo(beginTimeOfDay.Add(ts)) < 0)
                     return "准点";
                 return "<font color='#CC0000'>迟到</font>"; 
             }
             else
             {
                 // A clock-out at exactly the end time counts as leaving early.
-                if (bb.CompareTo(bt.Add(-ts)) > 0)
+                if (paramTimeOfDay.CompareTo(beginTimeOfDay.Add(-ts)) > 0)
                     return "准点";
                 return "<font color='#CC0000'>早退</font>"; 
             }
