@@ -57,9 +57,9 @@ public partial class File_RcyBinOP : System.Web.UI.Page
                 }
                 else if (act == "Restore")
                 {
-                    foreach (string i in cids)
+                    foreach (string id in cids)
                     {
-                        CatID = int.Parse(i);
+                        CatID = int.Parse(id);
                         nodeID = Convert.ToInt32(clpub.RestoreRB(tempdbcon, uid, psw, CatID).Rows[0][0]);
                         rslt = clpub.getCategory(tempdbcon, uid, psw, nodeID, 0).Rows.Count;
                     }
