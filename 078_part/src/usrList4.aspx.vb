@@ -112,7 +112,6 @@ StepReturn:
         Dim pub As New ClsPub
         Dim gUsrDt As DataTable
         Dim gUph As String
-        Dim rt As String
         Dim def_r As String = ""
         Me.gUsr.OperationUid = pub.Gca.OperationUid
         Me.gUsr.Password = pub.Gca.Password
@@ -144,8 +143,7 @@ StepReturn:
             End If
         End If
         DB_cn.Close()
-        rt = def_r
-        Return rt
+        Return def_r
     End Function
 
 
