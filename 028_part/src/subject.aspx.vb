@@ -70,9 +70,7 @@ Partial Public Class Forum_Subject
 
     End Sub
     Public Function GetMJ(ByVal Mjj As Integer) As String
-        Dim i As Integer
         Dim dt As DataTable
-        i = Mjj
         Dim rr() As DataRow
         GetMJ = "平件"
 
@@ -80,7 +78,7 @@ Partial Public Class Forum_Subject
         Dim conn As SqlConnection = garravex.U_GetSqlDBconn
         Dim clsMj As New Cls_GetMj()
         dt = clsMj.GetMj(conn)
-        rr = dt.Select("MjID=" & i)
+        rr = dt.Select("MjID=" & Mjj)
         If rr.Length > 0 Then
             GetMJ = rr(0)("Name")
         End If
@@ -90,11 +88,8 @@ Partial Public Class Forum_Subject
     Public Function GetfileDate(ByVal filedate As DateTime)
         Dim garravex As New GARRAVEX_UserConn
         Dim conn As SqlConnection = garravex.U_GetSqlDBconn
-        Dim t As DateTime
 
-        t = filedate
-
-        GetfileDate = t.ToLocalTime.ToString
+        GetfileDate = filedate.ToLocalTime.ToString
 
         conn.Close()
         Return GetfileDate
@@ -103,7 +98,6 @@ Partial Public Class Forum_Subject
         Dim garravex As New GARRAVEX_UserConn
         Dim conn As SqlConnection = garravex.U_GetSqlDBconn
         Dim ClsD As New Cls_GetDayBookFile()
-        Dim str As String
         Dim bytes As Byte()
         Dim encoding As System.Text.Encoding
         Dim dt As Data.DataTable
@@ -116,8 +110,7 @@ Partial Public Class Forum_Subject
             Else
                 bytes = dt.Rows(0).Item(2)
                 encoding = System.Text.Encoding.GetEncoding("gb2312")
-                str = encoding.GetString(bytes)
-                Cstring = str
+                Cstring = encoding.GetString(bytes)
             End If
         Else
             Cstring = ""

@@ -52,9 +52,7 @@ Public Class ProcessMail_ProcessFileShow
         If by.Length > 0 Then
             Dim es As System.Text.Encoding = System.Text.Encoding.GetEncoding("gb2312")
             Dim cs() As Char = es.GetChars(by, 0, by.Length)
-            Dim s As String
-            s = New String(cs)
-            Cstring = s
+            Cstring = New String(cs)
         Else
             Cstring = ""
         End If
