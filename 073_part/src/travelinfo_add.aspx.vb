@@ -67,14 +67,14 @@ Partial Class QKSystem_TravelInfo_Add
 
                     objTravel.DbTravelInfo.Subject = Me.WName.Value
                     If Me.CheckBox2.Checked = True Then
-                        objTravel.DbTravelInfo.IsCheck = CShort(0)
+                        objTravel.DbTravelInfo.IsCheck = 0
                     Else
-                        objTravel.DbTravelInfo.IsCheck = CShort(1)
+                        objTravel.DbTravelInfo.IsCheck = 1
                     End If
                     If Me.CheckBox1.Checked = True Then
-                        objTravel.DbTravelInfo.RestDays = CShort(0)
+                        objTravel.DbTravelInfo.RestDays = 0
                     Else
-                        objTravel.DbTravelInfo.RestDays = CShort(1)
+                        objTravel.DbTravelInfo.RestDays = 1
                     End If
                     objTravel.DbTravelInfo.EndTime = CDate(ETime.Value)
                     Try
