@@ -50,7 +50,7 @@ Partial Class blog_MyArticle_NoText
         Dim MyPageData As New PagedDataSource
         Dim MyGarravexFile As New GARRAVEX_File
         Dim Mytable As DataTable = MyGarravexFile.F_OpenCateGory_htm(MyArtId)
-        MyPageData.DataSource = CType(Mytable.DefaultView, IEnumerable)
+        MyPageData.DataSource = Mytable.DefaultView
         MyPageData.AllowPaging = True
         MyPageData.PageSize = 8
         MyPageData.CurrentPageIndex = PageNo
