@@ -105,10 +105,10 @@ Public Class File_Find_mFind
             Return " <SELECT>" & GetPO(BGQX_Dt, "BGQX", "ID") & "</SELECT>"
         End If
     End Function
-    Public Function GetPO(ByVal Dt As DataTable, ByVal Test As String, ByVal Value As String) As String
+    Public Function GetPO(ByVal Dt As DataTable, ByVal Text As String, ByVal Value As String) As String
         Dim Str As String = String.Empty
         For Each DR As DataRow In Dt.Rows
-            Str += "<OPTION value='" & DR(Value) & "'>" & DR(Test) & "</OPTION>"
+            Str += "<OPTION value='" & DR(Value) & "'>" & DR(Text) & "</OPTION>"
         Next
         Return Str
     End Function
