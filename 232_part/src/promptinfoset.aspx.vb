@@ -211,32 +211,32 @@ Partial Class PromptInfo_PromptInfoSet_
     End Sub
     Public Sub Set_Prompt(ByVal Id As Integer)
 
-        Dim myfile As New ZaltaTro.ClTo_P.Cls_PromptInfo
+        Dim myPrompt As New ZaltaTro.ClTo_P.Cls_PromptInfo
         Dim myCOM As New GARRAVEXLibrary.GARRAVEX_Public
 
         If Id <> -1 Then
-            myfile.Action = "UPDATE"
-            myfile.ID = Id
+            myPrompt.Action = "UPDATE"
+            myPrompt.ID = Id
         Else
-            myfile.Action = "ADD"
+            myPrompt.Action = "ADD"
         End If
 
-        myfile.CID = Request.QueryString("CID")
-        myfile.OperUID = myCOM.UserUID
-        myfile.OperationUid = myCOM.UserUID
-        myfile.Password = myCOM.UserPsw
+        myPrompt.CID = Request.QueryString("CID")
+        myPrompt.OperUID = myCOM.UserUID
+        myPrompt.OperationUid = myCOM.UserUID
+        myPrompt.Password = myCOM.UserPsw
 
         '内容添加
-        myfile.Decription = Des.Value
+        myPrompt.Decription = Des.Value
         ' The date and time text are joined with a single space; one that is no date stops the save.
         If Not IsDate(StDate.Value & " " & StTime.Value) OrElse Not IsDate(Me.EndDate.Value & " " & EndTime.Value) Then
             Response.Write("<script>alert('日期或时间格式不正确');</script>")
             Response.End()
         End If
-        myfile.StartTime = StDate.Value & " " & StTime.Value
-        myfile.EndTime = Me.EndDate.Value & " " & EndTime.Value
+        myPrompt.StartTime = StDate.Value & " " & StTime.Value
+        myPrompt.EndTime = Me.EndDate.Value & " " & EndTime.Value
         ' CInt throws if the recurrence select holds a non-numeric value.
-        myfile.Promint1 = CInt(TXZQ.Value)
+        myPrompt.Promint1 = CInt(TXZQ.Value)
 
         Dim sqldbconn As SqlClient.SqlConnection
 
@@ -249,20 +249,20 @@ Partial Class PromptInfo_PromptInfoSet_
         ' entry makes its own PromptInfo call, reusing the same object and connection.
         For Each ob As String In Split(TextArea1.Value, ",")
             If Split(ob, "#").Length > 2 Then
-                Dim UID As String = Split(ob, "#")(0)
+                Dim CName As String = Split(ob, "#")(0)
                 Dim tel As String = Split(ob, "#")(1)
-                If UID <> String.Empty Then
-                    myfile.AdminUID = myCOM.P_CTo_UID(UID)
+                If CName <> String.Empty Then
+                    myPrompt.AdminUID = myCOM.P_CTo_UID(CName)
                     ' SMS is requested only when the box is ticked and the entry has a non-empty
                     ' phone. Otherwise Promint2 is 0.
                     If SMS.Checked = True And tel <> String.Empty Then
                         '发送短信
-                        myfile.Promint2 = 1
-                        myfile.PromCHR2 = tel
+                        myPrompt.Promint2 = 1
+                        myPrompt.PromCHR2 = tel
                     Else
-                        myfile.Promint2 = 0
+                        myPrompt.Promint2 = 0
                     End If
-                    myfile.PromptInfo(sqldbconn)
+                    myPrompt.PromptInfo(sqldbconn)
                 End If
             End If
         Next
