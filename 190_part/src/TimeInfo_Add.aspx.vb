@@ -35,7 +35,7 @@ Partial Public Class QKSystem_TimeInfo_Add
                 WorkTimeInfo.Cls_SL_KQWorkTimeInfo.StartY = CShort(Me.StartY.Text)
                 WorkTimeInfo.Cls_SL_KQWorkTimeInfo.EndY = CShort(Me.StartY.Text)
                 WorkTimeInfo.Cls_SL_KQWorkTimeInfo.PlanNo = PlanNo
-                WorkTimeInfo.Cls_SL_KQWorkTimeInfo.Part = CShort(0)
+                WorkTimeInfo.Cls_SL_KQWorkTimeInfo.Part = 0
                 WorkTimeInfo.Cls_SL_KQWorkTimeInfo.UID = CInt(Request.QueryString("XUID"))
                 WorkTimeInfo.Cls_SL_KQWorkTimeInfo.WorkDate = CDate(ItemX.Cells(0).Text)
                 Dim oHour As System.Web.UI.HtmlControls.HtmlInputText
@@ -96,9 +96,9 @@ Partial Public Class QKSystem_TimeInfo_Add
         Dim SDate As Date = CDate(Me.StartDate.Value)
         Dim xDay As Int16 = (EnDate - SDate).Days
         Dim xSDate As Date = CDate(SDate.ToShortDateString)
-        For Cunt As Int16 = 0 To xDay
+        For iDay As Int16 = 0 To xDay
             Dim DateX As Date
-            DateX = xSDate.AddDays(Cunt)
+            DateX = xSDate.AddDays(iDay)
             Dim dr As DataRow = dt.NewRow()
             Dim ds As New GARRAVEX.KQSystem.DataInfo
             Dim dtX As DataTable = ds.DataInfoGetType(CInt(Request.QueryString("XUID")), DateX)
@@ -127,10 +127,10 @@ Partial Public Class QKSystem_TimeInfo_Add
                 dr("VHour") = GetDbSingel(dtX.Rows(0)("VHour"))
             Else
                 dr("WorkDate") = DateX.ToShortDateString
-                dr("Part") = CInt(0)
-                dr("PlanHour") = CInt(0)
-                dr("OHour") = CInt(0)
-                dr("VHour") = CInt(0)
+                dr("Part") = 0
+                dr("PlanHour") = 0
+                dr("OHour") = 0
+                dr("VHour") = 0
             End If
             dt.Rows.Add(dr)
 
@@ -141,14 +141,14 @@ Partial Public Class QKSystem_TimeInfo_Add
     End Sub
     Public Function GetDbSingel(ByVal DbData As Object) As Single
         If IsDBNull(DbData) Then
-            GetDbSingel = CSng(0)
+            GetDbSingel = 0
             Exit Function
         End If
         Try
             GetDbSingel = Convert.ToSingle(DbData)
         Catch ex As Exception
 
-            GetDbSingel = CSng(0)
+            GetDbSingel = 0
         End Try
     End Function
 
