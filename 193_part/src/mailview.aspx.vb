@@ -192,17 +192,14 @@ Public Class ProcessMail_MailView
         MailId = Request.QueryString("MailId")
         Dim miId As Long
         Dim mb As New MailBase
-        Dim temp As String
-        '此处值得注意在判断前要把temp赋一个初值
-        temp = IIf(GD.Visible = False, "", Request("RadioGroup"))
+        Dim ARC As String
+        '此处值得注意在判断前要把ARC赋一个初值
+        ARC = IIf(GD.Visible = False, "", Request("RadioGroup"))
 
         Dim MySession As New MailSession
         Dim CurrentProcess As String
 
         CurrentProcess = MySession.GetProcess(MailId)
-
-        Dim str As String
-        str = Me.HTML.Value
 
         If CurrentProcess = "提交" And MailEmy.Visible Then
             Dim dt As DataTable = mb.GetMailTo(ItemCid, ItemBatChID)
@@ -266,7 +263,7 @@ Public Class ProcessMail_MailView
 
         miId = mb.NewDayBook(Request.QueryString("CID"), Request.QueryString("BatChID"), _
         Request.QueryString("Sequence"), CInt(Request.QueryString("MailID")))
-        mb.DayBookFile(miId, Me.EditControl1.GetInnerHTML_hasImg(miId), temp)
+        mb.DayBookFile(miId, Me.EditControl1.GetInnerHTML_hasImg(miId), ARC)
     End Sub
 
     Sub EidtTagIf(ByVal Pro As String)
