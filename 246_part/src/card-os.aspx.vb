@@ -164,14 +164,14 @@ Public Class Property_Card_OS
                     End If
                     If (Not IsDBNull(.Item("Description"))) _
                         AndAlso (Not .Item("Description").ToString = "") Then
-                        Dim s As String() = .Item("Description").ToString.Split(CChar("|"))
+                        Dim s As String() = .Item("Description").ToString.Split("|"c)
                         CheckBox1.Checked = True
-                        dbList1.Text = s(0).Split(CChar("*"))(0)
-                        RadioButton2.Checked = CBool(s(0).Split(CChar("*"))(1))
+                        dbList1.Text = s(0).Split("*"c)(0)
+                        RadioButton2.Checked = CBool(s(0).Split("*"c)(1))
                         If s.Length > 1 Then
                             CheckBox2.Checked = True
-                            dbList2.Text = s(1).Split(CChar("*"))(0)
-                            RadioButton4.Checked = CBool(s(1).Split(CChar("*"))(1))
+                            dbList2.Text = s(1).Split("*"c)(0)
+                            RadioButton4.Checked = CBool(s(1).Split("*"c)(1))
                         End If
                     End If
                 End With
