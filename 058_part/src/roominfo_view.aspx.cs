@@ -281,8 +281,6 @@ public partial class ChatNew_roominfo_view : System.Web.UI.Page
         NewItem.OperationUid = userconn.UserUID; //UID (发布/删除/移动) 人
         NewItem.Password = userconn.UserPsw;
 
-        bool res_isdel = NewItem.CanDelFile;
-
         int res = NewItem.GetRight(ref DBconn);
 
         bool res_isdel1 = NewItem.CanDelFile;
@@ -290,9 +288,7 @@ public partial class ChatNew_roominfo_view : System.Web.UI.Page
 
         DBconn.Close();
 
-        string[] restr;
-        restr= new string[] { res.ToString(), res_isdel1.ToString(), res_isdel2.ToString() };
-        return restr;
+        return new string[] { res.ToString(), res_isdel1.ToString(), res_isdel2.ToString() };
     }
 
     protected void EditorInfo_Click(object sender, EventArgs e)
