@@ -11,8 +11,6 @@ Public Class TW_GetPageData
     ''' The search returns the whole result set, and paging happens afterwards in memory.
     ''' </summary>
     Public Function Get_PageData(ByVal SearchValue As GARRAVEX.Catalog.SearchValue, ByVal PageSize As Integer, ByVal PageIndex As Integer) As ASClass.Struct.PageDate
-        '返回的PageData
-        Dim PageData As ASClass.Struct.PageDate
         '返回的值
         'DataTable
         Dim Dt_XML As DataTable
@@ -27,8 +25,7 @@ Public Class TW_GetPageData
         End With
 
         '将DataSet和分页信息传给Get_PageData，得到PageDate,返回
-        PageData = Get_PageData(Dt_XML, PageSize, PageIndex)
-        Return PageData
+        Return Get_PageData(Dt_XML, PageSize, PageIndex)
 
 
     End Function
@@ -42,8 +39,6 @@ Public Class TW_GetPageData
     ''' <returns>返回PageData结构，包含了用于显示的DataTable,还有其他页信息</returns>
     ''' <remarks></remarks>
     Public Function Get_PageData(ByVal CID As Long, ByVal PageSize As Integer, ByVal PageIndex As Integer) As ASClass.Struct.PageDate
-        '返回的PageData
-        Dim PageData As ASClass.Struct.PageDate
         '返回的值
         'DataTable
         Dim Dt_XML As DataTable
@@ -54,8 +49,7 @@ Public Class TW_GetPageData
         '调用OpenCategory方法，得到完整的DataTable
         Dt_XML = CatalogBase.OpenCategory(CID, -888, "")
         '将DataSet和分页信息传给Get_PageData，得到PageDate,返回
-        PageData = Get_PageData(Dt_XML, PageSize, PageIndex)
-        Return PageData
+        Return Get_PageData(Dt_XML, PageSize, PageIndex)
     End Function
 
     ''' <summary>
@@ -156,12 +150,9 @@ Public Class TW_GetPageData
 
     '得到一个起始值
     Private Function Get_From(ByVal PageIndex As Integer, ByVal PageSize As Integer) As Short
-        Dim FromNO As Short
         ' Convert.ToInt16 throws OverflowException once PageIndex * PageSize passes 32767, which
         ' limits how deep paging can go.
-        FromNO = Convert.ToInt16(PageIndex * PageSize)
-
-        Return FromNO
+        Return Convert.ToInt16(PageIndex * PageSize)
     End Function
 
     '得到一个终止值(含)
