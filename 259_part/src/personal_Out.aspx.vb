@@ -216,7 +216,6 @@ Public Class personal_Out
                 GetPic = "<IMG src='../File/ReadFile.aspx?CID=" & ClassID & "&Sequence=1'  width='100' height='120'>"
             End If
         End If
-        GetPic = GetPic
     End Function
 
     Public Sub Bindl2()
