@@ -114,10 +114,10 @@ Public Class Property_ProName : Inherits System.Web.UI.Page
         Dim sTmp As String
         Dim iA As Int16
         Dim st As New StringBuilder
-        Dim tmp As String
+        Dim sRb As String
 
-        tmp = Request.Form("Rb")
-        If tmp = "Rb1" Or tmp = "Rb2" Then
+        sRb = Request.Form("Rb")
+        If sRb = "Rb1" Or sRb = "Rb2" Then
             For iA = 0 To Wspli.Length - 1
                 sTmp = Request.Form("txt" + Wspli(iA))
                 ' A comma in a name would shift every later field in the joined string, which uses
@@ -133,7 +133,7 @@ Public Class Property_ProName : Inherits System.Web.UI.Page
         With up
             ' Rb3 and Rb4 send empty strings, which the message below treats as a restore to
             ' defaults; any other value leaves both unset.
-            Select Case tmp
+            Select Case sRb
                 Case "Rb1"
                     .Prop = st.ToString
                 Case "Rb2"
@@ -150,7 +150,7 @@ Public Class Property_ProName : Inherits System.Web.UI.Page
                 st.Length = 0
                 ' The names are reloaded so GetTName below returns the values just saved.
                 If cgN.reshName(Kind, CID, cnn, 0) Then
-                    If tmp = "Rb3" Or tmp = "Rb4" Then
+                    If sRb = "Rb3" Or sRb = "Rb4" Then
                         Response.Write("<Script>alert('还原成功！但如果发现名称还没变为默认值，请确认目录再上级是否也设置了层自定义名称而被继承。')</Script>")
                     End If
                 End If
