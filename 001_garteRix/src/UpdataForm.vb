@@ -35,7 +35,7 @@ Public Class UpdataForm
     ''' <summary>
     ''' Both database connections are closed before the form closes.
     ''' </summary>
-    Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButCancel.Click
+    Private Sub ButCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButCancel.Click
         TreeFor3Hmis1.cnQuatatix.Close()
         TreeFor3Hmis2.cnQuatatix.Close()
         Me.Close()
