@@ -50,8 +50,8 @@ namespace GARRAVEX.ICO
             {
                 //创建物理文件
                 FileStream iStream = fileinfoPng.Open(FileMode.Create, FileAccess.ReadWrite);
-                byte Size = Convert.ToByte(0);
-                byte res = Convert.ToByte(1);
+                byte Size = 0;
+                byte res = 1;
                 // res (1) is passed here for the small icon. BindIco32 passes Size (0) instead.
                 bool saved = false;
                 try
@@ -85,8 +85,8 @@ namespace GARRAVEX.ICO
             {
                 //创建物理文件
                 FileStream iStream = fileinfoPng.Open(FileMode.Create, FileAccess.ReadWrite);
-                byte Size = Convert.ToByte(0);
-                byte res = Convert.ToByte(1);
+                byte Size = 0;
+                byte res = 1;
                 bool saved = false;
                 try
                 {
