@@ -135,16 +135,16 @@ Public Class Skin
     ''' Each child element names a public field or property in "key" and gives its "value", converted
     ''' to the member's type. If both a field and a property have that name, both are set.
     ''' </summary>
-    Public Sub SetProperty(ByRef c2 As Control, ByRef XmlNodes As XmlNodeList)
+    Public Sub SetProperty(ByRef oControl As Control, ByRef XmlNodes As XmlNodeList)
         For Each Xml As XmlElement In XmlNodes
-            Dim Field As FieldInfo = c2.GetType.GetField(Xml.Attributes("key").InnerXml)
-            Dim Property_ As PropertyInfo = c2.GetType.GetProperty(Xml.Attributes("key").InnerXml)
+            Dim Field As FieldInfo = oControl.GetType.GetField(Xml.Attributes("key").InnerXml)
+            Dim Property_ As PropertyInfo = oControl.GetType.GetProperty(Xml.Attributes("key").InnerXml)
 
             If Not Field Is Nothing Then
-                Field.SetValue(c2, Convert.ChangeType(Xml.Attributes("value").InnerXml, Field.FieldType))
+                Field.SetValue(oControl, Convert.ChangeType(Xml.Attributes("value").InnerXml, Field.FieldType))
             End If
             If Not Property_ Is Nothing Then
-                Property_.SetValue(c2, Convert.ChangeType(Xml.Attributes("value").InnerXml, Property_.PropertyType), Nothing)
+                Property_.SetValue(oControl, Convert.ChangeType(Xml.Attributes("value").InnerXml, Property_.PropertyType), Nothing)
             End If
         Next
     End Sub
