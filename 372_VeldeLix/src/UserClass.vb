@@ -548,9 +548,9 @@ Public Module UserClass
             Dim AllPage, i, j, c As Short
             Dim jNo As Short
             Dim sth, k As Short
-            Dim strArray As String
+            Dim strField As String
             Dim NotAdd As Short '不打印页码标记
-            Dim tdate As Object
+            Dim tValue As Object
             Dim SubsCt As Short
             Dim sthID() As Short
             Try
@@ -564,13 +564,13 @@ Public Module UserClass
                             For j = 1 To .Columns.Columns.Count
                                 If .Cells(i, j).comment IsNot Nothing Then
                                     TempCmt = .Cells(i, j).comment
-                                    strArray = TempCmt.Text.Substring(2)
+                                    strField = TempCmt.Text.Substring(2)
                                     If i = 1 And j = 1 Then Continue For '标记号不打印
-                                    tdate = IIf(rsMain.Rows(0).Item(strArray) Is System.DBNull.Value, "", rsMain.Rows(0).Item(strArray))
-                                    If tdate.GetType().Name.ToLower() = "int64" Then
-                                        .Cells(i, j).value = CInt(tdate)
+                                    tValue = IIf(rsMain.Rows(0).Item(strField) Is System.DBNull.Value, "", rsMain.Rows(0).Item(strField))
+                                    If tValue.GetType().Name.ToLower() = "int64" Then
+                                        .Cells(i, j).value = CInt(tValue)
                                     Else
-                                        .Cells(i, j).value = tdate
+                                        .Cells(i, j).value = tValue
                                     End If
                                 End If
                             Next
@@ -684,8 +684,8 @@ Public Module UserClass
                         For c = 1 To .Columns.Count  '客户表行中有值的列符合条件才写到EXCEL中
                             If Scom(c) <> "" Then
 
-                                strArray = Scom(c).ToUpper
-                                Select Case strArray
+                                strField = Scom(c).ToUpper
+                                Select Case strField
                                     ' Column is deliberately left blank for daybook link columns.
                                     Case "DAYBOOKID"
                                         '忽略此处数据，为了兼容日志列的连接
@@ -723,10 +723,10 @@ Public Module UserClass
                                         Ac(Ad - 1, c - 1) = .Cells(HeadCount + i, c).Formula
 
                                     Case Else
-                                        strArray = strArray.Substring(2)
-                                        If rsSub.Columns.IndexOf(strArray) > -1 Then
+                                        strField = strField.Substring(2)
+                                        If rsSub.Columns.IndexOf(strField) > -1 Then
                                             Ac(Ad - 1, c - 1) = _
-                                            IIf(rsSub.Rows(i - 1).Item(strArray) Is System.DBNull.Value, "", rsSub.Rows(i - 1).Item(strArray))
+                                            IIf(rsSub.Rows(i - 1).Item(strField) Is System.DBNull.Value, "", rsSub.Rows(i - 1).Item(strField))
 
                                             '在此转换时可能造成排序问题
                                             If Ac(Ad - 1, c - 1).GetType().Name.ToLower() = "int64" Then
