@@ -236,13 +236,13 @@ Partial Public Class QKSystem_TimeInfo_Add
     Public Sub BingJiaSelect()
         Dim UserMeg As New GARRAVEX.UserConn.UserFunction
         Dim JiaOt As ZaltaTro.ClTo_S.Cls_SL_KQGetJia
-        Dim ds As SqlClient.SqlConnection
+        Dim cnn As SqlClient.SqlConnection
         Dim dt As DataTable
-        ds = UserMeg.GetSqlDBconn
+        cnn = UserMeg.GetSqlDBconn
         JiaOt = New ZaltaTro.ClTo_S.Cls_SL_KQGetJia
         JiaOt.Category = 50
-        dt = JiaOt.SL_KQGetJia(ds)
-        ds.Close()
+        dt = JiaOt.SL_KQGetJia(cnn)
+        cnn.Close()
         Me.Select1.Items.Clear()
         Me.Select1.DataSource = dt
 
