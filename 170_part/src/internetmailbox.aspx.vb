@@ -324,8 +324,7 @@ Public Class ProcessMail_InterNetMailBox
     End Sub
     '复选框
     Public Function ChickBox(ByVal id As String) As String
-        Dim str As String = " <input type='checkbox' name='checkbox' value='" & Server.HtmlEncode(id) & "'>"
-        ChickBox = str
+        ChickBox = " <input type='checkbox' name='checkbox' value='" & Server.HtmlEncode(id) & "'>"
     End Function
     '截取邮件主题
     Public Function SubStr(ByVal str As String, ByVal MID As String) As String
@@ -334,8 +333,7 @@ Public Class ProcessMail_InterNetMailBox
     End Function
     '将时间格式转化为2007年1月1日上午00:00
     Public Function FormatDate(ByVal YDate As Date) As String
-        Dim str As String = YDate.ToLongDateString & YDate.ToShortTimeString
-        FormatDate = str
+        FormatDate = YDate.ToLongDateString & YDate.ToShortTimeString
     End Function
     '是否是未读邮件，是返回一个NEW图片，否则返回空
     Public Function NewIcon(ByVal isnew As Boolean) As String
@@ -348,13 +346,10 @@ Public Class ProcessMail_InterNetMailBox
         NewIcon = str
     End Function
     Public Function re(ByVal address As String) As String
-        Dim str As String = "<a href='mailto:" & Server.HtmlEncode(address) & "' target='_blank'>回复</a>"
-        re = str
+        re = "<a href='mailto:" & Server.HtmlEncode(address) & "' target='_blank'>回复</a>"
     End Function
     Public Function FromMail(ByVal address As String) As String
-        Dim str As String
-        str = "<a href='mailto:" & Server.HtmlEncode(address) & "' target='_blank'><font color='#716844'>" & Server.HtmlEncode(address) & "</font></a>"
-        FromMail = str
+        FromMail = "<a href='mailto:" & Server.HtmlEncode(address) & "' target='_blank'><font color='#716844'>" & Server.HtmlEncode(address) & "</font></a>"
     End Function
     '复制单封邮件到文件系统
     Private Sub LinkButtonCopy_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles LinkButtonCopy.Click
