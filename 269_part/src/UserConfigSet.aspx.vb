@@ -62,8 +62,6 @@ Partial Class MisFrame_UserConfigSet
 
     Private Sub KillProcess(ByVal processName As String)
 
-        Dim newProcess As New Process
-
         Try
 
             Dim myProcesses() As Process = Process.GetProcessesByName(processName)
@@ -254,10 +252,10 @@ Partial Class MisFrame_UserConfigSet
                 For i = 1 To count - 1
 
 
-                    Dim divCuron As HtmlGenericControl = CType(Page.FindControl("div" & i), HtmlGenericControl)
-                    Dim tdCurson As HtmlTableCell = CType(Page.FindControl("td" & i), HtmlTableCell)
-                    divCuron.Visible = False
-                    tdCurson.Visible = False
+                    Dim divTab As HtmlGenericControl = CType(Page.FindControl("div" & i), HtmlGenericControl)
+                    Dim tdTab As HtmlTableCell = CType(Page.FindControl("td" & i), HtmlTableCell)
+                    divTab.Visible = False
+                    tdTab.Visible = False
                 Next
             Else
                 Dim fileInfoSet = gDbInfo("FileSysSW")
@@ -276,10 +274,10 @@ Partial Class MisFrame_UserConfigSet
             If index >= 0 Then
                 Dim count = TabPage.Rows(0).Cells.Count \ 2
                 For i = 0 To count - 1
-                    Dim divCuron As HtmlGenericControl = CType(Page.FindControl("div" & i), HtmlGenericControl)
-                    Dim tdCurson As HtmlTableCell = CType(Page.FindControl("td" & i), HtmlTableCell)
-                    divCuron.Attributes.Item("class") = "hide"
-                    tdCurson.Attributes.Item("class") = "mousehand"
+                    Dim divTab As HtmlGenericControl = CType(Page.FindControl("div" & i), HtmlGenericControl)
+                    Dim tdTab As HtmlTableCell = CType(Page.FindControl("td" & i), HtmlTableCell)
+                    divTab.Attributes.Item("class") = "hide"
+                    tdTab.Attributes.Item("class") = "mousehand"
                 Next
 
                 Dim divCur As HtmlGenericControl = CType(Page.FindControl("div" & index), HtmlGenericControl)
