@@ -266,14 +266,14 @@ Public Class FormWait2
                         _batch = _seq
                     End If
                     If iFStream.Length > 0 Then
-                        Dim xB() As Byte = New Byte() {}
-                        Dim ic As Int32 = 8192 '每次拷贝的字节数
-                        Dim dttmp As DateTime
-                        Dim ctmp As DateTime = Now
-                        Dim cldo As New AToMod.ClsTo_Zot
+                        Dim UploadBuf() As Byte = New Byte() {}
+                        Dim BufferSize As Int32 = 8192 '每次拷贝的字节数
+                        Dim nowT As DateTime
+                        Dim usedtime As DateTime = Now
+                        Dim clnt As New AToMod.ClsTo_Zot
                         ' Mail attachments are keyed by PID, everything else by CID.
                         Dim tmID As Int64 = IIf(_batch > 0, _pid, _cid) '定位指针
-                        Dim iRnt As Int16
+                        Dim seconds As Int16
                         Dim si0 As Int16 = _seq '增加序号
                         Dim sn1 As Int16 = 0
                         ' Chunks are numbered from 1 and the last one is sent as 32766. The
@@ -283,35 +283,35 @@ Public Class FormWait2
                             ' If the remainder fits in one chunk, the buffer shrinks to exactly
                             ' that size. For 10000 bytes at 8192, the first chunk carries 8192
                             ' bytes and the last 1808.
-                            If iFStream.Length - iFStream.Position <= ic Then '写入最后一个分段
+                            If iFStream.Length - iFStream.Position <= BufferSize Then '写入最后一个分段
                                 sn1 = 32766
-                                ReDim xB(CInt(iFStream.Length - iFStream.Position - 1)) '收缩尺寸
+                                ReDim UploadBuf(CInt(iFStream.Length - iFStream.Position - 1)) '收缩尺寸
                             Else
                                 sn1 += 1
-                                If xB.Length <> ic Then ReDim xB(ic - 1)
+                                If UploadBuf.Length <> BufferSize Then ReDim UploadBuf(BufferSize - 1)
                             End If
-                            iFStream.Read(xB, 0, xB.Length)
-                            dttmp = Now
+                            iFStream.Read(UploadBuf, 0, UploadBuf.Length)
+                            nowT = Now
                             If cnn Is Nothing Then
-                                sn1 = cldo.SerConnect.upDataFile(_sv, _db, _uid, _psw, tmID, _seq, TabName, _batch, si0, fInfo.Extension & "|" & sn1 & "|" & iFStream.Length, xB)
+                                sn1 = clnt.SerConnect.upDataFile(_sv, _db, _uid, _psw, tmID, _seq, TabName, _batch, si0, fInfo.Extension & "|" & sn1 & "|" & iFStream.Length, UploadBuf)
                             Else
-                                sn1 = PubFun.upDataFile(cnn, _uid, _psw, tmID, _seq, TabName, _batch, si0, fInfo.Extension & "|" & sn1 & "|" & iFStream.Length, xB)
+                                sn1 = PubFun.upDataFile(cnn, _uid, _psw, tmID, _seq, TabName, _batch, si0, fInfo.Extension & "|" & sn1 & "|" & iFStream.Length, UploadBuf)
                             End If
                             If sn1 = 0 Or sn1 = 32767 Then Exit Do
                             ' The total elapsed time is clamped to at least 1 s so the KB/s rate
                             ' never divides by zero. For example, 3072 KB in 6 s shows 512.00
                             ' KB/s.
-                            iRnt = Now.Subtract(ctmp).TotalSeconds
-                            If iRnt = 0 Then iRnt = 1
-                            BackgroundWorker1.ReportProgress(iFStream.Position / iFStream.Length * 100, "已上传:" & (iFStream.Position / iFStream.Length * 100).ToString("0.00") & "%" & ControlChars.CrLf & "用时:" & iRnt & "秒 (" & (iFStream.Position / 1024 / iRnt).ToString("0.00") & " KB/秒)")
-                            iRnt = Now.Subtract(dttmp).TotalSeconds
-                            If iRnt < 2 Then
+                            seconds = Now.Subtract(usedtime).TotalSeconds
+                            If seconds = 0 Then seconds = 1
+                            BackgroundWorker1.ReportProgress(iFStream.Position / iFStream.Length * 100, "已上传:" & (iFStream.Position / iFStream.Length * 100).ToString("0.00") & "%" & ControlChars.CrLf & "用时:" & seconds & "秒 (" & (iFStream.Position / 1024 / seconds).ToString("0.00") & " KB/秒)")
+                            seconds = Now.Subtract(nowT).TotalSeconds
+                            If seconds < 2 Then
                                 ' Adapts the chunk size. A chunk that takes under 2 s doubles it,
                                 ' up to 262144; one over 4 s halves it, down to 1024. From 8192 it
                                 ' takes five fast chunks to reach 262144.
-                                If ic < 262144 Then ic = ic * 2
-                            ElseIf iRnt > 4 Then
-                                If ic > 1024 Then ic = ic / 2
+                                If BufferSize < 262144 Then BufferSize = BufferSize * 2
+                            ElseIf seconds > 4 Then
+                                If BufferSize > 1024 Then BufferSize = BufferSize / 2
                             End If
                         Loop
                         ' Success requires the server to have answered the last chunk with 32767.
