@@ -250,8 +250,7 @@ daTable As DataTable _
         Private m_sPath As String
         Public Property Path() As String
             Get
-                Dim Ret = m_sPath
-                Return Ret
+                Return m_sPath
             End Get
             Set(ByVal Value As String)
                 m_sPath = Value
