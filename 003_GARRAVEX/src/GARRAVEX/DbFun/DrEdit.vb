@@ -57,14 +57,14 @@ Public Class DrEdit
     ''' </summary>
     Private Function DelCatalog(ByVal CatId As Long) As DataTable
         Dim clto As New Cls_DeleteCatalog
-        Dim ds As New UserConn.UserConn
+        Dim conn As New UserConn.UserConn
 
         Dim objconn As SqlConnection
-        objconn = ds.GetSqlDBconn()
+        objconn = conn.GetSqlDBconn()
 
         clto.CID = CatId
-        clto.OperationUid = ds.UserUID
-        clto.Password = ds.UserPsw
+        clto.OperationUid = conn.UserUID
+        clto.Password = conn.UserPsw
 
         Dim dt As DataTable = clto.DeleteCatalog(objconn)
         objconn.Close()
@@ -103,12 +103,12 @@ Public Class DrEdit
 
     Private Function EatCatalog(ByVal CatId As Long) As DataTable
         Dim clto As New Cls_EatCatalog
-        Dim ds As New UserConn.UserConn
+        Dim conn As New UserConn.UserConn
 
         Dim objconn As SqlConnection
-        objconn = ds.GetSqlDBconn()
-        clto.OperationUid = ds.UserUID
-        clto.Password = ds.UserPsw
+        objconn = conn.GetSqlDBconn()
+        clto.OperationUid = conn.UserUID
+        clto.Password = conn.UserPsw
         ' The given id is passed as the recycle bin id; every catalog row returned by the purge
         ' has its disk file removed by the caller.
         clto.RecycleBinID = CatId
@@ -125,9 +125,9 @@ Public Class DrEdit
                              , ByVal FromCid As Long _
                              , ByVal ToCid As Long)
         Dim dr As New GARRAVEX.DbFun.DrFile
-        Dim ds As New UserConn.UserConn
-        Dim sdbn As String = ds.SerDBName
-        Dim ssvn As String = ds.SerSVName
+        Dim conn As New UserConn.UserConn
+        Dim sdbn As String = conn.SerDBName
+        Dim ssvn As String = conn.SerSVName
 
         Dim dtfrom, dtSet, dtFl As DataTable
         ' The database move happens first; each returned row pairs the source Id with its NewCID
@@ -146,16 +146,16 @@ Public Class DrEdit
                 If dr.FileSysSw(FromSv, FromDb) Then
                     ' Switch to the source before reading and deleting there. Switch back before
                     ' writing so the content lands in the target.
-                    ds.ReSet(FromSv, FromDb)
+                    conn.ReSet(FromSv, FromDb)
                     dtFl = GetFileList_Dr(dtr("Id"), False)
                     DelCatalog(dtr("Id"))
-                    ds.ReSet(ssvn, sdbn)
+                    conn.ReSet(ssvn, sdbn)
                     WirteTo(dtFl, dtr("NewCID"))
                 ElseIf dr.FileSysSw(ssvn, sdbn) Then
-                    ds.ReSet(FromSv, FromDb)
+                    conn.ReSet(FromSv, FromDb)
                     dtFl = GetFileList_Db(dtr("Id"))
                     DelCatalog(dtr("Id"))
-                    ds.ReSet(ssvn, sdbn)
+                    conn.ReSet(ssvn, sdbn)
                     WirteTo(dtFl, dtr("NewCID"))
                 End If
 
@@ -286,9 +286,9 @@ Public Class DrEdit
                              , ByVal FromCid As Long _
                              , ByVal ToCid As Long)
         Dim dr As New GARRAVEX.DbFun.DrFile
-        Dim ds As New UserConn.UserConn
-        Dim sdbn As String = ds.SerDBName
-        Dim ssvn As String = ds.SerSVName
+        Dim conn As New UserConn.UserConn
+        Dim sdbn As String = conn.SerDBName
+        Dim ssvn As String = conn.SerSVName
 
         Dim dtfrom As DataTable = Copy_DbToDb(FromSv, FromDb, FromCid, ToCid)
         Dim dtsf As DataTable
@@ -296,7 +296,7 @@ Public Class DrEdit
             ' Cleared each pass so a failed lookup never writes the previous folder's files.
             dtsf = Nothing
             If ssvn.ToUpper <> FromSv.ToUpper Or sdbn.ToUpper <> FromDb.ToUpper Then
-                ds.ReSet(FromSv, FromDb)
+                conn.ReSet(FromSv, FromDb)
             End If
 
             ' Disk storage at the source takes precedence; database content is used only when the
@@ -308,7 +308,7 @@ Public Class DrEdit
             End If
 
             If ssvn.ToUpper <> FromSv.ToUpper Or sdbn.ToUpper <> FromDb.ToUpper Then
-                ds.ReSet(ssvn, sdbn)
+                conn.ReSet(ssvn, sdbn)
             End If
 
             ' Skipped when neither side is disk-backed, since the database copy already carried
