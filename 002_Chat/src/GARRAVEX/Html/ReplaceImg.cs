@@ -250,16 +250,16 @@ namespace GARRAVEX.Html
         /// <summary>
         /// 判断日志图片个数
         /// </summary>
-        /// <param name="BadBookId">日志编号</param>
+        /// <param name="DayBookID">日志编号</param>
         /// <returns></returns>
-        private int P_Geti(long BadBookId)
+        private int P_Geti(long DayBookID)
         {
             //定义对象
             ZaltaTro.ClTo_G.Cls_GetFileContent Clsgfc = new ZaltaTro.ClTo_G.Cls_GetFileContent();
             // A new connection is opened for each count and closed before the method returns.
             SqlConnection mconn = GetSqlDBconn();//连接数据库
 
-            Clsgfc.CID = BadBookId;
+            Clsgfc.CID = DayBookID;
             Clsgfc.ID = 0;
             Clsgfc.TableName = "DayBookImg";
             Clsgfc.OperationUid = UserUID;
