@@ -232,7 +232,6 @@ namespace GARRAVEX.Html
         /// </summary>
         private static int FileIdx(HttpFileCollection FilesList, string ImgPath)
         {
-            int MaxLength = -1;
             int i_count = FilesList.Count;
             string path = "";
             long flength = 0;
@@ -245,7 +244,7 @@ namespace GARRAVEX.Html
                     return i;
                 }
             }
-            return MaxLength;
+            return -1;
         }
         /// <summary>
         /// 判断日志图片个数
@@ -286,8 +285,7 @@ namespace GARRAVEX.Html
             {
                 return 0;
             }
-            SqlConnection conn = new SqlConnection();//连接数据库
-            conn = GetSqlDBconn();
+            SqlConnection conn = GetSqlDBconn();//连接数据库
             // P_FileNO is evaluated twice, and both calls pick the same index, because the list
             // does not change between them.
             FilesList[P_FileNO(FilesList, ImgPath)].InputStream.Position = 0;
@@ -305,7 +303,6 @@ namespace GARRAVEX.Html
         /// </summary>
         private int P_FileNO(HttpFileCollection FilesList, string ImgPath)
         {
-            int MaxLength = -1;
             for (int i = 0; i < FilesList.Count; i++)
             {
                 if (ImgPath == FilesList[i].FileName && FilesList[i].InputStream.Length > 0)
@@ -313,7 +310,7 @@ namespace GARRAVEX.Html
                     return i;
                 }
             }
-            return MaxLength;
+            return -1;
         }
     }
 }
