@@ -25,7 +25,7 @@ Partial Public Class Property_Card_OF : Inherits System.Web.UI.Page : Implements
         SetPageNoCache()
         Dim f_Name As String
         Dim seq As Short
-        Dim i As Short
+        Dim otRight As Short
 
         cnn = clPub.cnQuatatix
         f_Name = FirstName.Value
@@ -81,7 +81,7 @@ Partial Public Class Property_Card_OF : Inherits System.Web.UI.Page : Implements
                     Td.Width = New Unit("67%")
 
                     '官取权限码含有4位是可以修改的。
-                    i = IIf(.Item("otright") > 1000, .Item("otright") - 16384, .Item("otright"))
+                    otRight = IIf(.Item("otright") > 1000, .Item("otright") - 16384, .Item("otright"))
                     Select Case .Item("OfType").ToString
                         Case 0
                             lbl = New Label
@@ -91,22 +91,22 @@ Partial Public Class Property_Card_OF : Inherits System.Web.UI.Page : Implements
                             If IsNumeric(.Item("Value")) Then
                                 CType(lbl, TextBox).Text = Format(CDbl(.Item("Value")), "#,##0.00")
                             End If
-                            CType(lbl, TextBox).Attributes.Add("lang", i)
+                            CType(lbl, TextBox).Attributes.Add("lang", otRight)
                         Case 1
                             lbl = New TextBox
                             CType(lbl, TextBox).Style.Add("width", "100%")
                             CType(lbl, TextBox).Text = .Item("Value")
                             CType(lbl, TextBox).ToolTip = .Item("Value")
-                            If (i And 4) = 0 Then
+                            If (otRight And 4) = 0 Then
                                 CType(lbl, TextBox).Attributes.Add("title", "原文:" & .Item("Value"))
                             End If
-                            CType(lbl, TextBox).Attributes.Add("lang", i)
+                            CType(lbl, TextBox).Attributes.Add("lang", otRight)
                         Case 2
                             lbl = New TextBox
                             If IsNumeric(.Item("Value")) Then
                                 CType(lbl, TextBox).Text = .Item("Value")
                             End If
-                            CType(lbl, TextBox).Attributes.Add("lang", i)
+                            CType(lbl, TextBox).Attributes.Add("lang", otRight)
                         Case 3
                             lbl = New TextBox
                             CType(lbl, TextBox).Style.Add("width", "25%")
@@ -114,7 +114,7 @@ Partial Public Class Property_Card_OF : Inherits System.Web.UI.Page : Implements
                                 CType(lbl, TextBox).Text = CDate(.Item("Value")).ToShortDateString
                             End If
 
-                            CType(lbl, TextBox).Attributes.Add("lang", i)
+                            CType(lbl, TextBox).Attributes.Add("lang", otRight)
                             lbl.ID = ID
                             Td.Controls.Add(lbl)
                             lbl.EnableViewState = False
@@ -135,17 +135,17 @@ Partial Public Class Property_Card_OF : Inherits System.Web.UI.Page : Implements
                             If IsDate(.Item("Value")) Then
                                 CType(lbl, TextBox).Text = CDate(.Item("Value")).ToLongTimeString
                             End If
-                            CType(lbl, TextBox).Attributes.Add("lang", i)
+                            CType(lbl, TextBox).Attributes.Add("lang", otRight)
                         Case 5
                             lbl = New TextBox
                             CType(lbl, TextBox).Style.Add("width", "100%")
                             CType(lbl, TextBox).TextMode = TextBoxMode.MultiLine
                             CType(lbl, TextBox).Text = .Item("Value")
                             CType(lbl, TextBox).ToolTip = .Item("Value")
-                            If (i And 4) = 0 Then
+                            If (otRight And 4) = 0 Then
                                 CType(lbl, TextBox).Attributes.Add("title", "原文:" & .Item("Value"))
                             End If
-                            CType(lbl, TextBox).Attributes.Add("lang", i)
+                            CType(lbl, TextBox).Attributes.Add("lang", otRight)
                         Case 6
                             lbl = New DropDownList
                             Dim j As Short
@@ -157,23 +157,23 @@ Partial Public Class Property_Card_OF : Inherits System.Web.UI.Page : Implements
                                 Next
                                 .Items.Add("")
                                 If db_rs.Rows(seq).Item("Value") <> .SelectedValue Then .SelectedIndex = j
-                                .Attributes.Add("lang", i)
+                                .Attributes.Add("lang", otRight)
                             End With
                         Case 7
                             lbl = New HtmlInputCheckBox
                             If Not IsDBNull(.Item("Value")) Then
                                 If Val(.Item("Value")) = 1 Then CType(lbl, HtmlInputCheckBox).Checked = True
                             End If
-                            CType(lbl, HtmlInputCheckBox).Attributes.Add("lang", i)
+                            CType(lbl, HtmlInputCheckBox).Attributes.Add("lang", otRight)
                         Case 8
                             lbl = New TextBox
                             CType(lbl, TextBox).Style.Add("width", "80%")
                             CType(lbl, TextBox).Text = .Item("Value")
                             CType(lbl, TextBox).ToolTip = .Item("Value")
-                            If (i And 4) = 0 Then
+                            If (otRight And 4) = 0 Then
                                 CType(lbl, TextBox).Attributes.Add("title", "原文:" & .Item("Value"))
                             End If
-                            CType(lbl, TextBox).Attributes.Add("lang", i)
+                            CType(lbl, TextBox).Attributes.Add("lang", otRight)
                             lbl.ID = ID
                             lbl.EnableViewState = False
                             Td.Controls.Add(lbl)
@@ -181,7 +181,7 @@ Partial Public Class Property_Card_OF : Inherits System.Web.UI.Page : Implements
                             lbl = New HtmlInputButton("button")
                             CType(lbl, HtmlInputButton).Value = "多选…"
                             CType(lbl, HtmlInputButton).Attributes.Add("onclick", "ShowWbxz(" & ID & ",'" & System.Web.HttpUtility.JavaScriptStringEncode(.Item("SubItems").ToString) & "');")
-                            CType(lbl, HtmlInputButton).Attributes.Add("lang", i)
+                            CType(lbl, HtmlInputButton).Attributes.Add("lang", otRight)
                             ID = ""
                         Case Else
                     End Select
