@@ -202,7 +202,7 @@ public partial class TWInfoManagement_investmentOpr : System.Web.UI.Page
 
          dwtzinfo.Operation = "Update";
 
-         DataTable dt = dwtzinfo.DwtzInfo(ref cnn);
+         dwtzinfo.DwtzInfo(ref cnn);
          cnn.Close();
 
      }
@@ -246,7 +246,7 @@ public partial class TWInfoManagement_investmentOpr : System.Web.UI.Page
 
          dwtzinfo.Operation = "Update";
 
-         DataTable dt = dwtzinfo.DwtzInfo(ref cnn);
+         dwtzinfo.DwtzInfo(ref cnn);
          cnn.Close();
 
      }
@@ -267,7 +267,7 @@ public partial class TWInfoManagement_investmentOpr : System.Web.UI.Page
 
          dwtzinfo.Operation = "DelCID";
 
-         DataTable dt = dwtzinfo.DwtzInfo(ref cnn);
+         dwtzinfo.DwtzInfo(ref cnn);
          cnn.Close();
 
 
@@ -289,7 +289,7 @@ public partial class TWInfoManagement_investmentOpr : System.Web.UI.Page
 
          dwtzinfo.Operation = "DelID";
 
-         DataTable dt = dwtzinfo.DwtzInfo(ref cnn);
+         dwtzinfo.DwtzInfo(ref cnn);
          cnn.Close();
 
 
@@ -317,7 +317,7 @@ public partial class TWInfoManagement_investmentOpr : System.Web.UI.Page
 
          dwtzinfo.Operation = "DelID";
 
-         DataTable dt = dwtzinfo.DwtzInfo(ref cnn);
+         dwtzinfo.DwtzInfo(ref cnn);
          cnn.Close();
 
          this.Page.ClientScript.RegisterStartupScript(this.GetType(), "Del", "<script>parent.refreshPgee();</script>");
