@@ -20,7 +20,7 @@ namespace Chat.ChatCls
 	public class DBBox:DbBoxOperate,IDBBox,IDisposable
 	{
 		//线程侦听
-		private AlarmEventHandler d;
+		private AlarmEventHandler alarmHandlers;
 		/// <summary>
 		/// The add and remove accessors are synchronized, so concurrent subscribers can't lose each
 		/// other's handlers when the delegate is rebuilt.
@@ -30,21 +30,21 @@ namespace Chat.ChatCls
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			add
 			{ 
-				d += value; 
+				alarmHandlers += value; 
 			}
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			remove
 			{
-				d -= value;
+				alarmHandlers -= value;
 			}
 		}
 		protected virtual void OnAlarm (AlarmEventArgs e) 
 		{ 
-			// d already holds AlarmChange from the constructor, so it stays non-null unless every
+			// alarmHandlers already holds AlarmChange from the constructor, so it stays non-null unless every
 			// handler is removed.
-			if(d != null) 
+			if(alarmHandlers != null) 
 			{
-				d(this,e); 
+				alarmHandlers(this,e); 
 			}
 		}
 		/// <summary>
@@ -59,7 +59,7 @@ namespace Chat.ChatCls
 		{
 			// The instance subscribes its own AlarmChange handler, so every OnAlarm call reaches
 			// it.
-			d += new AlarmEventHandler(AlarmChange);
+			alarmHandlers += new AlarmEventHandler(AlarmChange);
 		}
 		#region 公共方法
 
