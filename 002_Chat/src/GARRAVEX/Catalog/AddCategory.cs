@@ -279,7 +279,7 @@ namespace GARRAVEX.Catalog
 			if(_Suffix!="#Archive")
 			{
 				//本Uid，本ID,全部权限
-				AddUserRight(UserUID,cId,(short)32767);
+				AddUserRight(UserUID,cId,32767);
 			}
 
 			//存储ZTC值
@@ -323,7 +323,7 @@ namespace GARRAVEX.Catalog
             AddUserRightCls.ID = CID;
             AddUserRightCls.Uid = UID;
             AddUserRightCls.SlMj = 1;
-            AddUserRightCls.Slrole = (int)Slrole;
+            AddUserRightCls.Slrole = Slrole;
 
             System.Data.SqlClient.SqlConnection cn = GetSqlDBconn();
             AddUserRightCls.AddUserRight(ref cn);
