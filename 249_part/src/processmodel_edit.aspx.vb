@@ -64,8 +64,8 @@ Public Class ProcessMail_ProcessModel_Edit
         cpmod.Password = cUser.UserPsw
         ' BingOwerList always adds the author as the last item, so the final item's value is the
         ' author id.
-        Dim pmid As Integer = Me.Ower.Items(Ower.Items.Count - 1).Value
-        cpmod.PMUID = pmid
+        Dim pmuid As Integer = Me.Ower.Items(Ower.Items.Count - 1).Value
+        cpmod.PMUID = pmuid
         cpmod.Subject = Me.Name.Value
         cpmod.Tag = ""
         Dim uid As Integer = Me.Ower.Value
