@@ -97,8 +97,7 @@ Partial Class Property_Card_Mu
             End Select
         End If
         Dim dis As New Disp
-        Dim dt As DataTable = dis.GetDisp(id, Type)
-        GetDisp = dt
+        GetDisp = dis.GetDisp(id, Type)
     End Function
     <Ajax.AjaxMethod(Ajax.HttpSessionStateRequirement.ReadWrite)>
     Public Function GetListBZ(id As Long) As DataTable
