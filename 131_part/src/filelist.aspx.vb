@@ -161,10 +161,10 @@ Partial Class File_FileList_FileList
         End Try
 
         Dim RowTmp As DataRow
-        Dim firstOrder As String
+        Dim HeaderName As String
         For Each RowTmp In Theme_BaseDS.Tables(0).Rows
-            firstOrder = Cn.GetTName(CStr(RowTmp("SortExpression")), 2)
-            RowTmp("HeaderText") = IIf(firstOrder <> "", firstOrder, RowTmp("HeaderText"))
+            HeaderName = Cn.GetTName(CStr(RowTmp("SortExpression")), 2)
+            RowTmp("HeaderText") = IIf(HeaderName <> "", HeaderName, RowTmp("HeaderText"))
         Next
         Return Theme_BaseDS.Tables(0)
     End Function
@@ -175,7 +175,6 @@ Partial Class File_FileList_FileList
     <Ajax.AjaxMethod(Ajax.HttpSessionStateRequirement.ReadWrite)>
     Public Function openCatlog(ByVal Id As Long, ByVal OrderBy As String) As DataTable
         Dim C As New CatalogBase
-        Dim DT As DataTable
         Dim Fie As String
         Dim s As String = String.Empty
         Dim list As String()
@@ -190,16 +189,13 @@ Partial Class File_FileList_FileList
             i = 0
         End If
 
-        DT = C.OpenCategory(Id, i, OrderBy)
-
-        Return DT
+        Return C.OpenCategory(Id, i, OrderBy)
     End Function
 
 
     <Ajax.AjaxMethod(Ajax.HttpSessionStateRequirement.ReadWrite)>
     Public Function openSearchCatlog(ByVal Id As Long, ByVal OrderBy As String) As DataTable
         Dim C As New CatalogBase
-        Dim DT As DataTable
         Dim Fie As String
         Dim s As String = String.Empty
         Dim list As String()
@@ -214,8 +210,7 @@ Partial Class File_FileList_FileList
             i = 0
         End If
 
-        DT = C.OpenCategory(Id, i, OrderBy, CType(1, Short))
-        Return DT
+        Return C.OpenCategory(Id, i, OrderBy, CType(1, Short))
     End Function
 
     '' <summary>
@@ -225,9 +220,7 @@ Partial Class File_FileList_FileList
     <Ajax.AjaxMethod(Ajax.HttpSessionStateRequirement.ReadWrite)>
     Public Function openOrgCatlog() As DataTable
         Dim C As New CatalogBase
-        Dim DT As DataTable
-        DT = C.GetOrgCatalog
-        Return DT
+        Return C.GetOrgCatalog
     End Function
 
     <Ajax.AjaxMethod(Ajax.HttpSessionStateRequirement.ReadWrite)>
@@ -742,57 +735,57 @@ Partial Class File_FileList_FileList
         H.AddAttribute("class", "FileMeg_Title")
 
         If CatDt.Rows(0)("Suffix").ToString.Substring(0, 1) <> "." Then
-            Dim IsText As String = "类型"
+            Dim KindText As String = "类型"
             Select Case CatDt.Rows(0)("Suffix").ToString.ToLower
                 Case "#archive"
-                    IsText = "案卷"
+                    KindText = "案卷"
                 Case "#orgcategory"
-                    IsText = "大类"
+                    KindText = "大类"
                 Case "#category"
-                    IsText = "类型"
+                    KindText = "类型"
                 Case "#folder"
-                    IsText = "文件夹"
+                    KindText = "文件夹"
                 Case "#tpls"
-                    IsText = "模板类型"
+                    KindText = "模板类型"
                 Case "#otherfieldtpls"
-                    IsText = "附加属性模板类型"
+                    KindText = "附加属性模板类型"
                 Case "#filetpls"
-                    IsText = "正文模板类型"
+                    KindText = "正文模板类型"
                 Case "#categorytpls"
-                    IsText = "分类模板类型"
+                    KindText = "分类模板类型"
                 Case "#rpttpls"
-                    IsText = "打印格式模板类型"
+                    KindText = "打印格式模板类型"
                 Case "#recyclebin"
-                    IsText = "回收站"
+                    KindText = "回收站"
                 Case "#OTHERFIELDTEMPLATE".ToLower()
-                    IsText = "附加属性模板"
+                    KindText = "附加属性模板"
             End Select
             Select Case CatDt.Rows(0)("GDBH").ToString.ToLower
                 Case "mireMexMyArt".ToLower
-                    IsText = "我的文章类"
+                    KindText = "我的文章类"
                 Case "mireMexMyPhoto".ToLower
-                    IsText = "我的照片类"
+                    KindText = "我的照片类"
                 Case "mireMexMyTab".ToLower
-                    IsText = "我的文摘类"
+                    KindText = "我的文摘类"
                 Case "mireMexDiary".ToLower
-                    IsText = "我的日记类"
+                    KindText = "我的日记类"
                 Case "mireMexMyComm".ToLower
-                    IsText = "互动空间类"
+                    KindText = "互动空间类"
                 Case "mireMexSearch".ToLower
-                    IsText = "搜索类"
+                    KindText = "搜索类"
                 Case "mireMexOrg".ToLower
-                    IsText = "组织"
+                    KindText = "组织"
                 Case "mireMexCM".ToLower
-                    IsText = "客户"
+                    KindText = "客户"
                 Case "mireMexOrgComm".ToLower
-                    IsText = "组织论坛"
+                    KindText = "组织论坛"
                 Case "mireMexOrgNews".ToLower
-                    IsText = "组织咨讯"
+                    KindText = "组织咨讯"
 
             End Select
 
             H.RenderBeginTag(System.Web.UI.HtmlTextWriterTag.Span)
-            H.Write(IsText & "：" & HttpUtility.HtmlEncode(CatDt.Rows(0)("Subject").ToString))
+            H.Write(KindText & "：" & HttpUtility.HtmlEncode(CatDt.Rows(0)("Subject").ToString))
             H.RenderEndTag()
         Else
             H.RenderBeginTag(System.Web.UI.HtmlTextWriterTag.Span)
