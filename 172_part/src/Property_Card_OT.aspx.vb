@@ -30,7 +30,7 @@ Public Class Property_Card_OT
     Private Grt As Cls_GetRight
     Protected WithEvents Form1 As System.Web.UI.HtmlControls.HtmlForm
     Private cnn As SqlClient.SqlConnection
-    Private GARRAVEX As New GARRAVEX.ICO.GetCreat
+    Private IcoCreat As New GARRAVEX.ICO.GetCreat
 
     Private Sub SetPageNoCache()
         Response.Buffer = True
@@ -360,14 +360,14 @@ Public Class Property_Card_OT
                         Dim ima As New HtmlControls.HtmlImage
 
                         ima.Height = 16 : ima.Width = 16
-                        ima.Src = GARRAVEX.GetSufImgPath(db_rs.Rows(Sequence)("Suffix"), 0, 0, 0, 0, 16, False)
+                        ima.Src = IcoCreat.GetSufImgPath(db_rs.Rows(Sequence)("Suffix"), 0, 0, 0, 0, 16, False)
                         .Cells(2).Controls.Add(ima)
 
-                        Dim a1 As String = db_rs.Rows(Sequence)("Subject") : Dim Text1 As String = Left(a1, 40)
-                        If a1 <> Text1 Then Text1 = Text1 & "……"
+                        Dim FullSubject As String = db_rs.Rows(Sequence)("Subject") : Dim Text1 As String = Left(FullSubject, 40)
+                        If FullSubject <> Text1 Then Text1 = Text1 & "……"
                         tNa = New HtmlControls.HtmlAnchor
                         tNa.InnerText = Text1 & db_rs.Rows(Sequence)("Suffix").ToString.ToLower
-                        tNa.Title = a1
+                        tNa.Title = FullSubject
                         tNa.Style.Add("TEXT-DECORATION", "none")
                         tNa.Attributes.Add("onclick", "openfile('" & cnn.DataSource & "','" & cnn.Database & "','" & CID & "|" & db_rs.Rows(Sequence)("Sequence") & "','" & db_rs.Rows(Sequence)("Suffix").ToString.ToLower & "',window)")
                         tNa.HRef = ""
@@ -467,8 +467,8 @@ Public Class Property_Card_OT
             Case "fsqd"
                 For Sequence = DGrid.CurrentPageIndex * 10 To db_count - 1
                     With DGrid.Items(Itm)
-                        Dim str As String = IIf(IsDBNull(db_rs.Rows(Sequence)("Borrower")), "", db_rs.Rows(Sequence)("Borrower"))
-                        Dim str2 As String = db_rs.Rows(Sequence)("State")
+                        Dim BorrowerName As String = IIf(IsDBNull(db_rs.Rows(Sequence)("Borrower")), "", db_rs.Rows(Sequence)("Borrower"))
+                        Dim PaperState As String = db_rs.Rows(Sequence)("State")
 
                         tNa = New HtmlControls.HtmlAnchor
                         tNa.InnerText = "修改状态"
@@ -477,8 +477,8 @@ Public Class Property_Card_OT
                         .Cells(6).HorizontalAlign = HorizontalAlign.Center
 
                         tNa = New HtmlControls.HtmlAnchor
-                        If str = "" Then
-                            If str2 = "正常" Then
+                        If BorrowerName = "" Then
+                            If PaperState = "正常" Then
                                 tNa.InnerText = "借阅"
                                 tNa.HRef = "javascript:fGhzw('Card_Pa_Borrow.aspx?CID=" & CID & "&BorrowID=" & db_rs.Rows(Sequence)("Sequence") & "',270,360)"
                                 .Cells(7).Controls.Add(tNa)
@@ -494,7 +494,7 @@ Public Class Property_Card_OT
                                 tNa.InnerText = "-"
                             End If
                         Else
-                            If str2.Trim = "已发放" Then
+                            If PaperState.Trim = "已发放" Then
                                 tNa.InnerText = "-"
                             Else
                                 tNa.InnerText = "归还"
@@ -520,7 +520,7 @@ Public Class Property_Card_OT
                                 DGrid.Items(Itm).Cells(1).Text = "目录"
                                 DGrid.Items(Itm).Cells(2).Text = ""
                             End If
-                            ima.Src = GARRAVEX.GetSufImgPath(db_rs.Rows(Sequence)("Suffix"), 0, 0, 0, 0, 16, False)
+                            ima.Src = IcoCreat.GetSufImgPath(db_rs.Rows(Sequence)("Suffix"), 0, 0, 0, 0, 16, False)
                         End If
                         .Cells(0).Controls.Add(ima)
 
@@ -558,13 +558,13 @@ Public Class Property_Card_OT
                         .Cells(0).Style.Add("word-break", "break-all")
                         Dim ima As New HtmlControls.HtmlImage
                         ima.Height = 16 : ima.Width = 16
-                        ima.Src = GARRAVEX.GetSufImgPath(db_rs.Rows(Sequence)("Suffix"), 0, 0, 0, 0, 16, False)
+                        ima.Src = IcoCreat.GetSufImgPath(db_rs.Rows(Sequence)("Suffix"), 0, 0, 0, 0, 16, False)
                         .Cells(0).Controls.Add(ima)
-                        Dim a1 As String = db_rs.Rows(Sequence)("Subject") : Dim Text1 As String = Left(a1, 20)
-                        If a1 <> Text1 Then Text1 = Text1 & "……"
+                        Dim FullSubject As String = db_rs.Rows(Sequence)("Subject") : Dim Text1 As String = Left(FullSubject, 20)
+                        If FullSubject <> Text1 Then Text1 = Text1 & "……"
                         tNa = New HtmlControls.HtmlAnchor
                         tNa.InnerText = Text1 & db_rs.Rows(Sequence)("Suffix").ToString.ToLower
-                        tNa.Title = a1 '------以下这几句话为打开文件
+                        tNa.Title = FullSubject '------以下这几句话为打开文件
                         tNa.Style.Add("TEXT-DECORATION", "none")
                         tNa.Attributes.Add("onclick", "openfile('" & cnn.DataSource & "','" & cnn.Database & "','" & -1 & "|" & db_rs.Rows(Sequence)("ID") & "','" & db_rs.Rows(Sequence)("Suffix").ToString.ToLower & "',window)")
                         tNa.HRef = ""
