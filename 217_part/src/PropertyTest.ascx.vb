@@ -524,7 +524,6 @@ Partial Class Property_PropertyTest
             Case Else
                 ChiEng = ""
         End Select
-        GetPNtype = ChiEng
         Return ChiEng
     End Function
 
@@ -532,11 +531,11 @@ Partial Class Property_PropertyTest
     Function LastCatalog() As Int64
         Dim db As New GARRAVEX.Catalog.CatalogBase
         Dim folderC As DataTable
-        Dim garraVex As DataTable = db.GetCatalog(CLng(c_PutCID.Value))
-        If IsDBNull(garraVex.Rows(0).Item("PID")) Then
+        Dim CurCatalog As DataTable = db.GetCatalog(CLng(c_PutCID.Value))
+        If IsDBNull(CurCatalog.Rows(0).Item("PID")) Then
             Return -2    '根目录（-2）
         End If
-        Dim PID As Int64 = garraVex.Rows(0).Item("PID")
+        Dim PID As Int64 = CurCatalog.Rows(0).Item("PID")
         folderC = db.OpenCategory(PID, -888, "")
         For Each row As DataRow In folderC.Rows
             If CLng(row.Item("ID")) = CLng(c_PutCID.Value) Then
@@ -554,11 +553,11 @@ Partial Class Property_PropertyTest
 
         Dim db As New GARRAVEX.Catalog.CatalogBase
         Dim folderC As DataTable
-        Dim garraVex As DataTable = db.GetCatalog(CLng(c_PutCID.Value))
-        If IsDBNull(garraVex.Rows(0).Item("PID")) Then
+        Dim CurCatalog As DataTable = db.GetCatalog(CLng(c_PutCID.Value))
+        If IsDBNull(CurCatalog.Rows(0).Item("PID")) Then
             Return -2    '根目录（-2）
         End If
-        Dim PID As Int64 = garraVex.Rows(0).Item("PID")
+        Dim PID As Int64 = CurCatalog.Rows(0).Item("PID")
         folderC = db.OpenCategory(PID, -888, "")
         For Each row As DataRow In folderC.Rows
             If CLng(row.Item("ID")) = CLng(c_PutCID.Value) Then
