@@ -134,11 +134,11 @@ Public Class File_mireMexAddCategory
         Dim DT0 As DataTable
         Path.Text = DBCC.P_GetPath(CType(Request.QueryString("PID"), Long))
         GetPr()
-        Dim ab As String = Request.QueryString("suf")
+        Dim Suf As String = Request.QueryString("suf")
         ArchiveNO.Visible = False
 
 
-        Select Case ab
+        Select Case Suf
             Case "OrgCategory"
                 Radio1.Checked = True
                 Radio1.Disabled = False
@@ -185,7 +185,7 @@ Public Class File_mireMexAddCategory
         Dim DBCP As New GARRAVEXLibrary.GARRAVEX_Public
         Dim Mypub As New ClsPub
         Dim cn As SqlConnection = Mypub.cnQuatatix
-        Dim MyLong As Long
+        Dim NewID As Long
         If Request.QueryString("suf") = "Archive" And ArchiveNO.Value.Trim = "" Then
             Response.Write("<script>alert('档号不能为空!!')</script>")
             Return
@@ -273,12 +273,12 @@ Public Class File_mireMexAddCategory
         ' The node is inserted here, and later steps update it by the returned ID. From this point
         ' an early exit leaves the node in place. An empty or non-numeric txtCategory_No skips the
         ' Category_No update.
-        MyLong = AddCaTegory.AC_AddCategory()
+        NewID = AddCaTegory.AC_AddCategory()
         ' Category_No is written as a separate field update, and only for values above 0.
         Dim CaNo As Integer
         If Integer.TryParse(txtCategory_No.Value, CaNo) AndAlso CaNo > 0 Then
             Dim ReFieldValue As New ZaltaTro.ClTo_R.Cls_ReFieldValue
-            ReFieldValue.ID = MyLong
+            ReFieldValue.ID = NewID
             ReFieldValue.FieldName = "Category_No"
             ReFieldValue.FieldValue = txtCategory_No.Value
             ReFieldValue.ReFieldValue(cn)
@@ -294,14 +294,14 @@ Public Class File_mireMexAddCategory
             ' Reads the new row back. The box counts as created only if GDBH is "mireMexUser" and
             ' Owner equals the chosen user's ID. Otherwise only an alert is shown, and the node
             ' stays.
-            If AddCaTegory.GetCatalog(MyLong).Rows(0).Item("GDBH").ToString <> "mireMexUser" Or AddCaTegory.GetCatalog(MyLong).Rows(0).Item("Owner") <> DBCP.P_CTo_UID(Text1.Value) Then
+            If AddCaTegory.GetCatalog(NewID).Rows(0).Item("GDBH").ToString <> "mireMexUser" Or AddCaTegory.GetCatalog(NewID).Rows(0).Item("Owner") <> DBCP.P_CTo_UID(Text1.Value) Then
                 Response.Write("<script>alert('建立信息保管箱失败,可能你所选择的用户已经有自己的保管箱了!')</script>")
             End If
         ElseIf HSearch.Checked Then
             ' Setting GDBH to "mireMexSearch" marks the node as a saved search. SetValue uses this
             ' mark to lock the options for its children.
             Dim hs As New ZaltaTro.ClTo_R.Cls_ReFieldValue
-            hs.ID = MyLong
+            hs.ID = NewID
             hs.FieldName = "GDBH"
             hs.FieldValue = "mireMexSearch"
             hs.ReFieldValue(cn)
@@ -335,7 +335,7 @@ Public Class File_mireMexAddCategory
             Response.Write("}" & vbCrLf)
             ' PID is the parent and ItemID is the new node's ID. The server and database names go
             ' along as Sv and Db.
-            Response.Write("NextPage(""../PropertyTest/mireMexCards.aspx?&IsTL=3&PID=" & itemid & "&ItemID=" & MyLong.ToString & "&Sv=" & AddCaTegory.SerSVName & "&Db=" & AddCaTegory.SerDBName & """)" & vbCrLf)
+            Response.Write("NextPage(""../PropertyTest/mireMexCards.aspx?&IsTL=3&PID=" & itemid & "&ItemID=" & NewID.ToString & "&Sv=" & AddCaTegory.SerSVName & "&Db=" & AddCaTegory.SerDBName & """)" & vbCrLf)
             Response.Write(vbCrLf & "window.close();</script>")
 
         End If
@@ -350,7 +350,7 @@ Public Class File_mireMexAddCategory
         Dim DBCP As New GARRAVEXLibrary.GARRAVEX_Public
         Dim Mypub As New ClsPub
         Dim cn As SqlConnection = Mypub.cnQuatatix
-        Dim MyLong As Long
+        Dim NewID As Long
         If Request.QueryString("suf") = "Archive" And ArchiveNO.Value.Trim = "" Then
             Response.Write("<script>alert('档号不能为空!!')</script>")
             Return
@@ -417,11 +417,11 @@ Public Class File_mireMexAddCategory
         End If
         AddCaTegory.AC_ToID = CType(Request.QueryString("PID"), Long)
 
-        MyLong = AddCaTegory.AC_AddCategory()
+        NewID = AddCaTegory.AC_AddCategory()
         Dim CaNo As Integer
         If Integer.TryParse(txtCategory_No.Value, CaNo) AndAlso CaNo > 0 Then
             Dim ReFieldValue As New ZaltaTro.ClTo_R.Cls_ReFieldValue
-            ReFieldValue.ID = MyLong
+            ReFieldValue.ID = NewID
             ReFieldValue.FieldName = "Category_No"
             ReFieldValue.FieldValue = txtCategory_No.Value
             ReFieldValue.ReFieldValue(cn)
@@ -434,12 +434,12 @@ Public Class File_mireMexAddCategory
         End If
 
         If InfoBox.Checked Then
-            If AddCaTegory.GetCatalog(MyLong).Rows(0).Item("GDBH").ToString <> "mireMexUser" Or AddCaTegory.GetCatalog(MyLong).Rows(0).Item("Owner") <> DBCP.P_CTo_UID(Text1.Value) Then
+            If AddCaTegory.GetCatalog(NewID).Rows(0).Item("GDBH").ToString <> "mireMexUser" Or AddCaTegory.GetCatalog(NewID).Rows(0).Item("Owner") <> DBCP.P_CTo_UID(Text1.Value) Then
                 Response.Write("<script>alert('建立信息保管箱失败,可能你所选择的用户已经有自己的保管箱了!')</script>")
             End If
         ElseIf HSearch.Checked Then
             Dim hs As New ZaltaTro.ClTo_R.Cls_ReFieldValue
-            hs.ID = MyLong
+            hs.ID = NewID
             hs.FieldName = "GDBH"
             hs.FieldValue = "mireMexSearch"
             hs.ReFieldValue(cn)
@@ -465,7 +465,7 @@ Public Class File_mireMexAddCategory
             Response.Write("  var wh=640;" & vbCrLf)
             Response.Write("Pwin.window.open(url);" & vbCrLf)
             Response.Write("}" & vbCrLf)
-            Response.Write("NextPage(""../PropertyTest/mireMexCards.aspx?&IsTL=3&PID=" & itemid & "&ItemID=" & MyLong.ToString & "&Sv=" & AddCaTegory.SerSVName & "&Db=" & AddCaTegory.SerDBName & """)" & vbCrLf)
+            Response.Write("NextPage(""../PropertyTest/mireMexCards.aspx?&IsTL=3&PID=" & itemid & "&ItemID=" & NewID.ToString & "&Sv=" & AddCaTegory.SerSVName & "&Db=" & AddCaTegory.SerDBName & """)" & vbCrLf)
             Response.Write(vbCrLf & "window.close();</script>")
 
         End If
