@@ -88,14 +88,14 @@ Partial Class UserManger_RightSet
             dv = dt.DefaultView
             Dim oCls_GetUsers As New ZaltaTro.ClTo_G.Cls_GetUsers
             Dim UsrDt As DataTable = Nothing
-            Dim src As String = ""
+            Dim UsrCName As String = ""
 
             '加载
             For Each item As DataRowView In dv
 
-                src = clpub.TrimNullEmpty(item("CName"), "")
+                UsrCName = clpub.TrimNullEmpty(item("CName"), "")
                 oCls_GetUsers.Mode = 0
-                oCls_GetUsers.Name = src
+                oCls_GetUsers.Name = UsrCName
                 UsrDt = oCls_GetUsers.GetUsers(dbcon)
                 If UsrDt IsNot Nothing Then
                     UsrSelDt.Merge(UsrDt)
@@ -354,14 +354,14 @@ Partial Class UserManger_RightSet
                 Dim drc As String
 
 
-                Dim Nane As String
+                Dim AccountName As String
 
 
                 Dim dv = New DataView(dt, "CNAME like '" + Replace(Usr, "'", "''") + "%' or Name like '" + Replace(Usr, "'", "''") + "%'", "CNAME", DataViewRowState.CurrentRows)
 
                 Name1 = ""
                 IsMember = ""
-                Nane = ""
+                AccountName = ""
                 coName = ""
                 bmdr = ""
 
@@ -388,12 +388,12 @@ Partial Class UserManger_RightSet
                     dr = dt11.NewRow
 
                     Name1 = clpub.TrimNullEmpty(oDataRowView("CName"), "")
-                    Nane = clpub.TrimNullEmpty(oDataRowView("Name"), "")
+                    AccountName = clpub.TrimNullEmpty(oDataRowView("Name"), "")
                     rid = clpub.TrimNullEmpty(oDataRowView("RID"), 0)
                     uid = clpub.TrimNullEmpty(oDataRowView("UID"), 0)
 
                     dr("CNAME") = Name1
-                    dr("NAME") = Nane
+                    dr("NAME") = AccountName
                     dr("RID") = rid
                     dr("UID") = uid
 
