@@ -58,8 +58,7 @@ public class TWInfoManagement_EnterpriseInfo : System.Web.UI.Page, System.Web.Se
         txt_author.Value = Convert.ToString(dt.Rows[0]["Author"]);//收文人
 
         GARRAVEX.UserConn.UserConn uc = new GARRAVEX.UserConn.UserConn();
-        SqlConnection myConnection = new SqlConnection();
-        myConnection = uc.GetSqlDBconn();
+        SqlConnection myConnection = uc.GetSqlDBconn();
 
         ZaltaTro.ClTo_G.Cls_GetOtherField oftld = new ZaltaTro.ClTo_G.Cls_GetOtherField();
         oftld.CID = CID; ;
@@ -154,26 +153,26 @@ public class TWInfoManagement_EnterpriseInfo : System.Web.UI.Page, System.Web.Se
         NewDoc.Catalog.Operation = "新建";//操作类型
         NewDoc.Catalog.OperationUid = uc.UserUID;
         NewDoc.Catalog.Password = uc.UserPsw;
-        long C = NewDoc.Add_Catalog();//创建文件并返回ID
+        long NewCID = NewDoc.Add_Catalog();//创建文件并返回ID
 
-        Otherfield(C, "所属地区", "1", Request.Form["sel_area"]);
-        Otherfield(C, "移动电话", "1", Request["txt_MPNum"]);
-        Otherfield(C, "邮政编码", "1", Request["txt_postCode"]);
-        Otherfield(C, "台商姓名", "1", Request["txt_tsName"]);
-        Otherfield(C, "台商职务", "1", Request["txt_tsFunction"]);
-        Otherfield(C, "台商电话", "1", Request["txt_tsPhoneNum"]);
-        Otherfield(C, "台企性质", "1", Request.Form["sel_enterpriseProperty"]);
-        Otherfield(C, "产业类型", "1", Request.Form["sel_businessType"]);
-        Otherfield(C, "投资规模", "1", Request.Form["sel_investmentScale"]);
-        Otherfield(C, "经营方式", "1", Request.Form["sel_runMode"]);
-        Otherfield(C, "注册资金", "1", Request["txt_registerFund"]);
-        Otherfield(C, "主要产品", "1", Request["txt_mainProduct"]);
-        Otherfield(C, "是否投产", "1", Request.Form["radio_intoOperation"]);
-        Otherfield(C, "投产日期", "3", Request["txt_operationDate"]);
-        Otherfield(C, "用工人数", "2", Request["txt_workersNum"]);
-        Otherfield(C, "是否会员", "1", Request.Form["radio_anAssociator"]);
+        Otherfield(NewCID, "所属地区", "1", Request.Form["sel_area"]);
+        Otherfield(NewCID, "移动电话", "1", Request["txt_MPNum"]);
+        Otherfield(NewCID, "邮政编码", "1", Request["txt_postCode"]);
+        Otherfield(NewCID, "台商姓名", "1", Request["txt_tsName"]);
+        Otherfield(NewCID, "台商职务", "1", Request["txt_tsFunction"]);
+        Otherfield(NewCID, "台商电话", "1", Request["txt_tsPhoneNum"]);
+        Otherfield(NewCID, "台企性质", "1", Request.Form["sel_enterpriseProperty"]);
+        Otherfield(NewCID, "产业类型", "1", Request.Form["sel_businessType"]);
+        Otherfield(NewCID, "投资规模", "1", Request.Form["sel_investmentScale"]);
+        Otherfield(NewCID, "经营方式", "1", Request.Form["sel_runMode"]);
+        Otherfield(NewCID, "注册资金", "1", Request["txt_registerFund"]);
+        Otherfield(NewCID, "主要产品", "1", Request["txt_mainProduct"]);
+        Otherfield(NewCID, "是否投产", "1", Request.Form["radio_intoOperation"]);
+        Otherfield(NewCID, "投产日期", "3", Request["txt_operationDate"]);
+        Otherfield(NewCID, "用工人数", "2", Request["txt_workersNum"]);
+        Otherfield(NewCID, "是否会员", "1", Request.Form["radio_anAssociator"]);
 
-        Page.ClientScript.RegisterStartupScript(GetType(), "AddDW", "<script>addFinish(" + C + ");</script>");
+        Page.ClientScript.RegisterStartupScript(GetType(), "AddDW", "<script>addFinish(" + NewCID + ");</script>");
     }
     protected void Upd(Object sender, EventArgs e)//修改一般公文
     {
