@@ -149,37 +149,37 @@ namespace GARRAVEXLibrary
 
 		public DataTable T_ZTC_Get(string ZTCID)
 		{
-			Cls_GetZTC QZH_Get = new Cls_GetZTC();		//选择使用Cls_GetZTC
-			QZH_Get.ZTCID = ZTCID;
+			Cls_GetZTC ZTC_Get = new Cls_GetZTC();		//选择使用Cls_GetZTC
+			ZTC_Get.ZTCID = ZTCID;
 			SqlConnection con = U_GetSqlDBconn();
-			DataTable dt = QZH_Get.GetZTC(ref con);
+			DataTable dt = ZTC_Get.GetZTC(ref con);
 			con.Close(); //关闭数据库连接
 			con = null;
 			return dt;
 		}
 		public void T_ZTC_Del(string ZTCID)
 		{
-			Cls_ClearZTC QZH_Clear = new Cls_ClearZTC();
-			QZH_Clear.OperationUid = UserUID;
-			QZH_Clear.Password = UserPsw;
-			QZH_Clear.ZTCID = ZTCID;
+			Cls_ClearZTC ZTC_Clear = new Cls_ClearZTC();
+			ZTC_Clear.OperationUid = UserUID;
+			ZTC_Clear.Password = UserPsw;
+			ZTC_Clear.ZTCID = ZTCID;
 			SqlConnection con = U_GetSqlDBconn();
-			QZH_Clear.ClearZTC(ref con);
+			ZTC_Clear.ClearZTC(ref con);
 			con.Close(); //关闭数据库连接
 			con = null;
 		}
 		public void T_ZTC_UpD(string ZTCID, string ZTC, string Gfc, string FLH, string Des)
 		{
-			Cls_UpdateZTC QZH_Upd = new Cls_UpdateZTC();	//选择使用Cls_UpdateZTC
-			QZH_Upd.OperationUid = UserUID;
-			QZH_Upd.Password = UserPsw;
-			QZH_Upd.ZTCID = ZTCID;
-			QZH_Upd.ZTC = ZTC;
-			QZH_Upd.Gfc = Gfc;
-			QZH_Upd.FLH = FLH;
-			QZH_Upd.Description = Des;
+			Cls_UpdateZTC ZTC_Upd = new Cls_UpdateZTC();	//选择使用Cls_UpdateZTC
+			ZTC_Upd.OperationUid = UserUID;
+			ZTC_Upd.Password = UserPsw;
+			ZTC_Upd.ZTCID = ZTCID;
+			ZTC_Upd.ZTC = ZTC;
+			ZTC_Upd.Gfc = Gfc;
+			ZTC_Upd.FLH = FLH;
+			ZTC_Upd.Description = Des;
 			SqlConnection con = U_GetSqlDBconn();
-			QZH_Upd.UpdateZTC(ref con);
+			ZTC_Upd.UpdateZTC(ref con);
 			con.Close(); //关闭数据库连接
 			con = null;
 		}
