@@ -162,9 +162,8 @@ Public Class ProcessMail_MailExt
         Next
     End Sub
     Public Function GetICO(ByVal Suffix As String) As String
-        Dim oIodGetCreat As New GARRAVEX.ICO.GetCreat
-        Dim FileUrl As String = oIodGetCreat.GetSufImgPath(Suffix, 0, 0, 0, "", "16", False)
-        Return FileUrl
+        Dim oIcoGetCreat As New GARRAVEX.ICO.GetCreat
+        Return oIcoGetCreat.GetSufImgPath(Suffix, 0, 0, 0, "", "16", False)
     End Function
 
     Protected Sub File_Edit_ItemDataBound(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.DataGridItemEventArgs) Handles File_Edit.ItemDataBound
