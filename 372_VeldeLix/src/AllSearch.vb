@@ -24,12 +24,10 @@ Public Class AllSearch
     End Sub
 
     Private Function AllFind() As DataTable
-        Dim t_dt As DataTable
         Dim t_search As New Search
-        t_dt = t_search.SuperSearch(Me.AllFindText.Text, Me.AllFindonlyArchive.Checked, Me.AllFindonlyNOArchive.Checked, _
+        Return t_search.SuperSearch(Me.AllFindText.Text, Me.AllFindonlyArchive.Checked, Me.AllFindonlyNOArchive.Checked, _
                                      Me.ALLFindAnxAtr.Checked, Me.AllFindcategory.Checked, Me.AllFindentry.Checked, Me.AllFindFullText.Checked, _
                                      Me.AllFindFrom.Value.ToShortDateString, Me.AllFindTo.Value.ToShortDateString, "")
-        Return t_dt
     End Function
 
 
@@ -188,7 +186,7 @@ Public Class AllSearch
             End If
         End If
     End Sub
-    Dim arry As New System.Collections.ArrayList
+    Dim SqlConditions As New System.Collections.ArrayList
     Public Sub AddSy()
         If ListBox1.Items.Count() <> 0 AndAlso ComboBox1.Text = "" Then
             MessageBox.Show("你必须选择运算规则", "警告", MessageBoxButtons.OK, MessageBoxIcon.Warning)
@@ -200,82 +198,81 @@ Public Class AllSearch
         Dim tstr As String
         tstr = ComboBox1.Text + "  (" + ComboBox3.Text + ")  " + ComboBox2.Text + "  ("
         If Array.IndexOf(Conditions(0), ComboBox1.Text) <> -1 Then
-            arry.Add(Conditions(1)(Array.IndexOf(Conditions(0), ComboBox1.Text)) + " (")
+            SqlConditions.Add(Conditions(1)(Array.IndexOf(Conditions(0), ComboBox1.Text)) + " (")
         Else
-            arry.Add(" (")
+            SqlConditions.Add(" (")
         End If
         If Array.IndexOf(ColInt(0), ComboBox3.Text) <> -1 Then
             If ComboBox2.Text = "间于" Then
                 If MaskedTextBoxMix.Text.Trim = "" Or MaskedTextBoxMax.Text.Trim = "" Then
-                    arry.RemoveAt(arry.Count() - 1)
+                    SqlConditions.RemoveAt(SqlConditions.Count() - 1)
                     Exit Sub
                 End If
                 tstr = tstr + MaskedTextBoxMix.Text.Trim + "至" + MaskedTextBoxMax.Text.Trim
-                arry(arry.Count() - 1) += ColInt(1)(Array.IndexOf(ColInt(0), ComboBox3.Text)) + " >="
-                arry(arry.Count() - 1) += MaskedTextBoxMix.Text.Trim + " and "
-                arry(arry.Count() - 1) += ColInt(1)(Array.IndexOf(ColInt(0), ComboBox3.Text)) + " <="
-                arry(arry.Count() - 1) += MaskedTextBoxMax.Text.Trim + ")"
+                SqlConditions(SqlConditions.Count() - 1) += ColInt(1)(Array.IndexOf(ColInt(0), ComboBox3.Text)) + " >="
+                SqlConditions(SqlConditions.Count() - 1) += MaskedTextBoxMix.Text.Trim + " and "
+                SqlConditions(SqlConditions.Count() - 1) += ColInt(1)(Array.IndexOf(ColInt(0), ComboBox3.Text)) + " <="
+                SqlConditions(SqlConditions.Count() - 1) += MaskedTextBoxMax.Text.Trim + ")"
             Else
                 If MaskedTextBoxMix.Text.Trim = "" Then
-                    arry.RemoveAt(arry.Count() - 1)
+                    SqlConditions.RemoveAt(SqlConditions.Count() - 1)
                     Exit Sub
                 End If
                 tstr = tstr + MaskedTextBoxMix.Text.Trim
-                arry(arry.Count() - 1) += ColInt(1)(Array.IndexOf(ColInt(0), ComboBox3.Text)) + " " + Symbol(1)(Array.IndexOf(Symbol(0), ComboBox2.Text)) + MaskedTextBoxMix.Text.Trim + ")"
+                SqlConditions(SqlConditions.Count() - 1) += ColInt(1)(Array.IndexOf(ColInt(0), ComboBox3.Text)) + " " + Symbol(1)(Array.IndexOf(Symbol(0), ComboBox2.Text)) + MaskedTextBoxMix.Text.Trim + ")"
             End If
         ElseIf Array.IndexOf(ColDate(0), ComboBox3.Text) <> -1 Then
             tstr = tstr + DateTimePicker1.Value.ToLongDateString + "至" + DateTimePicker2.Value.ToLongDateString
-            arry(arry.Count() - 1) += ColDate(1)(Array.IndexOf(ColDate(0), ComboBox3.Text)) + " >=Convert(DateTime,"
-            arry(arry.Count() - 1) += "'" + DateTimePicker1.Value.ToShortDateString + "') and "
-            arry(arry.Count() - 1) += ColDate(1)(Array.IndexOf(ColDate(0), ComboBox3.Text)) + " <=Convert(DateTime,"
-            arry(arry.Count() - 1) += "'" + DateTimePicker2.Value.ToShortDateString + "'))"
+            SqlConditions(SqlConditions.Count() - 1) += ColDate(1)(Array.IndexOf(ColDate(0), ComboBox3.Text)) + " >=Convert(DateTime,"
+            SqlConditions(SqlConditions.Count() - 1) += "'" + DateTimePicker1.Value.ToShortDateString + "') and "
+            SqlConditions(SqlConditions.Count() - 1) += ColDate(1)(Array.IndexOf(ColDate(0), ComboBox3.Text)) + " <=Convert(DateTime,"
+            SqlConditions(SqlConditions.Count() - 1) += "'" + DateTimePicker2.Value.ToShortDateString + "'))"
         ElseIf Array.IndexOf(ColStrInt(0), ComboBox3.Text) <> -1 Then
             If ComboBox2.Text = "间于" Then
                 If TextBoxmin.Text.Trim = "" Or TextBoxmax.Text.Trim = "" Then
-                    arry.RemoveAt(arry.Count() - 1)
+                    SqlConditions.RemoveAt(SqlConditions.Count() - 1)
                     Exit Sub
                 End If
                 tstr = tstr + TextBoxmin.Text.Trim + "至" + TextBoxmax.Text.Trim
-                arry(arry.Count() - 1) += ColStrInt(1)(Array.IndexOf(ColStrInt(0), ComboBox3.Text)) + " >="
-                arry(arry.Count() - 1) += "'" + TextBoxmin.Text.Trim.Replace("'", "''") + "' and "
-                arry(arry.Count() - 1) += ColStrInt(1)(Array.IndexOf(ColStrInt(0), ComboBox3.Text)) + " <="
-                arry(arry.Count() - 1) += "'" + TextBoxmax.Text.Trim.Replace("'", "''") + "')"
+                SqlConditions(SqlConditions.Count() - 1) += ColStrInt(1)(Array.IndexOf(ColStrInt(0), ComboBox3.Text)) + " >="
+                SqlConditions(SqlConditions.Count() - 1) += "'" + TextBoxmin.Text.Trim.Replace("'", "''") + "' and "
+                SqlConditions(SqlConditions.Count() - 1) += ColStrInt(1)(Array.IndexOf(ColStrInt(0), ComboBox3.Text)) + " <="
+                SqlConditions(SqlConditions.Count() - 1) += "'" + TextBoxmax.Text.Trim.Replace("'", "''") + "')"
             Else
                 If TextBoxmin.Text.Trim = "" Then
-                    arry.RemoveAt(arry.Count() - 1)
+                    SqlConditions.RemoveAt(SqlConditions.Count() - 1)
                     Exit Sub
                 End If
                 tstr = tstr + TextBoxmin.Text.Trim
                 If ComboBox2.Text = "包含" Then
-                    arry(arry.Count() - 1) += ColStrInt(1)(Array.IndexOf(ColStrInt(0), ComboBox3.Text)) + " " + Symbol(1)(Array.IndexOf(Symbol(0), ComboBox2.Text)) + " '%" + TextBoxmin.Text.Trim.Replace("'", "''") + "%')"
+                    SqlConditions(SqlConditions.Count() - 1) += ColStrInt(1)(Array.IndexOf(ColStrInt(0), ComboBox3.Text)) + " " + Symbol(1)(Array.IndexOf(Symbol(0), ComboBox2.Text)) + " '%" + TextBoxmin.Text.Trim.Replace("'", "''") + "%')"
                 Else
-                    arry(arry.Count() - 1) += ColStrInt(1)(Array.IndexOf(ColStrInt(0), ComboBox3.Text)) + " " + Symbol(1)(Array.IndexOf(Symbol(0), ComboBox2.Text)) + " '" + TextBoxmin.Text.Trim.Replace("'", "''") + "')"
+                    SqlConditions(SqlConditions.Count() - 1) += ColStrInt(1)(Array.IndexOf(ColStrInt(0), ComboBox3.Text)) + " " + Symbol(1)(Array.IndexOf(Symbol(0), ComboBox2.Text)) + " '" + TextBoxmin.Text.Trim.Replace("'", "''") + "')"
                 End If
             End If
         Else
             If TextBoxmin.Text.Trim = "" Then
-                arry.RemoveAt(arry.Count() - 1)
+                SqlConditions.RemoveAt(SqlConditions.Count() - 1)
                 Exit Sub
             End If
             tstr = tstr + TextBoxmin.Text.Trim
-            arry(arry.Count() - 1) += ColString(1)(Array.IndexOf(ColString(0), ComboBox3.Text)) + " " + Symbol(1)(Array.IndexOf(Symbol(0), ComboBox2.Text)) + " '%" + TextBoxmin.Text.Trim.Replace("'", "''") + "%')"
+            SqlConditions(SqlConditions.Count() - 1) += ColString(1)(Array.IndexOf(ColString(0), ComboBox3.Text)) + " " + Symbol(1)(Array.IndexOf(Symbol(0), ComboBox2.Text)) + " '%" + TextBoxmin.Text.Trim.Replace("'", "''") + "%')"
         End If
         tstr = tstr + ")"
         ListBox1.Items.Add(tstr)
     End Sub
     Public Sub DelSy()
         If ListBox1.SelectedIndex <> -1 Then
-            arry.RemoveAt(ListBox1.SelectedIndex)
+            SqlConditions.RemoveAt(ListBox1.SelectedIndex)
             ListBox1.Items.RemoveAt(ListBox1.SelectedIndex)
         End If
     End Sub
 
     Private Function AllFind_Portfolio() As DataTable
-        Dim t_dt As DataTable
         Dim t_search As New Search
         Dim tstr As String = String.Empty
-        Dim type As String = String.Empty
-        For Each xstr As String In arry
+        Dim SearchKey As String = String.Empty
+        For Each xstr As String In SqlConditions
             tstr = tstr + xstr
         Next
         If tstr.IndexOf("(") = -1 Then
@@ -283,12 +280,11 @@ Public Class AllSearch
         End If
         tstr = tstr.Substring(tstr.IndexOf("("))
         If AnxAtr.Checked Then
-            type = "###" + tstr + ",#$# Value like '%" + SearchKeyText.Text.Replace("'", "''") + "%'"
+            SearchKey = "###" + tstr + ",#$# Value like '%" + SearchKeyText.Text.Replace("'", "''") + "%'"
         Else
-            type = "%" + SearchKeyText.Text + "%" + "###" + tstr
+            SearchKey = "%" + SearchKeyText.Text + "%" + "###" + tstr
         End If
-        t_dt = t_search.SuperSearch(type, False, False, Me.AnxAtr.Checked, True, True, Me.FullText.Checked, "1753-1-1", "9998-12-31", "")
-        Return t_dt
+        Return t_search.SuperSearch(SearchKey, False, False, Me.AnxAtr.Checked, True, True, Me.FullText.Checked, "1753-1-1", "9998-12-31", "")
     End Function
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
