@@ -71,20 +71,19 @@ Public Class Control_UserTree_UserTree
         Return System.Web.HttpUtility.HtmlEncode(If(Value, "")).Replace("'", "&#39;")
     End Function
     Public Function SearchUserList(ByVal Key As String) As DataTable
-        Dim GetUsers As DataTable = GetUserList()
+        Dim AllUsers As DataTable = GetUserList()
         Dim SafeKey As String = EscapeFilterValue(Key)
         Dim rowFilter As String = "CName like '*" & SafeKey & "*' or Name like '*" & SafeKey & "*' or Address like '*" & SafeKey & "*' or SZBM like '*" & SafeKey & "*' or DRZW like '*" & SafeKey & "*'"
-        Dim dv As DataView = New DataView(GetUsers, rowFilter, "", DataViewRowState.CurrentRows)
-        Dim chksql As DataTable = GetUsers.Clone()
+        Dim dv As DataView = New DataView(AllUsers, rowFilter, "", DataViewRowState.CurrentRows)
+        Dim MatchedUsers As DataTable = AllUsers.Clone()
         For i As Integer = 0 To dv.Count - 1
-            chksql.Rows.Add(dv(i).Row.ItemArray)
+            MatchedUsers.Rows.Add(dv(i).Row.ItemArray)
         Next
-        Return chksql
+        Return MatchedUsers
     End Function
     <Ajax.AjaxMethod(Ajax.HttpSessionStateRequirement.ReadWrite)> Public Function GetUser(ByVal Key As String, ByVal Onclick As String, ByVal ColName As String, ByVal RowFilter As String) As String
         Dim Dt As DataTable = SearchUserList(Key)
-        Dim Result As String = oneSelect(Dt, Onclick, ColName, RowFilter)
-        Return Result
+        Return oneSelect(Dt, Onclick, ColName, RowFilter)
     End Function
     Public Function oneSelect(ByVal Dt As DataTable, ByVal Onclick As String, ByVal ColName As String, ByVal RowFilter As String) As String
         If Onclick <> "" Then _Onclick = Onclick
@@ -139,8 +138,7 @@ Public Class Control_UserTree_UserTree
     End Function
     <Ajax.AjaxMethod(Ajax.HttpSessionStateRequirement.ReadWrite)> Public Function GetUserSelect(ByVal Key As String, ByVal Onclick As String, ByVal ColName As String, ByVal RowFilter As String) As String
         Dim Dt As DataTable = SearchUserList(Key)
-        Dim Result As String = ManySelect(Dt, Onclick, ColName, RowFilter)
-        Return Result
+        Return ManySelect(Dt, Onclick, ColName, RowFilter)
     End Function
     Public Function ManySelect(ByVal Dt As DataTable, ByVal Onclick As String, ByVal ColName As String, ByVal RowFilter As String) As String
         If Onclick <> "" Then _Onclick = Onclick
