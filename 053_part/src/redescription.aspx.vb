@@ -165,7 +165,7 @@ Public Class Def_ReDescription
         Dim sv As New ZaltaTro.ClTo_R.Cls_ReDescribeServer
         Dim Net As New ClTo_U.Cls_UpdateQuatatix_Sys
         Dim ty As String
-        Dim info As String
+        Dim LevelCode As String
         Dim strSv, strDb As String
         Dim strInfo As String
 
@@ -180,7 +180,7 @@ Public Class Def_ReDescription
 
             ty = Request.Form("Hidden1")
             strInfo = Request.Form("Text1")
-            info = ""
+            LevelCode = ""
             strSv = ""
             strDb = ""
 
@@ -200,7 +200,7 @@ Public Class Def_ReDescription
                         Response.Write("<script>window.close();</script>")
                         Response.End()
                     End Try
-                    info = "-2"
+                    LevelCode = "-2"
 
                 Case "SV"
                     ty = "#SV"
@@ -213,7 +213,7 @@ Public Class Def_ReDescription
                         Response.Write("<script>window.close();</script>")
                         Response.End()
                     End Try
-                    info = "-1"
+                    LevelCode = "-1"
                     strSv = Request.Item("Text2")
 
                 Case "DB"
@@ -230,7 +230,7 @@ Public Class Def_ReDescription
                         Response.End()
                     End Try
 
-                    info = "0"
+                    LevelCode = "0"
                     strSv = Request.Item("Text2")
                     strDb = Request.Item("Text3")
 
@@ -248,7 +248,7 @@ Public Class Def_ReDescription
             Response.Write("<script>" & vbCrLf)
             ' The names go inside single-quoted script literals, so they are escaped for
             ' JavaScript. The code is numeric and is left unquoted.
-            Response.Write("window.dialogArguments.UpDatSubject(" & info & ",'" & System.Web.HttpUtility.JavaScriptStringEncode(strSv) & "','" & System.Web.HttpUtility.JavaScriptStringEncode(strDb) & "');" & vbCrLf)
+            Response.Write("window.dialogArguments.UpDatSubject(" & LevelCode & ",'" & System.Web.HttpUtility.JavaScriptStringEncode(strSv) & "','" & System.Web.HttpUtility.JavaScriptStringEncode(strDb) & "');" & vbCrLf)
             ' Setting AddFlag and then resubmitting the form in the right-hand frame makes that
             ' frame reload with the new description.
             Response.Write("window.dialogArguments.parent.parent.right.document.all('AddFlag').value=1" & vbCrLf)
