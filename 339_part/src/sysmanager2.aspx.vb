@@ -10,7 +10,7 @@ Public Class UserManager_SysManager2
     Dim clpub As New ClsPub
     Dim cnn As SqlConnection
     Dim gUsr As New Cls_GetUsers
-    Dim Gdb As DataTable
+    Dim MemberDt As DataTable
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         Ajax.Utility.RegisterTypeForAjax(GetType(UserManager_SysManager2))
     End Sub
@@ -26,24 +26,24 @@ Public Class UserManager_SysManager2
         Dim gMem As New Cls_GetGroupMembers
         gMem.GroupUid = mUid
 
-        Gdb = gMem.GetGroupMembers(cnn)
+        MemberDt = gMem.GetGroupMembers(cnn)
         Dim i As Int16
         ' Keeps only the group members whose CName contains Key. With an empty Key the pattern is
         ' '**', which every name matches, so no member is removed.
-        Dim Rows() As DataRow = Gdb.Select("CName not like '*" & EscapeLike(Key) & "*'")
+        Dim Rows() As DataRow = MemberDt.Select("CName not like '*" & EscapeLike(Key) & "*'")
         For i = 0 To CShort(Rows.Length - 1)
-            Gdb.Rows.Remove(Rows(i))
+            MemberDt.Rows.Remove(Rows(i))
         Next
-        Gdb.AcceptChanges()
+        MemberDt.AcceptChanges()
         Dim tb As DataTable
         If nDIV = "AllUsrDIV" Then  '取出不在该组中的用户
             gUsr.Mode = IIf(Key = "", 2, 0)
             gUsr.Name = IIf(Key = "", "", "%" & Key & "%")
             tb = gUsr.GetUsers(cnn)
-            ' Gdb now holds only the members that match the search. Each of them is removed from
+            ' MemberDt now holds only the members that match the search. Each of them is removed from
             ' the user list by Uid, so this list shows only non-members.
-            For i = 0 To CShort(Gdb.Rows.Count - 1)
-                Rows = tb.Select("Uid=" & Gdb.Rows(i)("Uid"))
+            For i = 0 To CShort(MemberDt.Rows.Count - 1)
+                Rows = tb.Select("Uid=" & MemberDt.Rows(i)("Uid"))
                 If Rows.Length > 0 Then
                     tb.Rows.Remove(Rows(0))
                 End If
@@ -53,10 +53,10 @@ Public Class UserManager_SysManager2
             ' The members table has no SZBM, YDDH or DRZW data. Empty columns are added so that
             ' GetUser can sort on SZBM and read all three. DataTable column lookup ignores case
             ' here.
-            Gdb.Columns.Add("szbm")
-            Gdb.Columns.Add("yddh")
-            Gdb.Columns.Add("drzw")
-            tb = Gdb
+            MemberDt.Columns.Add("szbm")
+            MemberDt.Columns.Add("yddh")
+            MemberDt.Columns.Add("drzw")
+            tb = MemberDt
         End If
 
         cnn.Close()
@@ -93,11 +93,11 @@ Public Class UserManager_SysManager2
     Public Function GetUser(ByVal Key As String, ByVal mUid As Integer, ByVal nDIV As String) As String
 
         Dim Rows() As DataRow
-        Dim Sort As String = ""
+        Dim RowFilter As String = ""
 
 
         ' An empty filter selects every row. Rows are ordered by SZBM, then CName.
-        Rows = SearchUserList(Key, mUid, nDIV).Select(Sort, "SZBM,CName Asc")
+        Rows = SearchUserList(Key, mUid, nDIV).Select(RowFilter, "SZBM,CName Asc")
         Dim sbtb As New StringBuilder("<table  border='0' cellspacing='0' cellpadding='0' width='100%' style='font-size:12px'>")
         Dim I As Integer
         Dim IsMember As Integer
