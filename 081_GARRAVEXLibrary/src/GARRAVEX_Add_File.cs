@@ -119,17 +119,17 @@ namespace GARRAVEXLibrary
         /// </summary>
         private void  AF_UpdateOtherFieldRefers(Int64 PID, Int64 CID)
         {
-            Cls_UpdateOtherFieldRefers Cat_UpdateOtherFerfer = new Cls_UpdateOtherFieldRefers();
+            Cls_UpdateOtherFieldRefers Cat_UpdateOtherRefers = new Cls_UpdateOtherFieldRefers();
             SqlConnection cn_Cuof = U_GetSqlDBconn();
 
-            Cat_UpdateOtherFerfer.OperationUid = UserUID;
-            Cat_UpdateOtherFerfer.Password = UserPsw;
+            Cat_UpdateOtherRefers.OperationUid = UserUID;
+            Cat_UpdateOtherRefers.Password = UserPsw;
 
-            Cat_UpdateOtherFerfer.FromDatabaseName = SerDBName;
-            Cat_UpdateOtherFerfer.FromServerName = SerSVName;
-            Cat_UpdateOtherFerfer.CID = CID;
-            Cat_UpdateOtherFerfer.FromCID = PID;
-            Cat_UpdateOtherFerfer.UpdateOtherFieldRefers(ref cn_Cuof);
+            Cat_UpdateOtherRefers.FromDatabaseName = SerDBName;
+            Cat_UpdateOtherRefers.FromServerName = SerSVName;
+            Cat_UpdateOtherRefers.CID = CID;
+            Cat_UpdateOtherRefers.FromCID = PID;
+            Cat_UpdateOtherRefers.UpdateOtherFieldRefers(ref cn_Cuof);
             cn_Cuof.Close();
             cn_Cuof = null;
         }
