@@ -50,14 +50,14 @@ Public Class ProcessMail_Process_Add
         End If
     End Sub
     Function SetUser() As String
-        Dim Setuist As String = "<script language='javascript' type='text/javascript' defer>"
+        Dim script As String = "<script language='javascript' type='text/javascript' defer>"
         Dim cs As New MailBase : Dim Table As DataTable = cs.GetMailTo(Request.QueryString("CID"), Request.QueryString("BatChID")) : Dim dr() As DataRow = Table.Select("Sequence=" & Request.QueryString("Sequence"))
         If dr(0).Item("MailType").ToString = "11" Then Checkbox1.Checked = True
         For I As Integer = 0 To dr.Length - 1
             Dim info As New ArrayValue(dr(I).Item("Tel").ToString)
-            Setuist += "AddUserTo('" & JsStr(dr(I).Item("Process").ToString) & "','" & JsStr(dr(I).Item("receiver").ToString) & "'," & dr(I).Item("SMS").ToString & ",'" & JsStr(dr(I).Item("Mphone").ToString) & "','" & JsStr(dr(I).Item("ProcessDesc").ToString) & "'," & Val(dr(I).Item("Days").ToString).ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & dr(I).Item("IsAnswer").ToString & "," & IIf(info.MyItem("ZFright").ToString <> "", info.MyItem("ZFright"), 0) & "," & dr(I).Item("MailId").ToString & ");"
+            script += "AddUserTo('" & JsStr(dr(I).Item("Process").ToString) & "','" & JsStr(dr(I).Item("receiver").ToString) & "'," & dr(I).Item("SMS").ToString & ",'" & JsStr(dr(I).Item("Mphone").ToString) & "','" & JsStr(dr(I).Item("ProcessDesc").ToString) & "'," & Val(dr(I).Item("Days").ToString).ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & dr(I).Item("IsAnswer").ToString & "," & IIf(info.MyItem("ZFright").ToString <> "", info.MyItem("ZFright"), 0) & "," & dr(I).Item("MailId").ToString & ");"
         Next
-        Return Setuist & "</script>"
+        Return script & "</script>"
     End Function
 
     Private Function JsStr(ByVal s As String) As String
@@ -173,8 +173,8 @@ Public Class ProcessMail_Process_Add
 
     <AjaxMethod(HttpSessionStateRequirement.ReadWrite)> _
     Function GetSeq(ByVal CID As Long, ByVal BID As Integer) As Integer
-        Dim ssAgs As New GARRAVEX.ProcessMail.MailBase
-        Dim Table As DataTable = ssAgs.GetMailTo(CID, BID)
+        Dim cs As New GARRAVEX.ProcessMail.MailBase
+        Dim Table As DataTable = cs.GetMailTo(CID, BID)
         Dim ds As New DataView(Table, "", "Sequence ASC", DataViewRowState.CurrentRows)
         Return ds.Item(ds.Count - 1).Item("Sequence")
     End Function
@@ -229,20 +229,20 @@ Public Class ProcessMail_Process_Add
                 Dim bmstr1 As String = IIf(GetStr(myView(i).Item("SZBM").ToString) = "", "未设置部门", GetStr(myView(i).Item("SZBM")))
                 If bmstr <> bmstr1 Then
                     bmstr = bmstr1
-                    Dim Imgstr As String
+                    Dim CountStr As String
                     If GetStr(myView(i).Item("SZBM")) = "" Then
-                        Imgstr = "-"
+                        CountStr = "-"
                     Else
-                        Imgstr = myView.Table.Select("SZBM='" & Replace(GetStr(myView(i).Item("SZBM")), "'", "''") & "'").Length
+                        CountStr = myView.Table.Select("SZBM='" & Replace(GetStr(myView(i).Item("SZBM")), "'", "''") & "'").Length
                     End If
                     If IsOpen Then
                         html += "<ul style='PADDING-RIGHT: 0px; PADDING-LEFT: 0px; PADDING-BOTTOM: 0px; MARGIN: 0px; PADDING-TOP: 0px'>" & _
                         "<li ><span onclick='hiddenList(this);' style='cursor:hand;'><img src='images/zu2.gif'>" & _
-                         IIf(GetStr(myView(i).Item("SZBM")) = "", "未设置部门", GetStr(myView(i).Item("SZBM"))) & "&nbsp;(" & Imgstr & ")</span>&nbsp;&nbsp;<a  style='cursor:hand;' onclick='AddBM(this);' title='把该部门的人员全部添加到流程列表'>[全选]</a></li>"
+                         IIf(GetStr(myView(i).Item("SZBM")) = "", "未设置部门", GetStr(myView(i).Item("SZBM"))) & "&nbsp;(" & CountStr & ")</span>&nbsp;&nbsp;<a  style='cursor:hand;' onclick='AddBM(this);' title='把该部门的人员全部添加到流程列表'>[全选]</a></li>"
                         html += "<table  border='0' cellspacing='0' cellpadding='0' width='100%' style='margin-left:16px;'>"
                     Else
                         html += "<ul style='PADDING-RIGHT: 0px; PADDING-LEFT: 0px; PADDING-BOTTOM: 0px; MARGIN: 0px; PADDING-TOP: 0px'><li ><span onclick='hiddenList(this);' style='cursor:hand;'><img src='images/zu1.gif'>" & _
-                        IIf(GetStr(myView(i).Item("SZBM")) = "", "未设置部门", GetStr(myView(i).Item("SZBM"))) & "&nbsp;(" & Imgstr & ")</span>&nbsp;&nbsp;<a style='cursor:hand;' onclick='AddBM(this);' title='把该部门的人员全部添加到流程列表'>[全选]</a></li>"
+                        IIf(GetStr(myView(i).Item("SZBM")) = "", "未设置部门", GetStr(myView(i).Item("SZBM"))) & "&nbsp;(" & CountStr & ")</span>&nbsp;&nbsp;<a style='cursor:hand;' onclick='AddBM(this);' title='把该部门的人员全部添加到流程列表'>[全选]</a></li>"
                         html += "<table  border='0' cellspacing='0' cellpadding='0' width='100%' style='margin-left:16px;display:none;'>"
                     End If
                 End If
@@ -272,9 +272,9 @@ Public Class ProcessMail_Process_Add
                 html += "</div>"
                 html += "</td>"
                 html += "</tr>"
-                Dim PreviousIndex As Integer = myView.Count - 1 : Dim NextIndex As Integer = i + 1
-                Dim PreBm As String = IIf(GetStr(myView(IIf(NextIndex > PreviousIndex, PreviousIndex, NextIndex)).Item("SZBM")) = "", "未设置部门", GetStr(myView(IIf(NextIndex > PreviousIndex, PreviousIndex, NextIndex)).Item("SZBM")))
-                If i = PreviousIndex Or bmstr <> PreBm Then
+                Dim LastIndex As Integer = myView.Count - 1 : Dim NextIndex As Integer = i + 1
+                Dim NextBm As String = IIf(GetStr(myView(IIf(NextIndex > LastIndex, LastIndex, NextIndex)).Item("SZBM")) = "", "未设置部门", GetStr(myView(IIf(NextIndex > LastIndex, LastIndex, NextIndex)).Item("SZBM")))
+                If i = LastIndex Or bmstr <> NextBm Then
                     html += "</table>"
                     html += "</ul>"
                 End If
