@@ -178,10 +178,7 @@ Public Class personal_In
         Return _str
     End Function
     Public Function StrSubAid(ByVal SubjectTitle As String, ByVal CID As String) As String
-        Dim _str As String
-        _str = ""
-        _str = "<a href='../File/readfile.aspx?CID=" & CID & "' target='_blank' title='" & Server.HtmlEncode(SubjectTitle) & "'>" & Server.HtmlEncode(Me.ellipsisStr(SubjectTitle, 19)) & "</a>"
-        Return _str
+        Return "<a href='../File/readfile.aspx?CID=" & CID & "' target='_blank' title='" & Server.HtmlEncode(SubjectTitle) & "'>" & Server.HtmlEncode(Me.ellipsisStr(SubjectTitle, 19)) & "</a>"
     End Function
     Public Function DateShort(ByVal Time As DateTime) As String
         '返回日期
@@ -244,7 +241,7 @@ Public Class personal_In
                 GpIn.StartDate = Now().AddMonths(-1)
                 GpIn.EndDate = Now()
                 Dim dt3 As DataTable = GpIn.GetUserProcessing(Me.tempDBcon)
-                Dim IIn As Integer
+                Dim iOverdue As Integer
 
                 If Not (dt3 Is Nothing) AndAlso dt3.Rows.Count > 0 Then
                     Dim dr2 As DataRow = Nothing
@@ -255,12 +252,12 @@ Public Class personal_In
                         dr2("SubjectTime") = dr3.Item("MailToTime")
                         dr2("SubjectStatus") = Me.ItemState(CType(dr3.Item("MailtoTime"), Date), CType(dr3.Item("ProcessState"), Short))
                         If dr3.Item("ProcessState") = 11 Then
-                            IIn += 1
+                            iOverdue += 1
                         End If
                         dt2.Rows.Add(dr2)
                     Next
                 End If
-                Me.MWcount = "," & IIn & "件过期未办"
+                Me.MWcount = "," & iOverdue & "件过期未办"
                 Me.Mcount = "共" & dt2.Rows.Count & "件"
 
                 pageSource.PageSize = 15
