@@ -96,7 +96,7 @@ Public Class SerPm
                 UserCon.UserPsw = sValue(1)
                 Dim ID As Long = sValue(2)
                 Dim TableName As String = sValue(3)
-                Dim CTC As Integer = sValue(4)
+                Dim Sequence As Integer = sValue(4)
                 If TableName.ToLower = "files" Or TableName.ToLower = "files_ext" Then
                     UserCon.SvName = SV
                     UserCon.DbName = DB
@@ -105,7 +105,7 @@ Public Class SerPm
                         Dim cat As DataTable = GetCatlog(UserCon, ID)
                         If CInt(cat.Rows(0)("Mode")) <= 80 Then
                             '从文件系统中读取
-                            RequestCls = GetFileList_Dir(UserCon, ID, CTC).DataSet
+                            RequestCls = GetFileList_Dir(UserCon, ID, Sequence).DataSet
                             Return RequestCls
                         End If
                     End If
