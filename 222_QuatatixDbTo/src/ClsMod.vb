@@ -90,17 +90,17 @@ Public Module ClsMod
         End Try
 
         ' With no rows this makes an empty array, since the upper bound is -1.
-        Dim myServers(dbTem.Rows.Count - 1) As String
+        Dim myDatabases(dbTem.Rows.Count - 1) As String
 
         Dim i As Int16
         For i = 0 To dbTem.Rows.Count - 1
             ' fal True keeps names as stored, False upper-cases them. IIf evaluates both branches
             ' every time.
-            myServers(i) = IIf(fal, dbTem.Rows(i).Item(0).ToString, dbTem.Rows(i).Item(0).ToString.ToUpper)
+            myDatabases(i) = IIf(fal, dbTem.Rows(i).Item(0).ToString, dbTem.Rows(i).Item(0).ToString.ToUpper)
         Next
 
         cnnData.Dispose()
-        Return myServers
+        Return myDatabases
     End Function
 
 
@@ -140,7 +140,7 @@ Public Module ClsMod
         Private Sub ToNothing(ByVal cmmdata As SqlCommand, ByVal objDA As SqlDataAdapter, ByVal daTable As DataTable)
             '中止错误处理
             Try
-                Dim Tempi As SByte
+                Dim i As SByte
                 Dim timeC As String = Now()
                 Dim errPath As String = System.Windows.Forms.Application.StartupPath & "\ErrLog"
                 If Not System.IO.Directory.Exists(errPath) Then
@@ -151,15 +151,15 @@ Public Module ClsMod
                     WritePrivateProfileStringw(timeC, "服务器", cmmdata.Connection.DataSource, errPath)
                     WritePrivateProfileStringw(timeC, "数据库", cmmdata.Connection.Database, errPath)
                 End If
-                For Tempi = 0 To cmmdata.Parameters.Count - 1
-                    If IsDBNull(cmmdata.Parameters(Tempi).Value) Then
-                        WritePrivateProfileStringw(timeC, cmmdata.Parameters(Tempi).ParameterName, "<Null>", errPath)
-                    ElseIf cmmdata.Parameters(Tempi).ParameterName = "@Pslwd" Then
+                For i = 0 To cmmdata.Parameters.Count - 1
+                    If IsDBNull(cmmdata.Parameters(i).Value) Then
+                        WritePrivateProfileStringw(timeC, cmmdata.Parameters(i).ParameterName, "<Null>", errPath)
+                    ElseIf cmmdata.Parameters(i).ParameterName = "@Pslwd" Then
                         ' The password parameter is written as <Hidden>; every other value is
                         ' written as text.
-                        WritePrivateProfileStringw(timeC, cmmdata.Parameters(Tempi).ParameterName, "<Hidden>", errPath)
+                        WritePrivateProfileStringw(timeC, cmmdata.Parameters(i).ParameterName, "<Hidden>", errPath)
                     Else
-                        WritePrivateProfileStringw(timeC, cmmdata.Parameters(Tempi).ParameterName, cmmdata.Parameters(Tempi).Value, errPath)
+                        WritePrivateProfileStringw(timeC, cmmdata.Parameters(i).ParameterName, cmmdata.Parameters(i).Value, errPath)
                     End If
                 Next
                 ' Err.Description holds the exception caught by the calling Catch.
