@@ -64,8 +64,7 @@ namespace GARRAVEX.Catalog
             {
                 temptable.Rows.Add(DR[i].ItemArray);
             }
-            dt = temptable;
-            return dt;
+            return temptable;
         }
         /// <summary>
         /// 得到组织目录

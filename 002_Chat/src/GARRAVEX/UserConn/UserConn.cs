@@ -99,20 +99,17 @@ namespace GARRAVEX.UserConn
         public SqlConnection GetSqlDBconn()
         {
             ZaltaTro.ClTo_C.Cls_ConnectDb myclass = new Cls_ConnectDb();
-            SqlConnection dbcon = new SqlConnection();
 
             myclass.ServerName = SerSVName;
             myclass.DatabaseName = SerDBName;
             myclass.User_uid = SerRoleName;
             myclass.User_Pwd = SerRolePsw;
 
-            dbcon = myclass.Connect(null);
-            return dbcon;
+            return myclass.Connect(null);
         }
         public SqlConnection GetSqlDBconn(string Sv, string Db)
         {
             ZaltaTro.ClTo_C.Cls_ConnectDb myclass = new Cls_ConnectDb();
-            SqlConnection dbcon = new SqlConnection();
 
             myclass.ServerName = Sv;
             myclass.DatabaseName = Db;
@@ -120,8 +117,7 @@ namespace GARRAVEX.UserConn
             // so it must be valid on the target database.
             myclass.User_uid = SerRoleName;
             myclass.User_Pwd = SerRolePsw;
-            dbcon = myclass.Connect(null);
-            return dbcon;
+            return myclass.Connect(null);
         }
 
         /// <summary>
