@@ -36,8 +36,7 @@ Public Class Cls_DB2Disk
         Dim sSubject As String
         Dim sSuffix As String, sTmp As String
         Dim iCount As Short
-        Dim i As DataRow
-        Dim sFileName As String
+        Dim dr As DataRow
         ' Path must not be empty or Nothing, because Mid with a start of 0 throws. The trailing
         ' backslash lets sRoot be joined directly with the relative Path column.
         If Mid(sRoot, Len(sRoot), 1) <> "\" Then sRoot = sRoot & "\"
@@ -48,17 +47,17 @@ Public Class Cls_DB2Disk
         ' may hold at most 32768 rows.
         iCount = rsFile2Disk.Rows.Count - 1
         For iSeq = 0 To iCount
-            i = rsFile2Disk.Rows(iSeq)
+            dr = rsFile2Disk.Rows(iSeq)
             ' A DBNull Path puts the row directly under the root.
-            sSubPath = IIf(i("Path") Is DBNull.Value, "", i("Path"))
+            sSubPath = IIf(dr("Path") Is DBNull.Value, "", dr("Path"))
             ' A Suffix beginning with "#" marks a folder row. Every other row is a document to
             ' write out.
-            If i("Suffix").ToString.IndexOf("#"c) = 0 Then
+            If dr("Suffix").ToString.IndexOf("#"c) = 0 Then
                 '为了解决在子目录下子目录命令重复
                 If sSubPath = "" Then
-                    sSubPath = i("Subject").ToString
+                    sSubPath = dr("Subject").ToString
                 Else
-                    sSubPath = sSubPath & "\" & i("Subject")
+                    sSubPath = sSubPath & "\" & dr("Subject")
                 End If
                 sPath = sRoot & sSubPath
                 ' Dir returns only the last name of an existing directory, so it is compared
@@ -66,18 +65,18 @@ Public Class Cls_DB2Disk
                 ' comparison fails. Folder rows must come before the documents inside them,
                 ' because BinaryToFileQ opens its file in a directory that must already exist.
                 sTmp = Dir(sPath, FileAttribute.Directory).ToLower
-                If sTmp <> i("Subject").ToString.ToLower Then
+                If sTmp <> dr("Subject").ToString.ToLower Then
                     MkDir(sRoot & sSubPath)
                 End If
             Else
                 ' iCID now holds the document's own ID. The list CID from the base class is needed
                 ' only for the fetch before the loop.
-                iCID = i("ID")
+                iCID = dr("ID")
                 '20050830 子目录化
-                sPath = sRoot + IIf(i("Path") Is DBNull.Value, "", i("Path"))
+                sPath = sRoot + IIf(dr("Path") Is DBNull.Value, "", dr("Path"))
                 MyrsCatalog.CID = iCID
                 rsFile = MyrsCatalog.GetCatalog(cnnData)
-                sSubject = i("subject").ToString
+                sSubject = dr("subject").ToString
                 ' A subject holding any character Windows forbids in file names, or a CR or LF, is
                 ' replaced whole rather than cleaned. For example, ID 1234 gives "HHH_1234", since
                 ' Trim removes the leading space Str adds to positive numbers.
@@ -89,13 +88,12 @@ Public Class Cls_DB2Disk
                 MyrsFile.CID = iCID
                 ' rsFile is reused: it now holds the document content rather than the catalog row.
                 rsFile = MyrsFile.GetFile(cnnData)
-                sFileName = sPath
-                BinaryToFileQ(sFileName & "\" & sSubject & sSuffix, rsFile)
+                BinaryToFileQ(sPath & "\" & sSubject & sSuffix, rsFile)
                 ' Attachments go into a folder named after the document file plus "（附件）", e.g.
                 ' "Report.doc（附件）" beside "Report.doc".
                 FuJian(sPath & "\" & sSubject & sSuffix & "（附件）", iCID, cnnData)
             End If
-            i = Nothing
+            dr = Nothing
         Next
     End Sub
     ''' <summary>
