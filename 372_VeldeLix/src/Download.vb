@@ -203,7 +203,6 @@ Public Class GetCreat
         Dim BasePath As String = "../images/ICO/"
         Dim Str1 As String
 
-        Dim Str As String
         Select Case Suffix.ToUpper
             Case "#ORGCATEGORY"
                 If Mode = 50 OrElse Mode = 51 Then
@@ -260,8 +259,7 @@ Public Class GetCreat
         ' GDBH must match exactly, including case.
         If GDBH = "mireMexOrg" Then Str1 = BasePath & "organization16.png"
         If GDBH = "mireMexUser" Then Str1 = BasePath & "infokeepBox16.png"
-        Str = "<img src='" & Str1 & "' hight='16' width='16' runat='server' name='IMG'>"
-        Return Str
+        Return "<img src='" & Str1 & "' hight='16' width='16' runat='server' name='IMG'>"
     End Function
 
     ''' <summary>
@@ -270,7 +268,6 @@ Public Class GetCreat
     Public Function SufImgPath32(ByVal Suffix As String, ByVal Mode As Short, ByVal Children As Short, ByVal Kind As Short, ByVal GDBH As String) As String
         Dim BasePath As String = "../images/ICO/"
         Dim Str1 As String = String.Empty
-        Dim Str As String
         Select Case Suffix.ToUpper
             Case "#ORGCATEGORY"
                 If Mode = 50 OrElse Mode = 51 Then
@@ -325,9 +322,8 @@ Public Class GetCreat
         End If
         If GDBH = "mireMexOrg" Then Str1 = BasePath & "organization32.png"
         If GDBH = "mireMexUser" Then Str1 = BasePath & "infokeepBox32.png"
-        Str = "<img src='" & Str1 & "' hight='32' width='32' runat='server' name='IMG'>"
+        Return "<img src='" & Str1 & "' hight='32' width='32' runat='server' name='IMG'>"
 
-        Return Str
 
 
     End Function
