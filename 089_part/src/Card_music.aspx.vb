@@ -151,8 +151,8 @@ Public Class Property_Card_MuSie
         cnn = clpub.cnQuatatix
         pdI.CID = CID
         If Me.Page.IsPostBack Then
-            Dim Title As String = Request.Form("sItem")
-            If Title = "" Then
+            Dim sItem As String = Request.Form("sItem")
+            If sItem = "" Then
                 pdI.Operation = "Delete"
                 If Me.RbSv1.Checked Then pdI.CID = CInt(sCID.Value)
             Else
@@ -168,7 +168,7 @@ Public Class Property_Card_MuSie
                     pdI.Operation = "Add"
                 End If
             End If
-            pdI.Description = Title
+            pdI.Description = sItem
             If Me.Rbon2.Checked Then
                 pdI.DefDisp = IIf(Me.tBon1.Checked, 20, _
                                 IIf(Me.tBon2.Checked, 21, _
