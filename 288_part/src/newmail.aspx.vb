@@ -183,9 +183,7 @@ Public Class ProcessMail_InterNetMail_NewMail
     <Ajax.AjaxMethod(Ajax.HttpSessionStateRequirement.ReadWrite)> _
     Public Function GetIco(ByVal Suffix As String) As String
         Dim GC As New GARRAVEX_GetCreat
-        Dim GetPath As String
-        GetPath = GC.GetSufImgPath(Suffix, 0, 0, 0, "", "16", False)
-        GetIco = GetPath
+        GetIco = GC.GetSufImgPath(Suffix, 0, 0, 0, "", "16", False)
     End Function
 
     Protected Sub ImageButton1_ServerClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles ImageButton1.ServerClick
