@@ -78,10 +78,10 @@ Public Class PostManage
         Uid = garravex.UserUID
         Psw = garravex.UserPsw
         Dim tPostId As Integer = PostR
-        Dim dtperson As DataTable
-        dtperson = clPub.AddRole(tempDBcon, Uid, Psw, Postn, PostR, PostI, PostD)
-        If dtperson.Rows.Count > 0 Then
-            tPostId = dtperson.Rows(0).Item("RightID")
+        Dim dtrole As DataTable
+        dtrole = clPub.AddRole(tempDBcon, Uid, Psw, Postn, PostR, PostI, PostD)
+        If dtrole.Rows.Count > 0 Then
+            tPostId = dtrole.Rows(0).Item("RightID")
         End If
         Return tPostId
 
@@ -105,10 +105,10 @@ Public Class PostManage
     <Ajax.AjaxMethod(Ajax.HttpSessionStateRequirement.Read)> _
     Public Function getRightID(postid As Integer) As Integer
         garravex = New GARRAVEX_UserConn
-        Dim dtperson As DataTable
-        dtperson = clPub.getRole(tempDBcon, postid)
-        If dtperson.Rows.Count > 0 Then
-            Return dtperson.Rows(0).Item("RightID")
+        Dim dtrole As DataTable
+        dtrole = clPub.getRole(tempDBcon, postid)
+        If dtrole.Rows.Count > 0 Then
+            Return dtrole.Rows(0).Item("RightID")
         Else
             Return 0
         End If
