@@ -1443,7 +1443,6 @@ Module ClsMode
 
         Public Function Connect() As SqlConnection
             Dim cndata As SqlConnection
-            Dim c As String
             Try
                 ' The comparison ignores case. Windows authentication is used only when the server
                 ' name equals this machine's name, so "." or "(local)" takes the SQL login branch.
@@ -1460,8 +1459,7 @@ Module ClsMode
                     cb.UserID = m_sUser_Uid & ""
                     cb.Password = m_sUser_Pwd & ""
                 End If
-                c = cb.ConnectionString
-                cndata = New SqlConnection(c)
+                cndata = New SqlConnection(cb.ConnectionString)
                 cndata.Open()
                 Connect = cndata
             Catch
