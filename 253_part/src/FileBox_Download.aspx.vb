@@ -43,12 +43,12 @@ Partial Public Class FileBox_Download
         End Try
         dr = dt.Select("Sequence=" & Id.ToString)
         '文件总大小
-        Dim strFileSize As Long = dr(0)("size")
+        Dim fileSize As Long = dr(0)("size")
         '文件名
         Dim strFileName As String = dr(0)("Subject") & dr(0)("Suffix")
         '根据开始位置读取文件
         Dim startPos As Long = 0
-        Dim endPos As Long = strFileSize - 1
+        Dim endPos As Long = fileSize - 1
         '分割包尺寸
         Dim fileBuffer As Integer = 10 * 1024
         '分割包数
@@ -66,11 +66,11 @@ Partial Public Class FileBox_Download
             _Response.StatusCode = 206
             Dim range As String() = _Request.Headers("Range").Split(","c)(0).Split(New Char() {"="c, "-"c})
             If range(1).Trim() = "" Then
-                startPos = Math.Max(0, strFileSize - Convert.ToInt64(range(2)))
+                startPos = Math.Max(0, fileSize - Convert.ToInt64(range(2)))
             Else
                 startPos = Convert.ToInt64(range(1))
                 If range.Length > 2 AndAlso range(2).Trim() <> "" Then
-                    endPos = Math.Min(Convert.ToInt64(range(2)), strFileSize - 1)
+                    endPos = Math.Min(Convert.ToInt64(range(2)), fileSize - 1)
                 End If
             End If
         End If
@@ -78,7 +78,7 @@ Partial Public Class FileBox_Download
         _Response.AddHeader("Content-Length", (endPos + 1 - startPos).ToString())
 
         If _Request.Headers("Range") IsNot Nothing Then
-            _Response.AddHeader("Content-Range", String.Format(" bytes {0}-{1}/{2}", startPos, endPos, strFileSize))
+            _Response.AddHeader("Content-Range", String.Format(" bytes {0}-{1}/{2}", startPos, endPos, fileSize))
         End If
 
         ' 设置其他header头
