@@ -95,7 +95,7 @@ Public Class HtmlEdit_UpLoadImg
                     ' Example: 512 of 2048 bytes read gives "25%"; a zero ContentLength yields
                     ' NaN.
                     Complete = ((p.BytesRead / p.ContentLength).ToString("0%"))
-                    Progess = New String() {"ReceivingData", size.ToString, ByteRead.ToString, Speed, UseTime, Complete}
+                    Progess = New String() {"ReceivingData", size, ByteRead, Speed, UseTime, Complete}
                 Case UpLoad_IHttpModule.UploadState.Complete
                     Progess = New String() {"completed"}
                 Case Else
