@@ -37,7 +37,7 @@ public partial class TWInfoManagement_AddClass : System.Web.UI.Page
             GARRAVEX.System.GetQuatatix_Sys gss = new GARRAVEX.System.GetQuatatix_Sys();
             string PName = string.Empty;
 
-            string curType = Request.QueryString["Type"].ToString().ToUpper();
+            string curType = Request.QueryString["Type"].ToUpper();
             switch (curType)
             {
                 case "DW"://单位
