@@ -45,16 +45,16 @@ public class Web_getImgData : System.Web.UI.Page, System.Web.SessionState.IRequi
     public void GetSvDb()
     {
         //服务器名
-        if (Request.QueryString["sv"] != null && Microsoft.VisualBasic.CompilerServices.Operators.CompareString(Request.QueryString["sv"].ToString(), string.Empty, false) != 0)
+        if (Request.QueryString["sv"] != null && Microsoft.VisualBasic.CompilerServices.Operators.CompareString(Request.QueryString["sv"], string.Empty, false) != 0)
         {
-            _svName = (Request.QueryString["sv"].ToString());
+            _svName = Request.QueryString["sv"];
         }
         else
             _svName = (ASClass.DbConn.SvName);
 
-        if (Request.QueryString["db"] != null && Microsoft.VisualBasic.CompilerServices.Operators.CompareString(Request.QueryString["db"].ToString(), string.Empty, false) != 0)
+        if (Request.QueryString["db"] != null && Microsoft.VisualBasic.CompilerServices.Operators.CompareString(Request.QueryString["db"], string.Empty, false) != 0)
         {
-            _dbName = (Request.QueryString["db"].ToString());
+            _dbName = Request.QueryString["db"];
         }
         else
             _dbName = (ASClass.DbConn.DbName);
