@@ -106,16 +106,16 @@ public class Web_getImgData : System.Web.UI.Page, System.Web.SessionState.IRequi
         }
         string suffix = Microsoft.VisualBasic.Strings.Trim(Microsoft.VisualBasic.CompilerServices.Conversions.ToString(dataV[0]["Suffix"]));
         string ContentType = string.Empty;
-        string svr = Microsoft.VisualBasic.Strings.LCase(suffix);
-        if (Microsoft.VisualBasic.CompilerServices.Operators.CompareString(svr, ".gif", false) == 0)
+        string lcaseSuffix = Microsoft.VisualBasic.Strings.LCase(suffix);
+        if (Microsoft.VisualBasic.CompilerServices.Operators.CompareString(lcaseSuffix, ".gif", false) == 0)
         {
             ContentType = "image/gif";
         }
-        else if (Microsoft.VisualBasic.CompilerServices.Operators.CompareString(svr, ".jpg", false) == 0 || Microsoft.VisualBasic.CompilerServices.Operators.CompareString(svr, ".jpeg", false) == 0)
+        else if (Microsoft.VisualBasic.CompilerServices.Operators.CompareString(lcaseSuffix, ".jpg", false) == 0 || Microsoft.VisualBasic.CompilerServices.Operators.CompareString(lcaseSuffix, ".jpeg", false) == 0)
         {
             ContentType = "image/jpeg";
         }
-        else if (Microsoft.VisualBasic.CompilerServices.Operators.CompareString(svr, ".bmp", false) == 0)
+        else if (Microsoft.VisualBasic.CompilerServices.Operators.CompareString(lcaseSuffix, ".bmp", false) == 0)
         {
             ContentType = "image/bmp";
         }
