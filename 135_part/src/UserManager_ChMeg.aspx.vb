@@ -90,7 +90,7 @@ Partial Class UserManager_ChMeg
                     tmpcn.Close()
                 End Try
             End With
-            '_{8D69CEC1-DDC6-4EBC-9BB9-C60CFCE50385}(新增:考勤工号)_
+            '保存考勤工号
             Dim kqUserinfo As New GARRAVEX.KQSystem.UserInfo(CUp.UpdateUID)
             kqUserinfo.DbUserInfo.WorkerID = Me.WorkId.Value
             kqUserinfo.UserInfoAddUpdate()
