@@ -153,8 +153,7 @@ namespace SOAPDFX
             try
             {
                 int pFrom = fileName.LastIndexOf(".");
-                string strExt = fileName.Substring(pFrom, fileName.Length - pFrom);
-                return strExt;
+                return fileName.Substring(pFrom, fileName.Length - pFrom);
             }
             catch
             {
