@@ -117,7 +117,7 @@ Partial Public Class TWInfoManagement_Recount_ZZQY
             e.Item.ItemType = ListItemType.AlternatingItem Then
             ' Rows whose Suffix starts with "#" are summary rows and are shown in bold. Header,
             ' footer and pager items carry no DataItem, so only data rows are checked.
-            If CType(e.Item.DataItem, Object)("Suffix").ToString.StartsWith("#") Then
+            If e.Item.DataItem("Suffix").ToString.StartsWith("#") Then
                 e.Item.ControlStyle.Font.Bold = True
             End If
         End If
