@@ -55,7 +55,7 @@ Public Class Print_TbPrint
             ' Widths pair by index with tbC. The hidden IDx column gets "0".
             tbW = New String() {"50%", "20%", "30%", "0"}
 
-            For intI = CShort(0) To CShort(tbC.Length - 1)
+            For intI = 0 To CShort(tbC.Length - 1)
                 dg = New BoundColumn : dg.DataField = tbC(intI) : dg.ItemStyle.Width = New Unit(tbW(intI))
                 dgFlist.Columns.Add(dg)
             Next
