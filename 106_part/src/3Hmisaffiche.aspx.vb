@@ -35,18 +35,18 @@ Partial Public Class File_3Hmisaffiche
         End If
     End Sub
     Function GetID() As Integer
-        Dim A As String
+        Dim sAID As String
         Dim getSysop As New ZaltaTro.ClTo_G.Cls_GetSysPara
 
         getSysop.SysPara = "gAID"
 
-        A = getSysop.GetSysPara(clpub.cnQuatatix)
-        If A = "" Then
+        sAID = getSysop.GetSysPara(clpub.cnQuatatix)
+        If sAID = "" Then
             Response.Write("<script>alert('请先设置公告箱');window.close();</script>")
             Response.End()
             Return 0
         Else
-            Return CType(A, Integer)
+            Return CType(sAID, Integer)
         End If
     End Function
 
@@ -56,15 +56,15 @@ Partial Public Class File_3Hmisaffiche
     End Sub
 
     Private Sub SubMit_ServerClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles SubMit.ServerClick
-        Dim A As String
+        Dim sAID As String
         Dim getSysop As New ZaltaTro.ClTo_G.Cls_GetSysPara
         getSysop.SysPara = "gAID"
-        A = getSysop.GetSysPara(clpub.cnQuatatix)
-        If A = "" Then
+        sAID = getSysop.GetSysPara(clpub.cnQuatatix)
+        If sAID = "" Then
             Response.Write("<script>alert('请先设置公告箱');window.close();</script>")
             Response.End()
         Else
-            Dim AID As Integer = CType(A, Integer)
+            Dim AID As Integer = CType(sAID, Integer)
             If UPDataFile.Value <> "" Then
                 Dim ClsF As New AddFile(AID)
                 If Subject.Value <> "" Then
