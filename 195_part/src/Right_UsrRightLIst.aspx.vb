@@ -13,13 +13,13 @@ Public Class Right_UsrRightLIst
         If Text1.Value <> "" Then
             Dim clsOBJ As New ZaltaTro.ClTo_G.Cls_GetUserAllRight
             Dim [LIB] As New GARRAVEX_UserConn
-            Dim CNstr As SqlClient.SqlConnection = [LIB].U_GetSqlDBconn
+            Dim Conn As SqlClient.SqlConnection = [LIB].U_GetSqlDBconn
             Dim dt As DataTable
             Try
                 clsOBJ.UID = CInt(HiddenField1.Value)
-                dt = clsOBJ.GetUserAllRight(CNstr)
+                dt = clsOBJ.GetUserAllRight(Conn)
             Finally
-                CNstr.Close()
+                Conn.Close()
             End Try
             If dt Is Nothing Then
                 dt = New DataTable
