@@ -26,7 +26,7 @@ Public Class Find1
     End Sub
 
     Public Sub GoToOrg()
-        If Findtext.Value.ToUpper.IndexOf("BLOG") <> -1 Or Findtext.Value.ToUpper.ToUpper.IndexOf("BLOGU") <> -1 Then
+        If Findtext.Value.ToUpper.IndexOf("BLOG") <> -1 Or Findtext.Value.ToUpper.IndexOf("BLOGU") <> -1 Then
             Response.Redirect("FileList_Org.aspx?Type=Search")
         End If
     End Sub
