@@ -25,7 +25,7 @@ Public Class Disp
         Sl_Disp.ID = id
         Sl_Disp.Operation = "Delete"
         Dim Sqlconn As SqlConnection = GetSQLDBconn()
-        Dim Dt As DataTable = Sl_Disp.PropDispInfo(Sqlconn)
+        Sl_Disp.PropDispInfo(Sqlconn)
         Sqlconn.Close()
     End Sub
     Public Sub EditDisp(ByVal Id As Integer, ByVal Cid As Long, ByVal FieldName As String, ByVal DispName As String, ByVal DefDisp As Short, ByVal SorO As Short)
@@ -40,7 +40,7 @@ Public Class Disp
         Sl_Disp.Password = UserPsw
 
         Dim Sqlconn As SqlConnection = GetSQLDBconn()
-        Dim Dt As DataTable = Sl_Disp.PropDispInfo(Sqlconn)
+        Sl_Disp.PropDispInfo(Sqlconn)
         Sqlconn.Close()
     End Sub
     Public Sub AddDisp(ByVal CId As Long, ByVal FieldName As String, ByVal DispName As String, ByVal DefDisp As Short, ByVal SorO As Short)
@@ -55,7 +55,7 @@ Public Class Disp
         Sl_Disp.Password = UserPsw
 
         Dim Sqlconn As SqlConnection = GetSQLDBconn()
-        Dim Dt As DataTable = Sl_Disp.PropDispInfo(Sqlconn)
+        Sl_Disp.PropDispInfo(Sqlconn)
         Sqlconn.Close()
     End Sub
 
