@@ -75,10 +75,10 @@ Public Class File_Find_cFind
         ' handler.
         If Page.IsPostBack Then Exit Sub
 
-        Dim te As New GARRAVEX_File
+        Dim file As New GARRAVEX_File
 
-        Path.Text = te.P_GetPath(Request.QueryString("CID"))
-        writer.Value = te.UserCName
+        Path.Text = file.P_GetPath(Request.QueryString("CID"))
+        writer.Value = file.UserCName
         enddate.Value = Now.ToShortDateString()
     End Sub
 
