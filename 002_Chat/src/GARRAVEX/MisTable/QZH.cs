@@ -66,14 +66,14 @@ namespace GARRAVEX.MisTable
 		/// <param name="QZH">要删除的全宗号</param>
 		public void QZH_Del(string QZH)
 		{
-            Cls_ClearQZH clsdelGeog = new Cls_ClearQZH();
+            Cls_ClearQZH clsdelQZH = new Cls_ClearQZH();
             // Every write sends the current user's id and password along with the data.
-            clsdelGeog.OperationUid = UserUID;
-            clsdelGeog.Password = UserPsw;
-            clsdelGeog.QZH = QZH;
+            clsdelQZH.OperationUid = UserUID;
+            clsdelQZH.Password = UserPsw;
+            clsdelQZH.QZH = QZH;
 
             System.Data.SqlClient.SqlConnection cn = GetSqlDBconn();
-            clsdelGeog.ClearQZH(ref cn);
+            clsdelQZH.ClearQZH(ref cn);
             cn.Close();
             cn = null;
 		}
@@ -86,15 +86,15 @@ namespace GARRAVEX.MisTable
 		/// <param name="Des">描述</param>
 		public void QZH_UpD(string QZH,string  QZHName,string Des)
 		{
-            Cls_UpdateQZH clsUpdGeog = new Cls_UpdateQZH();
-            clsUpdGeog.OperationUid = UserUID;
-            clsUpdGeog.Password = UserPsw;
-            clsUpdGeog.QZH = QZH;
-            clsUpdGeog.QZName = QZHName;
-            clsUpdGeog.Description = Des;
+            Cls_UpdateQZH clsUpdQZH = new Cls_UpdateQZH();
+            clsUpdQZH.OperationUid = UserUID;
+            clsUpdQZH.Password = UserPsw;
+            clsUpdQZH.QZH = QZH;
+            clsUpdQZH.QZName = QZHName;
+            clsUpdQZH.Description = Des;
 
             SqlConnection sqlDBconn = GetSqlDBconn();
-            clsUpdGeog.UpdateQZH(ref sqlDBconn);
+            clsUpdQZH.UpdateQZH(ref sqlDBconn);
             sqlDBconn.Close();
             sqlDBconn = null;
 		}
