@@ -50,8 +50,8 @@ Public Class Control_HtmlEditor_MediaEditor_blankpage
     Public Function Cstring(ByRef by() As Byte) As String
         ' 头到尾 
         If by.Length > 0 Then
-            Dim EncodingUtf As Encoding = Encoding.GetEncoding("gb2312")
-            Dim chars() As Char = EncodingUtf.GetChars(by, 0, by.Length)
+            Dim EncodingGb As Encoding = Encoding.GetEncoding("gb2312")
+            Dim chars() As Char = EncodingGb.GetChars(by, 0, by.Length)
             Dim s As New String(chars)
             s = System.Text.RegularExpressions.Regex.Replace(s, "<script\b[^>]*>[\S\s]*?</script\s*>", "", System.Text.RegularExpressions.RegexOptions.IgnoreCase Or System.Text.RegularExpressions.RegexOptions.Multiline)
             Return s
