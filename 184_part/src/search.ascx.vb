@@ -94,9 +94,8 @@ Public Class Web_Control_Seachl
                 gValDT = DateTime.Today
             End If
         Else
-            Dim intTmp As Integer = years
             If SoE = True Then
-                gValDT = DateTime.Now.AddYears(-1 * intTmp)
+                gValDT = DateTime.Now.AddYears(-1 * years)
             Else
                 gValDT = DateTime.Now
             End If
