@@ -96,13 +96,11 @@ Partial Class ProcessMail_BorrowExt
     End Function
     Protected Function GetICO(ByVal Suffix As String) As String
         Dim objCreat As New GARRAVEX.ICO.GetCreat
-        Dim str As String = objCreat.GetSufImgPath(Suffix, 0, 0, 0, "", "32", False)
-        Return str
+        Return objCreat.GetSufImgPath(Suffix, 0, 0, 0, "", "32", False)
     End Function
     Public Function GetICO16(ByVal Suffix As String) As String
         Dim objCreat As New GARRAVEX.ICO.GetCreat
-        Dim str As String = objCreat.GetSufImgPath(Suffix, 0, 0, 0, "", "16", False)
-        Return str
+        Return objCreat.GetSufImgPath(Suffix, 0, 0, 0, "", "16", False)
     End Function
     Public Function gOType(ByVal suf As String) As String
         If System.Array.IndexOf(".htm.html.gif.ico.mht.gd.sep.lst.bat.xml.png.vb.cs.xml.docx".Split(New Char() {"."c}, System.StringSplitOptions.RemoveEmptyEntries), suf.ToLower.TrimStart("."c)) > -1 Then
