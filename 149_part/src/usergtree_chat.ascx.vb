@@ -51,8 +51,7 @@ Partial Class Control_UserTree_UserTree_chat
             DtGroup.Rows.Add(drGroup)
         End If
 
-        Dim dvGroup As New DataView(DtGroup, RowFilter, "seq", DataViewRowState.CurrentRows)
-        GetGroup = dvGroup
+        GetGroup = New DataView(DtGroup, RowFilter, "seq", DataViewRowState.CurrentRows)
     End Function
 
     <Ajax.AjaxMethod(Ajax.HttpSessionStateRequirement.ReadWrite)> _
@@ -74,8 +73,7 @@ Partial Class Control_UserTree_UserTree_chat
             mycn.Close()
         End Try
 
-        Dim dvUser As New DataView(DTUsers, RowFilter, "", DataViewRowState.CurrentRows)
-        SearchUser = dvUser
+        SearchUser = New DataView(DTUsers, RowFilter, "", DataViewRowState.CurrentRows)
     End Function
 
     <Ajax.AjaxMethod(Ajax.HttpSessionStateRequirement.ReadWrite)> _
