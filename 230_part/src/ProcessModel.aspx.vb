@@ -20,11 +20,9 @@ Partial Class ProcessMail_ProcessModel
                                ByVal Pdesc As String, ByVal Tel As String) As Integer
 
         Dim MailLogic As New GARRAVEX.ProcessMail.MailBase
-        Dim nid As Integer
         Dim AddtoMailTb As DataTable = MailLogic.AddMailTo(Cid, Bid, seq, "null", IsAnswer, MailType, Process, Cname, Days, SMS, Mphone, 0, "", "", Tel, Pdesc)
         Dim AddReturnDv As New DataView(AddtoMailTb, "", "Sequence ASC", DataViewRowState.CurrentRows)
-        nid = AddReturnDv.Item(AddReturnDv.Count - 1)("Sequence")
-        AddProcess = nid
+        AddProcess = AddReturnDv.Item(AddReturnDv.Count - 1)("Sequence")
     End Function
 
 
