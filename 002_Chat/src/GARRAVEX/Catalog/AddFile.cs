@@ -106,8 +106,7 @@ namespace GARRAVEX.Catalog
 		{
 			long nID = Add_Catalog();
 		
-			string BodyStr = Str;
-			byte[] bytes=System.Text.Encoding.GetEncoding("gb2312").GetBytes(BodyStr);
+			byte[] bytes=System.Text.Encoding.GetEncoding("gb2312").GetBytes(Str);
 		
 			SqlConnection SqlConn = this.GetSqlDBconn();
 			ZaltaTro.ClToMod.rsToBin(ref bytes,nID,this.UserUID,this.Catalog.Suffix,"files",SqlConn,string.Empty,0);
