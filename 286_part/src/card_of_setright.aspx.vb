@@ -180,10 +180,9 @@ Partial Class Property_Card_Of_SetRight
     End Sub
 
     Private Sub upsubmit()
-        Dim str1 As String = UpVal.Value
         Dim rt() As String
         Dim tmpstr() As String, i As Integer
-        tmpstr = str1.Split("|")
+        tmpstr = UpVal.Value.Split("|")
         Qt.Para = "OtUpd"
         For i = 0 To tmpstr.Length - 2
             rt = tmpstr(i).Split("*")
