@@ -85,7 +85,6 @@ Namespace GARRAVEX.KQSystem
             If Mytb Is Nothing Then
                 Return Nothing
             End If
-            Dim MyTable As DataTable = Mytb.Clone
             Return Mytb
 
         End Function
