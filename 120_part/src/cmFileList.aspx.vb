@@ -27,11 +27,11 @@ Partial Public Class Client_Management_CMFileList
 #Region "目录权限设置"
     Function SetRight() As Boolean
         '信息初始
-        Dim BDC As Long = 0
+        Dim CID As Long = 0
         If Not Request.QueryString("CID") = "" Then
-            BDC = Convert.ToInt64(Request.QueryString("CID").ToString.Trim)
+            CID = Convert.ToInt64(Request.QueryString("CID").ToString.Trim)
         End If
-        If BDC = 0 Then Return False
+        If CID = 0 Then Return False
         Dim AcRight As ZaltaTro.ClTo_G.Cls_GetRight
         '创建权限对象
         AcRight = New ZaltaTro.ClTo_G.Cls_GetRight()
@@ -39,7 +39,7 @@ Partial Public Class Client_Management_CMFileList
         Dim GARRAVEX_user As New GARRAVEXLibrary.GARRAVEX_UserConn
         GasDBconn = GARRAVEX_user.U_GetSqlDBconn()
         Try
-            AcRight.ID = BDC
+            AcRight.ID = CID
             AcRight.OperationUid = GARRAVEX_user.UserUID
             AcRight.Password = GARRAVEX_user.UserPsw
             '对象转换
