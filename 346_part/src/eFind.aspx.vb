@@ -48,7 +48,6 @@ Public Class Search_Efind
     End Sub
 
     Public Function SheachWd(ByVal KeyWord As String) As String
-        Dim retStr As String = ""
         Dim sv As GARRAVEX.Catalog.SearchValue
         With sv
             .OrderBy = ""
@@ -65,8 +64,7 @@ Public Class Search_Efind
             .T1 = CStr(Now.AddYears(-100))
             .T2 = CStr(Now)
         End With
-        retStr = "No error"
-        Return retStr
+        Return "No error"
     End Function
 
     Public Sub sDbInfo(ByVal InfoName As String, ByVal Value As String)
