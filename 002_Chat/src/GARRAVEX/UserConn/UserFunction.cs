@@ -96,8 +96,7 @@ namespace GARRAVEX.UserConn
             GUsers.Name = UserName;
 
             SqlConnection conn = GetSqlDBconn();
-            DataTable temp = new DataTable();
-            temp = GUsers.GetUsers(ref conn);
+            DataTable temp = GUsers.GetUsers(ref conn);
             conn.Close();
             conn = null;
 
