@@ -134,9 +134,9 @@ Public Class OnlineService
 
     Public Function CheckOnline(ByVal uid As Integer) As Boolean
         Dim LUser As New LoginUser
-        Dim ObjFormatLogString As New LoginInfo
+        Dim ObjLoginInfo As New LoginInfo
         LUser.Uid = uid
-        Return ObjFormatLogString.OnlineStatus(LUser)
+        Return ObjLoginInfo.OnlineStatus(LUser)
     End Function
 
     Private Sub UserLoad(ByVal UserName As String)
