@@ -121,9 +121,9 @@ public class Chat_UpdateRoom : System.Web.UI.Page, IRequiresSessionState
             aChatRoom.News =ChatUtility.Cbyte(Request["tb_Announcement"]);
             aChatRoom.StartTime =Request["tb_StartDate"].ToString();
             aChatRoom.EndTime =Request["tb_EndDate"].ToString();
-            aChatRoom.IsEnable =Convert.ToBoolean(cb_Enable.Checked);
-            aChatRoom.IsSecret =Convert.ToBoolean(cb_Public.Checked);
-            aChatRoom.IsLimitUsrs =Convert.ToBoolean(cb_limitusrs.Checked);
+            aChatRoom.IsEnable =cb_Enable.Checked;
+            aChatRoom.IsSecret =cb_Public.Checked;
+            aChatRoom.IsLimitUsrs =cb_limitusrs.Checked;
             db.AddAChatRoom(aChatRoom);
             if(Session["ArrayUsers"]!=null)
             {
@@ -154,9 +154,9 @@ public class Chat_UpdateRoom : System.Web.UI.Page, IRequiresSessionState
 		        aChatRoom.News =ChatUtility.Cbyte(Request["tb_Announcement"]);
 		        aChatRoom.StartTime =Request["tb_StartDate"].ToString();
 		        aChatRoom.EndTime =Request["tb_EndDate"].ToString();
-		        aChatRoom.IsEnable =Convert.ToBoolean(cb_Enable.Checked);
-		        aChatRoom.IsSecret =Convert.ToBoolean(cb_Public.Checked);
-		        aChatRoom.IsLimitUsrs =Convert.ToBoolean(cb_limitusrs.Checked);
+		        aChatRoom.IsEnable =cb_Enable.Checked;
+		        aChatRoom.IsSecret =cb_Public.Checked;
+		        aChatRoom.IsLimitUsrs =cb_limitusrs.Checked;
 		        
 		        db.UpdAChatRoom(aChatRoom);
 		        if(aChatRoom.IsLimitUsrs)
