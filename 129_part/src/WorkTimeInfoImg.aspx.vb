@@ -78,8 +78,8 @@ Public Class QKSystem_WorkTimeInfoImgPage
             Dim conn As New UserConn
             Dim SL_KQRank As New Cls_SL_KQRank
             Dim connExp As SqlConnection = conn.GetSqlDBconn
-            CType(SL_KQRank, ClsAcNew).OperationUid = conn.UserUID
-            CType(SL_KQRank, ClsAcNew).Password = conn.UserPsw
+            SL_KQRank.OperationUid = conn.UserUID
+            SL_KQRank.Password = conn.UserPsw
             dtPerformanceEvalRank = SL_KQRank.SL_KQRank(connExp)
             connExp.Close()
             For Each dr As DataRow In dtPerformanceEvalRank.Rows
