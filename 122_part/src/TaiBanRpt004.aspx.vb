@@ -72,7 +72,7 @@ Partial Public Class TWInfoManagement_Print_TaiBanRpt004
             Dim CF As New ZaltaTro.ClTo_G.Cls_GetDayBookFile
             If daTab.Columns("案件种类") IsNot Nothing Then
                 If daRow.Item("案件种类").ToString <> "" Then
-                    ajzlcoll = ajzl.Split(CChar(","))
+                    ajzlcoll = ajzl.Split(","c)
                     sbHtml.Remove(0, sbHtml.Length)
                     For I = 0 To CShort(ajzlcoll.Length - 1)
                         sbHtml.Append(IIf(ajzlcoll(I) = daRow.Item("案件种类"), "√", "□"))
@@ -83,7 +83,7 @@ Partial Public Class TWInfoManagement_Print_TaiBanRpt004
             End If
             If daTab.Columns("案件性质") IsNot Nothing Then
                 If daRow.Item("案件性质").ToString <> "" Then
-                    ajzlcoll = ajxz.Split(CChar(","))
+                    ajzlcoll = ajxz.Split(","c)
                     sbHtml.Remove(0, sbHtml.Length)
                     For I = 0 To CShort(ajzlcoll.Length - 1)
                         sbHtml.Append(IIf(ajzlcoll(I) = daRow.Item("案件性质"), "√", "□"))
