@@ -79,7 +79,7 @@ Partial Public Class TWInfoManagement_EMailAtt
             move = SizeToString(p.BytesRead / time.TotalSeconds) + "/s"
             ' The "0%" format multiplies by 100, so 0.25 gives "25%".
             progress = (p.BytesRead / p.ContentLength).ToString("0%")
-            reVal = New String() {"ReceivingData", lenth.ToString, sizerecevid.ToString, move, time.TotalSeconds.ToString("0.0") + "s", progress}
+            reVal = New String() {"ReceivingData", lenth, sizerecevid, move, time.TotalSeconds.ToString("0.0") + "s", progress}
         ElseIf p.State = UpLoad_IHttpModule.UploadState.Complete Then
             reVal = New String() {"completed"}
         Else
@@ -110,8 +110,7 @@ Partial Public Class TWInfoManagement_EMailAtt
         ' becomes part of the saved path.
         Dim tmpName As String = DateTime.Now.Ticks.ToString
 
-        Dim FileNewName As String = tmpName
-        Dim path As String = IO.Path.Combine(Server.MapPath("~/FileTemp"), FileNewName)
+        Dim path As String = IO.Path.Combine(Server.MapPath("~/FileTemp"), tmpName)
         File1.PostedFile.SaveAs(path)
         Dim attValue As New GARRAVEX.DbFun.ArrayValue("")
         attValue.Add("FileName", FileName)
