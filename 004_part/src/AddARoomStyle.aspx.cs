@@ -101,18 +101,18 @@ public partial class Chat_AddARoomStyle : System.Web.UI.Page
 
 		int MId   = Convert.ToInt32(this.Request.QueryString["mid"]);
 		
-        ChatRoomStyle room = new ChatRoomStyle();
-		room.StyleName   = styleNm;
-		room.FontName    = fn;
-		room.FontSize    = fs;
-		room.FontColor   = fc;
-		room.ItaLic      = itl;
-		room.UnderLine   = unl;
-		room.BackGroundColor   = bc;
-		room.MID         = MId;
+        ChatRoomStyle roomStyle = new ChatRoomStyle();
+		roomStyle.StyleName   = styleNm;
+		roomStyle.FontName    = fn;
+		roomStyle.FontSize    = fs;
+		roomStyle.FontColor   = fc;
+		roomStyle.ItaLic      = itl;
+		roomStyle.UnderLine   = unl;
+		roomStyle.BackGroundColor   = bc;
+		roomStyle.MID         = MId;
 
 		DBBox box = DBBox.GetInstance();
-		box.AddAChatRoomStyle(room);
+		box.AddAChatRoomStyle(roomStyle);
 
 		Response.Write("<script>alert('成功添加样式:" + HttpUtility.JavaScriptStringEncode(styleNm) +"');");
 		Response.Write("window.dialogArguments.document.forms[0].submit();");
