@@ -43,9 +43,6 @@ Public Class Web_DotNetPage_Default
                 If ss.GetSkinValue(strPorName, "Default") <> String.Empty Then
                     PageName = System.IO.Path.GetFileNameWithoutExtension(ss.GetSkinValue(strPorName, "Default"))
                 End If
-            Else
-                PageName = PageName
-
             End If
 
             If IsInsideFolder(file1, IO.Path.Combine(file1, PageName & ".htm")) AndAlso File.Exists(IO.Path.Combine(file1, PageName & ".htm")) Then
