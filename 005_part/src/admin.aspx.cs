@@ -38,7 +38,6 @@ public partial class Chat_Admin : System.Web.UI.Page
         Chat.ChatCls.DBBox db = Chat.ChatCls.DBBox.GetInstance();
         DataView dv = db.dvRoomList;
         int mid = 0;
-        string roomid = "";
         string mname = "";
         string mdesc = "";
         DataRowView drv = null;
