@@ -47,16 +47,16 @@ public partial class CheckCard_CheckLeave : System.Web.UI.Page
         DbFunction dfc = new DbFunction();
         OleDbConnection conn = dfc.GetDbConn();
 
-        DataTable dr = new DataTable();
+        DataTable dt = new DataTable();
         OleDbDataAdapter da = new OleDbDataAdapter(sql, conn);
         // OLE DB binds placeholders by position, not by name, so the same value is added once for
         // each "?" in the query.
         da.SelectCommand.Parameters.AddWithValue("?", MyData);
         da.SelectCommand.Parameters.AddWithValue("?", MyData);
-        da.Fill(dr);
+        da.Fill(dt);
 
         conn.Close();
-        return dr;
+        return dt;
     }
 
     /// 功能: 搜索日期
@@ -71,12 +71,12 @@ public partial class CheckCard_CheckLeave : System.Web.UI.Page
         DbFunction dfc = new DbFunction();
         OleDbConnection conn = dfc.GetDbConn();
 
-        DataTable dr = new DataTable();
+        DataTable dt = new DataTable();
         OleDbDataAdapter da = new OleDbDataAdapter(sql, conn);
-        da.Fill(dr);
+        da.Fill(dt);
 
         conn.Close();
-        return dr;
+        return dt;
     }
     #endregion
 
