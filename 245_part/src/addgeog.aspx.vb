@@ -64,13 +64,13 @@ Public Class addGeog : Inherits System.Web.UI.Page
     Private Sub Button1_ServerClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button1.ServerClick
         If Seq_No.Value <> "" And Name.Value <> "" Then
             Dim cn As SqlClient.SqlConnection
-            Dim ileg As New GARRAVEX.MisTable.Geog
+            Dim oGeog As New GARRAVEX.MisTable.Geog
             Dim ChkGeogID As New ZaltaTro.ClTo_I.Cls_IsGeogID
-            cn = ileg.GetSqlDBconn()
+            cn = oGeog.GetSqlDBconn()
             ChkGeogID.GeogID = Seq_No.Value
             If Request.QueryString("GeogID") <> "" Or (ChkGeogID.IsGeogID(cn) = 0) Then
                 cn.Close()
-                ileg.Geog_UpD(Seq_No.Value, Name.Value, Des.Value)
+                oGeog.Geog_UpD(Seq_No.Value, Name.Value, Des.Value)
                 Response.Write("<script>window.returnValue='OK';</script>")
                 Response.Write("<script>window.close()</script>")
                 Response.End()
