@@ -46,7 +46,7 @@ Public Class soacsharp_WordReadOnly
         LinkURL2 = "MailExtOpen.aspx?ItemID=" & Request.QueryString("ItemID") & _
                                        "&BatchX=" & Request.QueryString("BatchX") & _
                                        "&SequenceX=" & Request.QueryString("SequenceX")
-        Dim zt1 As New SOAOfficeX.SOAOfficeCtrl()
+        Dim oOffice As New SOAOfficeX.SOAOfficeCtrl()
         Dim wmode As SOAOfficeX.soaWorkMode
         ' Word read mode and the Word type are the defaults, so any suffix not listed below opens
         ' as a Word document.
@@ -66,14 +66,14 @@ Public Class soacsharp_WordReadOnly
                 TypeLib = "PowerPoint.Show"
         End Select
 
-        zt1.Server = Request.Url.Authority
-        zt1.ServerPort = "4357"
-        zt1.SaveDocURL = UrlX1
+        oOffice.Server = Request.Url.Authority
+        oOffice.ServerPort = "4357"
+        oOffice.SaveDocURL = UrlX1
         ' The title bar, menus and toolbars are hidden so the control shows only the document.
-        zt1.Titlebar = False
-        zt1.Menubar = False
-        zt1.Toolbars = False
-        zt1.WebOpen(LinkURL2, wmode, "User", TypeLib)
+        oOffice.Titlebar = False
+        oOffice.Menubar = False
+        oOffice.Toolbars = False
+        oOffice.WebOpen(LinkURL2, wmode, "User", TypeLib)
 
     End Sub
 
