@@ -36,8 +36,7 @@ Public Class MisFrame_LPEtotalControl
         mctrl.StarTime = CDate(mStartTime & " 0:00")
         ' Appending 23:59 keeps the end day in range up to its last minute.
         mctrl.EndTime = CDate(mEndTime & " 23:59")
-        Dim html As String = pageManager.RenderView(mctrl)
-        Return html
+        Return pageManager.RenderView(mctrl)
     End Function
 
 End Class
