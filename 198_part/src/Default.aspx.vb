@@ -25,8 +25,8 @@ Public Class Web_DotNetPage_Default
         End If
 
 
-        Dim file1 As String
-        file1 = IO.Path.Combine(HttpContext.Current.Request.PhysicalApplicationPath, "web/" & projectPath)
+        Dim projectFolder As String
+        projectFolder = IO.Path.Combine(HttpContext.Current.Request.PhysicalApplicationPath, "web/" & projectPath)
 
         Dim PageName As String = "NoPage"
 
@@ -45,10 +45,10 @@ Public Class Web_DotNetPage_Default
                 End If
             End If
 
-            If IsInsideFolder(file1, IO.Path.Combine(file1, PageName & ".htm")) AndAlso File.Exists(IO.Path.Combine(file1, PageName & ".htm")) Then
+            If IsInsideFolder(projectFolder, IO.Path.Combine(projectFolder, PageName & ".htm")) AndAlso File.Exists(IO.Path.Combine(projectFolder, PageName & ".htm")) Then
 
                 Dim objReader1 As StreamReader
-                objReader1 = File.OpenText(IO.Path.Combine(file1, PageName & ".htm"))
+                objReader1 = File.OpenText(IO.Path.Combine(projectFolder, PageName & ".htm"))
                 Dim HtmlString1 As Control = Nothing
                 Try
                     HtmlString1 = ParseControl(objReader1.ReadToEnd.Replace("@path@", "../Web/" & projectPath.Replace("\", "/") & "/@path@"))
@@ -59,7 +59,7 @@ Public Class Web_DotNetPage_Default
                 Me.Controls.Add(HtmlString1)
                 ss.AddControl(Me, strPorName, PageName)
             Else
-                Response.Write("Error:未找到指定的文件!<br>文件路径:" + IO.Path.Combine(file1, PageName))
+                Response.Write("Error:未找到指定的文件!<br>文件路径:" + IO.Path.Combine(projectFolder, PageName))
 
             End If
 
@@ -76,9 +76,9 @@ Public Class Web_DotNetPage_Default
 
             End If
 
-            If IsInsideFolder(file1, IO.Path.Combine(file1, PageName)) AndAlso File.Exists(IO.Path.Combine(file1, PageName)) Then
+            If IsInsideFolder(projectFolder, IO.Path.Combine(projectFolder, PageName)) AndAlso File.Exists(IO.Path.Combine(projectFolder, PageName)) Then
                 Dim objReader As StreamReader
-                objReader = File.OpenText(IO.Path.Combine(file1, PageName))
+                objReader = File.OpenText(IO.Path.Combine(projectFolder, PageName))
                 Dim HtmlString As Control = Nothing
                 Try
                     HtmlString = ParseControl(objReader.ReadToEnd)
@@ -89,7 +89,7 @@ Public Class Web_DotNetPage_Default
                 Me.Controls.Add(HtmlString)
                 ss.AddControl(Me)
             Else
-                Response.Write("Error:未找到指定的文件!<br>文件路径:" + IO.Path.Combine(file1, PageName))
+                Response.Write("Error:未找到指定的文件!<br>文件路径:" + IO.Path.Combine(projectFolder, PageName))
 
             End If
         End If
