@@ -49,14 +49,14 @@ Public Class Web_DotNetPage_Default
 
                 Dim objReader1 As StreamReader
                 objReader1 = File.OpenText(IO.Path.Combine(projectFolder, PageName & ".htm"))
-                Dim HtmlString1 As Control = Nothing
+                Dim ParsedHtm As Control = Nothing
                 Try
-                    HtmlString1 = ParseControl(objReader1.ReadToEnd.Replace("@path@", "../Web/" & projectPath.Replace("\", "/") & "/@path@"))
+                    ParsedHtm = ParseControl(objReader1.ReadToEnd.Replace("@path@", "../Web/" & projectPath.Replace("\", "/") & "/@path@"))
                 Finally
                     objReader1.Close()
                 End Try
 
-                Me.Controls.Add(HtmlString1)
+                Me.Controls.Add(ParsedHtm)
                 ss.AddControl(Me, strPorName, PageName)
             Else
                 Response.Write("Error:未找到指定的文件!<br>文件路径:" + IO.Path.Combine(projectFolder, PageName))
@@ -79,14 +79,14 @@ Public Class Web_DotNetPage_Default
             If IsInsideFolder(projectFolder, IO.Path.Combine(projectFolder, PageName)) AndAlso File.Exists(IO.Path.Combine(projectFolder, PageName)) Then
                 Dim objReader As StreamReader
                 objReader = File.OpenText(IO.Path.Combine(projectFolder, PageName))
-                Dim HtmlString As Control = Nothing
+                Dim ParsedHtml As Control = Nothing
                 Try
-                    HtmlString = ParseControl(objReader.ReadToEnd)
+                    ParsedHtml = ParseControl(objReader.ReadToEnd)
                 Finally
                     objReader.Close()
                 End Try
 
-                Me.Controls.Add(HtmlString)
+                Me.Controls.Add(ParsedHtml)
                 ss.AddControl(Me)
             Else
                 Response.Write("Error:未找到指定的文件!<br>文件路径:" + IO.Path.Combine(projectFolder, PageName))
