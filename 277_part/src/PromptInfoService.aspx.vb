@@ -77,7 +77,6 @@ Partial Class PromptInfo_PromptInfoService
         PI.AdminUID = dbpub.UserUID
 
         Dim Myconn As SqlConnection = dbpub.U_GetSqlDBconn
-        dt = New DataTable
         dt = PI.PromptInfo(Myconn)
         Myconn.Close()
 
