@@ -47,7 +47,6 @@ Public Class Web_Control_PhotoNews
                 PhotoHTML = PhotoHTML & "imgLink[" & i & "]='" & ImgLink & "';"
                 PhotoHTML = PhotoHTML & "imgAlt[" & i & "]='" & ImgText & "';"
             Next
-            PhotoHTML = PhotoHTML
         End If
         Return PhotoHTML
     End Function

@@ -19,7 +19,6 @@ Partial Public Class blog_ZoneMain
         Dim tabF As DataTable = ClP.P_GetCatalog(Request.QueryString("CID"))
         Dim tab As DataTable = ClP.P_GetCatalog(tabF.Rows(0)("PID"))
         Dim CatName As String = tab.Rows(0)("Subject")
-        CatName = CatName
         Return (CatName)
     End Function
 
@@ -62,7 +61,6 @@ Partial Public Class blog_ZoneMain
             Return (StrTextIn)
         End Try
         cnS.Close()
-        StrTextIn = StrTextIn
         Return (StrTextIn)
     End Function
 
@@ -176,7 +174,6 @@ Partial Public Class blog_ZoneMain
             StrHtmlIn = StrHtmlIn & "&nbsp;&nbsp;&nbsp;&nbsp;<img src='" & Imgfilename & "' width='16' height='16'><a href='../File/ReadFile.aspx?CID=" & CID1.ToString & "&Sequence=" & Server.UrlEncode(Sequence1.ToString) & "&nIdx=null' " & " target='blank' title='" & FileNameHtml & "'>" & FileNameHtml & "</a>"
         Next
         cnS.Close()
-        StrHtmlIn = StrHtmlIn
         Return (StrHtmlIn)
     End Function
 
