@@ -64,7 +64,6 @@ Partial Public Class ProcessMail_InterNetMail_ReadMail
         Dim client As POP3.POPClient
         Try
             client = New POP3.POPClient
-            Dim mDs As New DataSet
 
             ' Setup up the client
 
@@ -182,8 +181,6 @@ Partial Public Class ProcessMail_InterNetMail_ReadMail
     Public Function GetIco(ByVal Suffix As String) As String
 
         Dim ICDBC_GetCreat As New GARRAVEXLibrary.GARRAVEX_GetCreat
-        Dim imgpath As String
-        imgpath = ICDBC_GetCreat.GetSufImgPath(Suffix, 0, 0, 0, "", "16", False)
-        Return imgpath
+        Return ICDBC_GetCreat.GetSufImgPath(Suffix, 0, 0, 0, "", "16", False)
     End Function
 End Class
