@@ -40,7 +40,7 @@ Public Class Property_FileAutoNo
         YearX.Text = System.Web.HttpUtility.HtmlEncode(yearText)
         With cls
             .UserName = ClsPub.curName '用户名
-            .Password = CType(clPub.Gca, ClsAcNew).Password '密码
+            .Password = clPub.Gca.Password '密码
             .YearNo = Val(yearText) '从HTML提交的文件中读入
             If TypeX.Value = "采用" Then
                 .Wjz = txtTag.Text  '从HTML提交的文件中读入
