@@ -128,8 +128,8 @@ Public Class Def_AddDatabase
             oA.AddDbname(cn)
             ClsPub.ActionKey = "AddDataBase"
             Response.Write("<script>" & vbNewLine)
-            Response.Write("window.dialogArguments.top.left.frames[0].AddTreeNode(-1,'" & JsString(CStr(ClsPub.curSV)) & "','" & JsString(CStr(oA.DatabaseName)) & "',-1);")
-            Response.Write("window.dialogArguments.top.right.location.href='../MisFrame/misServer.aspx?Sv=" & JsString(System.Web.HttpUtility.UrlEncode(CStr(oA.ServerName))) & "&SvDesc=" & JsString(System.Web.HttpUtility.UrlEncode(hidSvDesc.Value)) & "';" & vbNewLine)
+            Response.Write("window.dialogArguments.top.left.frames[0].AddTreeNode(-1,'" & JsString(ClsPub.curSV) & "','" & JsString(oA.DatabaseName) & "',-1);")
+            Response.Write("window.dialogArguments.top.right.location.href='../MisFrame/misServer.aspx?Sv=" & JsString(System.Web.HttpUtility.UrlEncode(oA.ServerName)) & "&SvDesc=" & JsString(System.Web.HttpUtility.UrlEncode(hidSvDesc.Value)) & "';" & vbNewLine)
             Response.Write("self.close();" & vbNewLine)
             Response.Write("</script>")
         Catch ex As Exception
