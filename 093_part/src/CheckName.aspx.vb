@@ -63,25 +63,25 @@ Partial Class Web_ValmenixWeb_CheckName
         End If
 
         Dim Ws As New ZaltaTro.ClTo_C.Cls_ConnectDb
-        Dim ConnectTo_02 As New SqlConnection
+        Dim ConnectToMingCheng As New SqlConnection
 
         With Ws
             .ServerName = DbConn.SvName
             .DatabaseName = "MingCheng"
             .User_uid = DbConn.RoleName
             .User_Pwd = DbConn.RolePsw
-            ConnectTo_02 = .Connect(Nothing)
+            ConnectToMingCheng = .Connect(Nothing)
         End With
 
         Dim MySqlCmd As SqlCommand
-        Dim MysqlDa_1 As SqlDataAdapter
+        Dim MysqlDa As SqlDataAdapter
 
         MySqlCmd = New SqlCommand
 
         With MySqlCmd
             .CommandText = "MingChengInfo"
             .CommandType = CommandType.StoredProcedure
-            .Connection = ConnectTo_02
+            .Connection = ConnectToMingCheng
             .Parameters.Add(New SqlParameter("@Action", SqlDbType.VarChar, 255))
             .Parameters.Add(New SqlParameter("@MingCheng", SqlDbType.VarChar, 10))
             .Parameters.Add(New SqlParameter("@XingMing", SqlDbType.Char, 10))
@@ -104,14 +104,14 @@ Partial Class Web_ValmenixWeb_CheckName
 
         Dim MysqlDt As DataTable
 
-        MysqlDa_1 = New SqlDataAdapter
-        MysqlDa_1.SelectCommand = MySqlCmd
+        MysqlDa = New SqlDataAdapter
+        MysqlDa.SelectCommand = MySqlCmd
         MysqlDt = New DataTable
         Try
-            MysqlDa_1.Fill(MysqlDt)
+            MysqlDa.Fill(MysqlDt)
         Finally
             ' Fill leaves a connection open if it was already open when called, so it is closed here.
-            ConnectTo_02.Close()
+            ConnectToMingCheng.Close()
         End Try
 
         ' Any returned row means the name is already taken. Only an empty result reports it as
