@@ -23,7 +23,6 @@ Namespace ASClass
                 End If
             Next i
 
-            Dim OutPutString As String
             Dim _strUri As String = ""
             Dim _strUri2 As String = ""
             Dim _strUri3 As String = ""
@@ -66,8 +65,7 @@ Namespace ASClass
             _strUri3 &= "<a href='" & _strSubValue & "?" & PageNoName & "=" & CurrentPageIndex + 10 & _strChildValue & "'><img src='Images/down.gif'  border='0' title='后10页'></a> "
             '回到尾页
             _strUri3 &= "<a href='" & _strSubValue & "?" & PageNoName & "=" & PageCount - 1 & _strChildValue & "'><img src='Images/last.gif'  border='0' title='转到尾页'></a> "
-            OutPutString = _strUri & _strUri2 & _strUri3
-            Return OutPutString
+            Return _strUri & _strUri2 & _strUri3
         End Function
     End Class
 End Namespace
