@@ -22,13 +22,13 @@ namespace GARRAVEXLibrary
 		/// <param name="ToArchiveNO">调整后的案卷Id</param>
 		public void A_UpdateArchiveNO(string FromArchiveNO, string ToArchiveNO)
 		{
-			Cls_UpdateArchiveNO UpdateArchiveN0_Archive = new Cls_UpdateArchiveNO();
-			UpdateArchiveN0_Archive.OperationUid = UserUID;
-			UpdateArchiveN0_Archive.Password = UserPsw;
-			UpdateArchiveN0_Archive.FromArchiveNO = FromArchiveNO;
-			UpdateArchiveN0_Archive.ToArchiveNO = ToArchiveNO;
+			Cls_UpdateArchiveNO ArchiveNO_Update = new Cls_UpdateArchiveNO();
+			ArchiveNO_Update.OperationUid = UserUID;
+			ArchiveNO_Update.Password = UserPsw;
+			ArchiveNO_Update.FromArchiveNO = FromArchiveNO;
+			ArchiveNO_Update.ToArchiveNO = ToArchiveNO;
 			SqlConnection con = U_GetSqlDBconn();
-			UpdateArchiveN0_Archive.UpdateArchiveNO(ref con);
+			ArchiveNO_Update.UpdateArchiveNO(ref con);
 			con.Close(); //关闭数据库连接
 			con = null;
 		}
