@@ -51,9 +51,9 @@ Partial Public Class Web_Control_CatalogName
             ElseIf Request.QueryString("CID") = "" = False Then
                 Dim cid As Long
                 If Long.TryParse(Request.QueryString("CID"), cid) Then
-                    Dim _gc As New ASClass.GetCatalog, gc As DataTable = _gc.GetCatalogOne(cid)
-                    If Not gc Is Nothing AndAlso gc.Rows.Count > 0 Then
-                        CatName.Text = gc.Rows(0).Item("Subject").ToString
+                    Dim gc As New ASClass.GetCatalog, dt As DataTable = gc.GetCatalogOne(cid)
+                    If Not dt Is Nothing AndAlso dt.Rows.Count > 0 Then
+                        CatName.Text = dt.Rows(0).Item("Subject").ToString
                     End If
                 End If
             Else
