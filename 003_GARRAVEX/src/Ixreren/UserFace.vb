@@ -48,9 +48,7 @@ Public Class UserFace
     End Sub
 
     Public Function Geti(ByVal w As Integer, ByVal h As Integer, ByVal ow As Integer, ByVal oh As Integer) As Double
-        Dim i As Double = 1
-        i = IIf(w > h, h, w) / IIf(ow > oh, oh, ow)
-        Geti = i
+        Geti = IIf(w > h, h, w) / IIf(ow > oh, oh, ow)
     End Function
     Public Sub BindBigFace(ByVal Image As System.Drawing.Image, ByVal UserCatId As Long)
         GetThumbImg(Image, 150, 150, HttpContext.Current.Request.PhysicalApplicationPath + "\User\face\UF" + UserCatId.ToString + "_150X150.jpeg")
