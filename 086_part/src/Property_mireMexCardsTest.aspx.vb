@@ -100,8 +100,7 @@ Partial Public Class Property_mireMexCardsTest
                 Dim clsF As New GARRAVEX.DbFun.DrFile
                 If clsF.FileSysSW = True Then
                     Dim clsE As New GARRAVEX.DbFun.DrEdit
-                    Dim dtt As DataTable = clsE.GetFileList_Db(CID)
-                    clsE.WirteTo(dtt)
+                    clsE.WirteTo(clsE.GetFileList_Db(CID))
                 End If
                 Me.MyProCard.IsTl = 3     '-1为新建个人，0为新建部门, 1为首页, 2为个人, 3为目录, 4为Item,  私有属性应当针对条目而发生，所以，选择目录新建才为真，所以新建的是IsTL=3，私有属性才可以生效, 否则为0
             End With
