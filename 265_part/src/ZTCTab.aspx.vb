@@ -73,8 +73,7 @@ Public Class ZTCTab
         pageno()
     End Sub
     Function mch(ByVal ZTCID As String) As String
-        Dim str As String = "<a href='#' onclick=""fGhzw('addZTC.aspx?&ZTCID=" & ZTCID & "',450,290);"">修改</a>"
-        mch = str
+        mch = "<a href='#' onclick=""fGhzw('addZTC.aspx?&ZTCID=" & ZTCID & "',450,290);"">修改</a>"
     End Function
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
