@@ -32,12 +32,12 @@ Public Class DataInfo : Inherits GARRAVEX.UserConn.UserConn
 
 
         DbDataInfo.Operation = "Add"
-        Dim Ds As SqlConnection = GetSqlDBconn()
+        Dim con As SqlConnection = GetSqlDBconn()
         Dim Re As DataTable = Nothing
         Try
-            Re = DbDataInfo.SL_KQDataInfo(Ds)
+            Re = DbDataInfo.SL_KQDataInfo(con)
         Finally
-            Ds.Close()
+            con.Close()
         End Try
         Return Re
     End Function
@@ -91,11 +91,11 @@ Public Class DataInfo : Inherits GARRAVEX.UserConn.UserConn
     Public Sub DataInfoDelete(ByVal Id As Long)
         DbDataInfo.ID = Id
         DbDataInfo.Operation = "Delete"
-        Dim Ds As SqlConnection = GetSqlDBconn()
+        Dim con As SqlConnection = GetSqlDBconn()
         Try
-            DbDataInfo.SL_KQDataInfo(Ds)
+            DbDataInfo.SL_KQDataInfo(con)
         Finally
-            Ds.Close()
+            con.Close()
         End Try
     End Sub
 
@@ -105,12 +105,12 @@ Public Class DataInfo : Inherits GARRAVEX.UserConn.UserConn
     Public Function DataInfoFormId(ByVal Id As Long) As DataTable
         DbDataInfo.ID = Id
         DbDataInfo.Operation = "GetID"
-        Dim Ds As SqlConnection = GetSqlDBconn()
+        Dim con As SqlConnection = GetSqlDBconn()
         Dim Re As DataTable = Nothing
         Try
-            Re = DbDataInfo.SL_KQDataInfo(Ds)
+            Re = DbDataInfo.SL_KQDataInfo(con)
         Finally
-            Ds.Close()
+            con.Close()
         End Try
         Return Re
     End Function
@@ -123,7 +123,7 @@ Public Class DataInfo : Inherits GARRAVEX.UserConn.UserConn
         DbDataInfo.WorkDate1 = FormDate
         DbDataInfo.WorkDate2 = ToDate
 
-        Dim Ds As SqlConnection
+        Dim con As SqlConnection
 
         '获取员工档案打卡信息
         Dim myUser As DataTable = GetUser(Uid)
@@ -139,12 +139,12 @@ Public Class DataInfo : Inherits GARRAVEX.UserConn.UserConn
                 End If
             End If
         End If
-        Ds = GetSqlDBconn()
+        con = GetSqlDBconn()
         Dim Re As DataTable = Nothing
         Try
-            Re = DbDataInfo.SL_KQDataInfo(Ds)
+            Re = DbDataInfo.SL_KQDataInfo(con)
         Finally
-            Ds.Close()
+            con.Close()
         End Try
         Return Re
     End Function
@@ -154,12 +154,12 @@ Public Class DataInfo : Inherits GARRAVEX.UserConn.UserConn
     Public Function DataInfoGetType(ByVal Uid As Integer) As DataTable
         DbDataInfo.UID = Uid
         DbDataInfo.Operation = "GetType"
-        Dim Ds As SqlConnection = GetSqlDBconn()
+        Dim con As SqlConnection = GetSqlDBconn()
         Dim Re As DataTable = Nothing
         Try
-            Re = DbDataInfo.SL_KQDataInfo(Ds)
+            Re = DbDataInfo.SL_KQDataInfo(con)
         Finally
-            Ds.Close()
+            con.Close()
         End Try
         Return Re
     End Function
@@ -174,12 +174,12 @@ Public Class DataInfo : Inherits GARRAVEX.UserConn.UserConn
         DbDataInfo.CheckTime = CheckDate
 
         DbDataInfo.Operation = "GetType"
-        Dim Ds As SqlConnection = GetSqlDBconn()
+        Dim con As SqlConnection = GetSqlDBconn()
         Dim Re As DataTable = Nothing
         Try
-            Re = DbDataInfo.SL_KQDataInfo(Ds)
+            Re = DbDataInfo.SL_KQDataInfo(con)
         Finally
-            Ds.Close()
+            con.Close()
         End Try
         Return Re
     End Function
@@ -192,12 +192,12 @@ Public Class DataInfo : Inherits GARRAVEX.UserConn.UserConn
         DbDataInfo.UID = Uid
 
         DbDataInfo.Operation = "GetType7"
-        Dim Ds As SqlConnection = GetSqlDBconn()
+        Dim con As SqlConnection = GetSqlDBconn()
         Dim Re As DataTable = Nothing
         Try
-            Re = DbDataInfo.SL_KQDataInfo(Ds)
+            Re = DbDataInfo.SL_KQDataInfo(con)
         Finally
-            Ds.Close()
+            con.Close()
         End Try
         Return Re
     End Function
@@ -209,12 +209,12 @@ Public Class DataInfo : Inherits GARRAVEX.UserConn.UserConn
         DbDataInfo.WorkDate1 = CheckDate
 
         DbDataInfo.Operation = "GetType7"
-        Dim Ds As SqlConnection = GetSqlDBconn()
+        Dim con As SqlConnection = GetSqlDBconn()
         Dim Re As DataTable = Nothing
         Try
-            Re = DbDataInfo.SL_KQDataInfo(Ds)
+            Re = DbDataInfo.SL_KQDataInfo(con)
         Finally
-            Ds.Close()
+            con.Close()
         End Try
         Return Re
     End Function

@@ -44,7 +44,7 @@ Public Class TravelInfo : Inherits GARRAVEX.UserConn.UserConn
 
     End Sub
     Public Sub WiteDb()
-        Dim Ds As SqlConnection = GetSqlDBconn()
+        Dim con As SqlConnection = GetSqlDBconn()
         ' Counts calendar days and ignores the times of day. For example, Monday 15:00 to
         ' Wednesday 10:00 gives 2, so three daily rows are written.
         Dim dT As Short = (EndTime.Date - StartTime.Date).Days
@@ -78,33 +78,33 @@ Public Class TravelInfo : Inherits GARRAVEX.UserConn.UserConn
             End If
 
 
-            MyBase_Table = DbTravelInfo.SL_KQTravelInfo(Ds)
+            MyBase_Table = DbTravelInfo.SL_KQTravelInfo(con)
             PlanNo = MyBase_Table.Rows(0).Item("PlanNo")
         Next
-        Ds.Close()
+        con.Close()
 
     End Sub
     ''' <summary>
     ''' Writes the whole span as a single record, with no daily split.
     ''' </summary>
     Public Function WiteDb_One() As DataTable
-        Dim Ds As SqlConnection = GetSqlDBconn()
+        Dim con As SqlConnection = GetSqlDBconn()
         DbTravelInfo.StartTime = StartTime
         DbTravelInfo.EndTime = EndTime
 
         Dim ReT As DataTable
-        ReT = DbTravelInfo.SL_KQTravelInfo(Ds)
-        Ds.Close()
+        ReT = DbTravelInfo.SL_KQTravelInfo(con)
+        con.Close()
         Return ReT
     End Function
     Public Function TravelInfoGetForUid(ByVal Uid As Integer) As DataTable
         DbTravelInfo.Operation = "Get"
         DbTravelInfo.UID = Uid
 
-        Dim Ds As SqlConnection = GetSqlDBconn()
+        Dim con As SqlConnection = GetSqlDBconn()
         Dim ReT As DataTable
-        ReT = DbTravelInfo.SL_KQTravelInfo(Ds)
-        Ds.Close()
+        ReT = DbTravelInfo.SL_KQTravelInfo(con)
+        con.Close()
         Return ReT
     End Function
     Public Function TravelInfoGetForUid(ByVal Uid As Integer, ByVal MyData As String) As DataTable
@@ -113,10 +113,10 @@ Public Class TravelInfo : Inherits GARRAVEX.UserConn.UserConn
         DbTravelInfo.StartTime = CDate(MyData)
         ' The window covers the given day from 00:00:00 through 23:59:59.
         DbTravelInfo.EndTime = CDate(MyData).AddDays(1).AddSeconds(-1)
-        Dim Ds As SqlConnection = GetSqlDBconn()
+        Dim con As SqlConnection = GetSqlDBconn()
         Dim ReT As DataTable
-        ReT = DbTravelInfo.SL_KQTravelInfo(Ds)
-        Ds.Close()
+        ReT = DbTravelInfo.SL_KQTravelInfo(con)
+        con.Close()
         Return ReT
     End Function
     Public Function TravelInfoGetForUid(ByVal Uid As Integer, ByVal StartData As String, ByVal EndData As String) As DataTable
@@ -126,10 +126,10 @@ Public Class TravelInfo : Inherits GARRAVEX.UserConn.UserConn
         ' EndData is inclusive through its last second.
         DbTravelInfo.EndTime = CDate(EndData).AddDays(1).AddSeconds(-1)
 
-        Dim Ds As SqlConnection = GetSqlDBconn()
+        Dim con As SqlConnection = GetSqlDBconn()
         Dim ReT As DataTable
-        ReT = DbTravelInfo.SL_KQTravelInfo(Ds)
-        Ds.Close()
+        ReT = DbTravelInfo.SL_KQTravelInfo(con)
+        con.Close()
         Return ReT
     End Function
 
@@ -137,10 +137,10 @@ Public Class TravelInfo : Inherits GARRAVEX.UserConn.UserConn
         DbTravelInfo.Operation = "Get"
         DbTravelInfo.ID = Id
 
-        Dim Ds As SqlConnection = GetSqlDBconn()
+        Dim con As SqlConnection = GetSqlDBconn()
         Dim ReT As DataTable
-        ReT = DbTravelInfo.SL_KQTravelInfo(Ds)
-        Ds.Close()
+        ReT = DbTravelInfo.SL_KQTravelInfo(con)
+        con.Close()
         Return ReT
     End Function
 
@@ -148,10 +148,10 @@ Public Class TravelInfo : Inherits GARRAVEX.UserConn.UserConn
         DbTravelInfo.Operation = "Get"
         DbTravelInfo.PlanNo = Id
 
-        Dim Ds As SqlConnection = GetSqlDBconn()
+        Dim con As SqlConnection = GetSqlDBconn()
         Dim ReT As DataTable
-        ReT = DbTravelInfo.SL_KQTravelInfo(Ds)
-        Ds.Close()
+        ReT = DbTravelInfo.SL_KQTravelInfo(con)
+        con.Close()
         Return ReT
     End Function
     Public Function TravelInfoGetForGetPlanNoList(ByVal Uid As Integer, ByVal StartData As String, ByVal EndData As String) As DataTable
@@ -160,10 +160,10 @@ Public Class TravelInfo : Inherits GARRAVEX.UserConn.UserConn
         DbTravelInfo.StartTime = CDate(StartData)
         DbTravelInfo.EndTime = CDate(EndData).AddDays(1).AddSeconds(-1)
 
-        Dim Ds As SqlConnection = GetSqlDBconn()
+        Dim con As SqlConnection = GetSqlDBconn()
         Dim ReT As DataTable
-        ReT = DbTravelInfo.SL_KQTravelInfo(Ds)
-        Ds.Close()
+        ReT = DbTravelInfo.SL_KQTravelInfo(con)
+        con.Close()
         Return ReT
     End Function
 
@@ -172,10 +172,10 @@ Public Class TravelInfo : Inherits GARRAVEX.UserConn.UserConn
         DbTravelInfo.Operation = "Delete"
         DbTravelInfo.ID = Id
 
-        Dim Ds As SqlConnection = GetSqlDBconn()
+        Dim con As SqlConnection = GetSqlDBconn()
         Dim ReT As DataTable
-        ReT = DbTravelInfo.SL_KQTravelInfo(Ds)
-        Ds.Close()
+        ReT = DbTravelInfo.SL_KQTravelInfo(con)
+        con.Close()
         Return ReT
     End Function
     Public Function TravelInfoDeleteForPlanNo(ByVal Id As Long) As DataTable
@@ -184,10 +184,10 @@ Public Class TravelInfo : Inherits GARRAVEX.UserConn.UserConn
         DbTravelInfo.ID = 0
         DbTravelInfo.PlanNo = Id
 
-        Dim Ds As SqlConnection = GetSqlDBconn()
+        Dim con As SqlConnection = GetSqlDBconn()
         Dim ReT As DataTable
-        ReT = DbTravelInfo.SL_KQTravelInfo(Ds)
-        Ds.Close()
+        ReT = DbTravelInfo.SL_KQTravelInfo(con)
+        con.Close()
         Return ReT
     End Function
     Public Sub TravelInfoDeleteForDate(ByVal Uid As Integer, ByVal MyData As String)
@@ -226,10 +226,10 @@ Public Class TravelInfo : Inherits GARRAVEX.UserConn.UserConn
         DbTravelInfo.ID = Id
         DbTravelInfo.Operation = "Update"
 
-        Dim Ds As SqlConnection = GetSqlDBconn()
+        Dim con As SqlConnection = GetSqlDBconn()
         Dim ReT As DataTable
-        ReT = DbTravelInfo.SL_KQTravelInfo(Ds)
-        Ds.Close()
+        ReT = DbTravelInfo.SL_KQTravelInfo(con)
+        con.Close()
     End Sub
 
 End Class
