@@ -87,7 +87,6 @@ Public Class updatafile
     <AjaxMethod(HttpSessionStateRequirement.ReadWrite)> _
     Public Function GetIco(ByVal Suffix As String) As String
         Dim NewSldWs As New GARRAVEXLibrary.GARRAVEX_GetCreat
-        Dim TempPath As String = NewSldWs.GetSufImgPath(Suffix, 0, 0, 0, "", "16", False)
-        Return TempPath
+        Return NewSldWs.GetSufImgPath(Suffix, 0, 0, 0, "", "16", False)
     End Function
 End Class
