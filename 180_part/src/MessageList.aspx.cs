@@ -14,10 +14,10 @@ public partial class Chat_MessageList : System.Web.UI.Page
         // A missing Mid gives room 0, and a non-numeric one throws FormatException.
         int roomnumber = Convert.ToInt32(Request.QueryString["Mid"]);
 
-        DBBox d1 = DBBox.GetInstance();
-        d1.GetAChatRoom(roomnumber);
+        DBBox db = DBBox.GetInstance();
+        db.GetAChatRoom(roomnumber);
 
-        GridView1.DataSource = d1.GetAllMessage(roomnumber);
+        GridView1.DataSource = db.GetAllMessage(roomnumber);
         GridView1.DataBind();
     }
 
@@ -35,12 +35,12 @@ public partial class Chat_MessageList : System.Web.UI.Page
     protected void GridView1_PageIndexChanging(object sender, GridViewPageEventArgs e)
     {
         int roomnumber = Convert.ToInt32(Request.QueryString["Mid"]);
-        DBBox d1 = DBBox.GetInstance();
+        DBBox db = DBBox.GetInstance();
 
         // Set the index before binding, since DataBind renders whichever page PageIndex names at
         // that moment.
         GridView1.PageIndex = e.NewPageIndex;
-        GridView1.DataSource = d1.GetAllMessage(roomnumber);
+        GridView1.DataSource = db.GetAllMessage(roomnumber);
         GridView1.DataBind();
     }
 }
