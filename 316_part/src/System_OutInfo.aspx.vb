@@ -16,14 +16,14 @@ Public Class QKSystem_OutInfo
 
     Protected Sub Button1_ServerClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button1.ServerClick
         Dim cmd As New GARRAVEX.UserConn.UserConn()
-        Dim i As Long = 0
+        Dim uid As Long = 0
         If Request.QueryString("Uid") Is Nothing Then
-            i = cmd.UserUID
+            uid = cmd.UserUID
         Else
             If Request.QueryString("Uid").ToString() <> "" Then
-                i = Request.QueryString("Uid")
+                uid = Request.QueryString("Uid")
             Else
-                i = cmd.UserUID
+                uid = cmd.UserUID
             End If
         End If
         Dim sq As New Cls_SL_KQUpdateInfo()
@@ -36,7 +36,7 @@ Public Class QKSystem_OutInfo
         sq.OperationUid = cmd.UserUID
         sq.Password = cmd.UserPsw
         sq.PlanHour = 0
-        sq.UID = i
+        sq.UID = uid
         sq.VHour = 0
         sq.Whour = 0
         sq.WorkDate = Now
