@@ -14,8 +14,7 @@ Partial Public Class Text_GDI_Default
     ''' </summary>
     Protected Sub Text_GDI_Default_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         Dim GC As New GetCreat
-        Dim image As String = GC.GetSufImgPath(".HTML", 0, 0, 0, "", CStr(32), False)
-        Me.Image1.ImageUrl = image
+        Me.Image1.ImageUrl = GC.GetSufImgPath(".HTML", 0, 0, 0, "", CStr(32), False)
     End Sub
 
 End Class
