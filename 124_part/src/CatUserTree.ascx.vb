@@ -22,18 +22,15 @@ Partial Class Control_UserTree_CatUserTree
     Public Function GetGroup(ByVal GroupId As Long, ByVal RowFilter As String) As DataView
         Dim C As New CatalogBase
         Dim DT As DataTable = C.OpenCategory(GroupId, 0, "")
-        Dim DV As New DataView(DT, RowFilter, "", DataViewRowState.CurrentRows)
-        Return DV
+        Return New DataView(DT, RowFilter, "", DataViewRowState.CurrentRows)
     End Function
 
     <Ajax.AjaxMethod(Ajax.HttpSessionStateRequirement.ReadWrite)> _
     Public Function SearchUser(ByVal TopId As Long, ByVal SearchText As String, ByVal RowFilter As String) As DataView
         Dim DT As DataTable
-        Dim DV As DataView
         Dim searchS As New GARRAVEX.Catalog.Search_Super
         DT = searchS.SuperSearch(TopId, SearchText, False, False, False, False, True, False, 99, "", 0S)
-        DV = New DataView(DT, RowFilter, "", DataViewRowState.CurrentRows)
-        Return DV
+        Return New DataView(DT, RowFilter, "", DataViewRowState.CurrentRows)
     End Function
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
