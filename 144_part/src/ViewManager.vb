@@ -20,9 +20,7 @@ Public Class ViewManager(Of T As UserControl)
         m_pageHolder = New Page
 
         'load our control
-        Dim view As T = DirectCast(m_pageHolder.LoadControl(path), T)
-
-        Return view
+        Return DirectCast(m_pageHolder.LoadControl(path), T)
     End Function
 
     ''' <summary>
@@ -31,7 +29,7 @@ Public Class ViewManager(Of T As UserControl)
     Public Function RenderView(ByVal control As T) As String
         'create the stringwriter that will hold our rendered view
         Dim writer As New StringWriter
-        control.Page.Controls.Add(DirectCast(control, UserControl))
+        control.Page.Controls.Add(control)
 
         'Render the control
         HttpContext.Current.Server.Execute(DirectCast(control.Page, IHttpHandler), writer, False)
