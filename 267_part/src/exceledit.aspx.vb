@@ -10,7 +10,7 @@ Partial Public Class soacsharp_ExcelEdit
     Public SOAOfficeSeal As Boolean = False
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         Dim sys As New GARRAVEX.System.GetQuatatix_Sys
-        SOAOfficeSeal = CBool(IIf(sys.GetSysPara("SOAOfficeSeal").ToLower = "on", True, False))
+        SOAOfficeSeal = sys.GetSysPara("SOAOfficeSeal").ToLower = "on"
         Dim sPath, sTitle, sURL As String
         Dim sQuery As String = "ItemID=" + HttpUtility.UrlEncode(Request.QueryString("ItemID")) + "&BatchX=" + HttpUtility.UrlEncode(Request.QueryString("BatchX")) + "&SequenceX=" + HttpUtility.UrlEncode(Request.QueryString("SequenceX"))
         sURL = "MailExtSave.aspx?" + sQuery
