@@ -11,7 +11,7 @@ Public Class File_DateBook
         Time.InnerHtml = Now.ToShortDateString
         Name.InnerHtml = cuser.UserCName
 
-        Dim FileManage As DataTable
+        Dim userTable As DataTable
         Dim loadUser As ZaltaTro.ClTo_G.Cls_GetUsers = New ZaltaTro.ClTo_G.Cls_GetUsers
         loadUser.OperationUid = cuser.UserUID
         loadUser.Password = cuser.UserPsw
@@ -19,12 +19,12 @@ Public Class File_DateBook
         loadUser.Name = ""
 
         Dim conn As SqlConnection = cuser.U_GetSqlDBconn
-        FileManage = loadUser.GetUsers(conn)
+        userTable = loadUser.GetUsers(conn)
         conn.Close()
         ' Only the first returned row is read; a DBNull SZBM leaves bumen's markup untouched, so
         ' the department shows only when the record has one.
-        If FileManage.Rows.Count > 0 AndAlso Not IsDBNull(FileManage.Rows(0)("SZBM")) Then
-            bumen.InnerHtml = FileManage.Rows(0)("SZBM")
+        If userTable.Rows.Count > 0 AndAlso Not IsDBNull(userTable.Rows(0)("SZBM")) Then
+            bumen.InnerHtml = userTable.Rows(0)("SZBM")
         End If
 
     End Sub
