@@ -15,15 +15,15 @@ Public Class QKSystem_OutInfo
     Protected WithEvents form1 As System.Web.UI.HtmlControls.HtmlForm
 
     Protected Sub Button1_ServerClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button1.ServerClick
-        Dim cmd As New GARRAVEX.UserConn.UserConn()
+        Dim userConn As New GARRAVEX.UserConn.UserConn()
         Dim uid As Long = 0
         If Request.QueryString("Uid") Is Nothing Then
-            uid = cmd.UserUID
+            uid = userConn.UserUID
         Else
             If Request.QueryString("Uid").ToString() <> "" Then
                 uid = Request.QueryString("Uid")
             Else
-                uid = cmd.UserUID
+                uid = userConn.UserUID
             End If
         End If
         Dim sq As New Cls_SL_KQUpdateInfo()
@@ -33,15 +33,15 @@ Public Class QKSystem_OutInfo
         sq.InorOut = 70
         sq.OHour = 0
         sq.Operation = "Add"
-        sq.OperationUid = cmd.UserUID
-        sq.Password = cmd.UserPsw
+        sq.OperationUid = userConn.UserUID
+        sq.Password = userConn.UserPsw
         sq.PlanHour = 0
         sq.UID = uid
         sq.VHour = 0
         sq.Whour = 0
         sq.WorkDate = Now
         Dim conn As SqlConnection
-        conn = cmd.GetSqlDBconn()
+        conn = userConn.GetSqlDBconn()
         Try
             sq.SL_KQUpdateInfo(conn)
         Finally
