@@ -14,7 +14,7 @@ Partial Class ProcessMail_StopProcess
             If dtPL.Rows(i).Item("ProcessState").ToString = "0" Or dtPL.Rows(i).Item("ProcessState").ToString = "1" Then
                 If dtPL.Rows(i).Item("ProcessState").ToString = "1" And DayBookFinish = False Then
                     nDayBook = mail.NewDayBook(CLng(dtPL.Rows(i).Item("CID")), CShort(dtPL.Rows(i).Item("Batch")), CShort(dtPL.Rows(i).Item("Sequence")), CInt(dtPL.Rows(i).Item("MailId")), "终止流程")
-                    mail.DayBookFile(nDayBook, "该邮件被" & CType(mail, GARRAVEX.UserConn.UserConn).UserCName & "终止，终止原因:<br>" & Server.HtmlEncode(TextArea1.Value), "")
+                    mail.DayBookFile(nDayBook, "该邮件被" & mail.UserCName & "终止，终止原因:<br>" & Server.HtmlEncode(TextArea1.Value), "")
                     DayBookFinish = True
                 End If
                 mail.UpdateProcessState(CLng(dtPL.Rows(i).Item("CID")), CShort(dtPL.Rows(i).Item("Batch")), CShort(dtPL.Rows(i).Item("Sequence")), CLng(dtPL.Rows(i).Item("MailId")), 4)
