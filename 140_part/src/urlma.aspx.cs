@@ -19,9 +19,8 @@ public class Text_UrlMa : System.Web.UI.Page, System.Web.SessionState.IRequiresS
 
     protected void Button1_Click(object sender, EventArgs e)
     {
-        string a = Request.QueryString["str"];
         // HtmlEncode escapes the query value before it becomes label markup; a missing "str" key
         // gives null and leaves the label empty.
-        Label1.Text = Server.HtmlEncode(a);
+        Label1.Text = Server.HtmlEncode(Request.QueryString["str"]);
     }
 }
