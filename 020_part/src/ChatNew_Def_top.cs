@@ -39,9 +39,7 @@ public class ChatNew_Def_top : System.Web.UI.Page
 
         ZaltaTro.ClTo_G.Cls_GetRegUser GetRegUser = new Cls_GetRegUser();
 
-        DataTable dt_GetRegUser = new DataTable();
-
-        dt_GetRegUser = GetRegUser.GetRegUser(ref  conn);
+        DataTable dt_GetRegUser = GetRegUser.GetRegUser(ref  conn);
         foreach (DataRow dr in dt_GetRegUser.Rows)
         {
             // Each row with a non-empty DRZW overwrites the last, so the label ends up showing the
