@@ -26,9 +26,9 @@ Public Class Web_Control_OrgCatalog
         For i As Integer = 0 To OrgCatIds.Length - 1
             Dim GetCatalog As ASClass.GetCatalog = New ASClass.GetCatalog()
             ' Each id must be numeric text, because CInt throws on anything else.
-            Dim ds As System.Data.DataTable = GetCatalog.GetCatalogOne(CInt(OrgCatIds(i)))
+            Dim dt As System.Data.DataTable = GetCatalog.GetCatalogOne(CInt(OrgCatIds(i)))
             ' An id with no matching row renders no link.
-            If Not ds Is Nothing AndAlso ds.Rows.Count > 0 Then
+            If Not dt Is Nothing AndAlso dt.Rows.Count > 0 Then
                 Dim xUrl As String = String.Empty
                 ' The Url list may be shorter than the id list, so ids beyond it link with an
                 ' empty Url.
@@ -37,7 +37,7 @@ Public Class Web_Control_OrgCatalog
                 End If
 
                 OrgCat.Text &= "<div style='" & Style & "'>"
-                OrgCat.Text &= "<a href='Archiverad.ashx?Url=" & xUrl & "&CID=" & OrgCatIds(i) & "' target='_self'>" + ds.Rows(0)("Subject").ToString() + "</a>"
+                OrgCat.Text &= "<a href='Archiverad.ashx?Url=" & xUrl & "&CID=" & OrgCatIds(i) & "' target='_self'>" + dt.Rows(0)("Subject").ToString() + "</a>"
                 OrgCat.Text &= "</div>"
             End If
         Next
