@@ -27,7 +27,7 @@ Public Class AjaxProgress
                 px = SizeToString(p2.BytesRead / ts.TotalSeconds) + "/s"
                 ps = (p2.BytesRead / p2.ContentLength).ToString("0%")
 
-                s = New String() {"ReceivingData", pz.ToString(), pd.ToString(), px, ts.TotalSeconds.ToString("0.0") + "s", ps}
+                s = New String() {"ReceivingData", pz, pd, px, ts.TotalSeconds.ToString("0.0") + "s", ps}
             ElseIf p2.State = UpLoad_IHttpModule.UploadState.Complete Then
                 s = New String() {"completed"}
             Else
