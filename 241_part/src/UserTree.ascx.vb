@@ -6,11 +6,10 @@ Partial Public Class TWInfoManagement_UserTree
             ByVal e As System.EventArgs) _
             Handles Me.Load
         Dim Eid, Cid As Long
-        ' This local hides the System namespace for the rest of this method.
-        Dim System As New GARRAVEX.System.GetQuatatix_Sys
+        Dim Sys As New GARRAVEX.System.GetQuatatix_Sys
         ' Eid roots the first tree, Cid the second.
-        Eid = System.GetSysPara("mireMexTWInfoEid")
-        Cid = System.GetSysPara("mireMexTWInfoCid")
+        Eid = Sys.GetSysPara("mireMexTWInfoEid")
+        Cid = Sys.GetSysPara("mireMexTWInfoCid")
         CatUserTree1._TopUid = Eid
         CatUserTree1._ColName = ""
         CatUserTree2._ColName = ""
