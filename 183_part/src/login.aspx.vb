@@ -99,6 +99,7 @@ Public Class MisFrame_login
         Dim mname As String = Request.QueryString("x1")
         Dim rpc As String = Request.QueryString("rpc")
         Dim mpassw As String = Request.QueryString("x2")
+        If mpassw Is Nothing Then mpassw = CStr(Session("x2")) '003 loginCls的登录：密码在会话中
         Dim mpass As String
         Dim ActiveX As String = Request.QueryString("act")
 
@@ -118,6 +119,12 @@ Public Class MisFrame_login
 
         mname = ClsPub.DecryptDES(mname, "YOUR_KEY")
         mpassw = ClsPub.DecryptDES(mpassw, "YOUR_KEY")
+        If Request.QueryString("svn") Is Nothing Then '003 loginCls的登录不传服务器、数据库和角色：取SysInitVal.ini
+            sv = ClToMod.sGetINI(inifilePath, "login", "ServerName", "")
+            db = ClToMod.sGetINI(inifilePath, "login", "DataBaseName", "")
+            mrolusr = ClToMod.sGetINI(inifilePath, "login", "RoleName", "")
+            mrolpsw = ClToMod.sGetINI(inifilePath, "login", "RolePassword", "")
+        End If
 
         mpass = System.Web.Security.FormsAuthentication.HashPasswordForStoringInConfigFile(mpassw, _
      "MD5")

@@ -98,5 +98,12 @@ namespace Web.Tests
             var fields = new NameValueCollection { { "Text1", "admin" }, { "PinStr", "none" }, { "__EVENTARGUMENT", "Click" } };
             StringAssert.Contains("alert(\"加载控件失败!\");", Site.Text(site.PostBack(path, page, "__EVENTTARGET", "Button1", fields)));
         }
+
+        [Test]
+        public void TheDesktopLoginWithoutAServerTakesTheSitesOwn()
+        {
+            // 003 loginCls's login sends no server, database or role login: those of SysInitVal.ini.
+            Assert.AreEqual("/MisFrame/manage.aspx", Site.Follow("/MisFrame/login.aspx", new Site().Get("/MisFrame/login.aspx?lgt=MM&x1=admin&x2=admin")));
+        }
     }
 }

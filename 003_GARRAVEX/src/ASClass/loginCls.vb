@@ -90,38 +90,18 @@ Public Class loginCls
     Public Sub tologin2()
         Dim sqlconn As SqlClient.SqlConnection = DbConn.GetConn()
         Try
-            Dim sv As String = ""
-            Dim db As String = ""
-            Dim rolusr As String = ""
-            Dim rolpsw As String = ""
             Dim eusr As String = ""
             Dim epsw As String = ""
             Dim t As String = ""
             Dim sname As String = ""
-            Dim spath As String = ""
 
             sname = System.Web.HttpContext.Current.Request.ApplicationPath
-            spath = System.Web.HttpContext.Current.Request.PhysicalApplicationPath
-            Dim fileinf As New System.IO.FileInfo(spath)
-            Dim dname = fileinf.DirectoryName
-            Dim iniPath = dname & "\SysInitVal.ini"
-            sv = ZaltaTro.ClToMod.sGetINI(iniPath, "login", "ServerName", "")
-            db = ZaltaTro.ClToMod.sGetINI(iniPath, "login", "DataBaseName", "")
-            rolusr = ZaltaTro.ClToMod.sGetINI(iniPath, "login", "RoleName", "")
-            rolpsw = ZaltaTro.ClToMod.sGetINI(iniPath, "login", "RolePassword", "")
-            sv = EncryptDES(sv.Trim(), "<DESKEY>")
-            db = EncryptDES(db.Trim(), "<DESKEY>")
-            rolusr = EncryptDES(rolusr.Trim(), "<DESKEY>")
-            rolpsw = EncryptDES(rolpsw.Trim(), "<DESKEY>")
             eusr = EncryptDES(UserName, "<DESKEY>")
             epsw = EncryptDES(UserPsw, "<DESKEY>")
-            sv = System.Web.HttpUtility.UrlEncode(sv)
-            db = System.Web.HttpUtility.UrlEncode(db)
-            rolusr = System.Web.HttpUtility.UrlEncode(rolusr)
-            rolpsw = System.Web.HttpUtility.UrlEncode(rolpsw)
             eusr = System.Web.HttpUtility.UrlEncode(eusr)
-            epsw = System.Web.HttpUtility.UrlEncode(epsw)
-            t = "svn=" & sv & "&dbn=" & db & "&rolusr=" & rolusr & "&rolpsw=" & rolpsw & "&x1=" & eusr & "&x2=" & epsw & "&act=False&rpc=" & RePsw & "&lgt=" & "MM"
+            ''服务器、数据库和角色由登录页取自SysInitVal.ini，密码经会话传递，均不入URL
+            System.Web.HttpContext.Current.Session("x2") = epsw
+            t = "x1=" & eusr & "&act=False&rpc=" & RePsw & "&lgt=" & "MM"
 
             System.Web.HttpContext.Current.Response.Redirect(sname & "/MisFrame/login.aspx?" & t)
         Catch
