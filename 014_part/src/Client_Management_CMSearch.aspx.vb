@@ -13,7 +13,8 @@ Partial Public Class Client_Management_CMSearch
     Private Sub ReSet()
         Dim SV As String = Request.QueryString("SV")
         Dim Db As String = Request.QueryString("Db")
-        If SV <> String.Empty And Db <> String.Empty Then
+        ' Only the session's own server and database (the top bar's link), never one the request names.
+        If SV <> String.Empty And Db <> String.Empty AndAlso SV = ClsPub.curSV AndAlso Db = ClsPub.curDB Then
             Dim UC As New GARRAVEX.UserConn.UserConn
             UC.ReSet(SV, Db)
         End If

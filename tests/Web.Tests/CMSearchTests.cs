@@ -45,5 +45,16 @@ namespace Web.Tests
             Site.Text(later.Get("/Client_Management/CMSearch.aspx"));
             StringAssert.Contains("丙公司", Site.Text(later.Get("/Client_Management/CMMessage.aspx?CID=" + folder)));
         }
+
+        [Test]
+        public void AnotherDatabaseInItsAddressIsNotTaken()
+        {
+            var site = new Site();
+            site.LoginAsAdmin();
+            long folder = Convert.ToInt64(Data.AddCategory(0, "客户类", null).Rows[0]["ID"]);
+            Data.AddCategory(folder, "丁公司", "mireMexCM");
+            Site.Text(site.Get("/Client_Management/CMSearch.aspx?SV=127.0.0.1,1433&Db=mingcheng"));
+            StringAssert.Contains("丁公司", Site.Text(site.Get("/Client_Management/CMMessage.aspx?CID=" + folder)));
+        }
     }
 }
