@@ -42,6 +42,7 @@ Partial Public Class organization
             SV = Request.QueryString("SV")
             DB = Request.QueryString("DB")
             cid = Request.QueryString("CID")
+            If Not SV = ClsPub.curSV Or Not DB = ClsPub.curDB Then SV = "" : DB = "" ' only the session's own server and database, never one the request names
             If Not SV = "" And Not DB = "" Then
                 If Not SV = GARRAVEX_U.SerSVName Or Not DB = GARRAVEX_U.SerDBName Then
                     GARRAVEX_U.U_ReSet(SV, DB)

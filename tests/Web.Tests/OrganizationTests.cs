@@ -37,5 +37,14 @@ namespace Web.Tests
             StringAssert.Contains("空部门", page);
             StringAssert.DoesNotContain("Blog/MyArticle.aspx", page);
         }
+
+        [Test]
+        public void AnotherDatabaseInItsAddressIsNotRead()
+        {
+            var site = new Site();
+            site.LoginAsAdmin();
+            long org = Convert.ToInt64(Data.AddCategory(0, "市场部", "mireMexOrg").Rows[0]["ID"]);
+            StringAssert.Contains("<span id=\"Cat_Name\">市场部</span>", Site.Text(site.Get("/MisFrame/organization.aspx?SV=127.0.0.1,1433&DB=mingcheng&CID=" + org)));
+        }
     }
 }
