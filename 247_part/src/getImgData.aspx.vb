@@ -134,10 +134,10 @@ Partial Public Class File_getImgData
     Function GetDdbcConFromUrl(ByRef uid As Integer, ByRef psw As String) As SqlClient.SqlConnection
         Dim xConnectDb As New Cls_ConnectDb
         Dim Conn As SqlClient.SqlConnection
-        Dim xServerName As String = Me.Request("X1") ''服务器名
-        Dim xDatabaseName As String = Me.Request("X2") ''数据库
-        Dim xUser_uid As String = Me.Request("X3") ''用户名
-        Dim xUser_Pwd As String = Me.Request("X4") ''密码
+        Dim xServerName As String = ASClass.DbConn.SvName ''服务器名(SysInitVal.ini，不取请求的X1)
+        Dim xDatabaseName As String = ASClass.DbConn.DbName ''数据库(同上，不取X2)
+        Dim xUser_uid As String = ASClass.DbConn.RoleName ''用户名(同上，不取X3)
+        Dim xUser_Pwd As String = ASClass.DbConn.RolePsw ''密码(同上，不取X4)
         Dim xuser As String = Me.Request("X5")
         Dim xPwd As String = Me.Request("X6")
         uid = CInt(xuser)
