@@ -56,6 +56,7 @@ Public Class personal_Out
         SV = Request.QueryString("SV")
         DB = Request.QueryString("DB")
         cid = Request.QueryString("cid")
+        If SV <> ClsPub.curSV Or DB <> ClsPub.curDB Then SV = "" : DB = "" ' only the session's own server and database (041's link), never one the request names
 
         If SV <> "" And DB <> "" Then
             If SV <> GARRAVEX_U.SerSVName Or DB <> GARRAVEX_U.SerDBName Then

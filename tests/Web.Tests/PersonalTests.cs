@@ -79,6 +79,16 @@ namespace Web.Tests
             StringAssert.DoesNotContain("草稿" + name, page);
         }
 
+        [Test]
+        public void AnotherDatabaseInTheBoxPagesAddressIsNotRead()
+        {
+            int uid = Data.Register("pw", out string name);
+            var site = new Site();
+            StringAssert.Contains("parent.closeWin();", site.Login(name, "pw"));
+            string page = Site.Text(site.Get("/MisFrame/personal_Out.aspx?SV=127.0.0.1,1433&DB=mingcheng&CID=" + Data.BoxOf(uid, "pw")));
+            StringAssert.Contains("<span id=\"Cat_Name\">用户" + name + "</span>", page);
+        }
+
         /// <summary>Logs in as the user and opens the right frame that the main frame gives him.</summary>
         static string Desktop(string name, int uid)
         {
