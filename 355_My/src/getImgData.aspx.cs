@@ -44,20 +44,9 @@ public class Web_getImgData : System.Web.UI.Page, System.Web.SessionState.IRequi
 
     public void GetSvDb()
     {
-        //服务器名
-        if (Request.QueryString["sv"] != null && Microsoft.VisualBasic.CompilerServices.Operators.CompareString(Request.QueryString["sv"], string.Empty, false) != 0)
-        {
-            _svName = Request.QueryString["sv"];
-        }
-        else
-            _svName = (ASClass.DbConn.SvName);
-
-        if (Request.QueryString["db"] != null && Microsoft.VisualBasic.CompilerServices.Operators.CompareString(Request.QueryString["db"], string.Empty, false) != 0)
-        {
-            _dbName = Request.QueryString["db"];
-        }
-        else
-            _dbName = (ASClass.DbConn.DbName);
+        //服务器名、数据库: the site's own (SysInitVal.ini), whose guest and role login the page uses; never ones the query names
+        _svName = (ASClass.DbConn.SvName);
+        _dbName = (ASClass.DbConn.DbName);
     }
 
     private void Page_Load(object sender, System.EventArgs e)

@@ -21,5 +21,13 @@ namespace Web.Tests
             Assert.AreEqual("<script>parent.closeWin();</script>", HalpTests.Upload(site, Site.Text(site.Get(HalpTests.Path)), "签名.png", UpLoadImgTests.Png));
             CollectionAssert.AreEqual(UpLoadImgTests.Png, UpLoadImgTests.Bytes(site, "/file/getImgData.aspx?XType=ReadScript"));
         }
+
+        [Test]
+        public void AnotherDatabaseInTheAddressIsNotRead()
+        {
+            byte[] guest = { 66, 77, 7, 7 };
+            GetImgDataTests.Store(guest, 10000, ".bmp", "QuatatixUserScript");
+            CollectionAssert.AreEqual(guest, GetImgDataTests.Body(new Site().Get("/Web/getImgData.aspx?XType=ReadScript&sv=127.0.0.1,1433&db=mingcheng"), "image/bmp"));
+        }
     }
 }
