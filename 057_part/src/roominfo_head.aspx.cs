@@ -114,6 +114,10 @@ public partial class ChatNew_roominfo_head : System.Web.UI.Page
     [Ajax.AjaxMethod(Ajax.HttpSessionStateRequirement.ReadWrite)]
     public void ClearGdls(long CID,int MID)
     {
+        Chat.ChatNew.MRoomInfo owner = new Chat.ChatNew.MRoomInfo();
+        owner.MID = MID;
+        new Chat.ChatNew.RoomOperate().GetRoomInfo(owner);
+        if (owner.MUID != ClsPub.curUID || owner.CID != CID) return;
         GARRAVEX.DbFun.DrEdit DrEdit = new GARRAVEX.DbFun.DrEdit();
         DrEdit.DrDelCatalog(CID);
         DrEdit.DrEatCatalog(CID);

@@ -42,5 +42,23 @@ namespace Web.Tests
             string mid = Regex.Match(Site.Text(site.Get("/ChatNew/RoomList.aspx")), "<li id=(\\d+) [^>]*>[^<]*<img[^>]*>" + name).Groups[1].Value;
             StringAssert.IsMatch("<span id=\"span_filepath\">[^<]*" + name + ",第一期.html</span>", Site.Text(site.Get("/ChatNew/roominfo_view.aspx?r=" + mid)));
         }
+
+        [Test]
+        public void ARoomsFileIsClearedByItsMakerOnly()
+        {
+            var site = new Site();
+            site.LoginAsAdmin();
+            string name = "清档" + System.DateTime.Now.Ticks;
+            long file = Data.AddFile(0, name);
+            site.Ajax("ChatNew_roominfo_view,WebCs", "Add", "[" + file + ",\"" + name + "\",\"2020-01-01 09:00\",\"2099-01-01 18:00\",1,0,0,\"\"]");
+            string mid = Regex.Match(Site.Text(site.Get("/ChatNew/RoomList.aspx")), "<li id=(\\d+) [^>]*>[^<]*<img[^>]*>" + name).Groups[1].Value;
+            var user = new Site();
+            Data.Register("pw", out string login);
+            user.Login(login, "pw");
+            user.Ajax("ChatNew_roominfo_head,WebCs", "ClearGdls", "[" + file + "," + mid + "]");
+            StringAssert.StartsWith("{\"value\":" + file + ",", site.Ajax("ChatNew_roominfo_head,WebCs", "RoomInfoCID", "[" + mid + "]"));
+            site.Ajax("ChatNew_roominfo_head,WebCs", "ClearGdls", "[" + file + "," + mid + "]");
+            StringAssert.StartsWith("{\"value\":0,", site.Ajax("ChatNew_roominfo_head,WebCs", "RoomInfoCID", "[" + mid + "]"));
+        }
     }
 }
