@@ -76,6 +76,17 @@ public class ChatNew_roomrecord_view : System.Web.UI.Page
     [Ajax.AjaxMethod(Ajax.HttpSessionStateRequirement.ReadWrite)]
     public void RecordDel(int crid)
     {
+        ZaltaTro.ClTo_M.Cls_MRecordInfo record = new ZaltaTro.ClTo_M.Cls_MRecordInfo();
+        record.CRID = crid;
+        record.Action = "GET";
+        System.Data.SqlClient.SqlConnection dbcon = ChatUtility.GetDbcon();
+        DataTable dt = record.MRecordInfo(ref dbcon);
+        dbcon.Close();
+        if (dt == null || dt.Rows.Count == 0) return;
+        MRoomInfo room = new MRoomInfo();
+        room.MID = Convert.ToInt32(dt.Rows[0]["MID"]);
+        new RoomOperate().GetRoomInfo(room);
+        if (room.MUID != ClsPub.curUID) return;
         MRecordInfo vo = new MRecordInfo();
         vo.CRID = crid;
         RoomRecordOperate DAO = new RoomRecordOperate();

@@ -8,7 +8,7 @@ namespace Web.Tests
 {
     /// <summary>
     /// 061 ChatNew/roomrecord_view.aspx, what was said in a room, at the address 057's 聊天记录 opens (its list: the page's
-    /// load(), 064 GetRecord2 with the page's search); 查询 by a name; records deleted (Ajax RecordDel), then the list as it is now.
+    /// load(), 064 GetRecord2 with the page's search); 查询 by a name; records deleted by the room's maker (Ajax RecordDel), then the list as it is now.
     /// </summary>
     [TestFixture]
     public class RoomRecordViewTests
@@ -69,6 +69,12 @@ namespace Web.Tests
             string[] ids = Regex.Matches(List(site, path), "<div id=(\\d+) class=\"clickoutdiv_a\"[^>]*><input type=checkbox />【[^】]*】[^<]*<br><div[^>]*>[一二]句")
                 .Cast<Match>().Select(m => m.Groups[1].Value).ToArray();
             Assert.AreEqual(2, ids.Length);
+            // a user who did not make the room deletes none
+            var user = new Site();
+            Data.Register("pw", out string login);
+            user.Login(login, "pw");
+            foreach (string id in ids) user.Ajax("ChatNew_roomrecord_view,WebCs", "RecordDel", "[" + id + "]");
+            StringAssert.Contains(">4项<", Site.Text(site.Get(path)));
             foreach (string id in ids) site.Ajax("ChatNew_roomrecord_view,WebCs", "RecordDel", "[" + id + "]");
             // delrecords(): the count cleared, the pager's page posted back
             string script = Regex.Match(page, "function delrecords\\(\\) \\{[\\s\\S]*?\\n        \\}").Value;
