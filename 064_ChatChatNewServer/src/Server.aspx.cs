@@ -643,6 +643,8 @@ namespace Chat.ChatNew.Server
             Rinfo.MID = MID;
 
             RoomOperate op = new RoomOperate();
+            op.GetRoomInfo(Rinfo);
+            if (Rinfo.MUID != ClsPub.curUID) return;
             op.RoomDel(Rinfo);
         }
 

@@ -38,6 +38,23 @@ namespace Web.Tests
         }
 
         [Test]
+        public void ARoomIsDeletedByItsMakerOnly()
+        {
+            var site = new Site();
+            site.LoginAsAdmin();
+            string name = "删会" + System.DateTime.Now.Ticks;
+            site.Ajax("ChatNew_roominfo_view,WebCs", "Add", "[0,\"" + name + "\",\"2020-01-01 09:00\",\"2020-01-02 18:00\",1,0,0,\"\"]");
+            string mid = Regex.Match(Site.Text(site.Get("/ChatNew/RoomList.aspx")), "<li id=(\\d+) [^>]*>[^<]*<img[^>]*>" + name).Groups[1].Value;
+            var user = new Site();
+            Data.Register("pw", out string login);
+            user.Login(login, "pw");
+            user.Get("/ChatNew/Server.aspx?action=DelRoom&r=" + mid).Close();
+            StringAssert.Contains(name, Site.Text(site.Get("/ChatNew/RoomList.aspx")));
+            site.Get("/ChatNew/Server.aspx?action=DelRoom&r=" + mid).Close();
+            StringAssert.DoesNotContain(name, Site.Text(site.Get("/ChatNew/RoomList.aspx")));
+        }
+
+        [Test]
         public void ARoomNumberedAbove32767IsEntered()
         {
             var site = new Site();
