@@ -7,7 +7,10 @@ Partial Class QKSystem_TimeInfo_Info
         End If
         If Request.QueryString("EditType") = "DellTime" Then
             Dim WorkTimeInfo As New GARRAVEX.KQSystem.WorkTimeInfo
-            WorkTimeInfo.WorkTimeInfoDeleteForPlanNO(CLng(Request.QueryString("Id")))
+            Dim Plan As DataTable = WorkTimeInfo.WorkTimeInfoGetForPlanNo(CLng(Request.QueryString("Id")))
+            If Plan.Rows.Count > 0 AndAlso (New GARRAVEX.KQSystem.UserInfo).HasQuanXian_Uid(CInt(Plan.Rows(0)("UID"))) Then
+                WorkTimeInfo.WorkTimeInfoDeleteForPlanNO(CLng(Request.QueryString("Id")))
+            End If
         End If
 
         If Page.IsPostBack = True Then
