@@ -516,6 +516,12 @@ Partial Class ProcessMail_MailToList
     <AjaxMethod(HttpSessionStateRequirement.ReadWrite)> _
     Public Sub DelMailTo(ByVal Cid As Long, ByVal Bid As Integer, ByVal Seq As Integer, ByVal MailId As Integer)
         Dim Maillist As New GARRAVEX.ProcessMail.MailBase
+        Dim Steps As DataTable = Maillist.GetMailTo(Cid, Bid)
+        Dim CanDel As Boolean = False
+        For Each Own As DataRow In Steps.Select("UID=" & Maillist.UserUID)
+            If HasProcessEditRight(Own("MailID"), GetStr(Own("Process"))) And HasTakenRight(Own("Taken")) Then CanDel = True
+        Next
+        If Not CanDel Or Steps.Select("Sequence=" & Seq & " And MailID=" & MailId & " And ProcessState=0 And MailType<>0").Length = 0 Then Exit Sub
         Maillist.DelMailtoBatchSequence(Cid, Bid, Seq, MailId)
     End Sub
 

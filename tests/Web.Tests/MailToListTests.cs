@@ -24,6 +24,31 @@ namespace Web.Tests
         }
 
         [Test]
+        public void AReceiverIsDeletedByAStepThatMayEditTheProcessOnly()
+        {
+            var site = new Site();
+            site.LoginAsAdmin();
+            string state = "改人" + DateTime.Now.Ticks;
+            FileEditTests.Sql("insert into State (ID, StateName, PSR) values ((select max(ID) + 1 from State), '" + state + "', 1)");
+            try
+            {
+                long mail = Data.AddFile(0, "删除处理人");
+                long mailId = Convert.ToInt64(Data.AddMailTo(mail, Data.Admin, state).Rows[0]["MailID"]);
+                long other = Convert.ToInt64(Data.AddMailTo(mail, Data.Admin, "阅办", 2).Rows[0]["MailID"]);
+                FileEditTests.Sql("update MailTo set MailType = 10 where MailID = " + other);
+                StringAssert.Contains("DelmailTo(2," + other + ")", Regex.Unescape(site.Ajax("ProcessMail_MailToList,Web", "GetMaito", "[" + mail + ",1," + mailId + "]")));
+                var user = new Site();
+                Data.Register("pw", out string login);
+                user.Login(login, "pw");
+                user.Ajax("ProcessMail_MailToList,Web", "DelMailTo", "[" + mail + ",1,2," + other + "]");
+                Assert.AreEqual(1, Data.Steps(mail, 1).Select("Sequence=2").Length);
+                site.Ajax("ProcessMail_MailToList,Web", "DelMailTo", "[" + mail + ",1,2," + other + "]");
+                Assert.AreEqual(0, Data.Steps(mail, 1).Select("Sequence=2").Length);
+            }
+            finally { FileEditTests.Sql("delete from State where StateName = '" + state + "'"); }
+        }
+
+        [Test]
         public void StoppingTheProcessStopsTheStepAfterAStepOfTwoReceivers()
         {
             var site = new Site();
