@@ -82,6 +82,7 @@ Public Class Control_UserTree_UserTree
         Return MatchedUsers
     End Function
     <Ajax.AjaxMethod(Ajax.HttpSessionStateRequirement.ReadWrite)> Public Function GetUser(ByVal Key As String, ByVal Onclick As String, ByVal ColName As String, ByVal RowFilter As String) As String
+        If System.Web.HttpContext.Current.Session("UserTree" & vbTab & ColName & vbTab & RowFilter) Is Nothing Then Return "" '只接受本会话呈现过的列名与过滤条件
         Dim Dt As DataTable = SearchUserList(Key)
         Return oneSelect(Dt, Onclick, ColName, RowFilter)
     End Function
@@ -137,6 +138,7 @@ Public Class Control_UserTree_UserTree
         End If
     End Function
     <Ajax.AjaxMethod(Ajax.HttpSessionStateRequirement.ReadWrite)> Public Function GetUserSelect(ByVal Key As String, ByVal Onclick As String, ByVal ColName As String, ByVal RowFilter As String) As String
+        If System.Web.HttpContext.Current.Session("UserTree" & vbTab & ColName & vbTab & RowFilter) Is Nothing Then Return "" '只接受本会话呈现过的列名与过滤条件
         Dim Dt As DataTable = SearchUserList(Key)
         Return ManySelect(Dt, Onclick, ColName, RowFilter)
     End Function
@@ -195,6 +197,7 @@ Public Class Control_UserTree_UserTree
     End Function
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         Ajax.Utility.RegisterTypeForAjax(GetType(Control_UserTree_UserTree))
+        Session("UserTree" & vbTab & _ColName & vbTab & _RowFilter) = True '客户端查找时回传的列名与过滤条件
         Find.Attributes.Add("onclick", Me.ClientID & "_SearUser(document.getElementById('" & FindText.ClientID & "').value);")
         FindText.Attributes.Add("onkeydown", "if(event.keyCode==13){" & Me.ClientID & "_SearUser(document.getElementById('" & FindText.ClientID & "').value);}")
         If _UserDt IsNot Nothing Then
