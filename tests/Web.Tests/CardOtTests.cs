@@ -23,5 +23,18 @@ namespace Web.Tests
             StringAssert.Contains("Card_Pa_Ch.aspx?CID=" + cid + "&amp;Seq=12&#39;", page);
             Assert.AreEqual(2, Regex.Matches(page, ">修改状态<").Count);
         }
+
+        [Test]
+        public void RigInTheAddressAddsNoCopiesWithoutTheRightToWrite()
+        {
+            var admin = new Site();
+            admin.LoginAsAdmin();
+            long cid = PropertyTestTests.NewEntry(admin, CardTjbTests.Category(), out _);
+            string tab = "/Property/Card_OT.aspx?CID=" + cid + "&Card=fsqd&RIG=True";
+            Site site = Attendance.NewUser(out int uid);
+            Data.AddRight(cid, uid, 12); // reads the entry and its file, writes nothing
+            site.PostBack(tab, Site.Text(site.Get(tab)), "ImageButton1.x", "1", new NameValueCollection { { "PSeq", "Add&3" }, { "ImageButton1.y", "1" } }).Close();
+            Assert.AreEqual(0, Regex.Matches(Site.Text(admin.Get(tab)), ">修改状态<").Count);
+        }
     }
 }
