@@ -52,6 +52,10 @@ Public Class Property_Card_OT
         Card = Request.QueryString("Card")
         If Not Request.QueryString("RIG") Is Nothing Then
             RIG = CType(Request.QueryString("RIG"), Boolean)
+            Grt = New ClTo_G.Cls_GetRight
+            Grt.ID = CID
+            Grt.GetRight(cnn) '查询串的RIG只能收窄：可写与否按当前用户的权限取，如属性页所取
+            RIG = RIG AndAlso (Grt.CanWrite Or Grt.CanOtherFieldWrite)
         End If
         Dim db_field() As String = Nothing
         Dim db_fieldHead() As String = Nothing
