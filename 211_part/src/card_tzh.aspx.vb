@@ -17,6 +17,7 @@ Public Class Property_Card_TZH
     Private pdI As New ClTo_P.Cls_PropDispInfo '属性项显示信息
     Private Kind, Mode As Int16
     Private GetOF As ClTo_G.Cls_GetOtherField
+    Private GetRight As New ClTo_G.Cls_GetRight
     Dim db_rs As DataTable
     Dim cnn As SqlConnection
 
@@ -69,6 +70,8 @@ Public Class Property_Card_TZH
         Dim GetOF As New ClTo_G.Cls_GetOtherField
         GetOF.CID = CID
         db_rs = GetOF.GetOtherField(cnn)
+        GetRight.ID = CID
+        GetRight.GetRight(cnn)
 
         If Page.IsPostBack Then
             If theSave(sFCN, mRow, db_rs) Then
@@ -76,14 +79,10 @@ Public Class Property_Card_TZH
             End If
         End If
 
-        Dim GetRight As New ClTo_G.Cls_GetRight
-
         '改变控件的访问权限
         Dim pName As New ClToMod.Cls_ProName
         If (SorO Mod 10) = 1 Then pName.Fcn = sFCN : pName.Dcn = sTFN
         pName.reshName(Kind, CID, cnn, 0) '分物理盘符
-        GetRight.ID = CID
-        GetRight.GetRight(cnn)
 
         Dim tCell As System.Web.UI.WebControls.TableCell
         Dim tControl As System.Web.UI.Control
@@ -467,6 +466,7 @@ Loop0:
             If ClToMod.Cls_ProName.strWich(Kind).IndexOf(sFcn(i)) > -1 Then
                 ' 分析所有打开方式所定的属性项需要的更新的条件状态
                 If Request.Form("txt" & sFcn(i)) Is Nothing Then Continue For
+                If Not GetRight.CanWrite Then Continue For ' 无写权限则不存标准属性项
                 IsUpdateCl = True
 
                 Select Case CStr(sFcn(i))

@@ -45,6 +45,16 @@ namespace Web.Tests
             Assert.AreEqual("1 | #0*", Data.Entry(cid)["Rela"]);
         }
 
+        [Test]
+        public void NothingIsSavedWithoutTheRightToWrite()
+        {
+            Site site = Attendance.NewUser(out int uid);
+            string path = Card(site, out string page, "报告");
+            Data.AddRight(long.Parse(path.Substring(path.IndexOf('=') + 1)), uid, 12); // reads the entry and its file, writes nothing
+            Save(site, path, page, "报告", "李四");
+            StringAssert.Contains("value=\"test\" name=\"txtAuthor\"", Site.Text(site.Get(path)));
+        }
+
         static string Card(Site site, out string page, string subject)
         {
             long folder = Convert.ToInt64(Data.AddCategory(0, "类", null).Rows[0]["ID"]);
