@@ -10,6 +10,7 @@ Partial Class Property_Card_TZH
     Dim Kind As Short '案卷类别  ；0表示人事档案；1表示人员考勤表；2 表示人员考核表或业绩表；3表示已经过推案流程的所有其它人员档案
     Dim Mode As Short '案卷的制作方式
     Dim GetOF As ZaltaTro.ClTo_G.Cls_GetOtherField
+    Dim Grt As New ZaltaTro.ClTo_G.Cls_GetRight
     Dim db_rs As DataTable
 
     Dim cnn As SqlClient.SqlConnection
@@ -54,6 +55,9 @@ Partial Class Property_Card_TZH
         GetOF = New ZaltaTro.ClTo_G.Cls_GetOtherField
         GetOF.CID = CID
         db_rs = GetOF.GetOtherField(cnn)
+        '查询权限
+        Grt.ID = CID
+        Grt.GetRight(cnn)
 
         If Page.IsPostBack Then '如果有提交
             If theSave(sFcn, rowCata, db_rs) Then '执行保存
@@ -61,16 +65,12 @@ Partial Class Property_Card_TZH
             End If
         End If
         '===============================================================================
-        Dim Grt As New ZaltaTro.ClTo_G.Cls_GetRight
         Dim Cla As New ZaltaTro.ClToMod.Cls_ProName
         If SorO = 1 Then
             Cla.Fcn = sFcn
             Cla.Dcn = sDcn
         End If
         Cla.reshName(Kind, CID, cnn, 0)
-        '查询权限
-        Grt.ID = CID
-        Grt.GetRight(cnn)
 
         Dim tTr As System.Web.UI.WebControls.TableRow
         Dim tCt As System.Web.UI.WebControls.TableCell
@@ -493,6 +493,7 @@ Partial Class Property_Card_TZH
         For i = 0 To sFcn.Length - 1
 
             If ZaltaTro.ClToMod.Cls_ProName.strWich(Kind).IndexOf(sFcn(i)) > -1 Then '不是其它项目
+                If Not Grt.CanWrite Then Continue For '无写权限则不存标准属性项
                 zb = True
                 With uCa
                     tV = Request.Form("txt" & sFcn(i))
