@@ -81,6 +81,7 @@ namespace dorleRex.Exam
             cookies = cc.GetCookies(new Uri(Request.Url.AbsoluteUri));
             #endregion
             HttpWebRequest webrequest1 = WebRequest.Create(ToWebUri(UrlNow)) as HttpWebRequest;
+            webrequest1.AllowAutoRedirect = false; // a redirect's target is not checked by ToWebUri
             //将保存的Cookie访问你要提交的的URLNow
             webrequest1.CookieContainer = cc;
             // 可能会出现参数无效
@@ -99,6 +100,7 @@ namespace dorleRex.Exam
         {
             string UrlNow = UrlText.Text;
             WebRequest webrequest = WebRequest.Create(ToWebUri(UrlNow));
+            ((HttpWebRequest)webrequest).AllowAutoRedirect = false; // a redirect's target is not checked by ToWebUri
             WebResponse webresponse = webrequest.GetResponse();
             Stream stream = webresponse.GetResponseStream();
             StreamReader reader = new StreamReader(stream, Encoding.Default);
@@ -114,6 +116,7 @@ namespace dorleRex.Exam
             //---获取页面源码
             string UrlNow = UrlText.Text;//此处获得目标url
             WebRequest webrequest = WebRequest.Create(ToWebUri(UrlNow));//创建此url的webRquest对象
+            ((HttpWebRequest)webrequest).AllowAutoRedirect = false; // a redirect's target is not checked by ToWebUri
             WebResponse webresponse = webrequest.GetResponse();
             Stream stream = webresponse.GetResponseStream();
             StreamReader reader = new StreamReader(stream, Encoding.Default);
@@ -140,6 +143,19 @@ namespace dorleRex.Exam
             if (uri.Scheme != Uri.UriSchemeHttp && uri.Scheme != Uri.UriSchemeHttps)
             {
                 throw new ArgumentException("Only http and https addresses are supported.", "url");
+            }
+            // This site's own pages (the setting SiteUrl) aside, no address of this machine or its private network
+            string site = System.Configuration.ConfigurationManager.AppSettings["SiteUrl"];
+            if (!string.IsNullOrEmpty(site) && uri.AbsoluteUri.StartsWith(site, StringComparison.OrdinalIgnoreCase)) return uri;
+            foreach (IPAddress address in Dns.GetHostAddresses(uri.DnsSafeHost))
+            {
+                IPAddress ip = address.IsIPv4MappedToIPv6 ? address.MapToIPv4() : address;
+                byte[] b = ip.GetAddressBytes();
+                if (IPAddress.IsLoopback(ip) || ip.IsIPv6LinkLocal || ip.IsIPv6SiteLocal || ip.Equals(IPAddress.IPv6Any) || (b.Length == 16 && (b[0] & 0xFE) == 0xFC)
+                    || (b.Length == 4 && (b[0] == 0 || b[0] == 10 || (b[0] == 172 && (b[1] & 0xF0) == 16) || (b[0] == 192 && b[1] == 168) || (b[0] == 169 && b[1] == 254))))
+                {
+                    throw new ArgumentException("Only public addresses are supported.", "url");
+                }
             }
             return uri;
         }

@@ -3,7 +3,7 @@ using NUnit.Framework;
 
 namespace Web.Tests
 {
-    /// <summary>030 Exam/GetPageHtml.aspx, a test page: the HTML of the address typed (here a page of this site), or its text without tags; only http(s). Its WebClient button first asks this site's main frame (the setting SiteUrl).</summary>
+    /// <summary>030 Exam/GetPageHtml.aspx, a test page: the HTML of the address typed (here a page of this site), or its text without tags; only http(s), and no address of this machine or its private network but the site's own (SiteUrl). Its WebClient button first asks this site's main frame (the setting SiteUrl).</summary>
     [TestFixture]
     public class GetPageHtmlTests
     {
@@ -18,6 +18,18 @@ namespace Web.Tests
             StringAssert.DoesNotContain("&lt;html", Site.Text(site.PostBack(path, page, "GetText", "GetText", url)));
             var ftp = new NameValueCollection { { "UrlText", "ftp://127.0.0.1/x" } };
             StringAssert.Contains("Only http and https addresses are supported.", Site.Text(site.PostBack(path, page, "GetText", "GetText", ftp)));
+        }
+
+        [Test]
+        public void RefusesAnAddressOfThisMachineOutsideTheSite()
+        {
+            var site = new Site();
+            site.LoginAsAdmin();
+            string path = "/Exam/GetPageHtml.aspx", page = Site.Text(site.Get(path));
+            var url = new NameValueCollection { { "UrlText", Site.Root.Replace("127.0.0.1", "localhost") + "/MisFrame/err.aspx" } };
+            string answer = Site.Text(site.PostBack(path, page, "WebRequestButton", "WebRequest", url));
+            StringAssert.Contains("Only public addresses are supported.", answer);
+            StringAssert.DoesNotContain("&lt;html", answer);
         }
 
         [Test]
