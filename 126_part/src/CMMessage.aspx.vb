@@ -57,7 +57,7 @@ Partial Public Class Client_Management_CMMessage
                       & " Or Description Like '%KeyWord%' ) and GDBH='mireMexCM'"
         Sq = Sq.Replace("KeyWord", Key.Replace("'", "''"))
         If Key.IndexOf("FindPhoneNumber") <> -1 Then
-            Sq = Key
+            Sq = "%%###ZTC Like '%" & Key.Replace("FindPhoneNumber", "").Trim().Replace("'", "''") & "%' and GDBH='mireMexCM'"
         End If
         Dim FileTable As DataTable
         FileTable = Cls.F_SuperSearch(0, "" & Sq, False, True, False, True, False, False, 100, "", 0)

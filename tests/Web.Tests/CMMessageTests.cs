@@ -4,7 +4,7 @@ using NUnit.Framework;
 
 namespace Web.Tests
 {
-    /// <summary>126 Client_Management/CMMessage.aspx, the clients (GDBH mireMexCM) of a category or found by a key.</summary>
+    /// <summary>126 Client_Management/CMMessage.aspx, the clients (GDBH mireMexCM) of a category or found by a key (with the marker FindPhoneNumber, by the phone number after it).</summary>
     [TestFixture]
     public class CMMessageTests
     {
@@ -25,6 +25,18 @@ namespace Web.Tests
             StringAssert.Contains("甲" + key, found);
             StringAssert.DoesNotContain("乙公司", found);
             StringAssert.DoesNotContain("丁" + key, found);
+        }
+
+        [Test]
+        public void AKeyWithThePhoneMarkerFindsTheClientByItsPhoneNumber()
+        {
+            var site = new Site();
+            site.LoginAsAdmin();
+            long folder = Convert.ToInt64(Data.AddCategory(0, "客户类", null).Rows[0]["ID"]);
+            string phone = "139" + DateTime.Now.Ticks % 100000000;
+            long client = Convert.ToInt64(Data.AddCategory(folder, "戊公司", "mireMexCM").Rows[0]["ID"]);
+            ProImageTests.Sql("update Catalog set ZTC = '" + phone + "' where ID = " + client);
+            StringAssert.Contains("戊公司", Site.Text(site.Get("/Client_Management/CMMessage.aspx?Key=FindPhoneNumber" + phone)));
         }
     }
 }
