@@ -218,7 +218,7 @@ Partial Public Class MisFrame_loginbox
                     cnn.Close()
                 End If
                 Dim u As String = "manage.aspx"
-                If Request.QueryString("Page") <> "" Then
+                If Request.QueryString("Page") <> "" AndAlso MisFrame_login.IsLocalPage(Request.QueryString("Page")) Then
                     u = Request.QueryString("Page")
                 End If
                 Response.Redirect(u)

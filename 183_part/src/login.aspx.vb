@@ -403,7 +403,7 @@ Public Class MisFrame_login
         Response.Redirect(pgPage)
     End Sub
 
-    Private Shared Function IsLocalPage(ByVal url As String) As Boolean
+    Friend Shared Function IsLocalPage(ByVal url As String) As Boolean
         If String.IsNullOrEmpty(url) Then Return False
         Dim s As String = url.Trim().Replace("\", "/")
         If s.StartsWith("//") Then Return False
