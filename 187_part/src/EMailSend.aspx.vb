@@ -128,7 +128,8 @@ Public Class TWInfoManagement_EMailSend
                 Dim FileName As String = UpFile.MyItem("FileName"), Path As String = UpFile.MyItem("Path")
                 If Not (FileName = String.Empty) And Not (Path = String.Empty) Then
                     Dim Fs As System.IO.FileStream
-                    Fs = System.IO.File.Open(Path, System.IO.FileMode.Open, IO.FileAccess.Read)
+                    ' The attachments are the files 023 EMailAtt put in FileTemp: of a listed path only the name is taken.
+                    Fs = System.IO.File.Open(System.IO.Path.Combine(HttpContext.Current.Server.MapPath("~/FileTemp"), System.IO.Path.GetFileName(Path)), System.IO.FileMode.Open, IO.FileAccess.Read)
                     Try
                         Dim FileAttach As New Attachment(Fs, FileName)
                         Upatt(NewFileID, FileName, Fs)
@@ -185,7 +186,7 @@ Public Class TWInfoManagement_EMailSend
             Dim FName As String = UpFile.MyItem("FileName"), FilePath As String = UpFile.MyItem("Path")
             If Not (FName = String.Empty) And Not (FilePath = String.Empty) Then
                 Dim FileStream As System.IO.FileStream
-                FileStream = System.IO.File.Open(FilePath, System.IO.FileMode.Open, IO.FileAccess.Read)
+                FileStream = System.IO.File.Open(System.IO.Path.Combine(HttpContext.Current.Server.MapPath("~/FileTemp"), System.IO.Path.GetFileName(FilePath)), System.IO.FileMode.Open, IO.FileAccess.Read)
                 Dim MailAttach As New Attachment(FileStream, FName)
                 mailMessage.Attachments.Add(MailAttach)
                 FileStream.Close()
