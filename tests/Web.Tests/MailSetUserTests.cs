@@ -32,5 +32,14 @@ namespace Web.Tests
             using (Data.SysPara("gSend" + Data.Admin, box.ToString()))
                 StringAssert.Contains("id=\"Mailto\"", Site.Text(site.Get("/ProcessMail/InterNetMail/NewMail.aspx")));
         }
+
+        [Test]
+        public void TheSettingsFileIsNotServed()
+        {
+            var site = new Site();
+            site.LoginAsAdmin();
+            SetAccount(site, "u" + Guid.NewGuid().ToString("N").Substring(0, 8));
+            using (var r = site.Get("/MailXML/UserConfig.XML")) Assert.AreEqual(403, (int)r.StatusCode);
+        }
     }
 }
