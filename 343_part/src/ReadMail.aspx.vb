@@ -99,7 +99,7 @@ Partial Public Class ProcessMail_InterNetMail_ReadMail
         Dim Att_FS As FileStream
         Dim AddFile As AddFile
         Dim AttText As String
-        Dim TempDir As String = Guid.NewGuid().ToString("N")
+        Dim TempDir As String
         If client Is Nothing Then
             LabelText.Text = "连接失败,请检查设置"
             Exit Sub
@@ -156,6 +156,9 @@ Partial Public Class ProcessMail_InterNetMail_ReadMail
 
                 FileName = Path.GetFileName(FileName)
 
+                ' Each attachment in a folder of its own: FileTemp's web.config serves the files as they are, and an attachment
+                ' named web.config rules no other attachment's folder.
+                TempDir = Guid.NewGuid().ToString("N")
                 Directory.CreateDirectory(Request.PhysicalApplicationPath & "FileTemp/" & TempDir)
                 Att_FS = File.Create(Request.PhysicalApplicationPath & "FileTemp/" & TempDir & "/" & FileName)
                 Att_FS.Write(DecodeBytes, 0, DecodeBytes.Length)

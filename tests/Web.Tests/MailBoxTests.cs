@@ -15,10 +15,10 @@ namespace Web.Tests
         const string Page = "/ProcessMail/InterNetMail/MailBox.aspx";
 
         /// <summary>A letter from outside to box <paramref name="name"/>, with an attachment, through the SMTP server.</summary>
-        public static void Receive(string name, string subject)
+        public static void Receive(string name, string subject, string file = "a.bin", string text = "\u0001\u0002\u0003")
         {
             var m = new MailMessage("someone@example.test", name + "@localhost", subject, "正文" + subject);
-            m.Attachments.Add(new Attachment(new System.IO.MemoryStream(new byte[] { 1, 2, 3 }), "a.bin"));
+            m.Attachments.Add(new Attachment(new System.IO.MemoryStream(System.Text.Encoding.UTF8.GetBytes(text)), file));
             using (var smtp = new SmtpClient("127.0.0.1", 25)) smtp.Send(m);
         }
 

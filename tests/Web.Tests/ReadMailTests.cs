@@ -22,5 +22,17 @@ namespace Web.Tests
             Assert.IsTrue(link.Success, page);
             Assert.AreEqual("\u0001\u0002\u0003", Site.Text(site.Get("/" + link.Groups[1].Value)));
         }
+
+        [Test]
+        public void AnAspxAttachmentComesBackAsSent()
+        {
+            var site = new Site();
+            site.LoginAsAdmin();
+            string key = "u" + Guid.NewGuid().ToString("N").Substring(0, 8);
+            MailSetUserTests.SetAccount(site, key);
+            MailBoxTests.Receive(key, "读" + key, "a.aspx", "<%-- a --%>");
+            var link = System.Text.RegularExpressions.Regex.Match(Site.Text(site.Get("/ProcessMail/InterNetMail/ReadMail.aspx?ID=1")), "\\.\\./\\.\\./(FileTemp/[0-9a-f]{32}/a\\.aspx)\"");
+            Assert.AreEqual("<%-- a --%>", Site.Text(site.Get("/" + link.Groups[1].Value)));
+        }
     }
 }
