@@ -61,7 +61,7 @@ Public Class PublicFile_login
 
     Protected Sub Button1_ServerClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button1.ServerClick
 
-        If Request.Cookies("CheckCode") Is Nothing OrElse StrComp(UCase(Numcode.Value), Request.Cookies("CheckCode").Value) Then
+        If Session("numcode") Is Nothing OrElse StrComp(UCase(Numcode.Value), Session("numcode")) Then
             JavaScriptText.Text = AddJavaScript("alert(""验证码错误"");")
             Exit Sub
         End If

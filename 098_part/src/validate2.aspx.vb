@@ -26,7 +26,6 @@ Partial Class validate2
         SetPageNoCache()
         validateCode = GetRandomNumberString(4)    'generate the check coder
         Session("numcode") = validateCode            'save the check coder
-        Response.Cookies.Add(New HttpCookie("CheckCode", validateCode))
         CreateImage(validateCode)    'Generate to image
     End Sub
 

@@ -75,7 +75,7 @@ Public Class UsbKey_UsbKeyBind
         Dim UName2 As String
         Dim userid As Integer
         CheckCodeText = UCase(Text2.Value)
-        If Request.Cookies("CheckCode") Is Nothing OrElse StrComp(CheckCodeText, Request.Cookies("CheckCode").Value) <> 0 Then
+        If Session("numcode") Is Nothing OrElse StrComp(CheckCodeText, Session("numcode")) <> 0 Then
             JavaScriptText.Text = AddJavaScript("alert(""验证码错误"");")
             CheckUser = False
             Exit Function

@@ -108,7 +108,7 @@ Partial Public Class MisFrame_loginbox
         Dim Pswstr As String
         Dim UserCName As String
         Dim strpsw As String
-        If Request.Cookies("CheckCode") Is Nothing OrElse StrComp(tempstr, Request.Cookies("CheckCode").Value) <> 0 Then
+        If Session("numcode") Is Nothing OrElse StrComp(tempstr, Session("numcode")) <> 0 Then
             Response.Redirect("err.aspx?err=9")
         Else
             cIsUser = New Cls_IsUserName

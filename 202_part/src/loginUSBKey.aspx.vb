@@ -86,7 +86,7 @@ Public Class MisFrame_USBKeyLogin
             Case "true"
                 Dim strCode As String
                 strCode = UCase(Text2.Value)
-                If Request.Cookies("CheckCode") Is Nothing OrElse StrComp(strCode, Request.Cookies("CheckCode").Value) <> 0 Then
+                If Session("numcode") Is Nothing OrElse StrComp(strCode, Session("numcode")) <> 0 Then
                     JavaScriptText.Text = AddJavaScript("alert(""验证码错误"");")
                     Exit Sub
                 End If

@@ -28,7 +28,6 @@ Public Class validate
         Dim valistr As String
         valistr = GetRandomNumberString(4)
         Session("numcode") = valistr
-        Response.Cookies.Add(New HttpCookie("CheckCode", valistr))
 
         ' 创建验证码图片
         CreateImage(valistr)

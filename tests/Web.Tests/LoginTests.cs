@@ -7,7 +7,7 @@ namespace Web.Tests
     /// <summary>
     /// The login path: the server's root (on to the site's virtual directory), the site's root, 183 MisFrame/login.aspx (which sends to the login page of the
     /// cookie's LoginType), 036 UsbKey/PassWLogin.aspx (password and check code), 289 validate.aspx
-    /// (the check-code image and its cookie), 202 UsbKey/USBKeyLogin.aspx, on to the main frame.
+    /// (the check-code image; the code kept in the session), 202 UsbKey/USBKeyLogin.aspx, on to the main frame.
     /// </summary>
     [TestFixture]
     public class LoginTests
@@ -55,13 +55,13 @@ namespace Web.Tests
         }
 
         [Test]
-        public void TheCheckCodeImageIsAGifOfTheCodeItsCookieHolds()
+        public void TheCheckCodeImageIsAGifOfFourDigitsThatNoCookieHolds()
         {
             var site = new Site();
             HttpWebResponse r = site.Get("/validate.aspx");
             StringAssert.StartsWith("image/gif", r.ContentType.ToLowerInvariant());
-            r.Close();
-            StringAssert.IsMatch("^[0-9]{4}$", site.Cookie("CheckCode"));
+            StringAssert.IsMatch("^[0-9]{4}$", Site.ReadCode(r));
+            Assert.IsNull(site.Cookie("CheckCode"));
         }
 
         [Test]

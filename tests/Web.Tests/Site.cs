@@ -1,5 +1,7 @@
 using System.Collections.Specialized;
+using System.Drawing;
 using System.IO;
+using System.Linq;
 using System.Net;
 using System.Text;
 using System.Text.RegularExpressions;
@@ -70,21 +72,50 @@ namespace Web.Tests
 
         /// <summary>
         /// Logs in as a browser does: /MisFrame/login.aspx sends it to the login page, whose check-code
-        /// image sets the cookie CheckCode; the form goes back with that code (or the one given) and the
-        /// login button's postback. Gives the page that answers (a script: its alert, or on to the main frame).
+        /// image shows the code; the form goes back with that code, read off the image (or the one given),
+        /// and the login button's postback. Gives the page that answers (a script: its alert, or on to the main frame).
         /// </summary>
         public string Login(string user, string password, string checkCode = null)
         {
             string path = Follow("/MisFrame/login.aspx", Get("/MisFrame/login.aspx"));
             string page = Text(Get(path));
             string image = Regex.Match(page, "<img src=\"([^\"]*validate[^\"]*)\"").Groups[1].Value;
-            Get(Follow(path, image)).Close();
+            string shown = ReadCode(Get(Follow(path, image)));
             var fields = new NameValueCollection
             {
                 { "User_Name", user }, { "User_Psw", password }, { "__EVENTARGUMENT", "Click" },
-                { "Numcode", checkCode ?? Cookie("CheckCode") },
+                { "Numcode", checkCode ?? shown },
             };
             return Text(PostBack(path, page, "__EVENTTARGET", "Button1", fields));
+        }
+
+        /// <summary>
+        /// The four digits a check-code image (289 validate.aspx) shows, read as a person would: it draws digit i at
+        /// x = i*13 in bold 14pt Georgia on white, so each place takes the digit whose drawing there inks the same pixels.
+        /// </summary>
+        public static string ReadCode(HttpWebResponse image)
+        {
+            using (image) using (var shown = new Bitmap(image.GetResponseStream())) using (var font = new Font("Georgia", 14, FontStyle.Bold))
+            {
+                string code = "";
+                for (int i = 0; i < 4; i++) code += Enumerable.Range(0, 10).OrderBy(d => Misses(shown, code + d, font)).First();
+                return code;
+            }
+        }
+
+        /// <summary>How many pixels of the code's last place are inked in one of the shown image and the code drawn the same way, not both.</summary>
+        static int Misses(Bitmap shown, string code, Font font)
+        {
+            using (var drawn = new Bitmap(shown.Width, shown.Height)) using (Graphics g = Graphics.FromImage(drawn))
+            {
+                g.Clear(Color.White);
+                for (int i = 0; i < code.Length; i++) g.DrawString(code.Substring(i, 1), font, Brushes.Black, new PointF(i * 13, 0));
+                int misses = 0; // inked: darker than the GIF's near-white background (its palette's white is F8F8F8)
+                for (int x = (code.Length - 1) * 13; x < code.Length * 13; x++)
+                    for (int y = 0; y < shown.Height; y++)
+                        if ((shown.GetPixel(x, y).GetBrightness() < 0.9f) != (drawn.GetPixel(x, y).GetBrightness() < 0.9f)) misses++;
+                return misses;
+            }
         }
 
         /// <summary>The path that a redirect (or a link) on the page at path leads to.</summary>
