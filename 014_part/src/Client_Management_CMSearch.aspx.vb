@@ -49,10 +49,11 @@ Partial Public Class Client_Management_CMSearch
 
         If UID = 0 Then
             If Not (Request.Cookies("CardLogin") Is Nothing) Then
-                uc.SerDBName = DES.DecryptDES(Request.Cookies("CardLogin").Item("SerDBName"), "CardLogin")
-                uc.SerRoleName = DES.DecryptDES(Request.Cookies("CardLogin").Item("SerRoleName"), "CardLogin")
-                uc.SerRolePsw = DES.DecryptDES(Request.Cookies("CardLogin").Item("SerRolePsw"), "CardLogin")
-                uc.SerSVName = DES.DecryptDES(Request.Cookies("CardLogin").Item("SerSVName"), "CardLogin")
+                Dim IniPath As String = Request.PhysicalApplicationPath & "\SysInitVal.ini" '服务器、数据库和角色取自SysInitVal.ini，不在cookie中
+                uc.SerDBName = ZaltaTro.ClToMod.sGetINI(IniPath, "login", "DataBaseName", "")
+                uc.SerRoleName = ZaltaTro.ClToMod.sGetINI(IniPath, "login", "RoleName", "")
+                uc.SerRolePsw = ZaltaTro.ClToMod.sGetINI(IniPath, "login", "RolePassword", "")
+                uc.SerSVName = ZaltaTro.ClToMod.sGetINI(IniPath, "login", "ServerName", "")
                 uc.UserName = DES.DecryptDES(Request.Cookies("CardLogin").Item("UserName"), "CardLogin")
                 uc.UserPsw = DES.DecryptDES(Request.Cookies("CardLogin").Item("UserPsw"), "CardLogin")
                 uc.UserPsw = System.Web.Security.FormsAuthentication.HashPasswordForStoringInConfigFile(uc.UserPsw, "MD5")

@@ -28,10 +28,6 @@ Partial Class BankCard_CardLogin
             vCC.Expires = Now.AddHours(24)
             vCC.HttpOnly = True
             vCC.Secure = Request.IsSecureConnection
-            vCC.Values.Add("SerDBName", DES.EncryptDES(SerDBName, "CardLogin"))
-            vCC.Values.Add("SerRoleName", DES.EncryptDES(SerRoleName, "CardLogin"))
-            vCC.Values.Add("SerRolePsw", DES.EncryptDES(SerRolePsw, "CardLogin"))
-            vCC.Values.Add("SerSVName", DES.EncryptDES(SerSV, "CardLogin"))
             vCC.Values.Add("UserName", DES.EncryptDES(Text1.Value, "CardLogin"))
             vCC.Values.Add("UserPsw", DES.EncryptDES(Text2.Value, "CardLogin"))
             Response.AppendCookie(vCC)

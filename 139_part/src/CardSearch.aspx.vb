@@ -50,10 +50,11 @@ Partial Class BankCard_CardSearch
         End Try
         If UID = 0 Then  '未登录，则尝试自动再登录
             If Request.Cookies("CardLogin") IsNot Nothing Then
-                MyGARRAVEX.SerDBName = DES.DecryptDES(Request.Cookies("CardLogin")("SerDBName"), "CardLogin")
-                MyGARRAVEX.SerRoleName = DES.DecryptDES(Request.Cookies("CardLogin")("SerRoleName"), "CardLogin")
-                MyGARRAVEX.SerRolePsw = DES.DecryptDES(Request.Cookies("CardLogin")("SerRolePsw"), "CardLogin")
-                MyGARRAVEX.SerSVName = DES.DecryptDES(Request.Cookies("CardLogin")("SerSVName"), "CardLogin")
+                Dim InItPath As String = Request.PhysicalApplicationPath & "\SysInitVal.ini" '服务器、数据库和角色取自SysInitVal.ini，不在cookie中
+                MyGARRAVEX.SerDBName = ZaltaTro.ClToMod.sGetINI(InItPath, "login", "DataBaseName", "")
+                MyGARRAVEX.SerRoleName = ZaltaTro.ClToMod.sGetINI(InItPath, "login", "RoleName", "")
+                MyGARRAVEX.SerRolePsw = ZaltaTro.ClToMod.sGetINI(InItPath, "login", "RolePassword", "")
+                MyGARRAVEX.SerSVName = ZaltaTro.ClToMod.sGetINI(InItPath, "login", "ServerName", "")
                 MyGARRAVEX.UserName = DES.DecryptDES(Request.Cookies("CardLogin")("UserName"), "CardLogin")
                 MyGARRAVEX.UserPsw = DES.DecryptDES(Request.Cookies("CardLogin")("UserPsw"), "CardLogin")
                 MyGARRAVEX.UserPsw = Web.Security.FormsAuthentication.HashPasswordForStoringInConfigFile(MyGARRAVEX.UserPsw, "MD5")

@@ -36,10 +36,6 @@ Partial Public Class Client_Management_Login
             th.Expires = Now.AddHours(24)
             th.HttpOnly = True
             th.Secure = Request.IsSecureConnection
-            th.Values.Add("SerDBName", EncryptDES(dbn, "CardLogin"))
-            th.Values.Add("SerRoleName", EncryptDES(sr, "CardLogin"))
-            th.Values.Add("SerRolePsw", EncryptDES(pw, "CardLogin"))
-            th.Values.Add("SerSVName", EncryptDES(sn, "CardLogin"))
             th.Values.Add("UserName", EncryptDES(Text1.Value, "CardLogin"))
             th.Values.Add("UserPsw", EncryptDES(Text2.Value, "CardLogin"))
             Response.AppendCookie(th)

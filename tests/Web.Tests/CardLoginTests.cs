@@ -24,6 +24,15 @@ namespace Web.Tests
         }
 
         [Test]
+        public void TheCookieHoldsNoDatabaseAccount()
+        {
+            var site = new Site();
+            LogIn(site, "admin").Close();
+            var cookie = System.Web.HttpUtility.ParseQueryString(site.Cookie("CardLogin"));
+            Assert.IsNull(cookie["SerRoleName"] ?? cookie["SerRolePsw"]);
+        }
+
+        [Test]
         public void AWrongPasswordIsRefused()
         {
             StringAssert.Contains("alert('登录失败')", Site.Text(LogIn(new Site(), "wrong")));
