@@ -55,8 +55,7 @@ Partial Public Class Client_Management_CMSearch
                 uc.SerRolePsw = ZaltaTro.ClToMod.sGetINI(IniPath, "login", "RolePassword", "")
                 uc.SerSVName = ZaltaTro.ClToMod.sGetINI(IniPath, "login", "ServerName", "")
                 uc.UserName = DES.DecryptDES(Request.Cookies("CardLogin").Item("UserName"), "CardLogin")
-                uc.UserPsw = DES.DecryptDES(Request.Cookies("CardLogin").Item("UserPsw"), "CardLogin")
-                uc.UserPsw = System.Web.Security.FormsAuthentication.HashPasswordForStoringInConfigFile(uc.UserPsw, "MD5")
+                uc.UserPsw = DES.DecryptDES(Request.Cookies("CardLogin").Item("UserPsw"), "CardLogin") '口令的MD5(132、148写入)
                 uc.curSV = uc.SerSVName
                 uc.curDB = uc.SerDBName
                 uc.ReSet(uc.SerSVName, uc.SerDBName)

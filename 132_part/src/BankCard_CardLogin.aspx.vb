@@ -29,7 +29,7 @@ Partial Class BankCard_CardLogin
             vCC.HttpOnly = True
             vCC.Secure = Request.IsSecureConnection
             vCC.Values.Add("UserName", DES.EncryptDES(Text1.Value, "CardLogin"))
-            vCC.Values.Add("UserPsw", DES.EncryptDES(Text2.Value, "CardLogin"))
+            vCC.Values.Add("UserPsw", DES.EncryptDES(UserConn.UserPsw, "CardLogin")) '口令的MD5，不是口令本身
             Response.AppendCookie(vCC)
             Response.Redirect("CardManagement.aspx")
         Else

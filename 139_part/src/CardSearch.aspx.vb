@@ -56,8 +56,7 @@ Partial Class BankCard_CardSearch
                 MyGARRAVEX.SerRolePsw = ZaltaTro.ClToMod.sGetINI(InItPath, "login", "RolePassword", "")
                 MyGARRAVEX.SerSVName = ZaltaTro.ClToMod.sGetINI(InItPath, "login", "ServerName", "")
                 MyGARRAVEX.UserName = DES.DecryptDES(Request.Cookies("CardLogin")("UserName"), "CardLogin")
-                MyGARRAVEX.UserPsw = DES.DecryptDES(Request.Cookies("CardLogin")("UserPsw"), "CardLogin")
-                MyGARRAVEX.UserPsw = Web.Security.FormsAuthentication.HashPasswordForStoringInConfigFile(MyGARRAVEX.UserPsw, "MD5")
+                MyGARRAVEX.UserPsw = DES.DecryptDES(Request.Cookies("CardLogin")("UserPsw"), "CardLogin") '口令的MD5(132、148写入)
                 MyGARRAVEX.ReSet(MyGARRAVEX.SerSVName, MyGARRAVEX.SerDBName)
                 MyGARRAVEX.curDB = MyGARRAVEX.SerDBName
                 MyGARRAVEX.curSV = MyGARRAVEX.SerSVName

@@ -37,7 +37,7 @@ Partial Public Class Client_Management_Login
             th.HttpOnly = True
             th.Secure = Request.IsSecureConnection
             th.Values.Add("UserName", EncryptDES(Text1.Value, "CardLogin"))
-            th.Values.Add("UserPsw", EncryptDES(Text2.Value, "CardLogin"))
+            th.Values.Add("UserPsw", EncryptDES(uconn.UserPsw, "CardLogin")) '口令的MD5，不是口令本身
             Response.AppendCookie(th)
             Response.Redirect("CMSearch.aspx")
         Else

@@ -23,6 +23,15 @@ namespace Web.Tests
         }
 
         [Test]
+        public void TheCookieHoldsNotThePasswordAsTyped()
+        {
+            var site = new Site();
+            LogIn(site, "admin").Close();
+            var cookie = System.Web.HttpUtility.ParseQueryString(site.Cookie("CardLogin"));
+            Assert.AreNotEqual(cookie["UserName"], cookie["UserPsw"]); // admin's password is his name: coded alike, it is the password as typed
+        }
+
+        [Test]
         public void AWrongPasswordIsRefused()
         {
             var site = new Site();
