@@ -49,11 +49,10 @@ Partial Public Class Client_Management_CMSearch
 
         If UID = 0 Then
             If Not (Request.Cookies("CardLogin") Is Nothing) Then
-                Dim IniPath As String = Request.PhysicalApplicationPath & "\SysInitVal.ini" '服务器、数据库和角色取自SysInitVal.ini，不在cookie中
-                uc.SerDBName = ZaltaTro.ClToMod.sGetINI(IniPath, "login", "DataBaseName", "")
-                uc.SerRoleName = ZaltaTro.ClToMod.sGetINI(IniPath, "login", "RoleName", "")
-                uc.SerRolePsw = ZaltaTro.ClToMod.sGetINI(IniPath, "login", "RolePassword", "")
-                uc.SerSVName = ZaltaTro.ClToMod.sGetINI(IniPath, "login", "ServerName", "")
+                uc.SerDBName = ASClass.DbConn.DbName '服务器、数据库和角色取自SysInitVal.ini，不在cookie中
+                uc.SerRoleName = ASClass.DbConn.RoleName
+                uc.SerRolePsw = ASClass.DbConn.RolePsw
+                uc.SerSVName = ASClass.DbConn.SvName
                 uc.UserName = DES.DecryptDES(Request.Cookies("CardLogin").Item("UserName"), "CardLogin")
                 uc.UserPsw = DES.DecryptDES(Request.Cookies("CardLogin").Item("UserPsw"), "CardLogin") '口令的MD5(132、148写入)
                 uc.curSV = uc.SerSVName

@@ -50,11 +50,10 @@ Partial Class BankCard_CardSearch
         End Try
         If UID = 0 Then  '未登录，则尝试自动再登录
             If Request.Cookies("CardLogin") IsNot Nothing Then
-                Dim InItPath As String = Request.PhysicalApplicationPath & "\SysInitVal.ini" '服务器、数据库和角色取自SysInitVal.ini，不在cookie中
-                MyGARRAVEX.SerDBName = ZaltaTro.ClToMod.sGetINI(InItPath, "login", "DataBaseName", "")
-                MyGARRAVEX.SerRoleName = ZaltaTro.ClToMod.sGetINI(InItPath, "login", "RoleName", "")
-                MyGARRAVEX.SerRolePsw = ZaltaTro.ClToMod.sGetINI(InItPath, "login", "RolePassword", "")
-                MyGARRAVEX.SerSVName = ZaltaTro.ClToMod.sGetINI(InItPath, "login", "ServerName", "")
+                MyGARRAVEX.SerDBName = ASClass.DbConn.DbName '服务器、数据库和角色取自SysInitVal.ini，不在cookie中
+                MyGARRAVEX.SerRoleName = ASClass.DbConn.RoleName
+                MyGARRAVEX.SerRolePsw = ASClass.DbConn.RolePsw
+                MyGARRAVEX.SerSVName = ASClass.DbConn.SvName
                 MyGARRAVEX.UserName = DES.DecryptDES(Request.Cookies("CardLogin")("UserName"), "CardLogin")
                 MyGARRAVEX.UserPsw = DES.DecryptDES(Request.Cookies("CardLogin")("UserPsw"), "CardLogin") '口令的MD5(132、148写入)
                 MyGARRAVEX.ReSet(MyGARRAVEX.SerSVName, MyGARRAVEX.SerDBName)
