@@ -34,22 +34,9 @@ public class Web_Download : System.Web.UI.Page, System.Web.SessionState.IRequire
     }
 	public void  GetSvDb()
 	{
-	    if (Request.QueryString["sv"]!=null && Request.QueryString["sv"].ToString()!=string.Empty)
-        {
-            _svName=Request.QueryString["sv"].ToString();
-        }
-        else
-        {
-            _svName=ASClass.DbConn.SvName;
-        }
-        if (Request.QueryString["db"]!=null &&  Request.QueryString["db"].ToString()!=string.Empty)
-        {
-            _dbName=Request.QueryString["db"].ToString();
-        }
-        else
-        {
-            _dbName=ASClass.DbConn.DbName;
-        }
+	    //the site's own server and database (SysInitVal.ini), whose guest and role login the page uses; never ones the query names
+	    _svName=ASClass.DbConn.SvName;
+	    _dbName=ASClass.DbConn.DbName;
 	}
 	protected void Page_Load(object sender, System.EventArgs e)
 	{

@@ -27,5 +27,12 @@ namespace Web.Tests
             // His own pages read as him still: the entry's content through File/ReadFile.aspx.
             CollectionAssert.AreEqual(Content, DownloadTests.Body(site.Get("/File/ReadFile.aspx?CID=" + id)));
         }
+
+        [Test]
+        public void AnotherDatabaseInTheAddressIsNotRead()
+        {
+            long id = DownloadTests.Stored(Content);
+            CollectionAssert.AreEqual(Content, DownloadTests.Body(new Site().Get("/Web/Control/Download.aspx?CID=" + id + "&Sequence=0&sv=127.0.0.1%2c1433&db=mingcheng")));
+        }
     }
 }
