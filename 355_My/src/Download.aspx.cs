@@ -44,20 +44,9 @@ public class Web_Download : System.Web.UI.Page, System.Web.SessionState.IRequire
 
     public void GetSvDb()
     {
-        //服务器名
-        if (Request.QueryString["sv"] != null && Microsoft.VisualBasic.CompilerServices.Operators.CompareString(Request.QueryString["sv"].ToString(), string.Empty, false) != 0)
-        {
-            _svName = (Request.QueryString["sv"].ToString());
-        }
-        else
-            _svName = (ASClass.DbConn.SvName);
-
-        if (Request.QueryString["db"] != null && Microsoft.VisualBasic.CompilerServices.Operators.CompareString(Request.QueryString["db"].ToString(), string.Empty, false) != 0)
-        {
-            _dbName = (Request.QueryString["db"].ToString());
-        }
-        else
-            _dbName = (ASClass.DbConn.DbName);
+        //服务器名、数据库: the site's own (SysInitVal.ini), whose guest and role login the page uses; never ones the query names
+        _svName = (ASClass.DbConn.SvName);
+        _dbName = (ASClass.DbConn.DbName);
     }
 
 
