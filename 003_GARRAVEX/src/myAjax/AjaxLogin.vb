@@ -36,12 +36,8 @@ Public Class AjaxLogin
             If wCookie = True Then
                 Dim UserCookie As HttpCookie = New HttpCookie("CardLogin")
                 UserCookie.Expires = Now.AddHours(24)
-                UserCookie.Values.Add("SerDBName", DES.EncryptDES(SerDBName, "COOKIE_KEY_PLACEHOLDER"))
-                UserCookie.Values.Add("SerRoleName", DES.EncryptDES(SerRoleName, "COOKIE_KEY_PLACEHOLDER"))
-                UserCookie.Values.Add("SerRolePsw", DES.EncryptDES(SerRolePsw, "COOKIE_KEY_PLACEHOLDER"))
-                UserCookie.Values.Add("SerSVName", DES.EncryptDES(SerSVName, "COOKIE_KEY_PLACEHOLDER"))
                 UserCookie.Values.Add("UserName", DES.EncryptDES(UserName, "COOKIE_KEY_PLACEHOLDER"))
-                UserCookie.Values.Add("UserPsw", DES.EncryptDES(UserPsw, "COOKIE_KEY_PLACEHOLDER"))
+                UserCookie.Values.Add("UserPsw", DES.EncryptDES(conn.UserPsw, "COOKIE_KEY_PLACEHOLDER")) '口令的MD5，不是口令本身；服务器、数据库和角色不在cookie中
                 Current.Response.AppendCookie(UserCookie)
             End If
             Return 0
@@ -67,22 +63,12 @@ Public Class AjaxLogin
     Function GetCookie() As DataTable
         '获取cookie信息 
         Dim dt As New DataTable
-        dt.Columns.Add("UserName")
-        dt.Columns.Add("UserPsw")
-        dt.Columns.Add("SerDBName")
-        dt.Columns.Add("SerRoleName")
-        dt.Columns.Add("SerRolePsw")
-        dt.Columns.Add("SerSVName")
+        dt.Columns.Add("UserName") '只回用户名，不回口令和数据库账号
 
         Try
 
             Dim dr As DataRow = dt.NewRow
             dr("UserName") = DES.DecryptDES(Current.Request.Cookies("CardLogin")("UserName"), "COOKIE_KEY_PLACEHOLDER")
-            dr("UserPsw") = DES.DecryptDES(Current.Request.Cookies("CardLogin")("UserPsw"), "COOKIE_KEY_PLACEHOLDER")
-            dr("SerDBName") = DES.DecryptDES(Current.Request.Cookies("CardLogin")("SerDBName"), "COOKIE_KEY_PLACEHOLDER")
-            dr("SerRoleName") = DES.DecryptDES(Current.Request.Cookies("CardLogin")("SerRoleName"), "COOKIE_KEY_PLACEHOLDER")
-            dr("SerRolePsw") = DES.DecryptDES(Current.Request.Cookies("CardLogin")("SerRolePsw"), "COOKIE_KEY_PLACEHOLDER")
-            dr("SerSVName") = DES.DecryptDES(Current.Request.Cookies("CardLogin")("SerSVName"), "COOKIE_KEY_PLACEHOLDER")
             dt.Rows.Add(dr)
         Catch ex As Exception
 
