@@ -25,6 +25,7 @@ Public Class SerPm
         lpReturnedString = New String(" "c, 255)
         i = GetPrivateProfileString(lpName, keyName, "", lpReturnedString, 255, strPath)
         GetSysIni = lpReturnedString.Substring(0, i)
+        If String.Compare(keyName, "RoleName", True) = 0 Or String.Compare(keyName, "RolePassword", True) = 0 Then GetSysIni = "" '角色账号不给调用者
     End Function
 
     Private Function SafeConnPart(ByVal SV As String, ByVal DB As String) As String
@@ -39,8 +40,8 @@ Public Class SerPm
         Dim strPath As String = System.Web.HttpContext.Current.Request.PhysicalApplicationPath + "SysInitVal.ini"
         m_sCurSV = GetSysIni("login", "ServerName")
         m_sCurDB = GetSysIni("login", "DataBaseName")
-        m_sRoleUsr = GetSysIni("login", "RoleName")
-        m_sRolePwd = GetSysIni("login", "RolePassword")
+        m_sRoleUsr = sGetINI(strPath, "login", "RoleName", "")
+        m_sRolePwd = sGetINI(strPath, "login", "RolePassword", "")
         strPath = System.Web.HttpContext.Current.Request.PhysicalApplicationPath + "\ErrLog"
         If Not System.IO.Directory.Exists(strPath) Then
             System.IO.Directory.CreateDirectory(strPath)
@@ -58,7 +59,7 @@ Public Class SerPm
         If m_sCurSV = "" Then
             CurNetStr = Nothing
         Else
-            CurNetStr = m_sCurSV + "|" + m_sCurDB + "|" + m_sRoleUsr + "|" + m_sRolePwd + "|" + GetSysIni("login", "Version")
+            CurNetStr = m_sCurSV + "|" + m_sCurDB + "|||" + GetSysIni("login", "Version") '角色账号不给调用者：库经本服务的RequestCls等方法访问
         End If
     End Function
 

@@ -45,6 +45,7 @@ Public Class SerZaltatro
         RetStr = New String(" "c, 255)
         RetLen = GetPrivateProfileString(lpName, keyName, "", RetStr, 255, xsIniFile)
         GetSysIni = RetStr.Substring(0, RetLen)
+        If String.Compare(keyName, "RoleName", True) = 0 Or String.Compare(keyName, "RolePassword", True) = 0 Then GetSysIni = "" '角色账号不给调用者
 
 
     End Function
@@ -59,8 +60,8 @@ Public Class SerZaltatro
         xsIniFile = System.Web.HttpContext.Current.Request.PhysicalApplicationPath & "SysInitVal.ini"
         m_sCurSV = GetSysIni("login", "ServerName")
         m_sCurDB = GetSysIni("login", "DataBaseName")
-        m_sRoleUsr = GetSysIni("login", "RoleName")
-        m_sRolePwd = GetSysIni("login", "RolePassword")
+        m_sRoleUsr = AToMod.sGetINI(xsIniFile, "login", "RoleName", "")
+        m_sRolePwd = AToMod.sGetINI(xsIniFile, "login", "RolePassword", "")
         m_sFileSysSW = Nothing
         m_sFileDir = Nothing
 
@@ -84,7 +85,7 @@ Public Class SerZaltatro
         If m_sCurSV = "" Then
             CurNetStr = Nothing
         Else
-            CurNetStr = m_sCurSV & "|" & m_sCurDB & "|" & m_sRoleUsr & "|" & m_sRolePwd & "|" & GetSysIni("login", "Version")
+            CurNetStr = m_sCurSV & "|" & m_sCurDB & "|||" & GetSysIni("login", "Version") '角色账号不给调用者：库经本服务的RequestCls等方法访问
         End If
 
     End Function

@@ -28,6 +28,12 @@ namespace Web.Tests
             {
                 return (short)Invoke("upDataFile", new object[] { SV, DB, Uid, Psw, ID, Sequence, TableName, Batch, Temp, Suffix, buf })[0];
             }
+
+            [SoapDocumentMethod(Ns + "CurNetStr", RequestNamespace = Ns, ResponseNamespace = Ns, Use = SoapBindingUse.Literal, ParameterStyle = SoapParameterStyle.Wrapped)]
+            public string CurNetStr() { return (string)Invoke("CurNetStr", new object[0])[0]; }
+
+            [SoapDocumentMethod(Ns + "GetSysIni", RequestNamespace = Ns, ResponseNamespace = Ns, Use = SoapBindingUse.Literal, ParameterStyle = SoapParameterStyle.Wrapped)]
+            public string GetSysIni(string lpName, string keyName) { return (string)Invoke("GetSysIni", new object[] { lpName, keyName })[0]; }
         }
 
         [Test]
@@ -49,6 +55,13 @@ namespace Web.Tests
             Assert.AreEqual(32767, isb);
             DataSet back = new BraneRa.SerZaltatro.SerZaltatro { Url = Site.Root + "/SerZaltatro.asmx" }.RequestCls(Sv, Db, "getfilecontent", new[] { Data.Admin.ToString(), Data.Hash("admin"), entry.ToString(), "Files", "0" }, 0);
             CollectionAssert.AreEqual(file, (byte[])back.Tables[0].Rows[0]["ConTent"]);
+        }
+
+        [Test]
+        public void TheServiceNamesTheServerAndDatabaseButNoRoleLogin()
+        {
+            Assert.AreEqual(Sv + "|" + Db + "|||", new SerPm().CurNetStr());
+            Assert.AreEqual("", new SerPm().GetSysIni("login", "RolePassword"));
         }
     }
 }
