@@ -81,8 +81,6 @@ Public Class LoginAnyone
         cookie.Values.Add("x1", ClsPub.EncryptDES(UserName, "CHANGEME"))
         cookie.Values.Add("x2", ClsPub.EncryptDES(strPWD, "CHANGEME"))
         cookie.Values.Add("x5", ClsPub.EncryptDES(UID, "CHANGEME"))
-        cookie.Values.Add("x3", ClsPub.EncryptDES(ClsPub.RoleUsr, "CHANGEME"))
-        cookie.Values.Add("x4", ClsPub.EncryptDES(ClsPub.RolePwd, "CHANGEME"))
         cookie.Values.Add("ActiveX", True)
         HttpContext.Current.Response.AppendCookie(cookie)
     End Sub

@@ -171,8 +171,6 @@ Public Class PublicFile_login
         hksCookie.Values.Add("x1", ClsPub.EncryptDES(uName, "KEY_HERE"))
         hksCookie.Values.Add("x2", ClsPub.EncryptDES(fpsw, "KEY_HERE"))
         hksCookie.Values.Add("x5", ClsPub.EncryptDES(CStr(UserIDTp), "KEY_HERE"))
-        hksCookie.Values.Add("x3", ClsPub.EncryptDES(ClsPub.RoleUsr, "KEY_HERE"))
-        hksCookie.Values.Add("x4", ClsPub.EncryptDES(ClsPub.RolePwd, "KEY_HERE"))
         hksCookie.Values.Add("ActiveX", CStr(False))
         hksCookie.Values.Add("RemPwdC", CStr(rpCheck.Checked))
         hksCookie.Values.Add("LoginType", "UserPsw")

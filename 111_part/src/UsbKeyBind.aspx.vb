@@ -175,8 +175,6 @@ Public Class UsbKey_UsbKeyBind
         xcurCookie.Values.Add("x1", ClsPub.EncryptDES(uName, "WEBKEY01"))
         xcurCookie.Values.Add("x2", ClsPub.EncryptDES(UName2, "WEBKEY01"))
         xcurCookie.Values.Add("x5", ClsPub.EncryptDES(CStr(userid), "WEBKEY01"))
-        xcurCookie.Values.Add("x3", ClsPub.EncryptDES(ClsPub.RoleUsr, "WEBKEY01")) '角色用户名
-        xcurCookie.Values.Add("x4", ClsPub.EncryptDES(ClsPub.RolePwd, "WEBKEY01"))
         xcurCookie.Values.Add("ActiveX", False)
         xcurCookie.Values.Add("RemPwdC", False)
         xcurCookie.Values.Add("RemUser", True)

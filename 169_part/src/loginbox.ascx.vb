@@ -206,8 +206,6 @@ Partial Public Class MisFrame_loginbox
                 ck.Values.Add("x2", ClsPub.EncryptDES(strpsw, "YOUR_KEY"))
 
                 ck.Values.Add("x5", ClsPub.EncryptDES(CStr(nUserUid), "YOUR_KEY"))
-                ck.Values.Add("x3", ClsPub.EncryptDES(ClsPub.RoleUsr, "YOUR_KEY"))
-                ck.Values.Add("x4", ClsPub.EncryptDES(ClsPub.RolePwd, "YOUR_KEY"))
                 ck.Values.Add("ActiveX", CStr(AdCheck.Checked))
                 ck.Values.Add("RemPwdC", CStr(rpCheck.Checked))
                 Response.AppendCookie(ck)

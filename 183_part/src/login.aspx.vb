@@ -211,8 +211,6 @@ Public Class MisFrame_login
             objCookie.Values.Add("x1", ClsPub.EncryptDES(mname, "YOUR_KEY"))
             objCookie.Values.Add("x2", ClsPub.EncryptDES(mpass, "YOUR_KEY"))
             objCookie.Values.Add("x5", ClsPub.EncryptDES(CStr(NameUID), "YOUR_KEY")) '用户ID
-            objCookie.Values.Add("x3", ClsPub.EncryptDES(ClsPub.RoleUsr, "YOUR_KEY"))
-            objCookie.Values.Add("x4", ClsPub.EncryptDES(ClsPub.RolePwd, "YOUR_KEY"))
             If ActiveX Is Nothing = False Then objCookie.Values.Add("ActiveX", ActiveX)
             If rpc Is Nothing = False Then objCookie.Values.Add("RemPwdC", rpc)
             Response.AppendCookie(objCookie)
@@ -389,8 +387,6 @@ Public Class MisFrame_login
         objCookie.Values.Add("x1", ClsPub.EncryptDES(UserName, "YOUR_KEY"))
         objCookie.Values.Add("x2", ClsPub.EncryptDES(NamePass, "YOUR_KEY"))
         objCookie.Values.Add("x5", ClsPub.EncryptDES(CStr(NameUID), "YOUR_KEY")) '用户ID
-        objCookie.Values.Add("x3", ClsPub.EncryptDES(ClsPub.RoleUsr, "YOUR_KEY"))
-        objCookie.Values.Add("x4", ClsPub.EncryptDES(ClsPub.RolePwd, "YOUR_KEY"))
         objCookie.Values.Add("ActiveX", CStr(True))
         Response.AppendCookie(objCookie)
 

@@ -172,8 +172,6 @@ Public Class MisFrame_USBKeyLogin
                 myValues.Add("x1", ClsPub.EncryptDES(UserNamestr, "<WEBKEY>"))
                 myValues.Add("x2", ClsPub.EncryptDES(PassWord, "<WEBKEY>"))
                 myValues.Add("x5", ClsPub.EncryptDES(uid, "<WEBKEY>"))
-                myValues.Add("x3", ClsPub.EncryptDES(ClsPub.RoleUsr, "<WEBKEY>"))
-                myValues.Add("x4", ClsPub.EncryptDES(ClsPub.RolePwd, "<WEBKEY>"))
                 myValues.Add("ActiveX", CheckBox1.Checked)
                 myValues.Add("RemPwdC", False)
                 myValues.Add("RemUser", rpCheck.Checked)

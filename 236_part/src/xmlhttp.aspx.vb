@@ -44,8 +44,8 @@ Partial Class File_XMLHTTP
         Dim ES As Integer = CInt(Request.Form("Seq"))
         Dim ps As Long = Request.Form("partStart")
         Dim pe As Long = Request.Form("partEnd")
-        Me.rusr = ClsPub.DecryptDES(Request.Cookies("login").Values("x3"), "YOUR_KEY")
-        Me.rpsw = ClsPub.DecryptDES(Request.Cookies("login").Values("x4"), "YOUR_KEY")
+        Me.rusr = ASClass.DbConn.RoleName '角色取自SysInitVal.ini，不在cookie中
+        Me.rpsw = ASClass.DbConn.RolePsw
         Dim usrconn As New GARRAVEX.UserConn.UserConn
         usrconn.SerSVName() = urlsv
         usrconn.SerDBName = urldb

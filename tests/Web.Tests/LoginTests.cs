@@ -1,5 +1,6 @@
 using System.Collections.Specialized;
 using System.Net;
+using System.Web;
 using NUnit.Framework;
 
 namespace Web.Tests
@@ -97,6 +98,17 @@ namespace Web.Tests
             string page = Site.Text(site.Get(path));
             var fields = new NameValueCollection { { "Text1", "admin" }, { "PinStr", "none" }, { "__EVENTARGUMENT", "Click" } };
             StringAssert.Contains("alert(\"加载控件失败!\");", Site.Text(site.PostBack(path, page, "__EVENTTARGET", "Button1", fields)));
+        }
+
+        [Test]
+        public void TheLoginCookieHoldsNoRoleAccount()
+        {
+            // 036's password login and 183's desktop login: the user's own login is kept, the database's role account is not.
+            var site = new Site();
+            site.LoginAsAdmin();
+            Assert.IsNull(HttpUtility.ParseQueryString(site.Cookie("login"))["x4"]);
+            using (var r = new Site().Get("/MisFrame/login.aspx?lgt=MM&x1=admin&x2=admin"))
+                Assert.IsNull(HttpUtility.ParseQueryString(r.Cookies["login"].Value)["x4"]);
         }
 
         [Test]
