@@ -39,12 +39,12 @@ Partial Class File_XMLHTTP
         Dim Sys As New ClsPub
         Dim usrtype As Integer = CInt(Request.Form("type"))
         Dim cid As String = Request.Form("CID")
-        Me.urlsv = Request.Form("SV")
-        Me.urldb = Request.Form("DB")
+        Me.urlsv = ASClass.DbConn.SvName '服务器、数据库和角色取自SysInitVal.ini，不在表单和cookie中
+        Me.urldb = ASClass.DbConn.DbName
         Dim ES As Integer = CInt(Request.Form("Seq"))
         Dim ps As Long = Request.Form("partStart")
         Dim pe As Long = Request.Form("partEnd")
-        Me.rusr = ASClass.DbConn.RoleName '角色取自SysInitVal.ini，不在cookie中
+        Me.rusr = ASClass.DbConn.RoleName
         Me.rpsw = ASClass.DbConn.RolePsw
         Dim usrconn As New GARRAVEX.UserConn.UserConn
         usrconn.SerSVName() = urlsv

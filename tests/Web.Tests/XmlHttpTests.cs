@@ -31,6 +31,17 @@ namespace Web.Tests
             CollectionAssert.AreEqual(Content.Concat(new byte[1000]).ToArray(), Part(site, first, 0, 6000));
         }
 
+        [Test]
+        public void APartAskedWithoutTheServersNameComesFromTheSitesOwnDatabase()
+        {
+            var site = DesktopLogin();
+            long file = Stored(Convert.ToInt64(Data.AddCategory(0, "导出" + Guid.NewGuid().ToString("N").Substring(0, 6), "").Rows[0]["ID"]), "甲");
+            var form = Form("2", file, 0, 100);
+            form.Remove("SV");
+            form.Remove("DB");
+            CollectionAssert.AreEqual(Content.Take(100).ToArray(), Answer(site, form));
+        }
+
         /// <summary>The desktop tools' login (login.aspx?lgt=MM), which leaves the cookie login that the endpoint reads.</summary>
         static Site DesktopLogin()
         {
