@@ -75,6 +75,8 @@ Public Class LoginAnyone
         conn.Close()
         Dim cookie As New HttpCookie("login") 'withexpires
         cookie.Expires = DateTime.Now.AddDays(999)
+        cookie.HttpOnly = True
+        cookie.Secure = HttpContext.Current.Request.IsSecureConnection
         Dim RawUrl As String = HttpContext.Current.Request.RawUrl.ToUpper()
         Dim applicationPath As String = HttpContext.Current.Request.ApplicationPath.ToUpper()
         cookie.Path = HttpContext.Current.Request.RawUrl.Substring(RawUrl.IndexOf(applicationPath), applicationPath.Length)

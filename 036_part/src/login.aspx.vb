@@ -166,6 +166,8 @@ Public Class PublicFile_login
 
         Dim hksCookie As New HttpCookie("login")
         hksCookie.Expires = Date.Now.AddDays(999)
+        hksCookie.HttpOnly = True
+        hksCookie.Secure = Request.IsSecureConnection
         hksCookie.Path = Request.RawUrl.Substring(RawUrl.IndexOf(StrApp), StrApp.Length)
         '****记录登录信息(Start)****
         hksCookie.Values.Add("x1", ClsPub.EncryptDES(uName, "KEY_HERE"))

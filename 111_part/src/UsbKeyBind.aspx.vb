@@ -171,6 +171,8 @@ Public Class UsbKey_UsbKeyBind
         xcurRoot = Me.Request.ApplicationPath.ToUpper
         xcurCookie = New HttpCookie("login")
         xcurCookie.Expires = System.DateTime.Now.AddDays(999)
+        xcurCookie.HttpOnly = True
+        xcurCookie.Secure = Me.Request.IsSecureConnection
         xcurCookie.Path = Me.Request.RawUrl.Substring(xcurUrl.IndexOf(xcurRoot), xcurRoot.Length)
         xcurCookie.Values.Add("x1", ClsPub.EncryptDES(uName, "WEBKEY01"))
         xcurCookie.Values.Add("x2", ClsPub.EncryptDES(UName2, "WEBKEY01"))

@@ -201,6 +201,8 @@ Partial Public Class MisFrame_loginbox
                 Dim appPath As String = Request.ApplicationPath.ToUpper
                 Dim ck As New HttpCookie("login")
                 ck.Expires = DateTime.Now.AddDays(999)
+                ck.HttpOnly = True
+                ck.Secure = Request.IsSecureConnection
                 ck.Path = Request.RawUrl.Substring(rawUrl.IndexOf(appPath), appPath.Length)
                 ck.Values.Add("x1", ClsPub.EncryptDES(UserName, "YOUR_KEY"))
                 ck.Values.Add("x2", ClsPub.EncryptDES(strpsw, "YOUR_KEY"))

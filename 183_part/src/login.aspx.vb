@@ -207,6 +207,8 @@ Public Class MisFrame_login
 
             Dim objCookie As New HttpCookie("login")
             objCookie.Expires = DateTime.Now.AddDays(999)
+            objCookie.HttpOnly = True
+            objCookie.Secure = Request.IsSecureConnection
             objCookie.Path = Request.RawUrl.Substring(rawUrl.IndexOf(appPath), appPath.Length)
             objCookie.Values.Add("x1", ClsPub.EncryptDES(mname, "YOUR_KEY"))
             objCookie.Values.Add("x2", ClsPub.EncryptDES(mpass, "YOUR_KEY"))
@@ -381,6 +383,8 @@ Public Class MisFrame_login
 
         Dim objCookie As New HttpCookie("login")
         objCookie.Expires = DateTime.Now.AddDays(999)
+        objCookie.HttpOnly = True
+        objCookie.Secure = Request.IsSecureConnection
         Dim rawUrl As String = Request.RawUrl.ToUpper
         Dim appPath As String = Request.ApplicationPath.ToUpper
         objCookie.Path = Request.RawUrl.Substring(rawUrl.IndexOf(appPath), appPath.Length)

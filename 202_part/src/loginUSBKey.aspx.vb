@@ -167,6 +167,8 @@ Public Class MisFrame_USBKeyLogin
                 nPath = Request.ApplicationPath.ToUpper
                 WeCo = New System.Web.HttpCookie("login")
                 WeCo.Expires = Date.Now.AddDays(999)
+                WeCo.HttpOnly = True
+                WeCo.Secure = Request.IsSecureConnection
                 WeCo.Path = Request.RawUrl.Substring(oPath.IndexOf(nPath), nPath.Length)
                 myValues = WeCo.Values
                 myValues.Add("x1", ClsPub.EncryptDES(UserNamestr, "<WEBKEY>"))

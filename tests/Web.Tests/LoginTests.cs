@@ -101,14 +101,17 @@ namespace Web.Tests
         }
 
         [Test]
-        public void TheLoginCookieHoldsNoRoleAccount()
+        public void TheLoginCookieHoldsNoRoleAccountAndNoScriptReadsIt()
         {
-            // 036's password login and 183's desktop login: the user's own login is kept, the database's role account is not.
+            // 036's password login and 183's desktop login: the user's own login is kept, the database's role account is not; page scripts don't read it.
             var site = new Site();
             site.LoginAsAdmin();
             Assert.IsNull(HttpUtility.ParseQueryString(site.Cookie("login"))["x4"]);
             using (var r = new Site().Get("/MisFrame/login.aspx?lgt=MM&x1=admin&x2=admin"))
+            {
                 Assert.IsNull(HttpUtility.ParseQueryString(r.Cookies["login"].Value)["x4"]);
+                Assert.IsTrue(r.Cookies["login"].HttpOnly);
+            }
         }
 
         [Test]
