@@ -92,7 +92,7 @@ Partial Class File_XMLHTTP
                     tdbcon.Close()
                 End If
             Case 4
-                Cache.Remove(CStr(cid & "|" & ES))
+                Cache.Remove(CStr(cid & "|" & ES & "|" & usrconn.UserUID & "|" & usrconn.UserPsw))
         End Select
     End Sub
     Public Sub flushData(ByVal filedata As Byte())
@@ -136,9 +136,9 @@ Partial Class File_XMLHTTP
         cClsFileContent.Password = psw
         cClsFileContent.TableName = "Files"
         cClsFileContent.CID = fId
-        '-----2011.10.01 设置缓存增加QUERY语句，加上返回结果集
-        If Not Cache.Item(fId & "|" & "0") Is Nothing Then
-            dt = CType(Cache.Item(fId & "|" & "0"), DataTable)
+        '-----2011.10.01 设置缓存增加QUERY语句，加上返回结果集(按用户缓存：GetFileContent认可该用户后才有)
+        If Not Cache.Item(fId & "|" & "0" & "|" & uid & "|" & psw) Is Nothing Then
+            dt = CType(Cache.Item(fId & "|" & "0" & "|" & uid & "|" & psw), DataTable)
         Else
             Dim drf As New GARRAVEX.DbFun.DrFile
             If drf.FileSysSW Then
@@ -147,7 +147,7 @@ Partial Class File_XMLHTTP
             Else
                 dt = cClsFileContent.GetFileContent(tempDBcon)
             End If
-            Cache.Insert(fId & "|" & "0", dt)
+            If Not dt Is Nothing Then Cache.Insert(fId & "|" & "0" & "|" & uid & "|" & psw, dt)
         End If
         '-----
         If Not dt Is Nothing Then
@@ -323,9 +323,9 @@ Partial Class File_XMLHTTP
         cClsFileContent.CID = fId
         cClsFileContent.ID = seq
 
-        '-----2011.10.01 设置缓存增加QUERY语句，加上返回结果集
-        If Not Cache.Item(fId & "|" & seq) Is Nothing Then
-            dt = CType(Cache.Item(fId & "|" & seq), DataTable)
+        '-----2011.10.01 设置缓存增加QUERY语句，加上返回结果集(按用户缓存：GetFileContent认可该用户后才有)
+        If Not Cache.Item(fId & "|" & seq & "|" & uid & "|" & psw) Is Nothing Then
+            dt = CType(Cache.Item(fId & "|" & seq & "|" & uid & "|" & psw), DataTable)
         Else
             Dim drf As New GARRAVEX.DbFun.DrFile
             If drf.FileSysSW Then
@@ -334,7 +334,7 @@ Partial Class File_XMLHTTP
             Else
                 dt = cClsFileContent.GetFileContent(tempDBcon)
             End If
-            Cache.Insert(fId & "|" & seq, dt)
+            If Not dt Is Nothing Then Cache.Insert(fId & "|" & seq & "|" & uid & "|" & psw, dt)
         End If
         '-----
         If Not dt Is Nothing Then

@@ -42,6 +42,24 @@ namespace Web.Tests
             CollectionAssert.AreEqual(Content.Take(100).ToArray(), Answer(site, form));
         }
 
+        [Test]
+        public void AFileAnotherUserReadIsNotGivenToALoginThatGetFileContentRefuses()
+        {
+            // A user logged in at the desktop whose password has since changed: his cookie's password no longer opens files.
+            string name;
+            int uid = Data.Register("pw", out name);
+            var other = new Site();
+            other.Get("/MisFrame/login.aspx?lgt=MM&x1=" + name + "&x2=pw").Close();
+            var change = new ClTo_U.Cls_UpdatePassword { OperationUid = uid, Password = Data.Hash("pw"), NewPassword = Data.Hash("new") };
+            var cn = new SqlConnection("Data Source=127.0.0.1,1433;uid=sa;pwd=sa;Initial Catalog=quatatix");
+            cn.Open();
+            change.UpdatePassword(ref cn);
+            cn.Dispose();
+            long file = Stored(Convert.ToInt64(Data.AddCategory(0, "导出" + Guid.NewGuid().ToString("N").Substring(0, 6), "").Rows[0]["ID"]), "甲");
+            CollectionAssert.AreEqual(Content.Take(100).ToArray(), Part(DesktopLogin(), file, 0, 100));
+            CollectionAssert.AreEqual(new byte[100], Part(other, file, 0, 100));
+        }
+
         /// <summary>The desktop tools' login (login.aspx?lgt=MM), which leaves the cookie login that the endpoint reads.</summary>
         static Site DesktopLogin()
         {
