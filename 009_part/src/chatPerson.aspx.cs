@@ -107,6 +107,8 @@ public partial class ChatNew_chatPerson : System.Web.UI.Page
             targetuid = target;
         }
 
+        if (System.Convert.ToInt32(senderuid) != ClsPub.curUID) return;
+
         //1.往聊天记录表里写记录
 
         Chat.ChatNew.MRecordInfo tmpinfo = new Chat.ChatNew.MRecordInfo();

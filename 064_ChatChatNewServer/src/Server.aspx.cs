@@ -257,6 +257,7 @@ namespace Chat.ChatNew.Server
                 webUID = MUID;
                 targetUID = TargetUID;
             }
+            if (Convert.ToInt32(webUID) != ClsPub.curUID) return;
 
             MRecordInfo R_info = new MRecordInfo();
             R_info.MID = Convert.ToInt32(MID);
@@ -306,6 +307,7 @@ namespace Chat.ChatNew.Server
                 webUID = MUID;
                 targetUID = TargetUID;
             }
+            if (Convert.ToInt32(webUID) != ClsPub.curUID) return;
 
             MRecordInfo R_info = new MRecordInfo();
             R_info.MID = Convert.ToInt32(MID);

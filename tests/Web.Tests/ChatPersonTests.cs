@@ -28,5 +28,23 @@ namespace Web.Tests
             site.Ajax("ChatNew_chatPerson,WebCs", "postGenMsg", "[\"" + room + "\",\"x\",\"10000\",\"10001\",\"%E6%97%A9\"]");
             StringAssert.Contains("早", Site.Text(site.Get(server + "GetPersonMsg&r=" + room + "&t=10000&s=10001&chatCount=0")));
         }
+
+        [Test]
+        public void WhatIsSaidInATalkGoesUnderTheSessionsUserOnly()
+        {
+            var site = new Site();
+            site.LoginAsAdmin();
+            var user = new Site();
+            int uid = Data.Register("pw", out string login);
+            user.Login(login, "pw");
+            const string server = "/ChatNew/Server.aspx?action=";
+            site.Get(server + "SetChatPerson&r=-1&t=" + uid + "&s=10001").Close();
+            string room = Site.Text(user.Get(server + "AcceptChatPerson&r=-1&t=10001&s=" + uid));
+            // the user's line as the administrator's is not taken; his own is
+            user.Ajax("ChatNew_chatPerson,WebCs", "postGenMsg", "[\"" + room + "\",\"x\",\"" + uid + "\",\"10001\",\"%E6%97%A9\"]");
+            StringAssert.DoesNotContain("早", Site.Text(site.Get(server + "GetPersonMsg&r=" + room + "&t=" + uid + "&s=10001&chatCount=0")));
+            user.Ajax("ChatNew_chatPerson,WebCs", "postGenMsg", "[\"" + room + "\",\"x\",\"10001\",\"" + uid + "\",\"%E6%99%9A\"]");
+            StringAssert.Contains("晚", Site.Text(site.Get(server + "GetPersonMsg&r=" + room + "&t=10001&s=" + uid + "&chatCount=0")));
+        }
     }
 }
