@@ -699,6 +699,8 @@ namespace Chat.ChatNew.Server
 
             string queryType = Convert.ToString(Request.QueryString["type"]);
             string view = Convert.ToString(Request.QueryString["view"]);
+            dbroom.MID = MID;
+            if (view == "admin" && (!oproom.GetRoomInfo(dbroom) || dbroom.MUID != ClsPub.curUID)) return;
             switch (queryType)
             {
                 case "all":
@@ -764,6 +766,8 @@ namespace Chat.ChatNew.Server
 
             string queryType = Convert.ToString(Request.QueryString["type"]);
             string view = Convert.ToString(Request.QueryString["view"]);
+            dbroom.MID = MID;
+            if (view == "admin" && (!oproom.GetRoomInfo(dbroom) || dbroom.MUID != ClsPub.curUID)) return;
 
             string M1Name = HttpUtility.UrlDecode(Convert.ToString(Request.QueryString["m1"]));
             string M2Name = HttpUtility.UrlDecode(Convert.ToString(Request.QueryString["m2"]));

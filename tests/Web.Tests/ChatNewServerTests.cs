@@ -55,6 +55,24 @@ namespace Web.Tests
         }
 
         [Test]
+        public void ARoomsRecordsAreManagedByItsMakerOnly()
+        {
+            var site = new Site();
+            site.LoginAsAdmin();
+            string name = "记录" + System.DateTime.Now.Ticks;
+            site.Ajax("ChatNew_roominfo_view,WebCs", "Add", "[0,\"" + name + "\",\"2020-01-01 09:00\",\"2099-01-02 18:00\",1,0,0,\"\"]");
+            string mid = Regex.Match(Site.Text(site.Get("/ChatNew/RoomList.aspx")), "<li id=(\\d+) [^>]*>[^<]*<img[^>]*>" + name).Groups[1].Value;
+            Assert.AreEqual("1", Site.Text(site.Get("/ChatNew/Server.aspx?action=LoginRoom&r=" + mid + "&uid=10001&ucname=admin")));
+            site.Get("/ChatNew/Server.aspx?action=PostMsg&r=" + mid + "&u=10001&rn=x&t=%25E4%25BD%25A0%25E5%25A5%25BD&ran=1").Close();
+            string records = "/ChatNew/Server.aspx?action=GetRecord&r=" + mid + "&pageId=0&type=group&view=admin";
+            var user = new Site();
+            Data.Register("pw", out string login);
+            user.Login(login, "pw");
+            StringAssert.DoesNotContain("你好", Site.Text(user.Get(records)));
+            StringAssert.Contains("你好", Site.Text(site.Get(records)));
+        }
+
+        [Test]
         public void ARoomNumberedAbove32767IsEntered()
         {
             var site = new Site();
