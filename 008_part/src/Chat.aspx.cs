@@ -129,6 +129,7 @@ public partial class ChatNew_Chat: System.Web.UI.Page {
 		key.Append(System.Convert.ToString(mid));
 		key.Append(",");
 		key.Append(muid);
+		if (Convert.ToInt32(muid) != ClsPub.curUID) return;
 		if (s_text == string.Empty) {
 			Response.Write("");
 			return;

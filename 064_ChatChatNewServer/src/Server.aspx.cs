@@ -157,6 +157,7 @@ namespace Chat.ChatNew.Server
             sb.Append(Convert.ToString(MID));
             sb.Append(",");
             sb.Append(MUID);
+            if (Convert.ToInt32(MUID) != ClsPub.curUID) return;
 
             if (mtext == string.Empty)
             {
@@ -204,6 +205,7 @@ namespace Chat.ChatNew.Server
             sb.Append(Convert.ToString(MID));
             sb.Append(",");
             sb.Append(MUID);
+            if (Convert.ToInt32(MUID) != ClsPub.curUID) return;
             if (Global.Engine.GuidExists(sb.ToString()) == false)
                 return;
 

@@ -73,6 +73,24 @@ namespace Web.Tests
         }
 
         [Test]
+        public void WhatIsSaidInARoomGoesUnderTheSessionsUserOnly()
+        {
+            var site = new Site();
+            site.LoginAsAdmin();
+            string name = "发言" + System.DateTime.Now.Ticks;
+            site.Ajax("ChatNew_roominfo_view,WebCs", "Add", "[0,\"" + name + "\",\"2020-01-01 09:00\",\"2099-01-02 18:00\",1,0,0,\"\"]");
+            string mid = Regex.Match(Site.Text(site.Get("/ChatNew/RoomList.aspx")), "<li id=(\\d+) [^>]*>[^<]*<img[^>]*>" + name).Groups[1].Value;
+            Assert.AreEqual("1", Site.Text(site.Get("/ChatNew/Server.aspx?action=LoginRoom&r=" + mid + "&uid=10001&ucname=admin")));
+            var user = new Site();
+            Data.Register("pw", out string login);
+            user.Login(login, "pw");
+            // the user's line as the administrator's is not taken
+            user.Get("/ChatNew/Server.aspx?action=PostMsg&r=" + mid + "&u=10001&rn=x&t=%25E6%2597%25A9&ran=1").Close();
+            user.Ajax("ChatNew_Chat,WebCs", "postGenMsg", "[\"10001\"," + mid + ",\"x\",\"%E6%97%A9\"]");
+            StringAssert.DoesNotContain("早", Site.Text(site.Get("/ChatNew/Server.aspx?action=GetRecord&r=" + mid + "&pageId=0&type=group&view=general")));
+        }
+
+        [Test]
         public void ARoomNumberedAbove32767IsEntered()
         {
             var site = new Site();
