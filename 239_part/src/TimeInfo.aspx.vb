@@ -33,12 +33,12 @@ Partial Public Class QKSystem_TimeInfo
                 WT_Info.Cls_SL_KQWorkTimeInfo.Part += 1
                 Dim t_x1 As HtmlInputText = Page.FindControl("XT" & j1 & j2 & "a")
                 Dim day1 As DateTime = WorkDate.Value & " " & t_x1.Value
-                Dim p_s As System.Reflection.PropertyInfo = WT_Info.Cls_SL_KQWorkTimeInfo.GetType().GetProperty("StartTime" & j2)
+                Dim p_s As System.Reflection.PropertyInfo = WT_Info.Cls_SL_KQWorkTimeInfo.GetType().GetProperty("StartTime" & WT_Info.Cls_SL_KQWorkTimeInfo.Part)
                 p_s.SetValue(WT_Info.Cls_SL_KQWorkTimeInfo, day1, Nothing)
 
                 Dim t_x2 As HtmlInputText = Page.FindControl("XT" & j1 & j2 & "b")
                 Dim day2 As DateTime = WorkDate.Value & " " & t_x2.Value
-                Dim p_e As System.Reflection.PropertyInfo = WT_Info.Cls_SL_KQWorkTimeInfo.GetType().GetProperty("EndTime" & j2)
+                Dim p_e As System.Reflection.PropertyInfo = WT_Info.Cls_SL_KQWorkTimeInfo.GetType().GetProperty("EndTime" & WT_Info.Cls_SL_KQWorkTimeInfo.Part)
                 p_e.SetValue(WT_Info.Cls_SL_KQWorkTimeInfo, day2, Nothing)
             End If
             j2 += 1

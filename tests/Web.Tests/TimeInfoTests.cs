@@ -30,5 +30,20 @@ namespace Web.Tests
             StringAssert.Contains("06/12/2030 夜班", days);
             StringAssert.Contains("第2时间段</td></tr><tr><td>(23:30~23:50)", days);
         }
+
+        [Test]
+        public void PeriodsTickedWithAGapAreKeptInTurn()
+        {
+            var site = new Site();
+            site.LoginAsAdmin();
+            string path = "/QKSystem/TimeInfo.aspx?XUID=10001&Date=2030-06-13&Type=Add";
+            site.PostBack(path, Site.Text(site.Get(path)), "__EVENTTARGET", "Button1", new NameValueCollection
+            {
+                { "WName", "早晚班" }, { "WorkDate", "2030-06-13" }, { "StartY", "30" }, { "EndY", "30" },
+                { "XC11", "on" }, { "XT11a", "8:00" }, { "XT11b", "12:00" }, { "XC13", "on" }, { "XT13a", "13:00" }, { "XT13b", "17:00" },
+            });
+            string days = Site.Text(site.Get("/QKSystem/LeaveInfo.aspx?XUID=10001&Date=2030-06-13&Type=TimeInfo"));
+            StringAssert.Contains("第2时间段</td></tr><tr><td>(13:00~17:00)", days);
+        }
     }
 }
