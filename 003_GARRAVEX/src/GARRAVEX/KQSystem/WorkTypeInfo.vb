@@ -56,7 +56,7 @@ Namespace GARRAVEX.KQSystem
                     Me.DbWorkTypeInfo.EndTime2 = Me.GetRowDateTime(MyRows(0)("EndTime2"))
                     Me.DbWorkTypeInfo.EndTime3 = Me.GetRowDateTime(MyRows(0)("EndTime3"))
                     Me.DbWorkTypeInfo.EndTime4 = Me.GetRowDateTime(MyRows(0)("EndTime4"))
-                    Me.DbWorkTypeInfo.Whour = Me.GetRowInt(MyRows(0)("Whour"))
+                    If Not IsDBNull(MyRows(0)("Whour")) Then Me.DbWorkTypeInfo.Whour = CSng(MyRows(0)("Whour"))
                     Me.DbWorkTypeInfo.Description = Me.GetRowStr(MyRows(0)("Description"))
 
                 End If
