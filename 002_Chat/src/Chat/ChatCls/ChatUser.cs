@@ -99,7 +99,7 @@ namespace Chat.ChatCls
         /// </summary>
         public int UserUID
         {
-            set { _useruid = value; }
+            set { _useruid = value; if (LogUsrDt != null) aChatUser(); }
             get { return _useruid; }
         }
         /// <summary>
@@ -208,7 +208,7 @@ namespace Chat.ChatCls
         }
         /// <summary>
         /// The table is kept by reference, so changes made through the indexer go into the caller's
-        /// DataTable.
+        /// DataTable. The user's row is looked up when UserUID is set.
         /// </summary>
         public ChatUser(DataTable dt)
         {
@@ -241,8 +241,8 @@ namespace Chat.ChatCls
         private bool aChatUser()
         {
             bool bl = false;
-            // When this is called from the DataTable constructor, UserUID has not been set yet, so
-            // the filter is "UID=0".
+            // Called from the DataTable constructor, UserUID is not set yet and the filter is
+            // "UID=0"; setting UserUID looks the row up again.
             LogUsrDrs = LogUsrDt.Select("UID=" + UserUID);
             if (LogUsrDrs.Length > 0)
             {
