@@ -98,6 +98,8 @@ Partial Class ProcessMail_MailTplList
                     drr = mdFdmColl.Select(("prop=1"), "pmid")
                 Case 2
                     drr = mdFdmColl.Select(("prop=2"), "pmid")
+                Case 6
+                    drr = mdFdmColl.Select(("prop=1"), "pmid")
             End Select
 
             ' Clone copies the schema but no rows, so the matching rows are imported one by one.

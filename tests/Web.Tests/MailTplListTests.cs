@@ -30,10 +30,26 @@ namespace Web.Tests
             StringAssert.Contains("\"value\":0", site.Ajax(Type, "DelMailTpl", "[" + first + "]"));
         }
 
-        /// <summary>A template shared by all users (owner 0), as 249's 新建模板 makes it; gives its number.</summary>
-        static long Shared(string subject)
+        [Test]
+        public void GroupedView_ListsTheGroupTemplatesUnderTheirGroups()
         {
-            var add = new Cls_UpdateProcessModel { OperationUid = Data.Admin, Password = Data.Hash("admin"), Subject = subject + Guid.NewGuid().ToString("N").Substring(0, 6), Tag = "", Desc = "", UID = 0, PMUID = Data.Admin };
+            var site = new Site();
+            site.LoginAsAdmin();
+            string key = Guid.NewGuid().ToString("N").Substring(0, 6);
+            int a = Data.AddGroup("甲组" + key, Data.Admin), b = Data.AddGroup("乙组" + key, Data.Admin);
+            long a1 = Shared("收文", a), b1 = Shared("发文", b), a2 = Shared("会签", a), shared = Shared("通知");
+            string list = Regex.Unescape(site.Ajax(Type, "GetULHtml", "[6, 0, 0, false]"));
+            StringAssert.Contains("title=\"甲组" + key + "\"", list);
+            StringAssert.Contains("<ul class=\"inhUL\" id=\"" + a1 + "\"><li id=\"mtplli" + a1 + "\"", list);
+            StringAssert.Contains("</li><li id=\"mtplli" + a2 + "\"", list);
+            StringAssert.Contains("<ul class=\"inhUL\" id=\"" + b1 + "\"><li id=\"mtplli" + b1 + "\"", list);
+            StringAssert.DoesNotContain("mtplli" + shared + "\"", list);
+        }
+
+        /// <summary>A template shared by all users (owner 0), or kept for user or group uid, as 249's 新建模板 makes it; gives its number.</summary>
+        static long Shared(string subject, int uid = 0)
+        {
+            var add = new Cls_UpdateProcessModel { OperationUid = Data.Admin, Password = Data.Hash("admin"), Subject = subject + Guid.NewGuid().ToString("N").Substring(0, 6), Tag = "", Desc = "", UID = uid, PMUID = Data.Admin };
             using (var cn = new System.Data.SqlClient.SqlConnection("Data Source=127.0.0.1,1433;uid=sa;pwd=sa;Initial Catalog=quatatix"))
             {
                 cn.Open();
