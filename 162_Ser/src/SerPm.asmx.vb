@@ -125,6 +125,7 @@ Public Class SerPm
                 currPar = defPar
             End If
         End If
+        If currPar Is Nothing Then Return Nothing '未登记的存储过程只带调用者的用户号和密码执行，由过程自行核对
         Dim CurrCnn As SqlClient.SqlConnection = Getcnn(SV, DB)
         Dim cmd As New SqlClient.SqlCommand(SPName, CurrCnn)
         Dim parStr() As String, parN As String, newDT As DataTable = Nothing

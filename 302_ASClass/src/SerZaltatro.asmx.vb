@@ -165,6 +165,7 @@ Public Class SerZaltatro
             If sValue.Length = 3 Then ReDim SPInPutType(2) : SPInPutType(0) = 0 : SPInPutType(1) = 1 : SPInPutType(2) = 2
 
         End If
+        If SPInPutType Is Nothing Then RequestCls = Nothing : Exit Function '未登记的存储过程只带调用者的用户号和密码执行，由过程自行核对
 
         SPMypcnn = Getcnn(SV, DB)
         RequestCmd = New SqlCommand(SPName, SPMypcnn)

@@ -48,6 +48,7 @@ Public Module AToSer
         gPN.Add("getright", New Byte() {0, 1, 11, 56, 57})
         gPN.Add("getrpt", New Byte() {0, 1, 2, 58, 59})
         gPN.Add("getservers", New Byte() {0, 1, 8})
+        gPN.Add("getsloa_sys", New Byte() {})
         gPN.Add("getsyspara", New Byte() {0, 1, 73, 74})
         gPN.Add("getusername", New Byte() {5, 6, 7})
         gPN.Add("getuserscript", New Byte() {0, 1})

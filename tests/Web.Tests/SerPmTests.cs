@@ -29,6 +29,9 @@ namespace Web.Tests
                 return (short)Invoke("upDataFile", new object[] { SV, DB, Uid, Psw, ID, Sequence, TableName, Batch, Temp, Suffix, buf })[0];
             }
 
+            [SoapDocumentMethod(Ns + "RequestCls", RequestNamespace = Ns, ResponseNamespace = Ns, Use = SoapBindingUse.Literal, ParameterStyle = SoapParameterStyle.Wrapped)]
+            public DataSet RequestCls(string SV, string DB, string SPName, string[] sValue, short sta) { return (DataSet)Invoke("RequestCls", new object[] { SV, DB, SPName, sValue, sta })[0]; }
+
             [SoapDocumentMethod(Ns + "CurNetStr", RequestNamespace = Ns, ResponseNamespace = Ns, Use = SoapBindingUse.Literal, ParameterStyle = SoapParameterStyle.Wrapped)]
             public string CurNetStr() { return (string)Invoke("CurNetStr", new object[0])[0]; }
 
@@ -55,6 +58,12 @@ namespace Web.Tests
             Assert.AreEqual(32767, isb);
             DataSet back = new BraneRa.SerZaltatro.SerZaltatro { Url = Site.Root + "/SerZaltatro.asmx" }.RequestCls(Sv, Db, "getfilecontent", new[] { Data.Admin.ToString(), Data.Hash("admin"), entry.ToString(), "Files", "0" }, 0);
             CollectionAssert.AreEqual(file, (byte[])back.Tables[0].Rows[0]["ConTent"]);
+        }
+
+        [Test]
+        public void AProcedureOutsideTheMapCalledWithoutTheUsersLoginIsRefused()
+        {
+            Assert.IsNull(new SerPm().RequestCls(Sv, Db, "GetQuatatix_Sys", null, 0));
         }
 
         [Test]

@@ -47,6 +47,12 @@ namespace Web.Tests
         }
 
         [Test]
+        public void AProcedureOutsideTheMapCalledWithoutTheUsersLoginIsRefused()
+        {
+            Assert.IsNull(Proxy().RequestCls(Sv, Db, "GetQuatatix_Sys", null, 0));
+        }
+
+        [Test]
         public void AFileSentInChunksThroughUpDataFileIsReadBack()
         {
             long entry = Entry("上传");
