@@ -83,6 +83,9 @@ Public Class Property_Card_OS
 
         If Not Request.QueryString("RIG") Is Nothing Then
             RIG = CBool(Request.QueryString("RIG"))
+            Dim Grt As New Cls_GetRight With {.ID = CID}
+            Grt.GetRight(cnn) '查询串的RIG只能收窄：可写与否按当前用户的权限取，如属性页所取
+            RIG = RIG AndAlso (Grt.CanWrite Or Grt.CanOtherFieldWrite)
         End If
         If RIG Then
             If useNewInfo Then
@@ -265,7 +268,7 @@ Public Class Property_Card_OS
                 .Desc = ""
                 .StrOrder = ""
             End If
-            If .UpdateSearchPara(cnn) Then
+            If RIG AndAlso .UpdateSearchPara(cnn) Then
                 Response.Write("<script>alert('修改完成！')</script>")
             Else
                 Response.Write("<script>alert('修改失败，页面已过期或连接已断开！')</script>")
@@ -281,7 +284,7 @@ Public Class Property_Card_OS
             .SearchWord = "&&&Delete"
             If IsDate(txtDate1.Value) Then .StartDate = CDate(txtDate1.Value)
             If IsDate(txtDate2.Value) Then .EndDate = CDate(txtDate2.Value)
-            If .UpdateSearchPara(cnn) Then
+            If RIG AndAlso .UpdateSearchPara(cnn) Then
                 Response.Write("<script>alert('删除完成！')</script>")
             Else
                 Response.Write("<script>alert('删除失败，页面已过期或连接已断开！')</script>")

@@ -45,6 +45,23 @@ namespace Web.Tests
             StringAssert.Contains("×你选择的目录不能指定为分类！", Regex.Unescape(site.Ajax("Property_Card_OS,Web", "GetSubject", "[" + file + "]")));
         }
 
+        [Test]
+        public void RigInTheAddressChangesNothingWithoutTheRightToWrite()
+        {
+            var admin = new Site();
+            admin.LoginAsAdmin();
+            long search = SavedSearch(admin, "查询" + Guid.NewGuid().ToString("N").Substring(0, 6));
+            string tab = "/Property/Card_OS.aspx?CID=" + search + "&DB=quatatix&RIG=True";
+            admin.PostBack(tab, Site.Text(admin.Get(tab)), "__EVENTTARGET", "butSubmit", new NameValueCollection(Shown) { { "txtSearch", "报告" } }).Close();
+            Site site = Attendance.NewUser(out int uid);
+            Data.AddRight(search, uid, 12); // reads the search, writes nothing
+            site.PostBack(tab, Site.Text(site.Get(tab)), "__EVENTTARGET", "butSubmit", new NameValueCollection(Shown) { { "txtSearch", "通知" } }).Close();
+            site.PostBack(tab, Site.Text(site.Get(tab)), "__EVENTTARGET", "butDel", Shown).Close();
+            string page = Site.Text(admin.Get(tab));
+            StringAssert.Contains("value=\"报告\"", page);
+            StringAssert.DoesNotContain("通知", page);
+        }
+
         // The dates and radio buttons a browser posts as the page shows them.
         static readonly NameValueCollection Shown = new NameValueCollection { { "txtDate1", "2020-01-01" }, { "txtDate2", "2020-12-31" }, { "RdF", "Radio2" }, { "Order1", "RadioButton2" }, { "Order2", "RadioButton3" } };
 
