@@ -68,6 +68,21 @@ namespace Chat.Tests
         }
 
         [Test]
+        public void Messages_WithHash_AreShownWholeWithTheirTime()
+        {
+            IChatEngine engine = new ChatEngine();
+            engine.AddUser("7", "张三", 1);
+            engine.AddText("7", "<font color=#ff0000>#1</font>", 1, "2024-05-01 10:20:30");
+            Read(engine, 1, 7);
+            Assert.AreEqual("<dt class=usermsg_sf>【张三】10:20:30</dt><dd>&lt;font color=#ff0000&gt;#1&lt;/font&gt;</dd>", engine.roomChat[1]);
+
+            engine.LoginChatPerson("1", "8", "7", "张三", "set");
+            engine.AddPersonText("1", "8", "7", "a#b", "2024-05-01 09:00:00");
+            Assert.AreEqual(2, engine.RoomPensonChatCount("1", "7", "8"));
+            Assert.AreEqual("<dt class=usermsg_ot>【张三】09:00:00</dt><dd>a#b</dd>", engine.roomChat[1]);
+        }
+
+        [Test]
         public void PrivateChat_RequestIsSeenByTargetUntilAnswered_ThenBothSeeTheTalk()
         {
             IChatEngine engine = new ChatEngine();

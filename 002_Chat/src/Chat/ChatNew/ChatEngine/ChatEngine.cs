@@ -206,11 +206,11 @@ namespace Chat.ChatNew.ChatEngine
                     string[] temp = str.Split('#');//对群聊服务器数据进行分割
                     if (temp[0] == room1  & temp[1] == muid1)
                     {                        
-                        tempchat.Add(string.Format(txtfmt_sf, HtmlText(temp[2]), HtmlText(temp[4]), HtmlText(temp[3])));                   
+                        tempchat.Add(string.Format(txtfmt_sf, HtmlText(temp[2]), HtmlText(temp[temp.Length - 1]), HtmlText(string.Join("#", temp, 3, temp.Length - 4))));                   
                     }
                     else if (temp[0] == room1 & temp[1] != muid1 & temp[1] != "server")
                     {
-                        tempchat.Add(string.Format(txtfmt_ot, HtmlText(temp[2]), HtmlText(temp[4]), HtmlText(temp[3])));
+                        tempchat.Add(string.Format(txtfmt_ot, HtmlText(temp[2]), HtmlText(temp[temp.Length - 1]), HtmlText(string.Join("#", temp, 3, temp.Length - 4))));
                     }
                     else if (temp[0] == room1 & temp[1] == "server")
                     {
@@ -315,7 +315,7 @@ namespace Chat.ChatNew.ChatEngine
                 string[] temp = str.Split('#');//对twoPeopleChat中是数据进行分割为房间号，发起，接受者，文本时间
                 if ((temp[0] == room && temp[1] == sender && temp[2] == target && temp[3] != "server") )//自己发送
                 {
-                    string addStr = string.Format(txtfmt_sf, HtmlText(temp[3]), HtmlText(temp[5]), HtmlText(temp[4]));
+                    string addStr = string.Format(txtfmt_sf, HtmlText(temp[3]), HtmlText(temp[temp.Length - 1]), HtmlText(string.Join("#", temp, 4, temp.Length - 5)));
                     if (tempchat.IndexOf(addStr) == -1)
                     {
                         tempchat.Add(addStr);
@@ -323,7 +323,7 @@ namespace Chat.ChatNew.ChatEngine
                 }
                 else if (temp[0] == room && temp[1] == target && temp[2] == sender && temp[3] != "server")//别人发送
                 {
-                    string addStr = string.Format(txtfmt_ot, HtmlText(temp[3]), HtmlText(temp[5]), HtmlText(temp[4]));
+                    string addStr = string.Format(txtfmt_ot, HtmlText(temp[3]), HtmlText(temp[temp.Length - 1]), HtmlText(string.Join("#", temp, 4, temp.Length - 5)));
                     if (tempchat.IndexOf(addStr) == -1)
                     {
                         tempchat.Add(addStr);
