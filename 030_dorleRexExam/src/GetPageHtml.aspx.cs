@@ -78,7 +78,7 @@ namespace dorleRex.Exam
             string webpagecontent = sReader.ReadToEnd();
             webResponse.Close(); // its connection back to the pool: left open, the next click waited for it
             // 保存Cookie
-            cookies = cc.GetCookies(new Uri(Request.Url.AbsoluteUri));
+            cookies = cc.GetCookies(new Uri(entryUrl));
             #endregion
             HttpWebRequest webrequest1 = WebRequest.Create(ToWebUri(UrlNow)) as HttpWebRequest;
             webrequest1.AllowAutoRedirect = false; // a redirect's target is not checked by ToWebUri
