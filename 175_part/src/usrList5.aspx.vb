@@ -112,9 +112,9 @@ Public Class UserManager_usrList5
         Dim cnUser As New GARRAVEX_UserConn
         Dim cn As SqlConnection = cnUser.U_GetSqlDBconn
         Dim MyTXLUID As String
-        Dim mUserFilter As String = Request.QueryString("Type").ToString
+        Dim mUserFilter As String = Request.QueryString("Type")
 
-        ' The comparison is case-sensitive, and any other Type value shows the user's own book.
+        ' The comparison is case-sensitive, and any other Type value, or none, shows the user's own book.
         If mUserFilter = "Public" Then
             MyTXLUID = ClsPub.getSysP(cn, "PublicAddressbook")
             If MyTXLUID = "" Or MyTXLUID Is Nothing Then

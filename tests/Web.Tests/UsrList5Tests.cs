@@ -33,6 +33,8 @@ namespace Web.Tests
                 string found = Site.Text(site.PostBack("/UserManager/usrList5.aspx?Type=My", page, "Button1", "查找", new NameValueCollection { { "Text1", "李四" } }));
                 StringAssert.Contains("李四" + key, found);
                 StringAssert.DoesNotContain("张三" + key, found);
+                // With no Type, the user's own book.
+                StringAssert.Contains("张三" + key, Site.Text(site.Get("/UserManager/usrList5.aspx")));
                 StringAssert.Contains("王五" + key, Site.Text(site.Get("/UserManager/usrList5.aspx?Type=Public")));
             }
             Data.AddUser("赵六" + key, "13933334444");
