@@ -34,7 +34,8 @@ Public Class UserManager_usrList5
         Dim cs As New ClsPub
         Dim cnUser As New GARRAVEX_UserConn
         Dim cn As SqlConnection = cnUser.U_GetSqlDBconn
-        Dim MyTXLUID As String = ClsPub.getSysP(cn, "gMyTXL" & cnUser.UserUID)
+        ' The book shown is searched: with Type=Public the public one, as DataListBind chooses.
+        Dim MyTXLUID As String = ClsPub.getSysP(cn, IIf(Request.QueryString("Type") = "Public", "PublicAddressbook", "gMyTXL" & cnUser.UserUID))
 
         ' A missing or empty setting falls back to book 0, and a non-numeric value makes CInt
         ' throw.

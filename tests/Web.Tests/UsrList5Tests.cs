@@ -35,7 +35,10 @@ namespace Web.Tests
                 StringAssert.DoesNotContain("张三" + key, found);
                 // With no Type, the user's own book.
                 StringAssert.Contains("张三" + key, Site.Text(site.Get("/UserManager/usrList5.aspx")));
-                StringAssert.Contains("王五" + key, Site.Text(site.Get("/UserManager/usrList5.aspx?Type=Public")));
+                string shown = Site.Text(site.Get("/UserManager/usrList5.aspx?Type=Public"));
+                StringAssert.Contains("王五" + key, shown);
+                // The public book is searched.
+                StringAssert.Contains("王五" + key, Site.Text(site.PostBack("/UserManager/usrList5.aspx?Type=Public", shown, "Button1", "查找", new NameValueCollection { { "Text1", "王五" } })));
             }
             Data.AddUser("赵六" + key, "13933334444");
             StringAssert.Contains("\"value\":\"13933334444\"", site.Ajax("UserManager_usrList5,Web", "getUsrPhoneNum", "[\"赵六" + key + "\"]"));
