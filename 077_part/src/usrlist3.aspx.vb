@@ -51,8 +51,9 @@ Public Class UserManager_usrList3
             Dim csu_DV As DataView
             Dim SAFilter As String
             ' Doubling single quotes keeps a quote typed in the box from ending the filter's
-            ' string literal, so the DataView expression still parses.
-            Dim SAText As String = Text1.Value.Replace("'", "''")
+            ' string literal, and a bracket or wildcard is bracketed, so the DataView expression
+            ' still parses and the text is matched as typed.
+            Dim SAText As String = System.Text.RegularExpressions.Regex.Replace(Text1.Value.Replace("'", "''"), "[\[\]*%]", "[$0]")
             ' The * wildcards match Subject containing the text anywhere; an empty box gives '**',
             ' which keeps every row.
             SAFilter = "Subject like '*" & SAText & "*' or Subject like '*" & SAText & "*'"

@@ -50,8 +50,8 @@ Public Class UserManager_usrList5
         If Not dt Is Nothing Then
             Dim dv As DataView
             ' Single quotes are doubled so the search text stays inside the filter's string
-            ' literal.
-            Dim st As String = "Subject like '%" & Replace(Me.Text1.Value, "'", "''") & "%' or Subject like '%" & Replace(Me.Text1.Value, "'", "''") & "*'"
+            ' literal; a bracket or wildcard is bracketed, so it is matched as typed.
+            Dim st As String = "Subject like '%" & System.Text.RegularExpressions.Regex.Replace(Replace(Me.Text1.Value, "'", "''"), "[\[\]*%]", "[$0]") & "%' or Subject like '%" & System.Text.RegularExpressions.Regex.Replace(Replace(Me.Text1.Value, "'", "''"), "[\[\]*%]", "[$0]") & "*'"
             dv = New DataView(dt, st, "", DataViewRowState.CurrentRows)
             Dim objPds As New PagedDataSource
             objPds.DataSource = dv

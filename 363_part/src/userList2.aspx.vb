@@ -58,7 +58,8 @@ Partial Public Class usrList2
         Dim cDrzw As String
         Dim cAllInfo As String
 
-        Dim cKey As String = Text1.Value.Replace("'", "''")
+        ' A bracket or wildcard typed is bracketed, so it is matched as it is.
+        Dim cKey As String = System.Text.RegularExpressions.Regex.Replace(Text1.Value.Replace("'", "''"), "[\[\]*%]", "[$0]")
         Dim sDr As String = "CName like '*" & cKey & "*' or Name like '*" & cKey & "*'"
         Dim dv As New DataView(dt, sDr, "seq", DataViewRowState.CurrentRows)
         Mul_SelSrc.Items.Clear()

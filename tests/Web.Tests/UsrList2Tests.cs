@@ -17,6 +17,8 @@ namespace Web.Tests
             string login = "m" + Guid.NewGuid().ToString("N").Substring(0, 8);
             int user = AddRegUserTests.Register(site, login, "", "", "13911112222");
             string page = Site.Text(site.Get("/usrList2.aspx"));
+            // A bracket typed in the box is taken as it is: nobody is found, and the page still answers.
+            StringAssert.Contains("id=\"Mul_SelSrc\"", Site.Text(site.PostBack("/usrList2.aspx", page, "Button1", "查找", new NameValueCollection { { "Text1", "[" + login } })));
             page = Site.Text(site.PostBack("/usrList2.aspx", page, "Button1", "查找", new NameValueCollection { { "Text1", login } }));
             StringAssert.Contains("<option value=\"用户" + login + "\">用户" + login + "</option>", page);
             StringAssert.Contains("\"value\":\"13911112222\"", site.Ajax("usrList2,Web", "getSpecifyFieldValue", "[\"YDDH\",\"用户" + login + "\"]"));

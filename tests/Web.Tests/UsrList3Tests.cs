@@ -23,6 +23,7 @@ namespace Web.Tests
             long book = Convert.ToInt64(Data.AddCategory(0, "通讯录" + key, "").Rows[0]["ID"]);
             long first = Data.AddFile(book, "张三" + key, author: "总部");
             long second = Data.AddFile(book, "李四" + key, author: "");
+            Data.AddFile(book, "王五[外]" + key);
             using (Data.SysPara("gMyTXL" + Data.Admin, book.ToString()))
             {
                 string page = Site.Text(site.Get(Page));
@@ -31,6 +32,8 @@ namespace Web.Tests
                 string found = Site.Text(site.PostBack(Page, page, "Button1", "查找", new NameValueCollection { { "Text1", "李四" } }));
                 StringAssert.Contains("李四" + key, found);
                 StringAssert.DoesNotContain("张三" + key, found);
+                // A bracket or wildcard typed in the box is taken as it is.
+                StringAssert.Contains("王五[外]" + key, Site.Text(site.PostBack(Page, page, "Button1", "查找", new NameValueCollection { { "Text1", "五[外" } })));
             }
             Data.AddUser("王五" + key, "13922223333");
             StringAssert.Contains("\"value\":\"13922223333\"", site.Ajax("UserManager_usrList3,Web", "getUsrPhoneNum", "[\"王五" + key + "\"]"));

@@ -22,7 +22,7 @@ namespace Web.Tests
             long shared = Convert.ToInt64(Data.AddCategory(0, "公共" + key, "").Rows[0]["ID"]);
             Data.AddFile(own, "张三" + key, author: "总部");
             Data.AddFile(own, "李四" + key, author: "");
-            Data.AddFile(shared, "王五" + key);
+            Data.AddFile(shared, "王五[外]" + key);
             using (Data.SysPara("gMyTXL" + Data.Admin, own.ToString()))
             using (Data.SysPara("PublicAddressbook", shared.ToString()))
             {
@@ -36,9 +36,9 @@ namespace Web.Tests
                 // With no Type, the user's own book.
                 StringAssert.Contains("张三" + key, Site.Text(site.Get("/UserManager/usrList5.aspx")));
                 string shown = Site.Text(site.Get("/UserManager/usrList5.aspx?Type=Public"));
-                StringAssert.Contains("王五" + key, shown);
-                // The public book is searched.
-                StringAssert.Contains("王五" + key, Site.Text(site.PostBack("/UserManager/usrList5.aspx?Type=Public", shown, "Button1", "查找", new NameValueCollection { { "Text1", "王五" } })));
+                StringAssert.Contains("王五[外]" + key, shown);
+                // The public book is searched, a bracket typed taken as it is.
+                StringAssert.Contains("王五[外]" + key, Site.Text(site.PostBack("/UserManager/usrList5.aspx?Type=Public", shown, "Button1", "查找", new NameValueCollection { { "Text1", "五[外" } })));
             }
             Data.AddUser("赵六" + key, "13933334444");
             StringAssert.Contains("\"value\":\"13933334444\"", site.Ajax("UserManager_usrList5,Web", "getUsrPhoneNum", "[\"赵六" + key + "\"]"));
