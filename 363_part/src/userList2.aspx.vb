@@ -186,6 +186,7 @@ Partial Public Class usrList2
         gUsr.Mode = nGroupId
         gUsr.Name = "MemberList"
         dt = gUsr.GetUsers(cnQuatatix)
+        cnQuatatix.Close()
 
         Dim strReturnVal As String = ""
 
@@ -200,7 +201,6 @@ Partial Public Class usrList2
                 getUsrPhoneNum = ""
             End If
         Else
-            cnQuatatix.Close()
             getUsrPhoneNum = ""
         End If
     End Function
