@@ -69,9 +69,9 @@ Public Class Forum_SubMain
 			g_ID = clsn.GetSysPara(sqlconn)
 
 			Dim cls As New GARRAVEX.Catalog.Search_Super
-			' The session key is wrapped in % for a substring match, so Session("Key") must
-			' already be set in search mode.
-			dtEntries = cls.SuperSearch(g_ID, "%" & Session("Key").ToString() & "%", False, False, True, False, True, True, 100, "", 0)
+			' The session key is wrapped in % for a substring match; with no key stored (none typed, or
+			' the session expired) the pattern is "%%" and every topic matches, as for an empty key.
+			dtEntries = cls.SuperSearch(g_ID, "%" & CStr(Session("Key")) & "%", False, False, True, False, True, True, 100, "", 0)
 		Else
 			Dim GetCatalog As New ZaltaTro.ClTo_G.Cls_GetCatalog
 			GetCatalog.CID = CID          '类别

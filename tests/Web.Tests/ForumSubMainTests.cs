@@ -52,6 +52,18 @@ namespace Web.Tests
             }
         }
 
+        [Test]
+        public void WithoutACategoryOrAKeyTheForumsTopicsAreListed()
+        {
+            var site = new Site();
+            site.LoginAsAdmin();
+            long forum = Board("论坛");
+            long board = Convert.ToInt64(Data.AddCategory(forum, "无键板块", "").Rows[0]["ID"]);
+            NewTopic(site, board, "无键主题", "x");
+            using (Data.SysPara("gBbsID", forum.ToString()))
+                StringAssert.Contains(">无键主题</a>", Site.Text(site.Get("/Forum/Forum_SubMain.aspx")));
+        }
+
         public static long Board(string name) { return Convert.ToInt64(Data.AddCategory(0, name, "").Rows[0]["ID"]); }
 
         /// <summary>发表 on 266's page: the topic's subject and its text (Hidden1).</summary>
