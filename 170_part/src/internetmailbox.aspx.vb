@@ -450,6 +450,9 @@ Public Class ProcessMail_InterNetMailBox
                     _popClient.DeleteMessage(GetSID(ck.Split(",")(i)))
                 End If
             Next
+            ' The deletions take effect at QUIT: the list is read in a new session, numbered afresh.
+            _popClient.Disconnect()
+            connect()
             Dim NewDs As New DataSet
             NewDs = GetMailList()
             Bind_MailList(NewDs, PageID.Text)
@@ -562,6 +565,9 @@ Public Class ProcessMail_InterNetMailBox
                     _popClient.DeleteMessage(GetSID(ck.Split(",")(i)))
                 End If
             Next
+            ' The deletions take effect at QUIT: the list is read in a new session, numbered afresh.
+            _popClient.Disconnect()
+            connect()
             Dim NewDs As New DataSet
             NewDs = GetMailList()
             Bind_MailList(NewDs, PageID.Text)

@@ -1,4 +1,5 @@
 using System;
+using System.Collections.Specialized;
 using System.Text.RegularExpressions;
 using NUnit.Framework;
 
@@ -32,6 +33,23 @@ namespace Web.Tests
             string read = Site.Text(site.PostBack(view, Site.Text(site.Get(view)), "__EVENTTARGET", "LinkButtonViewMail"));
             StringAssert.Contains("正文乙" + key, read);
             StringAssert.Contains("你没有选中文件!", Site.Text(site.PostBack(Page, list, "LinkButtonCopy", "复制")));
+        }
+
+        [Test]
+        public void AfterADeleteTheRestAreListed()
+        {
+            var site = new Site();
+            site.LoginAsAdmin();
+            string key = "u" + Guid.NewGuid().ToString("N").Substring(0, 8);
+            MailSetUserTests.SetAccount(site, key);
+            MailBoxTests.Receive(key, "甲" + key);
+            MailBoxTests.Receive(key, "乙" + key);
+            string list = Site.Text(site.PostBack(Page, Site.Text(site.Get(Page)), "__EVENTTARGET", "LinkButtonSubtim"));
+            string mid = Regex.Match(list, "MID=([^']*)' target='_blank'>甲" + key).Groups[1].Value;
+            string after = Site.Text(site.PostBack(Page, list, "__EVENTTARGET", "LinkButtonDele", new NameValueCollection { { "checkbox", Uri.UnescapeDataString(mid) } }));
+            StringAssert.Contains("1个文件删除成功!", after);
+            StringAssert.Contains(">乙" + key + "</a>", after);
+            StringAssert.DoesNotContain(">甲" + key + "</a>", after);
         }
     }
 }
