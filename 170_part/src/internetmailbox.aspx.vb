@@ -64,6 +64,7 @@ Public Class ProcessMail_InterNetMailBox
     Private clpub As ClsPub = New ClsPub()
     Friend Shared ReadOnly UserConfigLock As New Object()
     Dim MailAddress As String
+    Dim MailUIDs As ArrayList
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load, Me.Load
 
         LinkButtonSubtim.Attributes.Add("Onclick", "Div_Set.style.display='none';MailList.style.display='none';Div_W.style.display='';")
@@ -103,8 +104,8 @@ Public Class ProcessMail_InterNetMailBox
     Public Sub OpenMail(ByVal ID As String)
         Dim myMessage As OpenPOP.MIMEParser.Message
         Dim SID As Integer
-        SID = GetSID(ID)
         connect()
+        SID = GetSID(ID)
         myMessage = _popClient.GetMessage(SID, False)
         LabelSubject.Text = Server.HtmlEncode(myMessage.Subject)
         LabelDate.Text = FormatDate(myMessage.Date)
@@ -200,6 +201,7 @@ Public Class ProcessMail_InterNetMailBox
             _popClient.ReceiveTimeOut = 900000
             _popClient.Connect(dr(0)("POPSer"), 110)
             _popClient.Authenticate(dr(0)("UserName"), dr(0)("UserPsw"))
+            MailUIDs = _popClient.GetMessageUIDs
             MailAddress = dr(0)("Address").ToString.Replace(".", "_")
             Session("MailAddress") = MailAddress
         Catch ex As Exception
@@ -375,13 +377,10 @@ Public Class ProcessMail_InterNetMailBox
         End If
     End Sub
     '根据MD5获取邮件的ID
+    ' The number is the mail's place in this session's UIDL list (read at connect, before any deletion), not the
+    ' one cached with the list: the mailbox may have changed since.
     Public Function GetSID(ByVal MID As String) As Integer
-        Dim OldDs As New DataSet
-        Dim dr As DataRow()
-        MailAddress = Session("MailAddress")
-        OldDs.ReadXml(Request.PhysicalApplicationPath & "MailXML/" & MailAddress & ".XML")
-        dr = OldDs.Tables(0).Select("MID='" & Replace(MID, "'", "''") & "'")
-        GetSID = dr(0)("ID")
+        GetSID = MailUIDs.IndexOf(MID) + 1
     End Function
     Public Sub DLMail(ByVal ID As String)
         Dim myMessage As OpenPOP.MIMEParser.Message

@@ -51,5 +51,27 @@ namespace Web.Tests
             StringAssert.Contains(">乙" + key + "</a>", after);
             StringAssert.DoesNotContain(">甲" + key + "</a>", after);
         }
+
+        [Test]
+        public void TheTickedMailIsDeletedAfterAnotherClientRemovedOne()
+        {
+            var site = new Site();
+            site.LoginAsAdmin();
+            string key = "u" + Guid.NewGuid().ToString("N").Substring(0, 8);
+            MailSetUserTests.SetAccount(site, key);
+            foreach (string s in new[] { "甲", "乙", "丙" }) MailBoxTests.Receive(key, s + key);
+            string list = Site.Text(site.PostBack(Page, Site.Text(site.Get(Page)), "__EVENTTARGET", "LinkButtonSubtim"));
+            string mid = Regex.Match(list, "MID=([^']*)' target='_blank'>乙" + key).Groups[1].Value;
+            using (var pop = new System.Net.Sockets.TcpClient("127.0.0.1", 110))
+            using (var r = new System.IO.StreamReader(pop.GetStream()))
+            {
+                var w = new System.IO.StreamWriter(pop.GetStream()) { AutoFlush = true };
+                w.Write("USER " + key + "\r\nPASS x\r\nDELE 1\r\nQUIT\r\n");
+                while (!r.ReadLine().Contains("Bye")) { }
+            }
+            string after = Site.Text(site.PostBack(Page, list, "__EVENTTARGET", "LinkButtonDele", new NameValueCollection { { "checkbox", Uri.UnescapeDataString(mid) } }));
+            StringAssert.Contains(">丙" + key + "</a>", after);
+            StringAssert.DoesNotContain(">乙" + key + "</a>", after);
+        }
     }
 }
