@@ -43,7 +43,7 @@ Public Class Cert
                 System.Runtime.InteropServices.Marshal.FreeHGlobal(pvData)
             End If
         End While
-        System.Runtime.InteropServices.Marshal.FreeHGlobal(certst)
+        WIN32.CertCloseStore(certst, 0)
         Dim hp As IntPtr = IntPtr.Zero
         ' keyprov holds the last certificate that had key info; only that container is
         ' deleted, and a failure throws.

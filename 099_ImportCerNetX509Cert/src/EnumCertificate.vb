@@ -64,6 +64,10 @@ Public Class WIN32
     Public Shared Function CertEnumCertificatesInStore(ByVal storeProvider As IntPtr, ByVal prevCertContext As IntPtr) As IntPtr
     End Function
 
+    <DllImport("CRYPT32.DLL", SetLastError:=True)> _
+    Public Shared Function CertCloseStore(ByVal hCertStore As IntPtr, ByVal dwFlags As UInteger) As Boolean
+    End Function
+
     ''' <summary>
     ''' Call first with pvData as IntPtr.Zero to get the needed size in pcbData, then again with
     ''' a buffer of that size.

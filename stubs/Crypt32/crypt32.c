@@ -1,14 +1,14 @@
 /* Stand-in for the functions of Windows' crypt32.dll and advapi32.dll that 099_ImportCerNetX509Cert
  * calls (EnumCertificate.vb, Cert.Read, Main): PFXIsPFXBlob, PFXVerifyPassword, PFXImportCertStore,
- * CertEnumCertificatesInStore, CertGetCertificateContextProperty (CERT_KEY_PROV_INFO_PROP_ID only) and
- * CryptAcquireContext (CRYPT_DELETEKEYSET, and opening a container). Built with OpenSSL to
+ * CertEnumCertificatesInStore, CertCloseStore, CertGetCertificateContextProperty (CERT_KEY_PROV_INFO_PROP_ID
+ * only) and CryptAcquireContext (CRYPT_DELETEKEYSET, and opening a container). Built with OpenSSL to
  * libcrypt32.so and libadvapi32.so (one library, two names), which Mono loads for the DllImports.
  *
  * The user's store is a folder, $HOME/.crypt32: PFXImportCertStore writes each certificate of the
  * PFX (DER) to My/<SHA-1 thumbprint>.cer and, with CRYPT_USER_KEYSET, the private key (PEM, mode 600)
  * to Keys/<container>.pem, the container named after the certificate's thumbprint; a wrong password
- * imports nothing (NULL). The returned store is one malloc'd block (the caller frees it with
- * Marshal.FreeHGlobal) listing the certificates as CERT_CONTEXTs, the one with the key first.
+ * imports nothing (NULL). The returned store lists the certificates as CERT_CONTEXTs, the one with
+ * the key first; CertCloseStore frees the store and its contexts.
  * Strings: the password and names are UTF-16 (LPWStr), as the declarations marshal them. */
 #include <openssl/evp.h>
 #include <openssl/pem.h>
@@ -156,6 +156,18 @@ CERT_CONTEXT *CertEnumCertificatesInStore(STORE *store, CERT_CONTEXT *prev)
         i++;
     }
     return i < store->count ? &store->certs[i]->ctx : NULL;
+}
+
+int CertCloseStore(STORE *store, unsigned int flags)
+{
+    int i;
+    (void)flags;
+    for (i = 0; store && i < store->count; i++) {
+        OPENSSL_free(store->certs[i]->ctx.pbCertEncoded);
+        free(store->certs[i]);
+    }
+    free(store);
+    return 1;
 }
 
 static size_t u16(uint16_t *dst, const char *s)
