@@ -88,7 +88,7 @@ Public Class FormPTool '从 System.Windows.Forms.Form 继承
 
         ' This gives 1 when RPRSSMInt is 0, and 2 for any other value.
         RPSmsFlag = IIf(RPRSSMInt = 0, 1, 2)
-        Me.butGeDbd.Enabled = (RPRSMainstr <> "")
+        Me.butGeDbd.Enabled = (RPRSMainstr <> "") And ExRange IsNot Nothing
         ' The RPTypeInt branch below sets this button again, so that later value is the one that
         ' stands.
         Me.butLeDbd.Enabled = IIf(RPTypeInt = 0, False, True) And (RPRSSubstr <> "")
@@ -102,7 +102,7 @@ Public Class FormPTool '从 System.Windows.Forms.Form 继承
             Me.Lab_7.Text = "-"
         Else
             Me.Lab_0.Text = "表格"
-            Me.butLeDbd.Enabled = (RPRSSubstr <> "")
+            Me.butLeDbd.Enabled = (RPRSSubstr <> "") And ExRange IsNot Nothing
             Me.Lab_3.Text = meGetCN(RPRSSubstr)
             Me.Lab_10.Text = CStr(gPrintPageLineCount)
             Me.Lab_7.Text = CStr(HeadCount)

@@ -114,11 +114,12 @@ namespace Excel
             if (!CellMap.TryGetValue(k, out var d)) CellMap[k] = d = new CellData();
             return d;
         }
-        /// <summary>An address (A1, A1:H40, 1:3) or a name of the workbook.</summary>
+        /// <summary>An address (A1, A1:H40, 1:3) or a name of the workbook; else Excel's error 0x800A03EC.</summary>
         public Range Range(object Cell1)
         {
             var s = Convert.ToString(Cell1);
             if (Book.Names.TryGetValue(s, out var named)) return named;
+            if (!System.Text.RegularExpressions.Regex.IsMatch(s, @"^\$?[A-Za-z]*\$?\d*(:\$?[A-Za-z]*\$?\d*)?$")) throw new System.Runtime.InteropServices.COMException("Exception from HRESULT: 0x800A03EC", unchecked((int)0x800A03EC));
             return Excel.Range.Parse(this, s, 1, 1);
         }
         public Range Cells => new Range(this, 1, 1, 65536, 256);

@@ -290,6 +290,20 @@ Public Class VeldeLixTests
     End Sub
 
     <Test>
+    Public Sub FormPToolOffersNoBindingOnASheetWithoutItsRange()
+        Dim tool As New FormPTool ' a table defined on the main record, on a sheet with no 范围
+        tool.GetType().GetField("ExcelWS", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(tool, New Excel.ApplicationClass().Workbooks.Add.Worksheets.Item(1))
+        For Each f As String In {"RPRSMainstr", "RPRSSubstr"}
+            tool.GetType().GetField(f, BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(tool, "CATALOG")
+        Next
+        tool.GetType().GetField("RPTypeInt", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(tool, 1)
+        tool.Show()
+        Dim enabled() As Boolean = {"butGeDbd", "butLeDbd"}.Select(Function(n) CType(Field(tool, n), Button).Enabled).ToArray()
+        tool.Close()
+        Assert.AreEqual({False, False}, enabled)
+    End Sub
+
+    <Test>
     Public Sub APrintTemplateDesignedIsSavedAndReadBack()
         Dim file As String = Path.Combine(Path.GetTempPath(), "tempprint" & Guid.NewGuid().ToString("N") & ".xls")
         Dim app As New Excel.ApplicationClass
