@@ -15,7 +15,7 @@ Friend Class Form1
         Command1(0).Enabled = False
         Command1(1).Enabled = False
         Command1(2).Enabled = False
-        ' The .NET step never assigns isExecOk, so it always reports completion.
+        ' The .NET step sets isExecOk only from whether its installer started.
         isExecOk = True
         Form_HH(Me.Handle.ToInt32)
 
@@ -33,14 +33,15 @@ Friend Class Form1
                         sPath = My.Application.Info.DirectoryPath & "\DotNetFx\dotnetfx20.exe"
                         ' 开始安装
                         isok = ShellExecute(0, Nothing, sPath, Nothing, "", SW_SHOWNORMAL)
+                        isExecOk = isok > 32
                         '自动将 .net 安装向导显示在前端
                         Do
                             Sleep(100)
-                            ' Polls until a window with exactly this title exists, so the title
-                            ' must match the installer's caption.
+                            ' Polls, once the installer started, until a window with exactly this
+                            ' title exists, so the title must match the installer's caption.
                             hWndSetup = FindWindow(vbNullString, "Microsoft .NET Framework 2.0 安装程序")
                             System.Windows.Forms.Application.DoEvents()
-                        Loop While hWndSetup = 0
+                        Loop While hWndSetup = 0 And isExecOk
                         ' 等待 .net 安装完成
                         Do
                             Sleep(100)

@@ -96,6 +96,17 @@ Public Class RunInstTests
     End Sub
 
     <Test>
+    Public Sub NextReportsADotNetInstallerThatDidNotStart()
+        Dim exe As String = Path.Combine(Dir, "DotNetFx/dotnetfx20.exe"), before As Integer = LogLines().Length
+        File.Move(exe, exe & ".off")
+        Try
+            Assert.AreEqual({before & " 1、微软DotNet20框架运行库安装失败！~ 2、SQL2005Express", "open"}, Run("0"))
+        Finally
+            File.Move(exe & ".off", exe)
+        End Try
+    End Sub
+
+    <Test>
     Public Sub SkipLeavesTheStepOut()
         Dim before As Integer = LogLines().Length
         Dim seen() As String = Run("1")
