@@ -268,11 +268,10 @@ Public Module ClToMod
     Public Function rsToBin(ByVal iFile As Stream, ByVal iID As Long, ByVal iUid As Integer, _
     ByVal Suffix As String, ByVal fileTable As String, ByVal cn_Quatatix As SqlConnection, _
     Optional ByVal Temp As String = "", Optional ByVal Sequence As Short = 0) As Integer
-        ' Or does not short-circuit, so isFsDirOff always runs and may write the content to disk
-        ' even when fileTable does not start with "file". The database path below runs for those
-        ' tables, or when isFsDirOff returns True. Otherwise nothing is written here and the
-        ' function returns 0.
-        If ((fileTable.ToLower.IndexOf("file") <> 0) Or isFsDirOff(cn_Quatatix, iID, Sequence, Suffix, iFile, Nothing)) Then
+        ' isFsDirOff (which may write the content to disk) runs only when fileTable starts with
+        ' "file". The database path below runs for other tables, or when isFsDirOff returns True.
+        ' Otherwise nothing is written here and the function returns 0.
+        If ((fileTable.ToLower.IndexOf("file") <> 0) OrElse isFsDirOff(cn_Quatatix, iID, Sequence, Suffix, iFile, Nothing)) Then
             Dim Buf() As Byte, rstemp As DataRow = Nothing
             Dim c As New Cls_WriteFile
             Dim Da As SqlDataAdapter, LaTable As New DataTable
@@ -318,7 +317,7 @@ Public Module ClToMod
     Public Function rsToBin(ByVal iFile As Stream, ByVal iID As Long, ByVal iUid As Integer, _
     ByVal Suffix As String, ByVal fileTable As String, ByVal cn_Quatatix As SqlConnection, _
     ByVal Batch As Integer, Optional ByVal Temp As String = "", Optional ByVal Sequence As Short = 0) As Integer
-        If ((fileTable.ToLower.IndexOf("file") <> 0) Or isFsDirOff(cn_Quatatix, iID, Sequence, Suffix, iFile, Nothing)) Then
+        If ((fileTable.ToLower.IndexOf("file") <> 0) OrElse isFsDirOff(cn_Quatatix, iID, Sequence, Suffix, iFile, Nothing)) Then
             Dim Buf() As Byte
             Dim c As New Cls_WriteFile
 
@@ -360,7 +359,7 @@ Public Module ClToMod
     Public Function rsToBin(ByRef Buf() As Byte, ByVal iID As Long, ByVal iUid As Integer, _
     ByVal Suffix As String, ByVal fileTable As String, ByVal cn_Quatatix As SqlConnection, _
     Optional ByVal Temp As String = "", Optional ByVal Sequence As Short = 0) As Integer
-        If ((fileTable.ToLower.IndexOf("file") <> 0) Or isFsDirOff(cn_Quatatix, iID, Sequence, Suffix, Nothing, Buf)) Then
+        If ((fileTable.ToLower.IndexOf("file") <> 0) OrElse isFsDirOff(cn_Quatatix, iID, Sequence, Suffix, Nothing, Buf)) Then
             Dim c As New Cls_WriteFile
             Dim Da As SqlDataAdapter, LaTable As New DataTable
             Dim rstemp As DataRow
@@ -392,7 +391,7 @@ Public Module ClToMod
     Public Function rsToBin(ByRef Buf() As Byte, ByVal iID As Long, ByVal iUid As Integer, _
     ByVal Suffix As String, ByVal fileTable As String, ByVal cn_Quatatix As SqlConnection, ByVal batch As Integer, _
     Optional ByVal Temp As String = "", Optional ByVal Sequence As Short = 0) As Integer
-        If ((fileTable.ToLower.IndexOf("file") <> 0) Or isFsDirOff(cn_Quatatix, iID, Sequence, Suffix, Nothing, Buf)) Then
+        If ((fileTable.ToLower.IndexOf("file") <> 0) OrElse isFsDirOff(cn_Quatatix, iID, Sequence, Suffix, Nothing, Buf)) Then
             Dim c As New Cls_WriteFile
 
             Dim Da As SqlDataAdapter, LaTable As New DataTable

@@ -87,6 +87,22 @@ namespace Web.Tests
             }
         }
 
+        [Test]
+        public void AMailAttachmentSavedStaysOffTheFileServer()
+        {
+            using (Data.SysPara("FileSysSW", "on"))
+            using (Data.SysPara("FileSysDir", Directory.CreateDirectory(Store).FullName + "/"))
+            {
+                var site = Login();
+                long mail = Data.AddFile(0, "改附件");
+                short one = Data.AddMailAttach(mail, "附件", Encoding.UTF8.GetBytes("一"));
+                string save = "/soacsharp/MailExtSave.aspx?ItemID=" + mail + "&BatchX=1&SequenceX=" + one;
+                Assert.AreEqual("保存成功", Site.Text(site.PostFile(save, "", "FileData", "doc.doc", Encoding.UTF8.GetBytes("改稿"))));
+                // Mail_Attach is no file table: no FilesDir row for the attachment's ID, no catalogue size or file written for it.
+                Assert.AreEqual("0", FileEditTests.Sql("select count(*) from FilesDir where CID = (select ID from Mail_Attach where CID = " + mail + " and Sequence = " + one + ")"));
+            }
+        }
+
         static Site Login()
         {
             var site = new Site();
