@@ -307,7 +307,8 @@ Public Module ClToMod
                 ' The caller's stream is closed here only on success.
                 iFile.Close()
             Catch
-                MsgBox(Err.Description)
+                ' No dialog in a request (server code): the error goes to the site's ErrLog.
+                If System.Web.HttpContext.Current Is Nothing Then MsgBox(Err.Description) Else DebugErr("函数rsToBin错误")
                 Return 0
             End Try
             Return (rstemp.Item("Batch"))
@@ -349,7 +350,8 @@ Public Module ClToMod
                 c.WriteFile(cn_Quatatix)
                 iFile.Close()
             Catch
-                MsgBox(Err.Description)
+                ' No dialog in a request (server code): the error goes to the site's ErrLog.
+                If System.Web.HttpContext.Current Is Nothing Then MsgBox(Err.Description) Else DebugErr("函数rsToBin错误")
                 Return 0
             End Try
             Return (Batch)

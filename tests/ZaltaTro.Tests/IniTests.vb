@@ -35,4 +35,18 @@ Public Class IniTests
         Assert.AreEqual("", sGetINI(ini, "err", "other", ""))
         Assert.AreEqual("2", sGetINI(ini, "err", "second", ""))
     End Sub
+
+    <Test, Timeout(20000)>
+    Public Sub RsToBin_DatabaseErrorInARequest_GivesZeroAndGoesToTheErrLog()
+        ' A site in dir: no dialog can be shown there, the error goes to its ErrLog.
+        AppDomain.CurrentDomain.SetData(".appPath", dir & "/")
+        Web.HttpContext.Current = New Web.HttpContext(New Web.Hosting.SimpleWorkerRequest("/", dir, "x.aspx", "", New IO.StringWriter()))
+        Try
+            Dim down As New Data.SqlClient.SqlConnection("data source=127.0.0.1,1;connect timeout=1")
+            Assert.AreEqual(0, rsToBin(New IO.MemoryStream(New Byte() {1}), 1, 1, ".txt", "Mail_Attach", down, "", 0))
+            Assert.AreEqual(1, IO.Directory.GetFiles(dir & "/ErrLog").Length)
+        Finally
+            Web.HttpContext.Current = Nothing
+        End Try
+    End Sub
 End Class
