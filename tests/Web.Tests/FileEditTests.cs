@@ -74,6 +74,25 @@ namespace Web.Tests
             }
         }
 
+        /// <summary>The file server on for the session's spelling alone (kept by the site from a paste there): a copy from another spelling takes the content from the database (GetFileList_Db), a folder's too.</summary>
+        [Test]
+        public void AFolderCopiedToTheFileServerIsPastedWithTheFileAfterIt()
+        {
+            string dir = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N")) + "/";
+            long from = Folder(), to = Folder(), file = Data.AddFile(from, "甲"), sub = Convert.ToInt64(Data.AddCategory(from, "子", "").Rows[0]["ID"]);
+            var site = new Site();
+            using (Data.SysPara("FileSysSW", "on"))
+            using (Data.SysPara("FileSysDir", Directory.CreateDirectory(dir).FullName + "/"))
+            {
+                site.Get("/MisFrame/login.aspx?lgt=MM&svn=127.0.0.1&dbn=quatatix&rolusr=sa&rolpsw=sa&x1=admin&x2=admin").Close();
+                foreach (string act in new[] { "copy&CIDS=" + file + "&PID=" + from, "paste&CIDS=&PID=" + Folder() })
+                    Site.Text(site.Get("/File/File_edit.aspx?SV=127.0.0.1&DB=quatatix&ACT=" + act));
+            }
+            foreach (string act in new[] { "copy&CIDS=" + file + "," + sub + "&PID=" + from, "paste&CIDS=&PID=" + to })
+                Site.Text(site.Get("/File/File_edit.aspx?SV=127.0.0.1%2c1433&DB=quatatix&ACT=" + act));
+            Assert.AreEqual("子,甲", Subjects(to));
+        }
+
         internal static long Folder() { return Convert.ToInt64(Data.AddCategory(0, "剪贴" + Guid.NewGuid().ToString("N").Substring(0, 6), "").Rows[0]["ID"]); }
 
         internal static string Subjects(long folder) { return FileEditTests.Sql("select ifnull(group_concat(Subject, ','), '') from (select * from Catalog where PID = " + folder + " order by ID)"); }

@@ -224,7 +224,8 @@ Public Class DrEdit
 
         Next
 
-        GetFileList_Db = dstal.Tables(0)
+        ' No file (a folder) or no content merged: an empty list.
+        GetFileList_Db = If(dstal.Tables.Count > 0, dstal.Tables(0), New DataTable)
 
     End Function
 
