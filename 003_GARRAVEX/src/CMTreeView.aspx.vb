@@ -27,7 +27,10 @@ Public Class CMTreeView
         Gp.OperationUid = DBCB.UserUID
         Gp.Password = DBCB.UserPsw
         Gp.SysPara = "mireMexCMid"
-        If CLng(Gp.GetSysPara(DBCB.U_GetSqlDBconn())) = Id Then
+        Dim GpConn As SqlClient.SqlConnection = DBCB.U_GetSqlDBconn()
+        Dim CMid As Long = CLng(Gp.GetSysPara(GpConn))
+        GpConn.Close()
+        If CMid = Id Then
             Return "-2"
         End If
         Dtb1 = DBCB.P_GetCatalog(Id)
