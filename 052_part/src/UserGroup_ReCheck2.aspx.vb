@@ -22,7 +22,7 @@ Public Class UserManager_ReCheck2
 
     Public action As Byte
 
-    Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load, Me.Load
+    Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         '在此处放置用户代码以初始化页面
         action = Request("action")
         If action = 0 Then
