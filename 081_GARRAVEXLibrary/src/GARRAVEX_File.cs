@@ -1315,8 +1315,8 @@ namespace GARRAVEXLibrary
             {
                 idx = PageCount - 1;
             }
-            short From = F_Get_From(idx, PageSize);
-            short To = F_Get_To(idx, PageSize, DataCount);
+            int From = F_Get_From(idx, PageSize);
+            int To = F_Get_To(idx, PageSize, DataCount);
             return new PageDate{DataCount = DataCount, PageCount = PageCount, Date_Table = F_Get_PageData(XML_dt, From, To).DefaultView, PageIndex = idx};
         }
         /// <summary>
@@ -1327,7 +1327,7 @@ namespace GARRAVEXLibrary
         /// <param name="From">显示的开始位置</param>
         /// <param name="To">显示的最终位置</param>
         /// <returns>返回的每页的数据</returns>
-        private DataTable F_Get_PageData(DataTable Dt_XML, short From, short To)
+        private DataTable F_Get_PageData(DataTable Dt_XML, int From, int To)
         {
             DataTable XML_dt = Dt_XML;
             DataRow[] XML_DR = XML_dt.Select("Noid>=" + From + " and Noid<=" + To);
@@ -1356,9 +1356,9 @@ namespace GARRAVEXLibrary
         /// <param name="PageIndex">页码</param>
         /// <param name="PageSize">文件的页数。如PageSize=25时，每页显示25条数据。</param>
         /// <returns>返回值</returns>
-        private short F_Get_From(int PageIndex, int PageSize)
+        private int F_Get_From(int PageIndex, int PageSize)
         {
-            short From = Convert.ToInt16(PageIndex * PageSize);
+            int From = PageIndex * PageSize;
             return From;
         }
         /// <summary>
@@ -1368,10 +1368,10 @@ namespace GARRAVEXLibrary
         /// <param name="PageSize">文件的页数。如PageSize=25时，每页显示25条数据。</param>
         /// <param name="DataCount">总的文件个数</param>
         /// <returns>返回值</returns>
-        private short F_Get_To(int PageIndex, int PageSize, int DataCount)
+        private int F_Get_To(int PageIndex, int PageSize, int DataCount)
         {
-            short To = Convert.ToInt16(((PageIndex + 1) * PageSize) - 1);
-            if (To > DataCount) To = Convert.ToInt16(DataCount);
+            int To = ((PageIndex + 1) * PageSize) - 1;
+            if (To > DataCount) To = DataCount;
             return To;
         }
         /// <summary>

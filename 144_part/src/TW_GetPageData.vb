@@ -68,8 +68,8 @@ Public Class TW_GetPageData
         ' twice: a second Add of Noid throws DuplicateNameException.
         Dim DataCount As Integer = Dt.Rows.Count
         Dim PageCount As Integer
-        Dim From_PageDate As Short
-        Dim To_PageDate As Short
+        Dim From_PageDate As Long
+        Dim To_PageDate As Long
 
         ' This is ceiling division. For example, 23 rows at PageSize 10 give 2 full pages plus 1
         ' for the remainder, so 3 pages. A PageSize of 0 throws DivideByZeroException.
@@ -114,7 +114,7 @@ Public Class TW_GetPageData
     ''' <param name="ToNO"></param>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Private Function Get_PageData(ByVal Dt_XML As DataTable, ByVal FromNO As Short, ByVal ToNO As Short) As DataTable
+    Private Function Get_PageData(ByVal Dt_XML As DataTable, ByVal FromNO As Long, ByVal ToNO As Long) As DataTable
         '得到要显示的文档的CID
         Dim Result As DataRow() = Dt_XML.Select("Noid>=" & FromNO & " and Noid<=" & ToNO)
 
@@ -149,18 +149,16 @@ Public Class TW_GetPageData
     End Function
 
     '得到一个起始值
-    Private Function Get_From(ByVal PageIndex As Integer, ByVal PageSize As Integer) As Short
-        ' Convert.ToInt16 throws OverflowException once PageIndex * PageSize passes 32767, which
-        ' limits how deep paging can go.
-        Return Convert.ToInt16(PageIndex * PageSize)
+    Private Function Get_From(ByVal PageIndex As Integer, ByVal PageSize As Integer) As Long
+        Return PageIndex * PageSize
     End Function
 
     '得到一个终止值(含)
-    Private Function Get_To(ByVal PageIndex As Integer, ByVal PageSize As Integer, ByVal DataCount As Integer) As Short
-        Dim ToNO As Short
-        ToNO = Convert.ToInt16((PageIndex + 1) * PageSize - 1)
+    Private Function Get_To(ByVal PageIndex As Integer, ByVal PageSize As Integer, ByVal DataCount As Integer) As Long
+        Dim ToNO As Long
+        ToNO = (PageIndex + 1) * PageSize - 1
         If ToNO > DataCount Then
-            ToNO = Convert.ToInt16(DataCount)
+            ToNO = DataCount
         End If
         Return ToNO
     End Function

@@ -494,7 +494,7 @@ Public Class TW_GetPageData
         Dt = Format(Dt)
         '根据条件读取资料
         Dim DataCount, PageCount, Page As Integer
-        Dim From, ToNO As Short
+        Dim From, ToNO As Long
         DataCount = Dt.Rows.Count
         PageCount = DataCount \ PageSize
         Page = PageIndex
@@ -521,7 +521,7 @@ Public Class TW_GetPageData
         Return PageDate
     End Function
 
-    Private Function Get_PageData(ByVal Dt_XML As System.Data.DataTable, ByVal FromNO As Short, ByVal ToNO As Short) As System.Data.DataTable
+    Private Function Get_PageData(ByVal Dt_XML As System.Data.DataTable, ByVal FromNO As Long, ByVal ToNO As Long) As System.Data.DataTable
         '只取需要得
         Dim FindRows() As Data.DataRow
         '筛选需要得行
@@ -551,16 +551,16 @@ Public Class TW_GetPageData
             Return Dt
         End With
     End Function
-    Private Function Get_From(ByVal PageIndex As Integer, ByVal PageSize As Integer) As Short
-        Dim FromNO As Short '开始序号
-        FromNO = CShort(PageIndex * PageSize)
+    Private Function Get_From(ByVal PageIndex As Integer, ByVal PageSize As Integer) As Long
+        Dim FromNO As Long '开始序号
+        FromNO = PageIndex * PageSize
         Return FromNO
     End Function
-    Private Function Get_To(ByVal PageIndex As Integer, ByVal PageSize As Integer, ByVal DataCount As Integer) As Short
-        Dim ToNO As Short '结束序列号
-        ToNO = CShort(CInt(PageIndex + 1) * PageSize - 1)
+    Private Function Get_To(ByVal PageIndex As Integer, ByVal PageSize As Integer, ByVal DataCount As Integer) As Long
+        Dim ToNO As Long '结束序列号
+        ToNO = CInt(PageIndex + 1) * PageSize - 1
         If ToNO > DataCount Then
-            ToNO = CShort(DataCount)
+            ToNO = DataCount
         End If
         Return ToNO
     End Function

@@ -270,14 +270,13 @@ Public Class TW_SMS_GetPageData
         ' The requested index is clamped. Callers should use the returned PageIndex, not the one
         ' they asked for.
         If Index_Page > PageCount - 1 Then Index_Page = PageCount - 1
-        ' Bounds are Short, so Convert.ToInt16 throws once a bound passes 32767.
-        Dim FromNO As Short = Get_From(Index_Page, PageSize)
-        Dim ToNo As Short = Get_To(Index_Page, PageSize, DataCount)
+        Dim FromNO As Long = Get_From(Index_Page, PageSize)
+        Dim ToNo As Long = Get_To(Index_Page, PageSize, DataCount)
         Return New ASClass.Struct.PageDate With {.DataCount = DataCount, .PageCount = PageCount, .Date_Table = Get_PageData(Dt, FromNO, ToNo), .PageIndex = Index_Page}
     End Function
 
     '-----------获取数据
-    Private Function Get_PageData(ByVal Dt_XML As Data.DataTable, ByVal FromNO As Short, ByVal ToNO As Short) As DataTable
+    Private Function Get_PageData(ByVal Dt_XML As Data.DataTable, ByVal FromNO As Long, ByVal ToNO As Long) As DataTable
         ' The Noid range is inclusive. For example, page 1 with size 20 selects Noid 20 to 39.
         Dim Drs() As Data.DataRow = Dt_XML.Select("Noid>=" & FromNO & " and Noid<=" & ToNO)
         Dim DtXML_BJ As Data.DataTable = Dt_XML.Clone
@@ -290,14 +289,14 @@ Public Class TW_SMS_GetPageData
     End Function
 
     '--------获取起始记录
-    Private Function Get_From(ByVal PageIndex As Integer, ByVal PageSize As Integer) As Short
-        Return Convert.ToInt16(PageIndex * PageSize)
+    Private Function Get_From(ByVal PageIndex As Integer, ByVal PageSize As Integer) As Long
+        Return PageIndex * PageSize
     End Function
 
-    Private Function Get_To(ByVal PageIndex As Integer, ByVal PageSize As Integer, ByVal DataCount As Integer) As Short
-        Dim ToNo As Short = Convert.ToInt16((PageIndex + 1) * PageSize - 1)
+    Private Function Get_To(ByVal PageIndex As Integer, ByVal PageSize As Integer, ByVal DataCount As Integer) As Long
+        Dim ToNo As Long = (PageIndex + 1) * PageSize - 1
         ' Noid only runs to DataCount - 1, so capping at DataCount never drops a row.
-        If ToNo > DataCount Then ToNo = Convert.ToInt16(DataCount)
+        If ToNo > DataCount Then ToNo = DataCount
         Return ToNo
     End Function
 

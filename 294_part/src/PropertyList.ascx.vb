@@ -134,8 +134,8 @@ Public Class TW_Property_GetPageData
         If Index < 0 Then Index = 0
         ' With no rows PageCount is 0, so this runs after the lower clamp and leaves Index at -1.
         If Index > PageCount - 1 Then Index = PageCount - 1
-        Dim _From As Short = Get_From(Index, PageSize)
-        Dim _To As Short = Get_To(Index, PageSize, Count)
+        Dim _From As Long = Get_From(Index, PageSize)
+        Dim _To As Long = Get_To(Index, PageSize, Count)
 
         Dim PageDate As New ASClass.Struct.PageDate()
         PageDate.DataCount = Count
@@ -145,7 +145,7 @@ Public Class TW_Property_GetPageData
 
         Return PageDate
     End Function
-    Private Function Get_PageData(ByVal Dt_XML As DataTable, ByVal FromNO As Short, ByVal ToNO As Short) As DataTable
+    Private Function Get_PageData(ByVal Dt_XML As DataTable, ByVal FromNO As Long, ByVal ToNO As Long) As DataTable
         ' Both bounds are inclusive, so with PageSize 10 and index 2 this picks Noid 20 to 29.
         Dim drow As DataRow() = Dt_XML.Select("Noid>=" & FromNO & " and Noid<=" & ToNO)
         ' Clone copies only the schema, Noid included, so the page table starts empty with
@@ -158,16 +158,15 @@ Public Class TW_Property_GetPageData
         End If
         Return Dts
     End Function
-    Private Function Get_From(ByVal PageIndex As Integer, ByVal PageSize As Integer) As Short
-        ' Convert.ToInt16 throws OverflowException once the position passes 32767.
-        Return Convert.ToInt16(PageIndex * PageSize)
+    Private Function Get_From(ByVal PageIndex As Integer, ByVal PageSize As Integer) As Long
+        Return PageIndex * PageSize
     End Function
-    Private Function Get_To(ByVal PageIndex As Integer, ByVal PageSize As Integer, ByVal DataCount As Integer) As Short
-        Dim index As Short = Convert.ToInt16((PageIndex + 1) * PageSize - 1)
+    Private Function Get_To(ByVal PageIndex As Integer, ByVal PageSize As Integer, ByVal DataCount As Integer) As Long
+        Dim index As Long = (PageIndex + 1) * PageSize - 1
         ' Caps the upper bound near the row count; Noid values above the last row match nothing
         ' anyway.
         If index > DataCount Then
-            index = Convert.ToInt16(DataCount)
+            index = DataCount
         End If
         Return index
     End Function

@@ -50,7 +50,7 @@ Public Class GetPageData
     Public Function Get_PageData(ByVal Dt As DataTable, ByVal PageSize As Integer, ByVal PageIndex As Integer) As Struct.PageDate
         Dt = Format(Dt)
         Dim DCount As Integer = Dt.Rows.Count
-        Dim P_From, P_To As Int16
+        Dim P_From, P_To As Long
         Dim PCount As Integer = DCount \ PageSize
         Dim PIndex As Integer = PageIndex
 
@@ -63,7 +63,7 @@ Public Class GetPageData
                                                   .Date_Table = Get_PageData(Dt, P_From, P_To).DefaultView, .PageIndex = PIndex}
         Return DateStru
     End Function
-    Private Function Get_PageData(ByVal Dt_XML As DataTable, ByVal FromNO As Int16, ByVal ToNO As Int16) As DataTable
+    Private Function Get_PageData(ByVal Dt_XML As DataTable, ByVal FromNO As Long, ByVal ToNO As Long) As DataTable
         Dim DRows() As DataRow = Dt_XML.Select("Noid>=" & FromNO & " and Noid<=" & ToNO)
         Dim DSet As New DataSet
         If DRows.Length > 0 Then
@@ -93,7 +93,7 @@ Public Class GetPageData
     Public Function Get_PageData_NoCatalog(ByVal Dt As DataTable, ByVal PageSize As Integer, ByVal PageIndex As Integer) As Struct.PageDate
         Dt = Format(Dt)
         Dim DCount As Integer = Dt.Rows.Count
-        Dim P_From, P_To As Int16
+        Dim P_From, P_To As Long
         Dim PCount As Integer = DCount \ PageSize
         Dim PIndex As Integer = PageIndex
 
@@ -106,7 +106,7 @@ Public Class GetPageData
                                                   .Date_Table = Get_PageData_NoCatalog(Dt, P_From, P_To).DefaultView, .PageIndex = PIndex}
         Return DateStru
     End Function
-    Private Function Get_PageData_NoCatalog(ByVal Dt_XML As DataTable, ByVal FromNO As Int16, ByVal ToNO As Int16) As DataTable
+    Private Function Get_PageData_NoCatalog(ByVal Dt_XML As DataTable, ByVal FromNO As Long, ByVal ToNO As Long) As DataTable
         Dim DRows() As DataRow = Dt_XML.Select("Noid>=" & FromNO & " and Noid<=" & ToNO)
         Dim Dt As DataTable = Dt_XML.Clone
         If DRows.Length > 0 Then
@@ -124,8 +124,8 @@ Public Class GetPageData
     ''' <param name="PageIndex">第几页</param>
     ''' <param name="PageSize">分页大小</param>
     ''' <remarks></remarks>
-    Private Function Get_From(ByVal PageIndex As Integer, ByVal PageSize As Integer) As Int16
-        Return Convert.ToInt16(PageIndex * PageSize)
+    Private Function Get_From(ByVal PageIndex As Integer, ByVal PageSize As Integer) As Long
+        Return PageIndex * PageSize
     End Function
     ''' <summary>
     ''' 获取分页的终点
@@ -134,10 +134,10 @@ Public Class GetPageData
     ''' <param name="PageSize">分页大小</param>
     ''' <param name="DataCount">数据总条数</param>
     ''' <remarks></remarks>
-    Private Function Get_To(ByVal PageIndex As Integer, ByVal PageSize As Integer, ByVal DataCount As Integer) As Int16
-        Dim I As Int16 = Convert.ToInt16((PageIndex + 1) * PageSize - 1)
+    Private Function Get_To(ByVal PageIndex As Integer, ByVal PageSize As Integer, ByVal DataCount As Integer) As Long
+        Dim I As Long = (PageIndex + 1) * PageSize - 1
         If I > DataCount Then
-            I = Convert.ToInt16(DataCount)
+            I = DataCount
         End If
         Return I
     End Function
