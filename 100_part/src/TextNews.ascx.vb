@@ -18,7 +18,7 @@ Public Class Web_Control_TextNews
     Public Url As String = String.Empty
     Public Style As String = String.Empty
 #Region "页面加载事件"
-    Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load, Me.Load  '在此处放置用于设置页面的用户代码
+    Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load  '在此处放置用于设置页面的用户代码
         ' The HTML is built only on first load; on postback the label keeps its text through view
         ' state.
         If (Not Page.IsPostBack) Then

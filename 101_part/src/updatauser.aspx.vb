@@ -12,7 +12,7 @@ Public Class UserManager_UserFind2
   Protected WithEvents FrmUMger As System.Web.UI.HtmlControls.HtmlForm
 
 
-  Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load, Me.Load
+  Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
     Ajax.Utility.RegisterTypeForAjax(GetType(UserManager_UserFind2))
 
     ' 在此处放置使用代码以初始化页面

@@ -65,7 +65,7 @@ Public Class ProcessMail_InterNetMailBox
     Friend Shared ReadOnly UserConfigLock As New Object()
     Dim MailAddress As String
     Dim MailUIDs As ArrayList
-    Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load, Me.Load
+    Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         LinkButtonSubtim.Attributes.Add("Onclick", "Div_Set.style.display='none';MailList.style.display='none';Div_W.style.display='';")
         LinkButtonCopy.Attributes.Add("Onclick", "Div_Set.style.display='none';MailList.style.display='none';Div_W.style.display='';Div_YOrN.style.display='none';")

@@ -2,7 +2,7 @@ Imports System.Data
 
 Partial Class BankCard_CardAddCate
     Inherits System.Web.UI.Page
-    Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load, Me.Load
+    Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         '在此处放置用户代码以初始化页面
         If Page.IsPostBack Then Exit Sub
         Dim AC_File As New GARRAVEXLibrary.GARRAVEX_File

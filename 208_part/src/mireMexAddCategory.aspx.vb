@@ -111,7 +111,7 @@ Public Class File_mireMexAddCategory
     ''' SetValue runs only on the first load. Axn depends on the query string, so it is set on every
     ''' request.
     ''' </summary>
-    Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load, Me.Load
+    Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         If Not Page.IsPostBack Then
             SetValue()
         End If

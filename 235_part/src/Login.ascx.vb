@@ -13,7 +13,7 @@ Public Class Web_Control_Login
     Public Codestyle As String = String.Empty
 
 
-    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load, Me.Load
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         If Me.Page.IsPostBack = False Then
             Try
                 Dim savedName As String

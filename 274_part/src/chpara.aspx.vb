@@ -45,7 +45,7 @@ Public Class Chpara
         End If
     End Sub
 
-    Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load, Me.Load
+    Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         '初始化AJAX
         Ajax.Utility.RegisterTypeForAjax(GetType(Chpara))
 

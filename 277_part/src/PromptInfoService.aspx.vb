@@ -5,7 +5,7 @@ Imports GARRAVEX.UserConn
 
 Partial Class PromptInfo_PromptInfoService
     Inherits System.Web.UI.Page
-    Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load, Me.Load
+    Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         If Page.IsPostBack = False Then
             Call Get_File_Mes()
             Call Get_File_Ext()

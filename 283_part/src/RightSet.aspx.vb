@@ -21,7 +21,7 @@ Partial Class UserManger_RightSet
 
     Public Shared selectedItems As New ArrayList
 
-    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load, MyBase.Load
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Ajax.Utility.RegisterTypeForAjax(GetType(UserManger_RightSet))
         Try
             cid = Request.QueryString("cid")

@@ -37,7 +37,7 @@ Public Class Moveto
         GetPath = garravex.P_GetPath(Id)
     End Function
 
-    Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load, Me.Load
+    Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Response.Buffer = True
         Response.ExpiresAbsolute = DateTime.Now.AddSeconds(-1)
         Response.Expires = 0

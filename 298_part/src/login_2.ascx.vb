@@ -27,7 +27,7 @@ Public Class Web_Control_Login_2
         End Get
     End Property
 
-    Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load, Me.Load
+    Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Response.Buffer = True
         Response.ExpiresAbsolute = DateTime.Now.AddSeconds(-1)
         Response.Expires = 0

@@ -29,7 +29,7 @@ Public Class PostManage
     Protected WithEvents postManage_frm As System.Web.UI.HtmlControls.HtmlForm
 #End Region
 
-    Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load, Me.Load
+    Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         '在此处放置初始化页的用户代码
         Ajax.Utility.RegisterTypeForAjax(GetType(PostManage))
         Button1.Attributes.Add("onclick", "javascript:document.forms[0].Post_RID.value  = getTotalRole();" & _

@@ -39,7 +39,7 @@ Public Class BankCard_CardExt
     ''' Runs on the first request only; postbacks keep the field values, so nothing is reloaded
     ''' here.
     ''' </summary>
-    Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load, Me.Load
+    Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         If Page.IsPostBack Then Exit Sub
 
 

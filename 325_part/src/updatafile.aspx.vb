@@ -15,7 +15,7 @@ Public Class updatafile
     Inherits System.Web.UI.Page
     Implements System.Web.SessionState.IRequiresSessionState
     Public UploadID As String
-    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load, Me.Load
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         '设置上传文件存放地址
         Dim PubFun As GARRAVEX_Public = New GARRAVEX_Public
         Path.Text = PubFun.P_GetPath(Request.QueryString("CID"))

@@ -14,7 +14,7 @@ Partial Class File_mireMexAddFile
         Response.CacheControl = "No-Cache"
         Response.AddHeader("Pragma", "No-Cache")
     End Sub
-    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load, Me.Load
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         '在此处放置用户代码以初始化页面
         SetPageNoCache()
         cnn = clPub.cnQuatatix

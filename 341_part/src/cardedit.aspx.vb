@@ -47,7 +47,7 @@ Partial Public Class CardEdit
     '============编辑条目页面================
     Private EditDG As Boolean = False
 
-    Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load, Me.Load
+    Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ChTextBox.Value = "0"
         Linkbutton1.Attributes.Add("style", "display:none;")
         Linkbutton1.Attributes.Add("onclick", "document.getElementById('ChTextBox').value='0';")

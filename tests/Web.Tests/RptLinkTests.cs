@@ -64,6 +64,18 @@ namespace Web.Tests
         }
 
         [Test]
+        public void AnEmptyTemplateFolderIsToldOnceARequest()
+        {
+            var site = new Site();
+            site.LoginAsAdmin();
+            long empty = Convert.ToInt64(Data.AddCategory(Data.Templates("#RptTpls"), "空类", "").Rows[0]["ID"]);
+            string path = "/File/RptLink.aspx?CID=" + empty;
+            string page = Site.Text(site.PostBack(path, Site.Text(site.Get(path)), "Button3", "", new NameValueCollection { { "CID", empty.ToString() } }));
+            page = Site.Text(site.PostBack(path, page, "__EVENTTARGET", "LinkButton1"));
+            Assert.AreEqual(1, Regex.Matches(page, "没有可显示的文件").Count, page);
+        }
+
+        [Test]
         public void ThePrintDialogOpensWithoutAnEntry()
         {
             var site = new Site();
