@@ -1,4 +1,4 @@
-<%@ Page Language="C#" Inherits="AddBGQX" %>
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="AddBGQX" %>
 <html>
 <head>
     <meta http-equiv="Content-Type" content="text/html; charset=utf-8" />

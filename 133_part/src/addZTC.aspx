@@ -1,4 +1,4 @@
-<%@ Page Language="C#" Inherits="addZTC" %>
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="addZTC" %>
 <html>
 <head>
     <meta http-equiv="Content-Type" content="text/html; charset=utf-8" />

@@ -1,4 +1,4 @@
-<%@ Page Language="C#" Inherits="addGeog" %>
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="addGeog" %>
 <html>
 <head>
     <meta http-equiv="Content-Type" content="text/html; charset=utf-8" />

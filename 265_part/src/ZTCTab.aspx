@@ -1,4 +1,4 @@
-<%@ Page Language="C#" Inherits="ZTCTab" %>
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="ZTCTab" %>
 <html>
 <head>
     <meta http-equiv="Content-Type" content="text/html; charset=utf-8" />

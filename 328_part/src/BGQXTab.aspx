@@ -1,4 +1,4 @@
-<%@ Page Language="C#" Inherits="BGQXTab" %>
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="BGQXTab" %>
 <html>
 <head>
     <meta http-equiv="Content-Type" content="text/html; charset=utf-8" />

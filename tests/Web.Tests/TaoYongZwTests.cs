@@ -22,7 +22,9 @@ namespace Web.Tests
             StringAssert.Contains("onclick=\"fTymb()\" href=\"#\">套用模板</a>", Site.Text(site.Get("/Property/mireMexCards.aspx?ItemID=" + file)));
             string path = "/Property/TaoYongZW.aspx?CID=" + file, page = Site.Text(site.Get(path));
             StringAssert.Contains("src=\"Card_OT.aspx?Card=zwmb&amp;CID=" + tpls + "\"", page);
-            Assert.AreEqual("<Script>parent.returnValue=1;parent.closeWin()</Script>", Apply(site, path, page, one).Substring(0, 55));
+            string applied = Apply(site, path, page, one);
+            Assert.AreEqual("<Script>parent.returnValue=1;parent.closeWin()</Script>", applied.Substring(0, 55));
+            StringAssert.DoesNotContain("returnValue", applied.Substring(55), "the template is copied once a request");
             Assert.AreEqual("<p>通知</p>", Body(site, file));
             Apply(site, path, page, two);
             Assert.AreEqual("<p>请示</p>", Body(site, file));

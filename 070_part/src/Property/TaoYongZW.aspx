@@ -1,4 +1,4 @@
-<%@ Page Language="C#" Inherits="Property_TaoYongZW" %>
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="Property_TaoYongZW" %>
 <html>
 <head>
     <meta http-equiv="Content-Type" content="text/html; charset=utf-8" />

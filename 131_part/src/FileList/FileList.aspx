@@ -1,4 +1,4 @@
-<%@ Page Language="C#" AutoEventWireup="true" Inherits="File_FileList_FileList" %>
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="File_FileList_FileList" %>
 <html>
 <head>
     <meta http-equiv="Content-Type" content="text/html; charset=utf-8" />

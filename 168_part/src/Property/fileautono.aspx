@@ -1,4 +1,4 @@
-<%@ Page Language="C#" Inherits="Property_FileAutoNo" %>
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="Property_FileAutoNo" %>
 <html>
 <head>
     <meta http-equiv="Content-Type" content="text/html; charset=utf-8" />

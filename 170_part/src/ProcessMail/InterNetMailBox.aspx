@@ -1,4 +1,4 @@
-<%@ Page Language="C#" Inherits="ProcessMail_InterNetMailBox" %>
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="ProcessMail_InterNetMailBox" %>
 <html>
 <head>
     <meta http-equiv="Content-Type" content="text/html; charset=utf-8" />

@@ -1,4 +1,4 @@
-<%@ Page Language="C#" Inherits="Property_Card_Pa_Ch" %>
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="Property_Card_Pa_Ch" %>
 <html>
 <head>
     <meta http-equiv="Content-Type" content="text/html; charset=utf-8" />

@@ -1,4 +1,4 @@
-<%@ Page Language="C#" Inherits="GeogMap_Add_point" %>
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="GeogMap_Add_point" %>
 <html>
 <head>
     <meta http-equiv="Content-Type" content="text/html; charset=utf-8" />

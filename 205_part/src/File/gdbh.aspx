@@ -1,4 +1,4 @@
-<%@ Page Language="C#" Inherits="Migrated_GDBH" EnableEventValidation="false" %>
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="Migrated_GDBH" EnableEventValidation="false" %>
 <html>
 <head>
     <meta http-equiv="Content-Type" content="text/html; charset=utf-8" />

@@ -1,4 +1,4 @@
-<%@ Page Language="C#" Inherits="BatchUpDateFrom" %>
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="BatchUpDateFrom" %>
 <html>
 <head>
     <meta http-equiv="Content-Type" content="text/html; charset=utf-8" />

@@ -1,4 +1,4 @@
-<%@ Page Language="C#" Inherits="soacsharp_WordReadOnly" %>
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="soacsharp_WordReadOnly" %>
 <html>
 <head id="Head1" runat="server">
     <meta http-equiv="Content-Type" content="text/html; charset=utf-8" />

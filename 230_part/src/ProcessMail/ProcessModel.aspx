@@ -1,4 +1,4 @@
-<%@ Page Language="C#" Inherits="ProcessMail_ProcessModel" %>
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="ProcessMail_ProcessModel" %>
 <%@ Register Src="~/ProcessMail/ProcessModel_MailTpl.ascx" TagPrefix="uc" TagName="MailTpl" %>
 <html>
 <head>

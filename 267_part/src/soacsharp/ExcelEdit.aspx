@@ -1,4 +1,4 @@
-<%@ Page Language="C#" Inherits="soacsharp_ExcelEdit" %>
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="soacsharp_ExcelEdit" %>
 <html>
 <head id="Head1" runat="server">
     <meta http-equiv="Content-Type" content="text/html; charset=utf-8" />

@@ -1,4 +1,4 @@
-<%@ Page Language="C#" Inherits="ProcessMail_BorrowExt" %>
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="ProcessMail_BorrowExt" %>
 <html>
 <head><meta http-equiv="Content-Type" content="text/html; charset=utf-8" /><title>借阅申请</title></head>
 <body>

@@ -1,4 +1,4 @@
-<%@ Page Language="C#" Inherits="ProcessMail_MailToList" %>
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="ProcessMail_MailToList" %>
 <html>
 <head>
     <meta http-equiv="Content-Type" content="text/html; charset=utf-8" />

@@ -1,4 +1,4 @@
-<%@ Page Language="C#" Inherits="ProcessMail_EmailWrite" EnableEventValidation="false" %>
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="ProcessMail_EmailWrite" EnableEventValidation="false" %>
 <%@ Register Src="~/HtmlEdit/EditControl.ascx" TagPrefix="uc" TagName="EditControl" %>
 <html>
 <head id="Head1" runat="server">

@@ -1,4 +1,4 @@
-<%@ Page Language="C#" Inherits="ProcessMail_MailToList_New" %>
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="ProcessMail_MailToList_New" %>
 <%@ Register Src="~/HtmlEdit/EditControl.ascx" TagPrefix="uc" TagName="EditControl" %>
 <html>
 <head>

@@ -1,4 +1,4 @@
-<%@ Page Language="C#" Inherits="ProcessMail_InterNetMail_NewMail" ValidateRequest="false" %>
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="ProcessMail_InterNetMail_NewMail" ValidateRequest="false" %>
 <html>
 <head>
     <meta http-equiv="Content-Type" content="text/html; charset=utf-8" />

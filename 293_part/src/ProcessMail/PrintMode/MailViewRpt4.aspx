@@ -1,4 +1,4 @@
-<%@ Page Language="C#" Inherits="MailViewRpt4" %>
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="MailViewRpt4" %>
 <html>
 <head><meta http-equiv="Content-Type" content="text/html; charset=utf-8" /><title>督办通知</title>
 <script type="text/javascript">
