@@ -36,23 +36,6 @@ namespace Web.Tests
         }
 
         [Test]
-        public void AfterADeleteTheRestAreListed()
-        {
-            var site = new Site();
-            site.LoginAsAdmin();
-            string key = "u" + Guid.NewGuid().ToString("N").Substring(0, 8);
-            MailSetUserTests.SetAccount(site, key);
-            MailBoxTests.Receive(key, "甲" + key);
-            MailBoxTests.Receive(key, "乙" + key);
-            string list = Site.Text(site.PostBack(Page, Site.Text(site.Get(Page)), "__EVENTTARGET", "LinkButtonSubtim"));
-            string mid = Regex.Match(list, "MID=([^']*)' target='_blank'>甲" + key).Groups[1].Value;
-            string after = Site.Text(site.PostBack(Page, list, "__EVENTTARGET", "LinkButtonDele", new NameValueCollection { { "checkbox", Uri.UnescapeDataString(mid) } }));
-            StringAssert.Contains("1个文件删除成功!", after);
-            StringAssert.Contains(">乙" + key + "</a>", after);
-            StringAssert.DoesNotContain(">甲" + key + "</a>", after);
-        }
-
-        [Test]
         public void TheTickedMailIsDeletedAfterAnotherClientRemovedOne()
         {
             var site = new Site();
@@ -70,6 +53,7 @@ namespace Web.Tests
                 while (!r.ReadLine().Contains("Bye")) { }
             }
             string after = Site.Text(site.PostBack(Page, list, "__EVENTTARGET", "LinkButtonDele", new NameValueCollection { { "checkbox", Uri.UnescapeDataString(mid) } }));
+            StringAssert.Contains("1个文件删除成功!", after);
             StringAssert.Contains(">丙" + key + "</a>", after);
             StringAssert.DoesNotContain(">乙" + key + "</a>", after);
         }
